@@ -1,0 +1,4 @@
+Partial Class CertificadoAcoresPrinter
+    Inherits MilaLia.Core.Web.UserControlBase
+
+End Class

@@ -1,0 +1,78 @@
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports MilaLia.Core.Extensions.Collections
+
+Partial Class CertificadoAcoresPrinter
+
+    Public Property Info As InovarServices.CertificadoInfoAluno
+    Public Property FieldsPositions As InovarServices.EnsinoBasico.CertificadoAcoresPrintHelper
+
+    Public Sub New(fieldsPositions As InovarServices.EnsinoBasico.CertificadoAcoresPrintHelper, infoDiplona As InovarServices.CertificadoInfoAluno)
+        Me.FieldsPositions = fieldsPositions
+        Me.Info = infoDiplona
+    End Sub
+
+    ''' <summary>
+    ''' WinAnsi encoding limits text to that character set, and with no embedding the viewer
+    ''' supplies Helvetica.
+    ''' </summary>
+    Private Shared ReadOnly myfont = New PdfSharp.Drawing.XFont("Helvetica", 10, PdfSharp.Drawing.XFontStyle.Regular, New PdfSharp.Drawing.XPdfFontOptions(PdfSharp.Pdf.PdfFontEncoding.WinAnsi, PdfSharp.Pdf.PdfFontEmbedding.None))
+
+    Private Shared docName As String = "CertificadoAcores.pdf"
+
+    ''' <summary>
+    ''' Writes a one-page PDF with the student's details at the configured positions and sends it as
+    ''' a download named fileName.
+    ''' </summary>
+    Public Sub Create(ByVal fileName As String)
+        Dim arr As Byte() = Nothing
+        Using stream As New System.IO.MemoryStream
+            Using pdf As New PdfSharp.Pdf.PdfDocument(stream)
+                Dim p As PdfSharp.Pdf.PdfPage = pdf.AddPage
+                ' Page height is passed to every position so each Ponto2D can compute its own Y.
+                Dim h As PdfSharp.Drawing.XUnit = p.Height
+                ' Create graphics
+                Using gfx As PdfSharp.Drawing.XGraphics = PdfSharp.Drawing.XGraphics.FromPdfPage(p)
+                    Dim meses = InovarServices.GLOBAL_.UtilService.GetDicionarioMeses()
+                    Dim conf = FieldsPositions.Config
+                    ' certificado
+                    AddText(gfx, conf.PosicaoNome, Info.Aluno, h)
+                    AddText(gfx, conf.PosicaoNomeFiliacao1, Info.Filiacao1, h)
+                    AddText(gfx, conf.PosicaoNomeFiliacao2, Info.Filiacao2, h)
+                    ' The Integer day becomes a String without padding, for example 5 prints as
+                    ' "5".
+                    AddText(gfx, conf.PosicaoDiaNascimento, Info.DataNascimento.Day, h)
+                    AddText(gfx, conf.PosicaoMesNascimento, meses.Try(Info.DataNascimento.Month, ""), h)
+                    ' Two-digit year, for example 2009 prints as "09". This needs a year with at
+                    ' least three digits, or Substring throws.
+                    AddText(gfx, conf.PosicaoAnoNascimento, Info.DataNascimento.Year.ToString.Substring(2), h)
+                    AddText(gfx, conf.PosicaoNaturalidadeFeguesia, Info.Fregesia, h)
+                    AddText(gfx, conf.PosicaoNaturalidadeConcelho, Info.Concelho, h)
+                    ' The place of issue is the school's municipality, not the student's.
+                    AddText(gfx, conf.PosicaoLocalEmissao, Info.ConcelhoEscola, h)
+                    ' The issue date is the server's current date at the moment of generation.
+                    AddText(gfx, conf.PosicaoDiaEmissao, Now.Day, h)
+                    AddText(gfx, conf.PosicaoMesEmissao, meses.Try(Now.Month, ""), h)
+                    AddText(gfx, conf.PosicaoAnoEmissao, Now.Year, h)
+                End Using
+                ' Saving with closeStream False keeps the MemoryStream open so ToArray can read
+                ' it.
+                pdf.Save(stream, False)
+                arr = stream.ToArray
+            End Using
+        End Using
+        If arr IsNot Nothing Then
+            Me.SendFile(arr, fileName, MilaLia.Core.Shared.DownloadContentType.PDF)
+        End If
+    End Sub
+    ''' <summary>
+    ''' Null or empty text draws nothing, so a missing value leaves its position blank rather than
+    ''' failing.
+    ''' </summary>
+    Private Sub AddText(gfx As PdfSharp.Drawing.XGraphics, position As InovarServices.EnsinoBasico.Ponto2D, text As String, pageHeight As Single)
+        If Not String.IsNullOrEmpty(text) Then
+            gfx.DrawString(text, myfont, PdfSharp.Drawing.XBrushes.Black, position.X, position.GetY(pageHeight))
+        End If
+    End Sub
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class DiplomaAcoresPrinter
+    Inherits MilaLia.Core.Web.UserControlBase
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class EB055P
+    Inherits ButtonTelerik
+
+End Class

@@ -1,0 +1,5 @@
+Partial Class EB221_X
+    Inherits ButtonReport
+
+
+End Class

@@ -1,0 +1,5 @@
+Partial Class EB222_X
+    Inherits ButtonTelerik
+
+
+End Class

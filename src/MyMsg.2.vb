@@ -1,0 +1,102 @@
+Imports Gizmox.WebGUI.Common
+Imports Gizmox.WebGUI.Common.Interfaces
+Imports Gizmox.WebGUI.Forms
+Imports MilaLia.Core.Extensions
+
+
+''' <summary>
+''' One pending yes/no pair is kept per Ty/Tn combination in shared fields, so a second dialog
+''' opened before the first is answered replaces the actions the first would run.
+''' </summary>
+Public Class MyMsg(Of Ty, Tn)
+
+    Public Shared Sub PrintYN(body As String, yes As Action(Of Ty), yes_param As Ty, no As Action(Of Tn), no_param As Tn)
+        PrintYN(body, "AVISO", yes, yes_param, no, no_param)
+    End Sub
+
+    Public Shared Sub PrintYN(body As String, subject As String, yes As Action(Of Ty), yes_param As Ty, no As Action(Of Tn), no_param As Tn)
+        ' A body that NullOrEmpty matches shows no dialog and leaves any stored actions unchanged.
+        If body.NullOrEmpty Then Exit Sub
+
+        yes_action = yes
+        yes_action_param = yes_param
+        no_action = no
+        no_action_param = no_param
+
+        Dim y As New MyPrintYN.UI(subject)
+        y.PopulateForm(body)
+        y.AddHandlerTo(AddressOf InvokeYes, AddressOf InvokeNo)
+        y.ShowDialog()
+    End Sub
+
+    Private Shared yes_action As Action(Of Ty)
+    Private Shared yes_action_param As Ty
+    Private Shared Sub InvokeYes()
+        ' The fields are reset only after the action returns, so an action that throws leaves them
+        ' set. Only this side is reset; the "no" pair stays stored.
+        yes_action.Invoke(yes_action_param)
+        yes_action = Nothing
+        yes_action_param = Nothing
+    End Sub
+
+    Private Shared no_action As Action(Of Tn)
+    Private Shared no_action_param As Tn
+    Private Shared Sub InvokeNo()
+        no_action.Invoke(no_action_param)
+        no_action = Nothing
+        no_action_param = Nothing
+    End Sub
+
+    Public Shared Sub YN(body As String, yes As Action(Of Ty), yes_param As Ty, objForm As Form)
+        YN(body, "AVISO", False, yes, yes_param, Nothing, Nothing, 320, 205, objForm)
+    End Sub
+    Public Shared Sub YN(body As String, yes As Action(Of Ty), yes_param As Ty)
+        YN(body, "AVISO", False, yes, yes_param, Nothing, Nothing, 320, 205, Nothing)
+    End Sub
+    Public Shared Sub YN(body As String, subject As String, yes As Action(Of Ty), yes_param As Ty)
+        YN(body, subject, False, yes, yes_param, Nothing, Nothing, 320, 205, Nothing)
+    End Sub
+
+    Public Shared Sub YN(body As String, yes As Action(Of Ty), yes_param As Ty, no As Action(Of Tn), no_param As Tn)
+        YN(body, "AVISO", False, yes, yes_param, no, no_param, 320, 205, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' The shorter overloads default to no close button, a 320 x 205 size and no owner form.
+    ''' </summary>
+    Public Shared Sub YN(body As String, subject As String, showCloseButton As Boolean, yes As Action(Of Ty), yes_param As Ty, no As Action(Of Tn), no_param As Tn, width As Integer, height As Integer, objForm As Form)
+
+        yes_action = yes
+        no_action = no
+
+        yes_action_param = yes_param
+        no_action_param = no_param
+
+        Dim msg As MyYesOrNoMessageBox = New MyYesOrNoMessageBox()
+        msg._ConteudoMensagem = body
+        msg._TituloMensagem = subject
+        msg._MostraBotaoFechar = showCloseButton
+
+        msg.Width = width
+        msg.Height = height
+
+        ' Handlers are attached only for actions that were supplied, so InvokeYes and InvokeNo
+        ' never run with no action.
+        If Not yes Is Nothing Then
+            AddHandler msg.BotaoSimClicked, AddressOf InvokeYes
+        End If
+
+        If Not no Is Nothing Then
+            AddHandler msg.BotaoNaoClicked, AddressOf InvokeNo
+        End If
+
+        ' With no owner form, the dialog is shown without an owner.
+        If objForm Is Nothing Then
+            msg.ShowDialog()
+        Else
+            msg.ShowDialog(objForm)
+        End If
+
+    End Sub
+
+End Class

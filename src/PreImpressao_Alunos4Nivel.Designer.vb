@@ -1,0 +1,81 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class PreImpressao_Alunos4Nivel
+    Inherits Gizmox.WebGUI.Forms.UserControl
+
+    'UserControl overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Visual Basic Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Visual Basic Form Designer
+    'It can be modified using the Visual Basic Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.rbtnNao = New Gizmox.WebGUI.Forms.RadioButton()
+        Me.rbtnSim = New Gizmox.WebGUI.Forms.RadioButton()
+        Dim GroupBox2 As Gizmox.WebGUI.Forms.GroupBox = New Gizmox.WebGUI.Forms.GroupBox()
+        GroupBox2.SuspendLayout
+        Me.SuspendLayout
+        '
+        'GroupBox2
+        '
+        GroupBox2.Controls.Add(Me.rbtnNao)
+        GroupBox2.Controls.Add(Me.rbtnSim)
+        GroupBox2.CustomTemplate = "TemporarioTitulo"
+        GroupBox2.FlatStyle = Gizmox.WebGUI.Forms.FlatStyle.Flat
+        GroupBox2.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
+        GroupBox2.ForeColor = System.Drawing.Color.Blue
+        GroupBox2.Location = New System.Drawing.Point(5, 5)
+        GroupBox2.Name = "GroupBox2"
+        GroupBox2.Size = New System.Drawing.Size(313, 60)
+        GroupBox2.TabIndex = 3
+        GroupBox2.TabStop = false
+        GroupBox2.Text = "Apenas alunos do nível 4"
+        '
+        'rbtnNao
+        '
+        Me.rbtnNao.Checked = true
+        Me.rbtnNao.CustomTemplate = "TemporarioRadioButtonStyler"
+        Me.rbtnNao.Font = New System.Drawing.Font("Trebuchet MS", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
+        Me.rbtnNao.ForeColor = System.Drawing.Color.Blue
+        Me.rbtnNao.Location = New System.Drawing.Point(176, 24)
+        Me.rbtnNao.Margin = New Gizmox.WebGUI.Forms.Padding(0, 5, 0, 0)
+        Me.rbtnNao.Name = "rbtnNao"
+        Me.rbtnNao.Size = New System.Drawing.Size(75, 24)
+        Me.rbtnNao.TabIndex = 3
+        Me.rbtnNao.Tag = "2"
+        Me.rbtnNao.Text = "Não"
+        '
+        'rbtnSim
+        '
+        Me.rbtnSim.BorderColor = New Gizmox.WebGUI.Forms.BorderColor(System.Drawing.Color.Empty)
+        Me.rbtnSim.CustomTemplate = "TemporarioRadioButtonStyler"
+        Me.rbtnSim.Font = New System.Drawing.Font("Trebuchet MS", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0,Byte))
+        Me.rbtnSim.ForeColor = System.Drawing.Color.Blue
+        Me.rbtnSim.Location = New System.Drawing.Point(73, 24)
+        Me.rbtnSim.Margin = New Gizmox.WebGUI.Forms.Padding(0, 5, 0, 0)
+        Me.rbtnSim.Name = "rbtnSim"
+        Me.rbtnSim.Size = New System.Drawing.Size(75, 24)
+        Me.rbtnSim.TabIndex = 2
+        Me.rbtnSim.Tag = "1"
+        Me.rbtnSim.Text = "Sim"
+        '
+        'PreImpressao_Alunos4Nivel
+        '
+        Me.Controls.Add(GroupBox2)
+        Me.Size = New System.Drawing.Size(328, 72)
+        GroupBox2.ResumeLayout(false)
+        Me.ResumeLayout(false)
+
+End Sub
+    Private WithEvents rbtnNao As Gizmox.WebGUI.Forms.RadioButton
+    Private WithEvents rbtnSim As Gizmox.WebGUI.Forms.RadioButton
+End Class

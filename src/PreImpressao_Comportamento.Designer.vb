@@ -1,0 +1,79 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class PreImpressao_Comportamento
+    Inherits Gizmox.WebGUI.Forms.UserControl
+
+    'UserControl overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.rbtnSim = New Gizmox.WebGUI.Forms.RadioButton()
+        Me.rbtnNao = New Gizmox.WebGUI.Forms.RadioButton()
+        Dim GroupBox4 As Gizmox.WebGUI.Forms.GroupBox = New Gizmox.WebGUI.Forms.GroupBox()
+        GroupBox4.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'GroupBox4
+        '
+        GroupBox4.Controls.Add(Me.rbtnSim)
+        GroupBox4.Controls.Add(Me.rbtnNao)
+        GroupBox4.CustomTemplate = "TemporarioTitulo"
+        GroupBox4.FlatStyle = Gizmox.WebGUI.Forms.FlatStyle.Flat
+        GroupBox4.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        GroupBox4.ForeColor = System.Drawing.Color.Blue
+        GroupBox4.Location = New System.Drawing.Point(5, 5)
+        GroupBox4.Name = "GroupBox4"
+        GroupBox4.Size = New System.Drawing.Size(313, 60)
+        GroupBox4.TabIndex = 4
+        GroupBox4.TabStop = False
+        GroupBox4.Text = "Com graus comportamento"
+        '
+        'rbtnSim
+        '
+        Me.rbtnSim.BorderColor = New Gizmox.WebGUI.Forms.BorderColor(System.Drawing.Color.Empty)
+        Me.rbtnSim.Checked = True
+        Me.rbtnSim.CustomTemplate = "TemporarioRadioButtonStyler"
+        Me.rbtnSim.ForeColor = System.Drawing.Color.Blue
+        Me.rbtnSim.Location = New System.Drawing.Point(73, 24)
+        Me.rbtnSim.Margin = New Gizmox.WebGUI.Forms.Padding(0, 5, 0, 0)
+        Me.rbtnSim.Name = "rbtnSim"
+        Me.rbtnSim.Size = New System.Drawing.Size(83, 24)
+        Me.rbtnSim.TabIndex = 2
+        Me.rbtnSim.Tag = "1"
+        Me.rbtnSim.Text = "Sim"
+        '
+        'rbtnNao
+        '
+        Me.rbtnNao.CustomTemplate = "TemporarioRadioButtonStyler"
+        Me.rbtnNao.ForeColor = System.Drawing.Color.Blue
+        Me.rbtnNao.Location = New System.Drawing.Point(176, 24)
+        Me.rbtnNao.Margin = New Gizmox.WebGUI.Forms.Padding(0, 5, 0, 0)
+        Me.rbtnNao.Name = "rbtnNao"
+        Me.rbtnNao.Size = New System.Drawing.Size(75, 24)
+        Me.rbtnNao.TabIndex = 3
+        Me.rbtnNao.Tag = "2"
+        Me.rbtnNao.Text = "Não"
+        '
+        'PreImpressao_Comportamento
+        '
+        Me.Controls.Add(GroupBox4)
+        Me.Size = New System.Drawing.Size(328, 72)
+        GroupBox4.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Private WithEvents rbtnSim As Gizmox.WebGUI.Forms.RadioButton
+    Private WithEvents rbtnNao As Gizmox.WebGUI.Forms.RadioButton
+End Class

@@ -1,0 +1,64 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class PreImpressao_MesAno2
+    Inherits Gizmox.WebGUI.Forms.UserControl
+
+    'UserControl overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the WebGUI Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.cmbMes = New Gizmox.WebGUI.Forms.ComboBox()
+        Dim GroupBox2 As Gizmox.WebGUI.Forms.GroupBox = New Gizmox.WebGUI.Forms.GroupBox()
+        GroupBox2.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'GroupBox2
+        '
+        GroupBox2.Controls.Add(Me.cmbMes)
+        GroupBox2.CustomTemplate = "TemporarioTitulo"
+        GroupBox2.FlatStyle = Gizmox.WebGUI.Forms.FlatStyle.Flat
+        GroupBox2.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        GroupBox2.ForeColor = System.Drawing.Color.Blue
+        GroupBox2.Location = New System.Drawing.Point(5, 5)
+        GroupBox2.Name = "GroupBox2"
+        GroupBox2.Size = New System.Drawing.Size(313, 60)
+        GroupBox2.TabIndex = 3
+        GroupBox2.TabStop = False
+        GroupBox2.Text = "Mês"
+        '
+        'cmbMes
+        '
+        Me.cmbMes.BorderColor = New Gizmox.WebGUI.Forms.BorderColor(System.Drawing.Color.White)
+        Me.cmbMes.CustomTemplate = "TemporarioComboBox"
+        Me.cmbMes.DropDownStyle = Gizmox.WebGUI.Forms.ComboBoxStyle.DropDownList
+        Me.cmbMes.DropDownWidth = 350
+        Me.cmbMes.ForeColor = System.Drawing.Color.DimGray
+        Me.cmbMes.Location = New System.Drawing.Point(28, 24)
+        Me.cmbMes.MaxDropDownItems = 12
+        Me.cmbMes.Name = "cmbMes"
+        Me.cmbMes.Size = New System.Drawing.Size(260, 21)
+        Me.cmbMes.TabIndex = 0
+        '
+        'PreImpressao_MesAno
+        '
+        Me.Controls.Add(GroupBox2)
+        Me.Size = New System.Drawing.Size(328, 72)
+        Me.Text = "PreImpressao_MesAno"
+        GroupBox2.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+    Private WithEvents cmbMes As Gizmox.WebGUI.Forms.ComboBox
+End Class
