@@ -1,18 +1,18 @@
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
 Imports Relatorios.Alunos
 Imports Relatorios.Alunos.ParametroAvaliacao
-Imports GalmelioServices
-Imports GalmelioServices.Common
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Impressao
+Imports InovarServices
+Imports InovarServices.Common
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Impressao
 Imports Relatorios.Alunos.AN28_2025
 Imports Relatorios.Common
 Imports System.ComponentModel
 Imports System.Data
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioDal
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarDal
 Imports System.Collections.Generic
 Imports i9.Services
 

@@ -1,12 +1,12 @@
 Imports Relatorios.Alunos
-Imports GalmelioDal
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.Angola
-Imports GalmelioServices.Cursos
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Reporting
+Imports InovarDal
+Imports InovarServices
+Imports InovarServices.GLOBAL_
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.Angola
+Imports InovarServices.Cursos
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Reporting
 
 ''' <summary>
 ''' Report button that prints the diploma of the student in the current report session as a PDF.
@@ -68,7 +68,7 @@ Public Class AO_05
     End Property
 
     Private Sub Print()
-        Dim ss = New GalmelioServices.GLOBAL_.UtilService()
+        Dim ss = New InovarServices.GLOBAL_.UtilService()
         Dim sh = SessionHelper.GetFromSession()
         Dim hab = New GestorDeHabilitacoes().GetHabilitacaoRetep(sh.Report.FK_Aluno)
         ' Without a saved qualification record there is no grade or book data, so the user is
@@ -97,7 +97,7 @@ Public Class AO_05
                 .AnoLetivo = sh.AnoLectivo.Texto,
                 .AreaFormacao = curso.AreaFormacao,
                 .ArquivoEmissaoBI = "",
-                .ClassificacaoFinal_extenso = New GalmelioServices.GLOBAL_.UtilService().PorExtenso2(media),
+                .ClassificacaoFinal_extenso = New InovarServices.GLOBAL_.UtilService().PorExtenso2(media),
                 .ClassificacaoFinal_numero = media,
                 .Curso = curso.Nome.Replace("Curso:", ""),
                 .DataEmissaoBI = ano.Data_Bi.To_ddmmyyyy_ZeroPadded(),
@@ -120,7 +120,7 @@ Public Class AO_05
                 .TipoFormacao = "Formação Média Técnica"
             }
         Dim reb = New AN05.Relatorio(rel)
-        Me.SendFile(reb.ToPDF, "AO05.pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF)
+        Me.SendFile(reb.ToPDF, "AO05.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
 
     End Sub
 

@@ -1,11 +1,11 @@
-Imports GalmelioDal
-Imports GalmelioServices
-Imports GalmelioServices.Angola
-Imports GalmelioServices.Cursos
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.DALDTOs
+Imports InovarDal
+Imports InovarServices
+Imports InovarServices.Angola
+Imports InovarServices.Cursos
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.DALDTOs
 Imports Relatorios.Alunos
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Report button for the final assessment sheet of one or more classes, secondary level only.
@@ -141,7 +141,7 @@ Public Class AO_06
         ' period adds no page.
         Dim lAlunos = New PautaAvaliacao().Listar(dto.PK_Turma, dto.Periodo)
         If lAlunos.Count = 0 Then Exit Sub
-        Dim e = New GalmelioServices.GLOBAL_.EscolaService()
+        Dim e = New InovarServices.GLOBAL_.EscolaService()
         Dim t = New TurmaService()
         ' Observations are indexed from zero, so period 1 reads element 0 and the list needs
         ' at least Periodo entries.
@@ -161,7 +161,7 @@ Public Class AO_06
         For r = 1 To total
             dddd.Item(("Disc{0}doCabecalho").FormatWith(r)) = lDisciplinas(r - 1).Abreviatura
         Next
-        Dim u = New GalmelioServices.GLOBAL_.UtilService()
+        Dim u = New InovarServices.GLOBAL_.UtilService()
         Dim cabecalho = New AN10.Formula.Nota()
         u.SetValuesOfDictionaryTo(dddd, cabecalho)
         Dim rows As New List(Of AN10.Formula.Nota)
@@ -174,9 +174,9 @@ Public Class AO_06
             Dim dictCF As New Dictionary(Of String, Object)
             For r = 1 To total
                 Dim ayu = lDisciplinas(r - 1)
-                dictCPE.Item(("CPE{0}").FormatWith(r)) = CType(aluno.Notas.Find(Function(x) x.DisciplinaId = ayu.PK_Disciplina), GalmelioServices.Angola.Avaliacao.AvaliacaoDisciplina).CPE
-                dictCF.Item(("CF{0}").FormatWith(r)) = CType(aluno.Notas.Find(Function(x) x.DisciplinaId = ayu.PK_Disciplina), GalmelioServices.Angola.Avaliacao.AvaliacaoDisciplina).CF
-                dictCAP.Item(("CAP{0}").FormatWith(r)) = CType(aluno.Notas.Find(Function(x) x.DisciplinaId = ayu.PK_Disciplina), GalmelioServices.Angola.Avaliacao.AvaliacaoDisciplina).CAP
+                dictCPE.Item(("CPE{0}").FormatWith(r)) = CType(aluno.Notas.Find(Function(x) x.DisciplinaId = ayu.PK_Disciplina), InovarServices.Angola.Avaliacao.AvaliacaoDisciplina).CPE
+                dictCF.Item(("CF{0}").FormatWith(r)) = CType(aluno.Notas.Find(Function(x) x.DisciplinaId = ayu.PK_Disciplina), InovarServices.Angola.Avaliacao.AvaliacaoDisciplina).CF
+                dictCAP.Item(("CAP{0}").FormatWith(r)) = CType(aluno.Notas.Find(Function(x) x.DisciplinaId = ayu.PK_Disciplina), InovarServices.Angola.Avaliacao.AvaliacaoDisciplina).CAP
             Next
             u.SetValuesOfDictionaryTo(dictCPE, nota)
             u.SetValuesOfDictionaryTo(dictCF, nota)

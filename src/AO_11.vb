@@ -37,12 +37,12 @@ Public Class AO_11 : Inherits ButtonTelerik
     End Get
   End Property
 
-  Private _Tipo As GalmelioMais.Core.[Shared].DownloadContentType
+  Private _Tipo As InovarMais.Core.[Shared].DownloadContentType
   Private _Extensao As String
 
-  Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+  Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
     Get
-      Return {GalmelioServices.EnsinoBasico.NivelEnsino.Secundario}
+      Return {InovarServices.EnsinoBasico.NivelEnsino.Secundario}
     End Get
   End Property
 
@@ -140,7 +140,7 @@ Public Class AO_11 : Inherits ButtonTelerik
   End Sub
 
   Private Function GetStudentsViewModel(idTurma As Integer, ano As Integer, periodo As Integer) _
-    As Dictionary(Of Integer, GalmelioServices.Angola.AlunoAvaliar)
+    As Dictionary(Of Integer, InovarServices.Angola.AlunoAvaliar)
     'initiate alunos da turma
     Dim alunos = (New TurmaService).DaListaAlunosTurma(idTurma)
     Dim configuracao As New DALENSINOBASICO.Configuracao(1)
@@ -157,12 +157,12 @@ Public Class AO_11 : Inherits ButtonTelerik
     End If
 
     'Get the aluno avaliar result from the db (with notas)
-    Dim students = New Dictionary(Of Integer, GalmelioServices.Angola.AlunoAvaliar)
+    Dim students = New Dictionary(Of Integer, InovarServices.Angola.AlunoAvaliar)
     For Each row In alunos
       ' Rows with enrolment situation 9 are left off the sheet.
       If Not row.FK_SituacaoMatricula = 9 Then '9-Assistente
         ' Keyed by student; a repeated FK_Aluno keeps one entry, holding the last fetch.
-        students(row.FK_Aluno) = (New GalmelioServices.Angola.AvaliacaoPorAluno).GetAluno(row.FK_Aluno, ano, idTurma)
+        students(row.FK_Aluno) = (New InovarServices.Angola.AvaliacaoPorAluno).GetAluno(row.FK_Aluno, ano, idTurma)
       End If
     Next
     Return students
@@ -175,11 +175,11 @@ Public Class AO_11 : Inherits ButtonTelerik
     If Not alunos.Count = 0 Then
 
       'Define services and data that shouldn't be instantiated multiple times
-      Dim serviceEscola = New GalmelioServices.GLOBAL_.EscolaService
-      Dim servicoTurma = New GalmelioServices.EnsinoBasico.TurmaService
-      Dim service As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+      Dim serviceEscola = New InovarServices.GLOBAL_.EscolaService
+      Dim servicoTurma = New InovarServices.EnsinoBasico.TurmaService
+      Dim service As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
 
-      Dim avCalculation = New GalmelioServices.Angola.CalculoDeAverbamentosAngola()
+      Dim avCalculation = New InovarServices.Angola.CalculoDeAverbamentosAngola()
       ' Term observations are indexed from zero, so term 1 reads entry 0 and the list needs an
       ' entry for each term up to the selected one.
       Dim Observacoes = service.DaListaObservacoesTurma(dto.PK_Turma)(dto.Periodo - 1)
@@ -302,32 +302,32 @@ Public Class AO_11 : Inherits ButtonTelerik
 
         'Averbamentos
         Dim av = avCalculation.GetAverbamento(aluno.Value.MatriculaId, dto.PK_Turma,
-                                              dto.Periodo, GalmelioServices.Angola.AverbAngola.None)
+                                              dto.Periodo, InovarServices.Angola.AverbAngola.None)
         ' These two marks show their description in the row and add nothing to the footnote
         ' list.
-        If av.IsIn(GalmelioServices.Angola.AverbAngola.Desistencia, GalmelioServices.Angola.AverbAngola.Negativas_por_faltas) Then
+        If av.IsIn(InovarServices.Angola.AverbAngola.Desistencia, InovarServices.Angola.AverbAngola.Negativas_por_faltas) Then
           notaAluno.Averbamentos = av.GetDescription
         Else
           Dim avText = ""
           Select Case av
-            Case GalmelioServices.Angola.AverbAngola.CurrículoAlternativo
+            Case InovarServices.Angola.AverbAngola.CurrículoAlternativo
               notaAluno.Averbamentos = "a)"
               avText = "a) - Aluno com currículo Alternativo (Decreto-Presidencial 20_2011)"
-            Case GalmelioServices.Angola.AverbAngola.Assiduidade
+            Case InovarServices.Angola.AverbAngola.Assiduidade
               notaAluno.Averbamentos = "b)"
               avText = "b) - A falta de assiduidade, por doença prolongada, inviabilizou a avaliação sumativa"
-            Case GalmelioServices.Angola.AverbAngola.DataAdmissao
+            Case InovarServices.Angola.AverbAngola.DataAdmissao
               notaAluno.Averbamentos = "c)"
               avText = "c) - A data de admissão do(a) aluno(a) não permitiu a avaliação sumativa"
-            Case GalmelioServices.Angola.AverbAngola.Transferido
+            Case InovarServices.Angola.AverbAngola.Transferido
               notaAluno.Averbamentos = "d)"
               avText = "d) - Transferido"
-            Case GalmelioServices.Angola.AverbAngola.FaltasInjustificadas
+            Case InovarServices.Angola.AverbAngola.FaltasInjustificadas
               notaAluno.Averbamentos = "e)"
-              avText = GalmelioServices.Angola.AverbAngola.FaltasInjustificadas.GetDescription
-            Case GalmelioServices.Angola.AverbAngola.SuspensaoDeMatricula
+              avText = InovarServices.Angola.AverbAngola.FaltasInjustificadas.GetDescription
+            Case InovarServices.Angola.AverbAngola.SuspensaoDeMatricula
               notaAluno.Averbamentos = "f)"
-              avText = GalmelioServices.Angola.AverbAngola.SuspensaoDeMatricula.GetDescription
+              avText = InovarServices.Angola.AverbAngola.SuspensaoDeMatricula.GetDescription
             Case Else
               notaAluno.Averbamentos = av.GetDescription
           End Select

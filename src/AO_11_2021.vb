@@ -8,7 +8,7 @@ Public Class AO_11_2021
 #Region "fields"
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private _Tipo As GalmelioMais.Core.Shared.DownloadContentType
+    Private _Tipo As InovarMais.Core.Shared.DownloadContentType
 
     Private Class MyData
         Inherits DTOReport
@@ -49,9 +49,9 @@ Public Class AO_11_2021
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoBasico}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.EnsinoBasico}
         End Get
     End Property
 
@@ -143,16 +143,16 @@ Public Class AO_11_2021
     ''' after the task finishes.
     ''' </summary>
     Private Sub ImprimeMapa031(dto As MyData)
-        Dim lDisciplinas As Stack(Of DTODisciplinasTurma) = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().DaListaDisciplinasTurmaEDeEnsinoArticulado(dto.PK_Turma, True).ToStack
+        Dim lDisciplinas As Stack(Of DTODisciplinasTurma) = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().DaListaDisciplinasTurmaEDeEnsinoArticulado(dto.PK_Turma, True).ToStack
 
         For Each discT As DTODisciplinasTurma In lDisciplinas
-            discT.Abreviatura = GalmelioServices.EnsinoBasico.UtilService.RemoveEspacosDisciplina(discT.Abreviatura)
+            discT.Abreviatura = InovarServices.EnsinoBasico.UtilService.RemoveEspacosDisciplina(discT.Abreviatura)
         Next
         ImprimeMapa(lDisciplinas, dto)
     End Sub
     Private Function GetStudentsViewModel(idTurma As Integer, ano As Integer, periodo As Integer) As Dictionary(Of Integer, AlunoAvaliar)
         Dim lAlunos As New List(Of DTOAlunosTurma)
-        Dim ts As New GalmelioServices.EnsinoBasico.TurmaService
+        Dim ts As New InovarServices.EnsinoBasico.TurmaService
         lAlunos = ts.DaListaAlunosTurma(idTurma)
         Dim cfg As New DALENSINOBASICO.Configuracao(1)
         Dim outAvaliacoes As New Dictionary(Of Integer, AlunoAvaliar)
@@ -182,9 +182,9 @@ Public Class AO_11_2021
         If lAlunos.Count = 0 Then
             Return
         End If
-        Dim escs = New GalmelioServices.GLOBAL_.EscolaService()
-        Dim ts = New GalmelioServices.EnsinoBasico.TurmaService()
-        Dim ts2 = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout()
+        Dim escs = New InovarServices.GLOBAL_.EscolaService()
+        Dim ts = New InovarServices.EnsinoBasico.TurmaService()
+        Dim ts2 = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout()
         Dim calc = New CalculoDeAverbamentosAngola()
 
         Dim auxS = ts2.DaListaObservacoesTurma(dto.PK_Turma)
@@ -201,7 +201,7 @@ Public Class AO_11_2021
             dCabecalho($"Disc{count}doCabecalho") = lDisciplinas.ElementAtOrDefault(count - 1).Abreviatura
         Next
 
-        Dim srv = New GalmelioServices.GLOBAL_.UtilService()
+        Dim srv = New InovarServices.GLOBAL_.UtilService()
         Dim notaEmpty As New Relatorios.Alunos.AN11_2021.Formula.Nota
         srv.SetValuesOfDictionaryTo(dCabecalho, notaEmpty)
 

@@ -1,19 +1,19 @@
 Imports Combos
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioDal
-Imports GalmelioServices.DTODominiosEParametros
-Imports GalmelioServices
-Imports GalmelioMais.Extensions
-Imports GalmelioMais.Enums
+Imports InovarDal.DALENSINOBASICO
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_
+Imports InovarDal
+Imports InovarServices.DTODominiosEParametros
+Imports InovarServices
+Imports InovarMais.Extensions
+Imports InovarMais.Enums
 Imports EnsinoBasico.Msg
 Imports System.Linq
 Imports Relatorios.Alunos.AN13
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
-Imports GalmelioDal.DALIDENT
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarDal.DALIDENT
 Imports Gizmox.WebGUI.Forms
 Imports CollectionExtensions
 Imports Telerik.Reporting
@@ -104,7 +104,7 @@ Public Class AO_13
         Dim EnsinoBasicoServiceTU As New TurmaService
         Dim EnsinoBasicoServiceNS As New TurmaServiceNovoLayout
         Dim EnsinoBasicoServicePE As New DominiosEParametrosIntercalares
-        Dim GlobalService As New GalmelioServices.GLOBAL_.UtilService
+        Dim GlobalService As New InovarServices.GLOBAL_.UtilService
         Dim mySession As SessionHelper = SessionHelper.GetFromSession
         ' Each curricular offer of the class becomes its own page, so the loop below runs once per
         ' subject.

@@ -1,20 +1,20 @@
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioServices.DALDTOs
-Imports GalmelioMais.Enums
+Imports InovarServices.EnsinoBasico
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarServices
+Imports InovarServices.GLOBAL_
+Imports InovarServices.DALDTOs
+Imports InovarMais.Enums
 Imports EnsinoBasico.Resources
-Imports GalmelioServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico.Impressao
 Imports System.Linq
 Imports System.ComponentModel
 Imports Relatorios.Alunos.AN14
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Data
 Imports PreImpressao_NumeroAluno
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
 Imports Gizmox.WebGUI.Forms
 
 ''' <summary>
@@ -232,7 +232,7 @@ Public Class AO_14
                                               _comParametros, True)
 
         Dim ensinoBasicoService As New TurmaService
-        Dim globalService As New GalmelioServices.GLOBAL_.UtilService
+        Dim globalService As New InovarServices.GLOBAL_.UtilService
         Dim transita As String = (New MatriculasNovoLayoutService).ListarMencaoByIdMatricula(m.Pk_Matricula, idTurma)
 
         Dim turmaAtual As New Turma(idTurma)
@@ -288,7 +288,7 @@ Public Class AO_14
             .ApreciacaoGlobal = temp.ApreciacaoGlobal,
             .Alineas = alinea,
             .Transita = transita,
-            .TituloDocente = GalmelioServices.EnsinoBasico.UtilService.GetDirectorDesignation(m.Fk_Nivel)
+            .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(m.Fk_Nivel)
         }
 
         Dim config As New Relatorios.Alunos.AN14.Configuracao With {

@@ -9,8 +9,8 @@ Imports Telerik.Reporting
 Imports Telerik.Reporting.Processing
 Imports Relatorios.Profissional.ML9F1
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
 Imports Relatorios.Alunos.Common
 Imports Relatorios.Alunos
 Imports Relatorios.Profissional
@@ -21,9 +21,9 @@ Imports System.IO
 Imports System.Net.WebRequestMethods
 Imports i9.Services
 Imports i9.endpoint.api
-Imports GalmelioServices
-Imports GalmelioServices.Angola
-Imports GalmelioDal
+Imports InovarServices
+Imports InovarServices.Angola
+Imports InovarDal
 
 Public Class AO_15
     Inherits ButtonTelerik
@@ -35,7 +35,7 @@ Public Class AO_15
     ''' </summary>
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private _Tipo As GalmelioMais.Core.Shared.DownloadContentType
+    Private _Tipo As InovarMais.Core.Shared.DownloadContentType
     Private _Extensao As String
 
     ''' <summary>
@@ -77,10 +77,10 @@ Public Class AO_15
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' The report is offered only for the Medio level.
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.Medio}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.Medio}
         End Get
     End Property
 
@@ -169,12 +169,12 @@ Public Class AO_15
     End Sub
 
     Private Sub ImprimeMapa031(dto As MyData)
-        Dim _svcTurmaNovoLayout As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim _svcTurmaNovoLayout As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
         Dim _listaDisciplinas As List(Of DALDTOs.DTODisciplinasTurma) = _svcTurmaNovoLayout.DaListaDisciplinasTurmaEDeEnsinoArticulado(dto.PK_Turma, True)
         Dim _lDisciplinas = _listaDisciplinas.ToStack() 'usa-se stack para poder devolver a lista à ordem correcta no DaListaDisciplinasTurmaPeriodo
 
         For Each _disciplinasDto As DALDTOs.DTODisciplinasTurma In _lDisciplinas
-            _disciplinasDto.Abreviatura = GalmelioServices.EnsinoBasico.UtilService.RemoveEspacosDisciplina(_disciplinasDto.Abreviatura)
+            _disciplinasDto.Abreviatura = InovarServices.EnsinoBasico.UtilService.RemoveEspacosDisciplina(_disciplinasDto.Abreviatura)
         Next
 
         ImprimeMapa(_lDisciplinas, dto)
@@ -183,7 +183,7 @@ Public Class AO_15
 
     Private Function GetStudentsViewModel(idTurma As Integer, ano As Integer, periodo As Integer) As Dictionary(Of Integer, Angola.AlunoAvaliar)
 
-        Dim _svcTurma As New GalmelioServices.EnsinoBasico.TurmaService
+        Dim _svcTurma As New InovarServices.EnsinoBasico.TurmaService
         Dim lista As List(Of DALDTOs.DTOAlunosTurma) = _svcTurma.DaListaAlunosTurma(idTurma)
 
         Dim _Configuracao As New DALENSINOBASICO.Configuracao(1)
@@ -221,10 +221,10 @@ Public Class AO_15
         If studentsViewModel.Count = 0 Then Exit Sub
 
         Dim svc As New GLOBAL_.EscolaService
-        Dim _svcTurma As New GalmelioServices.EnsinoBasico.TurmaService
+        Dim _svcTurma As New InovarServices.EnsinoBasico.TurmaService
 
         Dim _svcAverb As New Angola.CalculoDeAverbamentosAngola
-        Dim _svcTurmaNovoLayout As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim _svcTurmaNovoLayout As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
         ' The observations list is indexed from zero by term, so term 1 reads index 0. It
         ' throws if the list has fewer entries than the term number.
         Dim obs_ As String = _svcTurmaNovoLayout.DaListaObservacoesTurma(dto.PK_Turma).Item(dto.Periodo - 1)

@@ -1,13 +1,13 @@
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.Angola
-Imports GalmelioServices.DALDTOs
-Imports GalmelioDal
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.Angola
+Imports InovarServices.DALDTOs
+Imports InovarDal
 Imports Relatorios.Alunos.AN16
 Imports Relatorios.Alunos.AN16.Formula
 Imports Telerik.Reporting
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
 
 
 ''' <summary>
@@ -251,7 +251,7 @@ Public Class AO_16 : Inherits ButtonTelerik : Implements IAmReportButton
 
             ' A student missing from the process/name lookup prints with number 0 and an empty
             ' name.
-            Dim tupleProcessoENOmes = GalmelioMais.Core.Extensions.Collections.Dictionaries.Try(dicionarioDeProcessos, student.Key, Tuple.Create(0, ""))
+            Dim tupleProcessoENOmes = InovarMais.Core.Extensions.Collections.Dictionaries.Try(dicionarioDeProcessos, student.Key, Tuple.Create(0, ""))
 
             nota.Num_Matricula = tupleProcessoENOmes.Item1
             nota.Nome = tupleProcessoENOmes.Item2

@@ -1,11 +1,11 @@
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioServices.Angola
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarServices.Angola
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_
 Imports Relatorios.Alunos.AN18
 Imports EnsinoBasico._Classes
-Imports GalmelioDal
+Imports InovarDal
 
 ''' <summary>
 ''' Enrolment certificate button. After an options dialog, it prints one page per selected
@@ -90,7 +90,7 @@ Public Class AO_17
         opcoes.ShowDialog()
     End Sub
 
-    Private Sub Print(sase As Boolean, obs As String, tipo As GalmelioMais.Core.Shared.DownloadContentType, extensao As String, ComMorada As Boolean, comBI As Boolean)
+    Private Sub Print(sase As Boolean, obs As String, tipo As InovarMais.Core.Shared.DownloadContentType, extensao As String, ComMorada As Boolean, comBI As Boolean)
         Dim Session = SessionHelper.GetFromSession
 
         Dim anoLectivo = Session.AnoLectivo.Inteiro
@@ -98,7 +98,7 @@ Public Class AO_17
 
         Dim jaEnviadoUmalguns As Boolean = False
 
-        Dim alunoService As New GalmelioServices.GLOBAL_.AlunoService
+        Dim alunoService As New InovarServices.GLOBAL_.AlunoService
 
         ' Each selected enrolment adds one page. Publish runs once after the loop, so every
         ' page goes out in the same file.
@@ -125,17 +125,17 @@ Public Class AO_17
         Publish(_send, New PrePrintDTO With {.Formato = tipo, .Extensao = extensao})
     End Sub
 
-    Private Sub ImprimeMapa005Angola(pkAluno As Integer, anoLectivo As Integer, ase As Boolean, obs As String, tipo As GalmelioMais.Core.Shared.DownloadContentType, extensao As String, ComMorada As Boolean, comBI As Boolean, anoLetivoTexto As String)
+    Private Sub ImprimeMapa005Angola(pkAluno As Integer, anoLectivo As Integer, ase As Boolean, obs As String, tipo As InovarMais.Core.Shared.DownloadContentType, extensao As String, ComMorada As Boolean, comBI As Boolean, anoLetivoTexto As String)
 
         Me.Cursor = Cursors.WaitCursor
 
         Dim util As New UtilService
-        Dim alunoService As New GalmelioServices.GLOBAL_.AlunoService
+        Dim alunoService As New InovarServices.GLOBAL_.AlunoService
         Dim turmaService As New TurmaServiceNovoLayout
         Dim curriculosService As New CurriculosService
         Dim novoLayoutService As New TurmaServiceNovoLayout
 
-        Dim morada = (New GalmelioServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
+        Dim morada = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
 
         Dim report As New DTOReport
 
@@ -194,13 +194,13 @@ Public Class AO_17
                 End If
             End If
 
-            Dim musrtt As New GalmelioDal.DALENSINOBASICO.Turma(fkTurma)
+            Dim musrtt As New InovarDal.DALENSINOBASICO.Turma(fkTurma)
 
-            Dim musrttEscrocoEncerramento As New GalmelioDal.DALIDENT.EscolasAgrupamento(musrtt.Fk_Escola)
+            Dim musrttEscrocoEncerramento As New InovarDal.DALIDENT.EscolasAgrupamento(musrtt.Fk_Escola)
 
             Dim muposydt As String = If(musrttEscrocoEncerramento.IsNew, "", musrttEscrocoEncerramento.NomeEscola)
 
-            Dim matri As New GalmelioDal.DALENSINOBASICO.Matricula(fkMatricula)
+            Dim matri As New InovarDal.DALENSINOBASICO.Matricula(fkMatricula)
             Dim erer = turmaService.VerificaNivelPeloAno(matri.Fk_Nivel)
 
 

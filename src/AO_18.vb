@@ -1,9 +1,9 @@
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_
 Imports EnsinoBasico._Classes
-Imports GalmelioDal
+Imports InovarDal
 
 ''' <summary>
 ''' Attendance certificate for the selected student in the session's current school year,
@@ -93,7 +93,7 @@ Public Class AO_18
     End Sub
 
     Private Sub ImprimeMapa022(pkAluno As Integer, data As PrePrintDTO)
-        Dim alunoService As New GalmelioServices.GLOBAL_.AlunoService
+        Dim alunoService As New InovarServices.GLOBAL_.AlunoService
         Dim curriculosService As New CurriculosService
 
         Dim report As New DTOReport
@@ -110,7 +110,7 @@ Public Class AO_18
 
         Dim util As New UtilService
 
-        Dim morada = (New GalmelioServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
+        Dim morada = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
 
         Using r As New Relatorios.Alunos.AN24
             Dim aluno As New IdentAluno(pkAluno)

@@ -1,11 +1,11 @@
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.UtilsNewLayout
-Imports GalmelioServices.GLOBAL_
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.UtilsNewLayout
+Imports InovarServices.GLOBAL_
 
 Imports Relatorios.Alunos.AN06
-Imports GalmelioServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico.Impressao
 
 ''' <summary>
 ''' Enrolment renewal form for a whole class or for selected students. Generation runs as a
@@ -93,7 +93,7 @@ Public Class AO_19
         Call New ASyncTask(300, "", Nothing).Run(AddressOf StartPrint, param, AddressOf FinishPrint, param)
     End Sub
     Private Sub StartPrint(param As DTOReport)
-        Dim impressao As New GalmelioServices.EnsinoBasico.Impressao.AO19()
+        Dim impressao As New InovarServices.EnsinoBasico.Impressao.AO19()
         Dim alunosId As List(Of Integer) = param.MySession.Report.Matriculas.Values.ToList()
         Dim turmaid As Integer = param.MySession.Report.FK_Turma
         ' "All students" sends an empty student list together with the class id. With no

@@ -4,11 +4,11 @@ Imports InovarDestaques.ImageResources
 Imports InovarServices
 Imports InovarServices.GLOBAL_
 Imports InovarDal
-Imports MilaLia.Core.Shared
-Imports MilaLia.Core.Extensions
-Imports MilaLia.Reporting
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Reporting
 Imports Relatorios.Alunos
-Imports MilaLia.Core.Scripts
+Imports InovarMais.Core.Scripts
 
 ''' <summary>
 ''' Report button for the pupil's individual record sheet (AO22). It prints for the pupil selected

@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.Angola
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.Angola
 
 ''' <summary>
 ''' Report button for a guardian's request for school documents. It collects the options in a
@@ -121,13 +121,13 @@ Public Class AO_23
         Dim tipoParentesco As Integer = 0
         Dim parentescodesc As String = "encarregado(a) de educação"
 
-        Dim aserv As New GalmelioServices.EnsinoBasico.AlunoService
+        Dim aserv As New InovarServices.EnsinoBasico.AlunoService
         Dim DadosAluno As DALDTOs.DTOMoradaNaturalidadeAluno = aserv.Get_DadosMoradaNaturalidade(pkAluno)
 
         Dim _report As New DTOReport
 
 
-        Dim mat As New GalmelioDal.DALENSINOBASICO.Matricula(idMatricula)
+        Dim mat As New InovarDal.DALENSINOBASICO.Matricula(idMatricula)
         ' The guardian is read from the enrolment only when the dialog sent no kinship.
         ' Otherwise the dialog's name and kinship are used, even if they are empty, and
         ' tipoParentesco stays 0.
@@ -142,7 +142,7 @@ Public Class AO_23
 
         End If
 
-        Dim dadosAluno2 As New GalmelioDal.DALIDENT.IdentAluno(pkAluno)
+        Dim dadosAluno2 As New InovarDal.DALIDENT.IdentAluno(pkAluno)
         Dim aa As List(Of String) = aservice.DaAnoTurmaAluno(pkAluno, _report.MySession.AnoLectivo.Inteiro)
         ' Each entry is "#"-separated and needs at least four fields. Fields 0 and 1 are
         ' joined across entries with " / ". numalu keeps only the last entry's number, and
@@ -164,14 +164,14 @@ Public Class AO_23
             numalu = CStr(CInt(s(3)))
         Next
 
-        Dim tid = New GalmelioDal.DALENSINOBASICO.Z_TipoIdentificacao(dadosAluno2.Id_TipoDocIdent)
+        Dim tid = New InovarDal.DALENSINOBASICO.Z_TipoIdentificacao(dadosAluno2.Id_TipoDocIdent)
         ' A document type of "outro" is left out of the text. Only its number is printed.
         Dim tip = tid.Designacao.ToLower()
-        Dim prov = New GalmelioDal.DALMISI.Ao_Provincium(dadosAluno2.Fk_Provincia).Designacao
-        Dim mun = New GalmelioDal.DALMISI.Ao_Municipio(dadosAluno2.Fk_Municipio).Designacao
+        Dim prov = New InovarDal.DALMISI.Ao_Provincium(dadosAluno2.Fk_Provincia).Designacao
+        Dim mun = New InovarDal.DALMISI.Ao_Municipio(dadosAluno2.Fk_Municipio).Designacao
         'aqui em funcao da ficha do aluno sempre
         Dim texto As String = nomeEE & ", " & parentescodesc & " do(a) aluno(a) " & dadosAluno2.Nome &
-            ", portador(a) do documento de identificação " & If(tip = "outro", "", tip) & " com o número " & dadosAluno2.OutroDocIdent & ", nascido(a) em " & GalmelioMais.Core.Extensions.Dates.To_ddmmyyyy_ZeroPadded(dadosAluno2.Nascimento) & ", na província de " & prov & ", município de " & mun
+            ", portador(a) do documento de identificação " & If(tip = "outro", "", tip) & " com o número " & dadosAluno2.OutroDocIdent & ", nascido(a) em " & InovarMais.Core.Extensions.Dates.To_ddmmyyyy_ZeroPadded(dadosAluno2.Nascimento) & ", na província de " & prov & ", município de " & mun
         ' The attendance clause is added only when the enrolment record exists. Without it,
         ' the sentence goes straight to the request.
         If Not mat.IsNew Then
@@ -303,10 +303,10 @@ Public Class AO_25
 
         Dim _report As New DTOReport
 
-        Dim mat As New GalmelioDal.DALENSINOBASICO.Matricula(idMatricula)
-        Dim turma As New GalmelioDal.DALENSINOBASICO.Turma(mat.Fk_Turma)
+        Dim mat As New InovarDal.DALENSINOBASICO.Matricula(idMatricula)
+        Dim turma As New InovarDal.DALENSINOBASICO.Turma(mat.Fk_Turma)
 
-        Dim aluno As New GalmelioDal.DALIDENT.IdentAluno(pkAluno)
+        Dim aluno As New InovarDal.DALIDENT.IdentAluno(pkAluno)
 
         Dim ee As DALDTOs.DTOEncEducacao = mservice.DaDadosEncarregadoEducacao(mat.Fk_EncarregadoEducacao)
 
@@ -352,12 +352,12 @@ Public Class AO_25
 
         Dim frm As New Relatorios.Alunos.AN25.Formula
 
-        frm.Ano = New GalmelioDal.DALIDENT.NomeAnoEscolar(turma.Fk_Ano).NomeAbreviadoParaTurma
+        frm.Ano = New InovarDal.DALIDENT.NomeAnoEscolar(turma.Fk_Ano).NomeAbreviadoParaTurma
         frm.AnoLetivo = AngolaHelper.GetRealAnoLetivo(turma.AnoLectivo)
         frm.Avaliacoes = disciplinas
-        frm.Comuna = New GalmelioDal.DALMISI.Ao_Comuna(aluno.Fk_Comuna).Designacao
+        frm.Comuna = New InovarDal.DALMISI.Ao_Comuna(aluno.Fk_Comuna).Designacao
         frm.Data = Utils.ConstroiDataExtenso(Now, False)
-        frm.DataNascimento = GalmelioMais.Core.Extensions.Dates.To_ddmmyyyy_ZeroPadded(aluno.Nascimento)
+        frm.DataNascimento = InovarMais.Core.Extensions.Dates.To_ddmmyyyy_ZeroPadded(aluno.Nascimento)
         frm.EncarregadoEducacao = ee.Nome
         Dim legEstg = New List(Of String)
         legEstg.Add("CT - Classificação trimestral")
@@ -373,7 +373,7 @@ Public Class AO_25
         ' An average of 0, whether from no numeric finals or from a true zero, prints as "--"
         ' instead of words.
         frm.MEdiaExtenso = If(media = 0, "--", New GLOBAL_.UtilService().PorExtenso2(CInt(media)))
-        frm.Municipio = New GalmelioDal.DALMISI.Ao_Municipio(aluno.Fk_Municipio).Designacao
+        frm.Municipio = New InovarDal.DALMISI.Ao_Municipio(aluno.Fk_Municipio).Designacao
         frm.NomeAluno = aluno.Nome
         frm.NomeEscola = eservice.DaNomeEscolaPelaTurma(mat.Fk_Turma)
         frm.NomeMae = aluno.Mae
@@ -381,8 +381,8 @@ Public Class AO_25
         frm.Numero = mat.NumeroOrdemTurma.ToString
         frm.NUMEROTERMO = ""
         frm.Observacoes = ""
-        frm.Provincia = New GalmelioDal.DALMISI.Ao_Provincium(aluno.Fk_Provincia).Designacao
-        frm.ProvinciaEscola = New GalmelioDal.DALMISI.Ao_Provincium(aluno.Fk_Provincia).Designacao
+        frm.Provincia = New InovarDal.DALMISI.Ao_Provincium(aluno.Fk_Provincia).Designacao
+        frm.ProvinciaEscola = New InovarDal.DALMISI.Ao_Provincium(aluno.Fk_Provincia).Designacao
         frm.ResidenciaEncarregadoEducacao = ee.Residencia
         frm.Turma = turma.Designacao
         frm.IDRelatorio = Me.ButtonText

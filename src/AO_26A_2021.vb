@@ -1,13 +1,13 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALIDENT
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALMISI
+Imports InovarDal.DALIDENT
 Imports Relatorios.Alunos
 Imports Relatorios.Alunos.AN26A_2021
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Core.Extensions
+Imports InovarServices
+Imports InovarServices.GLOBAL_
+Imports InovarServices.EnsinoBasico
 
 
 ''' <summary>

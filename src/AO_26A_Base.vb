@@ -1,7 +1,7 @@
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices.Angola
-Imports GalmelioDal
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarServices.Angola
+Imports InovarDal
 
 Public MustInherit Class AO_26A_Base
     Inherits ButtonTelerik
@@ -13,7 +13,7 @@ Public MustInherit Class AO_26A_Base
     Public Property HasObservacoes As Boolean
 
     Private _pdf As Byte()
-    Private _Tipo As GalmelioMais.Core.[Shared].DownloadContentType
+    Private _Tipo As InovarMais.Core.[Shared].DownloadContentType
     Private _Extensao As String
     Public ReadOnly Property PDF() As Byte() Implements IAmReportButton.PDF
         Get
@@ -43,9 +43,9 @@ Public MustInherit Class AO_26A_Base
         _send = send
         Me.btPrint_Click()
     End Sub
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoBasico}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.EnsinoBasico}
         End Get
     End Property
     ''' <summary>
@@ -112,25 +112,25 @@ Public MustInherit Class AO_26A_Base
     ''' This builds one record per qualifying enrolment, in the order the collection loads them.
     ''' </summary>
     Protected Function GetMatriculasParaRegisto(idAluno As Integer) As List(Of RegistoAO26A)
-        Dim mtrCol As New GalmelioDal.DALENSINOBASICO.MatriculaCollection
-        mtrCol.Where(GalmelioDal.DALENSINOBASICO.Matricula.Columns.Fk_Aluno, idAluno).Load()
+        Dim mtrCol As New InovarDal.DALENSINOBASICO.MatriculaCollection
+        mtrCol.Where(InovarDal.DALENSINOBASICO.Matricula.Columns.Fk_Aluno, idAluno).Load()
         Dim registos As New List(Of RegistoAO26A)
         Dim avalService As AvaliacaoPorAlunoBase = New AvaliacaoPorAluno2021
         ' These caches live for one call and are shared across all enrolments, so each key
         ' triggers at most one service lookup.
         Dim infoDisciplinas As New Dictionary(Of Tuple(Of Integer, Integer, Integer), Tuple(Of Integer, Integer))
         Dim disciplinaOficial As New Dictionary(Of Tuple(Of Integer, Integer, Integer), Boolean)
-        For Each mtr As GalmelioDal.DALENSINOBASICO.Matricula In mtrCol
+        For Each mtr As InovarDal.DALENSINOBASICO.Matricula In mtrCol
             ' Enrolments at any other level are skipped, so a student with none of these gets an
             ' empty list. This set matches cpAno in GetENegativa.
             If {69, 70, 71, 72, 73, 74}.IsIn(mtr.Fk_Nivel) Then
                 Dim CEI As Boolean = mtr.Cei OrElse mtr.AlunoComNEE
-                Dim turma As New GalmelioDal.DALENSINOBASICO.Turma(mtr.Fk_Turma)
+                Dim turma As New InovarDal.DALENSINOBASICO.Turma(mtr.Fk_Turma)
                 ' The exam flag depends on the class's Fk_Ano, not on the enrolment level.
                 Dim ComExame As Boolean = {74, 77, 80}.IsIn(turma.Fk_Ano)
                 Dim aluno As AlunoAvaliar
                 aluno = New AvaliacaoPorAluno().GetAluno2021(mtr.Fk_Aluno, turma.AnoLectivo, mtr.Fk_Turma)
-                Dim averb = New GalmelioServices.Angola.CalculoDeAverbamentosAngola().GetAverbamento(mtr.Pk_Matricula, mtr.Fk_Turma, MomentoAverbamento.FinalAno)
+                Dim averb = New InovarServices.Angola.CalculoDeAverbamentosAngola().GetAverbamento(mtr.Pk_Matricula, mtr.Fk_Turma, MomentoAverbamento.FinalAno)
                 Dim l_Disc As New List(Of RegistoAO26A.rAvaliacaoAO26A)
                 For Each disc As DisciplinaAvaliar In aluno.Disciplinas
                     Dim D As New RegistoAO26A.rAvaliacaoAO26A
@@ -144,7 +144,7 @@ Public MustInherit Class AO_26A_Base
                         Dim infoCR As Tuple(Of Integer, Integer) = Nothing
                         If Not infoDisciplinas.TryGetValue(mapaKey, infoCR) Then
                             Dim idCR As Integer = avalService.GetIdMatriz(disc.DisciplinaId, mtr.Fk_Turma, mtr.Fk_Nivel)
-                            Dim idTipoAvalDisc As Integer = If(idCR <> 0, New GalmelioServices.EnsinoBasico.CurriculosService().DaIDTipoAvaliacaoDisciplina(idCR, mtr.Fk_Nivel), 0)
+                            Dim idTipoAvalDisc As Integer = If(idCR <> 0, New InovarServices.EnsinoBasico.CurriculosService().DaIDTipoAvaliacaoDisciplina(idCR, mtr.Fk_Nivel), 0)
                             infoCR = Tuple.Create(idCR, idTipoAvalDisc)
                             infoDisciplinas(mapaKey) = infoCR
                         End If
@@ -185,10 +185,10 @@ Public MustInherit Class AO_26A_Base
                 Next
                 Dim r As New RegistoAO26A
                 r.AnoLetivo = AngolaHelper.GetRealAnoLetivo(turma.AnoLectivo)
-                r.Classe = New GalmelioDal.DALIDENT.NomeAnoEscolar(mtr.Fk_Nivel).NomeAbreviadoParaTurma
+                r.Classe = New InovarDal.DALIDENT.NomeAnoEscolar(mtr.Fk_Nivel).NomeAbreviadoParaTurma
                 r.Turma = turma.Designacao
                 r.Numero = CStr(mtr.NumeroOrdemTurma)
-                r.Situacao = New GalmelioDal.DALMISI.SituacaoMatricula(mtr.Fk_SituacaoDaMatricula).Descricao
+                r.Situacao = New InovarDal.DALMISI.SituacaoMatricula(mtr.Fk_SituacaoDaMatricula).Descricao
                 r.Avaliacoes = l_Disc
                 ' The resit exam column is flagged only when the class's Fk_Ano is 1.
                 r.temExameRec = turma.Fk_Ano = 1

@@ -1,17 +1,17 @@
 Imports InovarServices.EnsinoBasico
 Imports InovarServices.Angola
 Imports InovarServices.GLOBAL_
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core.Shared
 Imports Relatorios.Alunos.AN26_2025
-Imports MilaLia.Core
+Imports InovarMais.Core
 Imports InovarDal
 Imports InovarDal.DALIDENT
 Imports InovarDal.DALMISI
 Imports InovarDal.DALENSINOBASICO
-Imports MilaLia.Core.Diagnostics
+Imports InovarMais.Core.Diagnostics
 Imports i9.Services.Reports
-Imports MilaLia.Core.Extensions
-Imports MilaLia.Reporting.Conversion
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Reporting.Conversion
 Imports Telerik.Reporting
 
 Public Class AO_26_2025

@@ -1,14 +1,14 @@
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Core.[Shared]
-Imports GalmelioServices
-Imports GalmelioServices.Angola
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.TurmaService
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Core.[Shared]
+Imports InovarServices
+Imports InovarServices.Angola
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.TurmaService
 Imports Relatorios.Alunos
 Imports Telerik.Reporting
 Imports Relatorios = Relatorios.Alunos.AN27_2021
@@ -166,7 +166,7 @@ Public Class AO_27a_2021
 
     Private Function GetStudentsViewModel(idTurma As Integer, ano As Integer, periodo As Integer) As Dictionary(Of Integer, AlunoAvaliar)
         Dim lAlunos As List(Of DTOAlunosTurma) = New TurmaService().DaListaAlunosTurma(idTurma)
-        Dim config = New GalmelioDal.DALENSINOBASICO.Configuracao(1)
+        Dim config = New InovarDal.DALENSINOBASICO.Configuracao(1)
         ' Ordering rule: alphabetical if configured, otherwise by process number if configured,
         ' otherwise by the number within the class.
         If config.OrdenarPautasAlfabeticamente Then
@@ -202,7 +202,7 @@ Public Class AO_27a_2021
             dic("Disc{0}doCabecalho".FormatWith(i)) = lDisciplinas(i - 1).Abreviatura
         Next
 
-        Dim servicoUtil As New GalmelioServices.GLOBAL_.UtilService
+        Dim servicoUtil As New InovarServices.GLOBAL_.UtilService
         Dim cabecalho As New Relatorios.Formula.Nota
         servicoUtil.SetValuesOfDictionaryTo(dic, cabecalho)
 
@@ -219,7 +219,7 @@ Public Class AO_27a_2021
                                           dto As MyData, ByRef legenda As List(Of String)) As List(Of Relatorios.Formula.Nota)
         Dim lista As New List(Of Relatorios.Formula.Nota)
 
-        Dim servicoUtil As New GalmelioServices.GLOBAL_.UtilService
+        Dim servicoUtil As New InovarServices.GLOBAL_.UtilService
         Dim calculoAverbamentos As New CalculoDeAverbamentosAngola
 
         Dim hash = UtilService.HashProcessosENomesAlunos(bigData.Keys)

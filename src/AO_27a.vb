@@ -1,14 +1,14 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.Angola
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Core.Shared
-Imports Configuracao = GalmelioDal.DALENSINOBASICO.Configuracao
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.Angola
+Imports InovarDal.DALENSINOBASICO
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Core.Shared
+Imports Configuracao = InovarDal.DALENSINOBASICO.Configuracao
 
 ''' <summary>
 ''' Third-term assessment sheet: one page per class with marks, final grades, absences and enrolment

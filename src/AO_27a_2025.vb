@@ -1,14 +1,14 @@
 Imports Relatorios.Alunos
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_
+Imports InovarDal.DALENSINOBASICO
 
 
 Public Class AO_27a_2025
@@ -37,9 +37,9 @@ Public Class AO_27a_2025
       Return PrintHelper.DevolveNomeRelatorioComCertificacao(ToString, ButtonText)
     End Get
   End Property
-  Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+  Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
     Get
-      Return {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoBasico3Ciclo}
+      Return {InovarServices.EnsinoBasico.NivelEnsino.EnsinoBasico3Ciclo}
     End Get
   End Property
   Public Sub Print(send As Boolean) Implements IAmReportButton.Print
@@ -70,7 +70,7 @@ Public Class AO_27a_2025
 
 
   Private Sub Print()
-    GalmelioMais.Core.Bus.Publish(New EnsinoBasico.Msg.ClicouNumaImpressao(Me.SessionId))
+    InovarMais.Core.Bus.Publish(New EnsinoBasico.Msg.ClicouNumaImpressao(Me.SessionId))
     Dim sh = SessionHelper.GetFromSession
     ' A sheet needs either a current class or at least one selected class. With neither, the
     ' user is warned and nothing opens.
@@ -155,7 +155,7 @@ Public Class AO_27a_2025
     For Each e In stDisciplinas
       ' This changes the abbreviation on the subject objects themselves, and those objects
       ' become the column headers.
-      e.Abreviatura = GalmelioServices.EnsinoBasico.UtilService.RemoveEspacosDisciplina(e.Abreviatura)
+      e.Abreviatura = InovarServices.EnsinoBasico.UtilService.RemoveEspacosDisciplina(e.Abreviatura)
       lDisciplinas.Add(e)
     Next
 
@@ -214,7 +214,7 @@ Public Class AO_27a_2025
       d("Disc{0}doCabecalho".FormatWith(i)) = lDisciplinas(i - 1).Abreviatura
     Next
 
-    Dim dUp = New GalmelioServices.GLOBAL_.UtilService
+    Dim dUp = New InovarServices.GLOBAL_.UtilService
     Dim cabecalho = New Relatorios.Alunos.AN27_2025.Formula.Nota
     dUp.SetValuesOfDictionaryTo(d, cabecalho)
 
@@ -229,9 +229,9 @@ Public Class AO_27a_2025
 
   Private Function GetDadoParaRelatorio(bigData As Dictionary(Of Integer, Angola.AlunoAvaliar), lDisciplinas As IEnumerable(Of DTODisciplinasTurma), dto As MyData, ByRef legenda As List(Of String)) As List(Of Relatorios.Alunos.AN27_2025.Formula.Nota)
     Dim ret As New List(Of Relatorios.Alunos.AN27_2025.Formula.Nota)
-    Dim util As New GalmelioServices.GLOBAL_.UtilService
+    Dim util As New InovarServices.GLOBAL_.UtilService
     Dim averbamentosAngola As New Angola.CalculoDeAverbamentosAngola
-    Dim hash = GalmelioServices.EnsinoBasico.UtilService.HashProcessosENomesAlunos(bigData.Keys)
+    Dim hash = InovarServices.EnsinoBasico.UtilService.HashProcessosENomesAlunos(bigData.Keys)
     Dim numFaltasInjustificadas As Integer
     Dim numFaltasTotais As Integer
 

@@ -1,7 +1,7 @@
 Imports Relatorios.Alunos
-Imports GalmelioMais.Core
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_
+Imports InovarMais.Core
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_
 
 Public Class AO_27b
   Inherits AO_27a

@@ -1,14 +1,14 @@
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports System.Collections.Generic
 Imports System.Linq
-Imports GalmelioServices.Common
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Text
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Handlers.Uploads
+Imports InovarServices.Common
+Imports InovarServices.GLOBAL_
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Text
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Handlers.Uploads
 Imports Relatorios.Alunos.AN27_2025.Formula
 
 

@@ -1,5 +1,5 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Shared
 
 ''' <summary>
 ''' Report button that builds no report. It sends a fixed PDF from the web folder.
@@ -43,7 +43,7 @@ Public Class ASE_M
         SetActionToPrintClick(AddressOf Me.Print)
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' The empty array means the button is not tied to any teaching level.
             Return {}

@@ -1,14 +1,14 @@
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
-Imports GalmelioServices.AcessoMenusAlunos
-Imports GalmelioDAL
+Imports InovarServices
+Imports InovarServices.AcessoMenusAlunos
+Imports InovarDAL
 Imports System.Web
 Imports Newtonsoft.Json
 Imports System.Reflection
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Reporting
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Reporting
 Imports EnsinoBasico.Vars
 
 Public Class AcessoPorJanelaHelper

@@ -1,10 +1,10 @@
 Imports Gizmox.WebGUI.Common.Interfaces
 Imports Gizmox.WebGUI.Forms
 Imports System.Web
-Imports GalmelioWebControls
-Imports GalmelioServices
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarWebControls
+Imports InovarServices
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Extensions.Data
 
 ''' <summary>
 ''' Report button for the class photo list: one page per class in the session's Turmas. It
@@ -65,7 +65,7 @@ Public Class EB019
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -172,17 +172,17 @@ Public Class EB019
     ''' </summary>
     Public Shared Function GetDados(pkTurma As Integer, nomeReduzido As String, textoAnoLectivo As String, NumPautaTurmaProcesso As Boolean, OrdenarPautaAlfabeticamente As Boolean) As Dados
 
-        Dim service As New GalmelioServices.EnsinoBasico.TurmaService
-        Dim serviceGlobal As New GalmelioServices.GLOBAL_.EscolaService
+        Dim service As New InovarServices.EnsinoBasico.TurmaService
+        Dim serviceGlobal As New InovarServices.GLOBAL_.EscolaService
 
-        Dim dicionario = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().VerificaAnoTurmaPelaTurma(pkTurma)
+        Dim dicionario = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().VerificaAnoTurmaPelaTurma(pkTurma)
         ' The three indexers throw KeyNotFoundException if the dictionary lacks any of these
         ' levels.
-        Dim isTurma1ano2ano = dicionario(GalmelioServices.EnsinoBasico.NivelEnsino.Basico)
-        Dim isPreescola = dicionario(GalmelioServices.EnsinoBasico.NivelEnsino.Pre)
-        Dim isprofissional = dicionario(GalmelioServices.EnsinoBasico.NivelEnsino.Profissional)
+        Dim isTurma1ano2ano = dicionario(InovarServices.EnsinoBasico.NivelEnsino.Basico)
+        Dim isPreescola = dicionario(InovarServices.EnsinoBasico.NivelEnsino.Pre)
+        Dim isprofissional = dicionario(InovarServices.EnsinoBasico.NivelEnsino.Profissional)
 
-        Dim BO = New GalmelioServices.EnsinoBasico.Impressao.EB019
+        Dim BO = New InovarServices.EnsinoBasico.Impressao.EB019
 
         ' For the Basico flag or pre-school, the signature line is the titular teacher;
         ' otherwise it is the class director.
@@ -219,7 +219,7 @@ Public Class EB019
             Dim camposSensiveis As List(Of String) = {"Foto do aluno"}.ToList
             RGPD_Helper.SaveRGPDLog(
             RGPD_Helper.BuildLog(_ip, _vista,
-            GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), camposSensiveis, _entUtilizador))
+            InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), camposSensiveis, _entUtilizador))
         End If
 
     End Sub
@@ -274,7 +274,7 @@ Public Class EB020
         btPrint_Click()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -295,7 +295,7 @@ Public Class EB020
     ''' <summary>
     ''' Filled by GeneratePrint and read by Finish for the data-protection log.
     ''' </summary>
-    Private alunos = New List(Of GalmelioDal.DALIDENT.IdentAluno)
+    Private alunos = New List(Of InovarDal.DALIDENT.IdentAluno)
 
     Public Sub New()
         ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "EB020")
@@ -346,8 +346,8 @@ Public Class EB020
 
         For Each aluno In myMatriculas
             ' aluno.Value is the student id and aluno.Key is the enrolment id.
-            AddPage(New GalmelioServices.EnsinoSecundario.Impressao.EB020().GetReportEnsinoRegular(aluno.Value, aluno.Key, GalmelioDal.Tipo.EnsinoRegular, data.MySession.Report.FK_Turma, incluirMotivo, data.MySession.AnoLectivo.Inteiro, data.MyApp.Escola.TipoOrgaoGestao, data.MyApp.Escola.NomeImpressao, NomeReduzidoRelatorio, data.Local, Utils.ConstroiDataExtenso(agora, False), data.MySession.User.Nome, agora, "", data.PrePrintConfis.Formato, False, False))
-            Dim identAluno = New GalmelioDal.DALIDENT.IdentAluno(aluno.Value)
+            AddPage(New InovarServices.EnsinoSecundario.Impressao.EB020().GetReportEnsinoRegular(aluno.Value, aluno.Key, InovarDal.Tipo.EnsinoRegular, data.MySession.Report.FK_Turma, incluirMotivo, data.MySession.AnoLectivo.Inteiro, data.MyApp.Escola.TipoOrgaoGestao, data.MyApp.Escola.NomeImpressao, NomeReduzidoRelatorio, data.Local, Utils.ConstroiDataExtenso(agora, False), data.MySession.User.Nome, agora, "", data.PrePrintConfis.Formato, False, False))
+            Dim identAluno = New InovarDal.DALIDENT.IdentAluno(aluno.Value)
             alunos.Add(identAluno)
         Next
 
@@ -364,7 +364,7 @@ Public Class EB020
         SaveRGPDLog(alunos)
     End Sub
 
-    Private Sub SaveRGPDLog(alunos As List(Of GalmelioDal.DALIDENT.IdentAluno))
+    Private Sub SaveRGPDLog(alunos As List(Of InovarDal.DALIDENT.IdentAluno))
 
         ' Unlike EB019, one log entry is written per student rather than one for the whole
         ' set.
@@ -375,7 +375,7 @@ Public Class EB020
             If aluno IsNot Nothing AndAlso Not aluno.IsNew Then
                 RGPD_Helper.SaveRGPDLog(
             RGPD_Helper.BuildLog(_ip, _vista,
-            GalmelioServices.RGPD_Helper.BuildEntidadeFromAluno(aluno), camposSensiveis, _entUtilizador))
+            InovarServices.RGPD_Helper.BuildEntidadeFromAluno(aluno), camposSensiveis, _entUtilizador))
             End If
         Next
 

@@ -1,4 +1,4 @@
-Imports GalmelioProfissionalDAL
+Imports InovarProfissionalDAL
 
 Public Class ApplicationHelperConfigs_profissional
 
@@ -95,7 +95,7 @@ Public Class ApplicationHelperConfigs_profissional
 
     Public Property ConfigUsaObjetivosDeAvaliacao As Boolean
 
-    Public Property ConfigTipoMXPortaria235 As GalmelioProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235
+    Public Property ConfigTipoMXPortaria235 As InovarProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235
     ''' <summary>
     ''' Indica se o calculo do total de faltas dos alunos deverá ser efetuado por Ano Lectivo. Possui uma secção de parametrização por escola, separador SUMÁRIOS
     ''' </summary>

@@ -34,7 +34,7 @@ Public Class ApplicationHelperEscola
     Public Property Madeira As Boolean
     Public Property Privada As Boolean
     Public Property Logotipo As Byte()
-    Public Property LicencaPrograma As GalmelioMais.Core.Shared.LicenseWeb
+    Public Property LicencaPrograma As InovarMais.Core.Shared.LicenseWeb
     'Para os documentos de identificação
     Public Property Municipalizada As Boolean
     Public Property CodigoMunicipio As String

@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 
 Public Class CarregaVariaveisProfissional
 
@@ -9,8 +9,8 @@ Public Class CarregaVariaveisProfissional
     ''' after Escola and Escola_Profissional are set, since both are read here.
     ''' </summary>
     Public Shared Sub Carrega(ByVal _app As ApplicationHelper)
-        Dim u As New GalmelioProfissionalDAL.DAL.UtilService()
-        Dim c As GalmelioProfissionalDAL.DAL.Configuracao = GalmelioServices.GLOBAL_.Profissional.ProfisionalService.GetConfig(_app.Escola.ID)
+        Dim u As New InovarProfissionalDAL.DAL.UtilService()
+        Dim c As InovarProfissionalDAL.DAL.Configuracao = InovarServices.GLOBAL_.Profissional.ProfisionalService.GetConfig(_app.Escola.ID)
 
         ' With no saved record for this school, every setting below gets a fixed default and the
         ' method returns early. That path never builds ValorFormulaParaMinutosTempoLetivo and
@@ -47,7 +47,7 @@ Public Class CarregaVariaveisProfissional
             _app.Config_profissional.SumariosPAPPorAluno = False
             _app.Config_profissional.ConfigAutorizaNotasDT = False
             _app.Config_profissional.ConfigUsaObjetivosDeAvaliacao = False
-            _app.Config_profissional.ConfigTipoMXPortaria235 = GalmelioProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235.PortariaAntiga
+            _app.Config_profissional.ConfigTipoMXPortaria235 = InovarProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235.PortariaAntiga
             _app.Config_profissional.ConfigNotificacoesLimiteFaltas = False
             Exit Sub
         End If
@@ -190,7 +190,7 @@ Public Class CarregaVariaveisProfissional
         ' either of the two record flags is set. Pessoal comes from a subsystem check, not from
         ' the record.
         _app.Config_profissional.EscolaTemProgramaGestRec = c.UsaProgramaGestRec Or c.UsaProgramaGestRecP
-        _app.Config_profissional.EscolaUsaPessoal = GalmelioServices.SubSistema.TemPessoal()
+        _app.Config_profissional.EscolaUsaPessoal = InovarServices.SubSistema.TemPessoal()
         ' AndAlso makes an unset column give False, so the setting is reset rather than kept.
         _app.Config_profissional.EscolaUsaProgramaWinGA = c.UsaProgramaWingaHasValue AndAlso c.UsaProgramaWinga
 
@@ -204,11 +204,11 @@ Public Class CarregaVariaveisProfissional
         If c.TipoMXPortaria235HasValue Then
             Select Case c.TipoMXPortaria235
                 Case 1
-                    _app.Config_profissional.ConfigTipoMXPortaria235 = GalmelioProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235.PortariaAntiga
+                    _app.Config_profissional.ConfigTipoMXPortaria235 = InovarProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235.PortariaAntiga
                 Case 2
-                    _app.Config_profissional.ConfigTipoMXPortaria235 = GalmelioProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235.PortariaNova
+                    _app.Config_profissional.ConfigTipoMXPortaria235 = InovarProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235.PortariaNova
                 Case 3
-                    _app.Config_profissional.ConfigTipoMXPortaria235 = GalmelioProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235.PortariaFinda2018_2019
+                    _app.Config_profissional.ConfigTipoMXPortaria235 = InovarProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235.PortariaFinda2018_2019
             End Select
         End If
 

@@ -5,7 +5,7 @@ Imports Gizmox.WebGUI.Common
 ''' Defaults to a 300 s timeout and shows messages in the stack-trace pop-up.
 ''' </summary>
 Public Class ASyncTask
-    Inherits GalmelioMais.Core.Web.ASyncTask
+    Inherits InovarMais.Core.Web.ASyncTask
 
 
     Const TIME_OUT As Integer = 300
@@ -31,7 +31,7 @@ Public Class ASyncTask
     End Sub
 
     Public Overrides Sub ShowMessage(ByVal msg As String)
-        GalmelioMais.Core.Web.UtilsNewLayout.ShowStackTracePopUp(msg)
+        InovarMais.Core.Web.UtilsNewLayout.ShowStackTracePopUp(msg)
     End Sub
 
 End Class

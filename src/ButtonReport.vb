@@ -2,9 +2,9 @@ Imports System.IO
 Imports System.Runtime.CompilerServices
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarServices
 
 ''' <summary>
 ''' Collects exported Crystal report pages as named streams, then joins, zips or passes them through
@@ -179,13 +179,13 @@ Public Class ButtonReport
         ' Only a PDF with the blank-sheet option goes through the merge service, which can add the
         ' separator sheet. Every other case is exported directly.
         If folhaEmBrancoParaSeparar AndAlso format = DownloadContentType.pdf Then
-            Dim content As Byte() = GalmelioServices.GLOBAL_.UtilService.JuntarVariosPDFsNumSo(
+            Dim content As Byte() = InovarServices.GLOBAL_.UtilService.JuntarVariosPDFsNumSo(
                                     New Stream() {rpt.ExportToStream(exportFormat)},
                                     folhaEmBrancoParaSeparar,
                                     True)
             SendFile(content, filename, format)
         Else
-            SendFile(rpt.ExportToStream(GalmelioServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(format)), filename, format)
+            SendFile(rpt.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(format)), filename, format)
         End If
     End Sub
 

@@ -5,8 +5,8 @@ Imports Gizmox.WebGUI.Common.Resources
 Imports Gizmox.WebGUI.Forms
 Imports Gizmox.WebGUI.Forms.VisualEffects
 
-Imports GalmelioMais.Core.Web.Style
-Imports LandaRia.EmbeddedResources
+Imports InovarMais.Core.Web.Style
+Imports InovarAlunos.EmbeddedResources
 
 ''' <summary>
 ''' Default look for every Button plus one private Sub per named template. Each template sets only

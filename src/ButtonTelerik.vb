@@ -1,11 +1,11 @@
 Imports System.IO
-Imports GalmelioMais.Core
-Imports GalmelioMais.Reporting
+Imports InovarMais.Core
+Imports InovarMais.Reporting
 Imports Telerik.Reporting
 Imports Telerik.Reporting.Processing
 
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
 
 ''' <summary>
 ''' Collects Telerik exports as streams, plus queued warnings. Publishing merges PDFs, zips several

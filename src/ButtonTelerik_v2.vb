@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Shared
 
 ''' <summary>
 ''' Holds one already-rendered file instead of pages. Each AddContent call replaces the previous

@@ -1,23 +1,23 @@
 Imports Relatorios.Profissional
 Imports System.Web
 Imports System.Web.UI
-Imports MilaLia.Core.Extensions
-Imports GalmelioDestaques.EnsinoBasico
-Imports MilaLia.Core
-Imports MilaLia.Core.[Shared]
-Imports MilaLia.Core.Web.Extensions.Windows
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarMais.Core.Extensions
+Imports InovarDestaques.EnsinoBasico
+Imports InovarMais.Core
+Imports InovarMais.Core.[Shared]
+Imports InovarMais.Core.Web.Extensions.Windows
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
 Imports RestSharp
 Imports Telerik.Reporting
 Imports Relatorios.Profissional.SubLegenda
 Imports Relatorios.Profissional.SubConsentimentos
 Imports System.Linq
 Imports Reporting
-Imports MilaLia.Core.Services
-Imports MilaLia.Core.Web.Extensions
-Imports GalmelioServices
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Services
+Imports InovarMais.Core.Web.Extensions
+Imports InovarServices
+Imports InovarServices.CrystalReportsExtensions
 Imports MembershipRolesProfiles
 
 ''' <summary>
@@ -97,9 +97,9 @@ Public Class P108
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -148,7 +148,7 @@ Public Class P108
 
 
         ' The caller IP is kept only for the access log.
-        _IP = MilaLia.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        _IP = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
 
         Dim appHelper As ApplicationHelper = ApplicationHelper.GetFromApplication()
         _NifEscola = appHelper.Escola.NIF
@@ -180,7 +180,7 @@ Public Class P108
                 Return
             End If
 
-            For Each aluno As GalmelioProfissionalDAL.DALDTOs.DTOListaAlunosDirectorTurma In ServicoTurma.DaListaAlunosTurma(TurmaActiva)
+            For Each aluno As InovarProfissionalDAL.DALDTOs.DTOListaAlunosDirectorTurma In ServicoTurma.DaListaAlunosTurma(TurmaActiva)
                 ' Keyed by student, so each student gets one page. A repeated student keeps
                 ' the first enrolment ID seen.
                 If Not _ListaPKsAlunos.ContainsKey(aluno.FK_Aluno) Then
@@ -274,7 +274,7 @@ Public Class P108
 
 #Region "Aluno"
 
-        Dim alunoActivo As GalmelioProfissionalDAL.DALIDENT.IdentAluno = New GalmelioProfissionalDAL.DALIDENT.IdentAluno(IDAluno)
+        Dim alunoActivo As InovarProfissionalDAL.DALIDENT.IdentAluno = New InovarProfissionalDAL.DALIDENT.IdentAluno(IDAluno)
 
         Dim IDMatricula As Int32 = 0
         Dim TelefoneEE As String = ""
@@ -286,7 +286,7 @@ Public Class P108
         End If
 
         If alunoActivo.Id_NaturalidadePaisHasValue Then
-            Dim nacionalidadePais As GalmelioDal.DALMISI.Nacionalidade_Misi = New GalmelioDal.DALMISI.Nacionalidade_Misi(alunoActivo.Id_NaturalidadePais)
+            Dim nacionalidadePais As InovarDal.DALMISI.Nacionalidade_Misi = New InovarDal.DALMISI.Nacionalidade_Misi(alunoActivo.Id_NaturalidadePais)
 
             Dim NomeNacionalidadePais As String = ""
 
@@ -296,7 +296,7 @@ Public Class P108
         End If
 
         If alunoActivo.Id_NacionalidadeHasValue Then
-            Dim nacionalidade As GalmelioDal.DALMISI.Nacionalidade_Misi = New GalmelioDal.DALMISI.Nacionalidade_Misi(alunoActivo.Id_Nacionalidade)
+            Dim nacionalidade As InovarDal.DALMISI.Nacionalidade_Misi = New InovarDal.DALMISI.Nacionalidade_Misi(alunoActivo.Id_Nacionalidade)
 
             Dim NomeNacionalidade As String = ""
 
@@ -328,9 +328,9 @@ Public Class P108
         ' "11". A shorter code just yields whatever characters it has.
         Dim CodConcelho = Mid(CodFreguesia, 1, 4)
         Dim CodDistrito = Mid(CodFreguesia, 1, 2)
-        Dim concelho As GalmelioDal.DALMISI.Concelhos_Misi = New GalmelioDal.DALMISI.Concelhos_Misi(ServicoUtil.DaIDConcelho(CodConcelho))
-        Dim Freguesia As GalmelioDal.DALMISI.Freguesias_Misi = New GalmelioDal.DALMISI.Freguesias_Misi(ServicoUtil.DaIDFreguesia(CodFreguesia))
-        Dim distrito As GalmelioDal.DALMISI.Distritos_Misi = New GalmelioDal.DALMISI.Distritos_Misi(ServicoUtil.DaIDDistrito(CodDistrito))
+        Dim concelho As InovarDal.DALMISI.Concelhos_Misi = New InovarDal.DALMISI.Concelhos_Misi(ServicoUtil.DaIDConcelho(CodConcelho))
+        Dim Freguesia As InovarDal.DALMISI.Freguesias_Misi = New InovarDal.DALMISI.Freguesias_Misi(ServicoUtil.DaIDFreguesia(CodFreguesia))
+        Dim distrito As InovarDal.DALMISI.Distritos_Misi = New InovarDal.DALMISI.Distritos_Misi(ServicoUtil.DaIDDistrito(CodDistrito))
 
         Dim NomeConcelho As String = ""
         Dim NomeFreguesia As String = ""
@@ -411,7 +411,7 @@ Public Class P108
 
                     Dim parEECod As String = listaDadosEE(0)
 
-                    Dim ParentescoEECod As GalmelioDal.DALMISI.Parentesco_Misi = New GalmelioDal.DALMISI.Parentesco_Misi(CInt(parEECod))
+                    Dim ParentescoEECod As InovarDal.DALMISI.Parentesco_Misi = New InovarDal.DALMISI.Parentesco_Misi(CInt(parEECod))
                     If Not (ParentescoEECod.IsNew) Then
                         ParentescoEE = ParentescoEECod.Parentesco
                     End If
@@ -428,7 +428,7 @@ Public Class P108
                     Dim FKFreguesiaEE = CInt(listaDadosEE(16))
 
                     If FKFreguesiaEE <> 0 Then
-                        Dim FreguesiaEE As GalmelioDal.DALMISI.Freguesias_Misi = New GalmelioDal.DALMISI.Freguesias_Misi(FKFreguesiaEE)
+                        Dim FreguesiaEE As InovarDal.DALMISI.Freguesias_Misi = New InovarDal.DALMISI.Freguesias_Misi(FKFreguesiaEE)
                         If Not (FreguesiaEE.IsNew) Then
                             LocalidadeEE = FreguesiaEE.Freguesia
                         End If
@@ -444,7 +444,7 @@ Public Class P108
 
         If _IncluirEnquadramentosEE Then
 
-            Dim listaEnquadramentos As List(Of GalmelioServices.EnumsIgefe.EnumBase) = GalmelioServices.EnumsIgefe.Enquadramento.Lista()
+            Dim listaEnquadramentos As List(Of InovarServices.EnumsIgefe.EnumBase) = InovarServices.EnumsIgefe.Enquadramento.Lista()
             listaEnquadramentos.ForEach(Sub(x)
                                             _LegendaEnquadramento.Add(
                                                 New SubLegenda.Legenda(x.Id, x.Descricao)
@@ -457,7 +457,7 @@ Public Class P108
 
         If _IncluirConsentimentosEE Then
 
-            Dim listaConsentimentos As List(Of GalmelioServices.EnumsIgefe.EnumBase) = GalmelioServices.EnumsIgefe.Consentimento.Lista(New List(Of String))
+            Dim listaConsentimentos As List(Of InovarServices.EnumsIgefe.EnumBase) = InovarServices.EnumsIgefe.Consentimento.Lista(New List(Of String))
 
             _ConsentimentosEE = listaConsentimentos.Select(Function(x)
                                                                ' Each consent prints as "Id - Descricao" and starts
@@ -469,11 +469,11 @@ Public Class P108
 
         End If
 
-        Dim alunoFoto As GalmelioProfissionalDAL.DALIMAGENS.Imagem
+        Dim alunoFoto As InovarProfissionalDAL.DALIMAGENS.Imagem
         Dim fotoAluno As Byte()
 
         ' The photo is looked up by the Fk_Aluno column, not by the picture's own key.
-        alunoFoto = New GalmelioProfissionalDAL.DALIMAGENS.Imagem(GalmelioProfissionalDAL.DALIMAGENS.Imagem.Fk_AlunoColumn.ColumnName, IDAluno)
+        alunoFoto = New InovarProfissionalDAL.DALIMAGENS.Imagem(InovarProfissionalDAL.DALIMAGENS.Imagem.Fk_AlunoColumn.ColumnName, IDAluno)
         fotoAluno = alunoFoto.ImagemX
 
 #End Region
@@ -556,7 +556,7 @@ Public Class P108
         RGPD_Logs.Add(RGPD_Helper.BuildLog(_IP, Acao, listaEntidade, camposRGPD, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession().User)))
 
         If RGPD_Logs.Any() Then
-            GalmelioServices.RGPD_Helper.SaveRGPDLogsAsParallel(RGPD_Logs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(RGPD_Logs)
         End If
 
         ' Students whose enrolment has no guardian add nothing here, so this can be empty
@@ -566,13 +566,13 @@ Public Class P108
         End If
 
         camposRGPD = {"Morada EE", "Telefone EE", "Telemóvel EE"}.ToList()
-        listaEntidade = GalmelioServices.RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
+        listaEntidade = InovarServices.RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
 
         RGPD_Logs = New List(Of RGPD.RGPD_Log)
         RGPD_Logs.Add(RGPD_Helper.BuildLog(_IP, Acao, listaEntidade, camposRGPD, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession().User)))
 
         If RGPD_Logs.Any() Then
-            GalmelioServices.RGPD_Helper.SaveRGPDLogsAsParallel(RGPD_Logs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(RGPD_Logs)
         End If
 
     End Sub
@@ -622,9 +622,9 @@ Public Class P109
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 

@@ -1,6 +1,6 @@
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Core.Shared
+Imports InovarServices
 Imports Relatorios.Alunos
 
 Public Class CC01
@@ -45,7 +45,7 @@ Public Class CC01
         _send = send
         Print()
     End Sub
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -87,7 +87,7 @@ Public Class CC01
     End Sub
     Private Sub GenerateReport()
         Dim report As Relatorios.Alunos.CC01
-        Dim table = GalmelioServices.EnsinoBasico.AlunosAtivosService.DaAlunosAtivosCC(appl.TemProfissional, appl.TemRecorrente, anoLetivo.Inteiro).ToDataTable
+        Dim table = InovarServices.EnsinoBasico.AlunosAtivosService.DaAlunosAtivosCC(appl.TemProfissional, appl.TemRecorrente, anoLetivo.Inteiro).ToDataTable
 
         report = New Relatorios.Alunos.CC01(New Relatorios.Alunos.CC01.Construtor With {.IDRelatorio = NomeReduzidoRelatorio, .AnoLetivo = anoLetivo.Texto})
         report.AddSource(table)

@@ -1,15 +1,15 @@
 Imports Gizmox.WebGUI.Forms
-Imports LandaRia.EmbeddedResources.Resources
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioServices.DALDTOs
+Imports InovarAlunos.EmbeddedResources.Resources
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarMais.Core.Web.Extensions
+Imports InovarServices
+Imports InovarServices.GLOBAL_
+Imports InovarServices.DALDTOs
 Imports MembershipRolesProfiles
-Imports GalmelioServices.RGPD_Helper
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Web.Extensions.UI
+Imports InovarServices.RGPD_Helper
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Web.Extensions.UI
 
 Partial Public Class CEF001
     Inherits ButtonReport

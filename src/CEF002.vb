@@ -1,18 +1,18 @@
 Imports Caracterizacao
-Imports GalmelioDal.DALIDENT
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
-Imports GalmelioServices.Application
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarDal.DALIDENT
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarServices.Application
+Imports InovarServices.CrystalReportsExtensions
 Imports MembershipRolesProfiles.RGPD
 Imports System.IO
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico
 Imports CrystalDecisions.CrystalReports.Engine
-Imports GalmelioDal
+Imports InovarDal
 
 ''' <summary>
 ''' Report button for the CEF diploma. It prints one document per CEF enrollment of the session's
@@ -60,12 +60,12 @@ Public Class CEF002
     ''' The send flag is stored on the instance and stays in effect for later clicks. When it is
     ''' False, the file is published on the bus for this session instead of being downloaded.
     ''' </summary>
-    Public Sub Print(ByVal send As Boolean) Implements GalmelioMais.Reporting.IAmReportButton.Print
+    Public Sub Print(ByVal send As Boolean) Implements InovarMais.Reporting.IAmReportButton.Print
         _send = send
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -133,7 +133,7 @@ Public Class CEF002
         End If
 
         Dim listStream As New List(Of Stream)
-        Dim u As New GalmelioServices.GLOBAL_.UtilService
+        Dim u As New InovarServices.GLOBAL_.UtilService
         Dim aluno As New IdentAluno(pkAluno)
         Dim tipoDoc As String = u.DaTipoIdentificacao(aluno.Id_TipoDocIdent, False)
         Dim numeroDocumento = aluno.OutroDocIdent
@@ -378,7 +378,7 @@ Public Class CEF002
         If idsAlunos.HasItems Then
             Dim novosDados As New List(Of String)({"Doc. Ident"})
 
-            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct().ToList()), novosDados, _entUtilizador))
+            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct().ToList()), novosDados, _entUtilizador))
         End If
     End Sub
 End Class

@@ -2,29 +2,29 @@ Imports System.Collections.Generic
 Imports Shared_Module.Controllers._Helpers
 Imports System.Linq
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.CrystalReports
-Imports GalmelioCrystalReports.Extensions
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.CrystalReports
+Imports InovarCrystalReports.Extensions
+Imports InovarServices.CrystalReportsExtensions
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
 Imports System.Data
 Imports System.IO
-Imports GalmelioServices.Extensions
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.UI
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioServices.DALDTOs.Aluno
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioServices.DALDTOs
+Imports InovarServices.Extensions
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.UI
+Imports InovarServices.GLOBAL_
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALENSINOBASICO
+Imports InovarServices.DALDTOs.Aluno
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarServices.DALDTOs
 Imports MembershipRolesProfiles
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioServices.EnsinoBasico.Habilitacao.DTO
-Imports GalmelioServices.EnsinoBasico.Habilitacao
-Imports NivelEnsino = GalmelioServices.EnsinoBasico.NivelEnsino
+Imports InovarServices.EnsinoBasico.Habilitacao.DTO
+Imports InovarServices.EnsinoBasico.Habilitacao
+Imports NivelEnsino = InovarServices.EnsinoBasico.NivelEnsino
 
 Public Class CEF003E
     Inherits ButtonTelerik
@@ -134,7 +134,7 @@ Public Class CEF003E
             Exit Sub
         End If
 
-        Dim servicoUtil As New GalmelioServices.GLOBAL_.UtilService
+        Dim servicoUtil As New InovarServices.GLOBAL_.UtilService
         ' Each dated enrolment gets its own export, send and log. _pdf is overwritten each pass,
         ' so PDF afterwards holds only the last one.
         For Each dadosMatricula In matriculasAluno.Where(Function(x) Utils.EData(x.DataConclusao))
@@ -184,7 +184,7 @@ Public Class CEF003E
 
     End Sub
     Private Function CanPrint(pkMatricula As Integer) As Boolean
-        Dim servicoUtil = New GalmelioServices.EnsinoBasico.UtilService
+        Dim servicoUtil = New InovarServices.EnsinoBasico.UtilService
         Dim NiveisEnsino As Dictionary(Of NivelEnsino, Boolean) = (New TurmaServiceNovoLayout).VerificaNivelPelaMatricula(pkMatricula)
         Dim mat As New Matricula(pkMatricula)
         Dim sc, s As Integer
@@ -205,7 +205,7 @@ Public Class CEF003E
                 mcp = servicoUtil.DaMediaComponentePraticaCEF(Utils.CInteger(hab.Ect), Utils.CInteger(hab.Paf))
             End If
         ElseIf NiveisEnsino(NivelEnsino.Cef_4eCFC) Then
-            Dim habbb As GalmelioServices.EnsinoBasico.Habilitacao.DTO.CEF_4eCFC = New GalmelioServices.EnsinoBasico.Habilitacao.CEF_4eCFC().GetHabilitationComCargaHoraria(mat.Fk_Aluno, mat.Fk_AnoNaTurma)
+            Dim habbb As InovarServices.EnsinoBasico.Habilitacao.DTO.CEF_4eCFC = New InovarServices.EnsinoBasico.Habilitacao.CEF_4eCFC().GetHabilitationComCargaHoraria(mat.Fk_Aluno, mat.Fk_AnoNaTurma)
             ' A Nothing result leaves every value at 0, so printing is refused.
             If habbb IsNot Nothing Then
                 sc = Utils.CInteger(habbb.MediaSociocultural)
@@ -310,7 +310,7 @@ Public Class CEF003E
         Dim matriculaAluno As MatriculaService.MatriculaAlunoCurso = (New MatriculaService).GetAlunoCurso(pkMatricula)
 
         Dim NiveisEnsino As Dictionary(Of NivelEnsino, Boolean) = (New TurmaServiceNovoLayout).VerificaNivelPelaMatricula(pkMatricula)
-        Dim servicoUtil = New GalmelioServices.EnsinoBasico.UtilService
+        Dim servicoUtil = New InovarServices.EnsinoBasico.UtilService
         Dim mat As New Matricula(pkMatricula)
         Dim tipoCurso As String = servicoUtil.GetTipoTermoCEF(mat.Fk_Nivel)
         ' Only the exact text "4" sets the type-4 flag.
@@ -361,7 +361,7 @@ Public Class CEF003E
 
         ElseIf NiveisEnsino(NivelEnsino.Cef_4eCFC) Then
             niveltransitar = NivelEnsino.Cef_4eCFC
-            Dim hab As GalmelioServices.EnsinoBasico.Habilitacao.DTO.CEF_4eCFC = New GalmelioServices.EnsinoBasico.Habilitacao.CEF_4eCFC().GetHabilitationComCargaHoraria(aluno.Pk_IdentAluno, mat.Fk_AnoNaTurma)
+            Dim hab As InovarServices.EnsinoBasico.Habilitacao.DTO.CEF_4eCFC = New InovarServices.EnsinoBasico.Habilitacao.CEF_4eCFC().GetHabilitationComCargaHoraria(aluno.Pk_IdentAluno, mat.Fk_AnoNaTurma)
             If hab IsNot Nothing Then
                 folhas = hab.Folha
                 livro = hab.Livro
@@ -394,7 +394,7 @@ Public Class CEF003E
                 'VOCACIONAL
                 Dim turmaService As New TurmaServiceNovoLayout
                 Dim servicoCursos As New Vocacional.CursoService
-                Dim scheckService As New GalmelioServices.EnsinoBasico.UtilService
+                Dim scheckService As New InovarServices.EnsinoBasico.UtilService
                 Dim mVService As New Vocacional.MatriculaService
                 Dim matriculaTurma = New Matricula(pkMatricula)
                 Dim fkTurma As Integer = matriculaTurma.Fk_Turma
@@ -521,7 +521,7 @@ Public Class CEF003E
             ' the fields printed.
             Dim dadosVisualizados As List(Of String) = {"Data de nascimento", "Doc. Ident"}.ToList
             ' Distinct keeps a repeated id from being logged twice.
-            Dim log = RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), dadosVisualizados, _entUtilizador)
+            Dim log = RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), dadosVisualizados, _entUtilizador)
             RGPD_Helper.SaveRGPDLog(log)
         End If
     End Sub

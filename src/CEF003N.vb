@@ -1,12 +1,12 @@
 Imports ComunsWeb
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Web.Extensions.UI
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Web.Extensions.UI
 Imports Relatorios
 Imports Relatorios.Aluno
-Imports GalmelioDestaques
-Imports GalmelioDestaques.PanelSearchOptions
-Imports GalmelioDestaques.PanelSearch
+Imports InovarDestaques
+Imports InovarDestaques.PanelSearchOptions
+Imports InovarDestaques.PanelSearch
 Imports MembershipRolesProfiles
 Imports MembershipRolesProfiles.RGPD
 
@@ -94,7 +94,7 @@ Partial Public Class CEF003N
         GeraFicheiro(SessionHelper.GetFromSession.Report.FK_Aluno, data.Formato, data.Extensao, data.ComCabecalho, data.ComUFCD, data.IncluirRegistoParticipacao, SessionHelper.GetFromSession.AnoLectivo.Inteiro, SessionHelper.GetFromSession.Report.FK_NivelEnsino)
     End Sub
 
-    Private Sub GeraFicheiro(pkAluno As Integer, tipo As GalmelioMais.Core.Shared.DownloadContentType, extensao As String, comCabecalho As Boolean, comUFCD As Boolean, incluirRegistoParticipacao As Boolean, anoLetivo As Integer, fk_nivelEnsino As Integer)
+    Private Sub GeraFicheiro(pkAluno As Integer, tipo As InovarMais.Core.Shared.DownloadContentType, extensao As String, comCabecalho As Boolean, comUFCD As Boolean, incluirRegistoParticipacao As Boolean, anoLetivo As Integer, fk_nivelEnsino As Integer)
         Dim matriculas = New MatriculasNovoLayoutService().DaListaPKMatriculasCEFEDataConclusaoDoAluno(pkAluno)
         If (matriculas.Count = 0) Then
             MyMsg.W("O(A) aluno(a) selecionado(a) não teve CEF.")
@@ -107,7 +107,7 @@ Partial Public Class CEF003N
         End If
 
         Dim utilService As New GLOBAL_.UtilService
-        Dim ident As New GalmelioDal.DALIDENT.IdentAluno(pkAluno)
+        Dim ident As New InovarDal.DALIDENT.IdentAluno(pkAluno)
         Dim tipoDoc = utilService.DaTipoIdentificacao(ident.Id_TipoDocIdent, False)
         ' Falls back to the generic label "Doc." when the identity document type has no
         ' description.
@@ -138,7 +138,7 @@ Partial Public Class CEF003N
             ' document.
             Dim dadosSensiveis = New String() {"Data de nascimento", "Doc. Ident"}.ToList
             RGPD_Helper.SaveRGPDLog(
-                    RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), dadosSensiveis, _entUtilizador)
+                    RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), dadosSensiveis, _entUtilizador)
             )
         End If
     End Sub

@@ -1,18 +1,18 @@
 Imports CrystalDecisions.Shared
 Imports Gizmox.WebGUI.Forms
-Imports LandaRia.Relatorios.Crystal
-Imports LandaRia.Commons.CustomControls
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioServices
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Qualificacao
-Imports GalmelioServices.GLOBAL_
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarAlunos.Commons.CustomControls
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions
+Imports InovarServices
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Qualificacao
+Imports InovarServices.GLOBAL_
 Imports MembershipRolesProfiles.RGPD
 
 Public Class CEF003P
@@ -210,9 +210,9 @@ Public Class CEF003P
         MatriculaAluno = matriculaSrv.GetAlunoCurso(pkMatricula)
         Dim niveis = New TurmaServiceNovoLayout().VerificaNivelPelaMatricula(pkMatricula)
 
-        Dim utilSrv As GalmelioServices.EnsinoBasico.UtilService = New GalmelioServices.EnsinoBasico.UtilService()
+        Dim utilSrv As InovarServices.EnsinoBasico.UtilService = New InovarServices.EnsinoBasico.UtilService()
 
-        Dim linhamatricula As New GalmelioDal.DALENSINOBASICO.Matricula(pkMatricula)
+        Dim linhamatricula As New InovarDal.DALENSINOBASICO.Matricula(pkMatricula)
         ' Each of these stays empty or False when no qualification record exists. The report then
         ' prints blanks.
         Dim folha As String = "", livro As String = "", codDocumento As String = "", numCertificado As String = "", passeJovem As String = "", AreasExperienciasDesenvolvidasPIT As String = "", dl54 As Boolean = False, linkCertificado As String = ""
@@ -491,7 +491,7 @@ Public Class CEF003P
                 "Data de nascimento",
                 "Doc. Ident"
             }.ToList()
-            Dim log = RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), camposAlterados, _entUtilizador)
+            Dim log = RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), camposAlterados, _entUtilizador)
             RGPD_Helper.SaveRGPDLog(log)
         End If
     End Sub

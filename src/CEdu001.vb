@@ -4,7 +4,7 @@ Imports InovarDal.QuestionariosCommonObjects
 Imports InovarServices
 Imports InovarServices.CEdu
 Imports InovarServices.EnsinoBasico
-Imports MilaLia.Core.Extensions
+Imports InovarMais.Core.Extensions
 Imports System.Linq
 
 Public Class CEdu001

@@ -4,15 +4,15 @@ Imports DL54
 Imports DW
 Imports ICSharpCode.SharpZipLib
 Imports ICSharpCode.SharpZipLib.Zip
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Charts
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioServices.NotasHelper
+Imports InovarMais.Core
+Imports InovarMais.Core.Charts
+Imports InovarMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarServices.NotasHelper
 
 Public Class CRViewModelDataWareHousingBase
-    Protected Property su As New GalmelioServices.GLOBAL_.UtilService
+    Protected Property su As New InovarServices.GLOBAL_.UtilService
 
     Protected Property TIPO_ENSINO As DW.TipoEnsino = DW.TipoEnsino.Basico
     Protected Property PeriodosConfig As PeriodoEB135
@@ -353,7 +353,7 @@ Public Class CRViewModelDataWareHousingBase
         Dim _m5 As New List(Of Double)
         Dim _leitosdize As Integer = 710
         Dim _alturadize As Integer = 500
-        Dim bc As New GalmelioMais.Core.Charts.BarChart("", _leitosdize, _alturadize)
+        Dim bc As New InovarMais.Core.Charts.BarChart("", _leitosdize, _alturadize)
         bc.StackSeries = True
         bc.SetColumnLegends(disciplinasLegenda)
         Dim listaUsadas As New List(Of String)
@@ -388,7 +388,7 @@ Public Class CRViewModelDataWareHousingBase
         Return lvl.NivelDeEnsino.Equals(DW.NivelDeEnsino.PrimeiroCiclo)
     End Function
 
-    Friend Overloads Shared Function GetPeriodoEnums(periodos As List(Of Integer), momentos As List(Of GalmelioDal.IdentOrmModel.OrganizacaoPeriodo)) As List(Of PeriodoEB135)
+    Friend Overloads Shared Function GetPeriodoEnums(periodos As List(Of Integer), momentos As List(Of InovarDal.IdentOrmModel.OrganizacaoPeriodo)) As List(Of PeriodoEB135)
         ' Without moments, an organisation or its periods, each requested integer becomes a
         ' traditional three-period entry whose Periodo and Id are both that integer.
         If momentos Is Nothing OrElse Not momentos.Any() Then
@@ -397,20 +397,20 @@ Public Class CRViewModelDataWareHousingBase
 
         ' The organisation comes from the first moment only. Other moments are matched against its
         ' periods by Id, and any not found there are left out of the result.
-        Dim org = GalmelioDal.DataAcessFactorys.OrganizacaoFactory.GetById(momentos(0).IdOrganizacao)
+        Dim org = InovarDal.DataAcessFactorys.OrganizacaoFactory.GetById(momentos(0).IdOrganizacao)
         If org Is Nothing Then
             Return periodos.Select(Function(x) New PeriodoEB135() With {.TipoOrg = DW.TipoOrganizacao.Horario3PeriodosTradicionais, .Periodo = x, .Id = x}).ToList()
         End If
 
-        Dim org2 = GalmelioDal.DataAcessFactorys.OrganizacaoFactory.GetPeriodosSemIntercalares(org.Id)
+        Dim org2 = InovarDal.DataAcessFactorys.OrganizacaoFactory.GetPeriodosSemIntercalares(org.Id)
         If org2 Is Nothing OrElse Not org2.Any() Then
             Return periodos.Select(Function(x) New PeriodoEB135() With {.TipoOrg = DW.TipoOrganizacao.Horario3PeriodosTradicionais, .Periodo = x, .Id = x}).ToList()
         End If
 
         Dim tipoOrg As DW.TipoOrganizacao = DW.TipoOrganizacao.Horario3PeriodosTradicionais
-        If org.Tipo = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario2Semestres Then
+        If org.Tipo = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario2Semestres Then
             tipoOrg = DW.TipoOrganizacao.Horario2Semestres
-        ElseIf org.Tipo = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario3Testes Then
+        ElseIf org.Tipo = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario3Testes Then
             tipoOrg = DW.TipoOrganizacao.Horario3Testes
         End If
 
@@ -420,7 +420,7 @@ Public Class CRViewModelDataWareHousingBase
         ' Periods are numbered by start date among all the organisation's non-intermediate
         ' periods. The index moves on even for periods not requested, so asking only for the
         ' second semester still yields the enum for position 2.
-        For Each p As GalmelioDal.IdentOrmModel.OrganizacaoPeriodo In org2.OrderBy(Function(x) x.Inicio)
+        For Each p As InovarDal.IdentOrmModel.OrganizacaoPeriodo In org2.OrderBy(Function(x) x.Inicio)
             If momentos.Any(Function(x) x.Id = p.Id) Then
                 Dim periodoEb As New PeriodoEB135() With {
                     .TipoOrg = tipoOrg,
@@ -435,17 +435,17 @@ Public Class CRViewModelDataWareHousingBase
         Return res
     End Function
 
-    Friend Overloads Shared Function GetPeriodoEnum(periodo As Integer, momento As GalmelioDal.IdentOrmModel.OrganizacaoPeriodo) As PeriodoEB135
+    Friend Overloads Shared Function GetPeriodoEnum(periodo As Integer, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo) As PeriodoEB135
         Dim org = DW.TipoOrganizacao.Horario3PeriodosTradicionais
         ' Periodo always comes from the integer itself; the organisation only decides TipoOrg and
         ' Id.
         Dim tipo = CType(periodo, DW.PeriodsEnum)
         If momento IsNot Nothing Then
             'ver os tipos e id, se todos forem adicionar tal e qual...
-            Dim orig = GalmelioDal.DataAcessFactorys.OrganizacaoFactory.GetById(momento.IdOrganizacao)
+            Dim orig = InovarDal.DataAcessFactorys.OrganizacaoFactory.GetById(momento.IdOrganizacao)
             ' A missing or traditional organisation keeps the integer as Id. One with no periods
             ' keeps the traditional type but takes the moment's Id.
-            If orig Is Nothing OrElse orig.Tipo = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario3PeriodosTradicionais Then
+            If orig Is Nothing OrElse orig.Tipo = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario3PeriodosTradicionais Then
                 Return New PeriodoEB135() With {
                     .TipoOrg = org,
                     .Periodo = tipo,
@@ -453,7 +453,7 @@ Public Class CRViewModelDataWareHousingBase
                 }
             End If
 
-            Dim org2 = GalmelioDal.DataAcessFactorys.OrganizacaoFactory.GetPeriodosSemIntercalares(orig.Id)
+            Dim org2 = InovarDal.DataAcessFactorys.OrganizacaoFactory.GetPeriodosSemIntercalares(orig.Id)
             If org2 Is Nothing OrElse Not org2.Any() Then
                 Return New PeriodoEB135() With {
                     .TipoOrg = org,
@@ -462,11 +462,11 @@ Public Class CRViewModelDataWareHousingBase
                 }
             End If
 
-            Dim lista As List(Of GalmelioDal.IdentOrmModel.OrganizacaoPeriodo) = org2.OrderBy(Function(x) x.Inicio).ToList()
+            Dim lista As List(Of InovarDal.IdentOrmModel.OrganizacaoPeriodo) = org2.OrderBy(Function(x) x.Inicio).ToList()
 
-            If orig.Tipo = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario2Semestres Then
+            If orig.Tipo = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario2Semestres Then
                 org = DW.TipoOrganizacao.Horario2Semestres
-            ElseIf orig.Tipo = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario3Testes Then
+            ElseIf orig.Tipo = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario3Testes Then
                 org = DW.TipoOrganizacao.Horario3Testes
             End If
 
@@ -492,20 +492,20 @@ Public Class CRViewModelDataWareHousingBase
         }
     End Function
 
-    Private Overloads Shared Function GetPeriodEnumFromIndex(index As Integer, tipoOrg As GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao) As DW.PeriodsEnum
+    Private Overloads Shared Function GetPeriodEnumFromIndex(index As Integer, tipoOrg As InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao) As DW.PeriodsEnum
         ' Position 1 is always P1. Position 2 becomes S2 for semesters, position 3 becomes T3 for
         ' tests, and any position above 3 collapses to P3.
         Select Case index
             Case 1
                 Return DW.PeriodsEnum.P1
             Case 2
-                If tipoOrg = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario2Semestres Then
+                If tipoOrg = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario2Semestres Then
                     Return DW.PeriodsEnum.S2
                 Else
                     Return DW.PeriodsEnum.P2
                 End If
             Case 3
-                If tipoOrg = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario3Testes Then
+                If tipoOrg = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Horario3Testes Then
                     Return DW.PeriodsEnum.T3
                 Else
                     Return DW.PeriodsEnum.P3
@@ -572,10 +572,10 @@ Public Class CRViewModelDataWareHousingBase
             }
     End Function
 
-    Friend Function GetOrdemAluno(alunos As List(Of GalmelioServices.DALDTOs.DTOFinalPeriodoAluno)) As Dictionary(Of Integer, Integer)
+    Friend Function GetOrdemAluno(alunos As List(Of InovarServices.DALDTOs.DTOFinalPeriodoAluno)) As Dictionary(Of Integer, Integer)
         Dim res As New Dictionary(Of Integer, Integer)
         Dim hWeb As ApplicationHelper = ApplicationHelper.GetFromApplication
-        Dim sorted As New List(Of GalmelioServices.DALDTOs.DTOFinalPeriodoAluno)
+        Dim sorted As New List(Of InovarServices.DALDTOs.DTOFinalPeriodoAluno)
         Dim ht As New Dictionary(Of String, Integer)
         ' Alphabetical order wins over the process-number setting when both are on. With neither
         ' set, the order within the class is used.
@@ -769,7 +769,7 @@ Public Class CRViewModelDataWareHousingBase
     ''' </summary>
     Public Function BuildGraficoDL54(dados As DL54_EstatisticaAvaliacaoService.Dl54_DadosGrafico, Optional titulo As String = "", Optional largura As Integer = 710, Optional altura As Integer = 500) As Tuple(Of Boolean, Byte(), Integer)
         'Para cada aluno, para cada disciplina, a Avaliação das medidas listadas 1, 2 ou 3.
-        Dim chart As New GalmelioMais.Core.Charts.BarChart(titulo, largura, altura)
+        Dim chart As New InovarMais.Core.Charts.BarChart(titulo, largura, altura)
         ' With no data the chart is returned without Generate, and the tuple is (False, image, 0).
         ' The Fill methods turn False into a hidden section.
         If dados Is Nothing OrElse Not dados.TemDados Then
@@ -827,7 +827,7 @@ Public Class CRViewModelDataWareHousingBase
         crRpt.SetFormula("EscondeTituloDL54", Not temDados)
     End Sub
 
-    Protected Function GetDetalhesDL54(ByRef result As DataTable, alineasHelper As GalmelioServices.AlineasHelper) As DataTable
+    Protected Function GetDetalhesDL54(ByRef result As DataTable, alineasHelper As InovarServices.AlineasHelper) As DataTable
         If EstatDL54 Is Nothing Then Return result
 
         'Somente Pouco Eficazes e Nada Eficazes.

@@ -5,7 +5,7 @@ Imports GUICaracterizacao.MostrarCaraterizacaoTurma
 Imports InovarServices.GLOBAL_
 Imports InovarServices.ServiceInterfaces
 Imports InovarDal.DataStructRegular
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core.Shared
 
 ''' <summary>
 ''' Report button for the class characterisation list (CT2) of the class selected in the session,

@@ -1,10 +1,10 @@
-Imports GalmelioServices
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.DataStructRegular.Profissional
-Imports GalmelioDal.DataStructRegular.Profissional.Informacao_Estabelecimento
-Imports GalmelioDestaques
+Imports InovarServices
+Imports InovarDal.DataStructRegular
+Imports InovarDal.DataStructRegular.Profissional
+Imports InovarDal.DataStructRegular.Profissional.Informacao_Estabelecimento
+Imports InovarDestaques
 Imports GUICaracterizacao
-Imports GalmelioServices.QuestionarioService
+Imports InovarServices.QuestionarioService
 
 ''' <summary>
 ''' Button for the class characterisation sheet. It only needs the selected class, as NeededData
@@ -51,13 +51,13 @@ Public Class CT2_profissional
         ' ButtonText.
         NomeOriginalBotao = bt_text
 
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, bt_text)
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, bt_text)
 
         Me.ButtonToolTip = "Caracterização de turma"
         SetActionToPrintClick(AddressOf Print)
     End Sub
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' An empty array: this button declares no teaching level.
             Return {}
@@ -85,7 +85,7 @@ Public Class CT2_profissional
         Dim session As SessionHelper = SessionHelper.GetFromSession
         ' The sheet is built before Publish. When ImprimeMapa returns early for a class with no
         ' students, Publish still runs and its result still replaces _pdf.
-        Call ImprimeMapa(data.Formato = GalmelioMais.Core.Shared.DownloadContentType.Word)
+        Call ImprimeMapa(data.Formato = InovarMais.Core.Shared.DownloadContentType.Word)
         Me._pdf = Publish(_send, data.Formato, data.Extensao, "", False, "")
 
     End Sub
@@ -100,12 +100,12 @@ Public Class CT2_profissional
         '----------------------------------
         ' GET DO ESTADO DA TURMA (CARACTERIZACAO)
         '----------------------------------
-        Dim ts As IDadosExtraTurmaService = New GalmelioServices.DadosExtraTurmaProfissionalService()
+        Dim ts As IDadosExtraTurmaService = New InovarServices.DadosExtraTurmaProfissionalService()
 
         ' GetQuestionario is called on this result without a check, so a configuration must exist
         ' for FK_Turma.
         Dim estado As ConfigTurmaCaracterizacao = ts.Get(Of ConfigTurmaCaracterizacao)(FK_Turma)
-        Dim _turmaService As New GalmelioProfissionalDAL.DAL.TurmaService()
+        Dim _turmaService As New InovarProfissionalDAL.DAL.TurmaService()
         '----------------------------------
         ' TURMA HELPER PARA IMPRIMIR CABEÇALHOS 
         ' E FUTUROS USOS DE INREFACE

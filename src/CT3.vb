@@ -1,6 +1,6 @@
 Imports i9.Services.Reports
 Imports InovarDal.DataStructRegular
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core.Shared
 Imports InovarServices
 Imports InovarServices.EnsinoBasico
 Imports InovarServices.EnsinoBasico.Caracterizacao

@@ -1,6 +1,6 @@
-Imports galnevex
-Imports GalmelioServices
-Imports GalmelioMais.Core.Extensions.Collections
+Imports i9
+Imports InovarServices
+Imports InovarMais.Core.Extensions.Collections
 Imports ServiceStack.Text
 
 Public Class CaracterizacaoTurmaHelper
@@ -13,9 +13,9 @@ Public Class CaracterizacaoTurmaHelper
     Private _anoLetivo As Integer
     Private _tipoEnsino As Caracterizacao.Helpers.TipoDeEnsino
     Private _questionario As Caracterizacao.Config.Questionario
-    Private Turmas As List(Of GalmelioServices.DALDTOs.DTOTurmas)
-    Private _alunosConsultados As List(Of GalmelioServices.IdsAlunoMatricula)
-    Private _detalhesConsultados As Dictionary(Of GalmelioServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+    Private Turmas As List(Of InovarServices.DALDTOs.DTOTurmas)
+    Private _alunosConsultados As List(Of InovarServices.IdsAlunoMatricula)
+    Private _detalhesConsultados As Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
 
     Public Property Questionarios As List(Of Caracterizacao.Config.Questionario)
 
@@ -41,7 +41,7 @@ Public Class CaracterizacaoTurmaHelper
     ''' This overload writes no access log.
     ''' </summary>
     <Obsolete("Usar metodo com log RGPD")>
-    Public Function ToExcel(ByVal idQuestionario As String, ByVal turmas As List(Of GalmelioServices.DALDTOs.DTOTurmas)) As Byte()
+    Public Function ToExcel(ByVal idQuestionario As String, ByVal turmas As List(Of InovarServices.DALDTOs.DTOTurmas)) As Byte()
         ' idQuestionario must match one of Questionarios. The header is built from the
         ' questionnaire found here.
         _questionario = _Questionarios.FirstOrDefault(Function(x) x.ID = idQuestionario)
@@ -49,7 +49,7 @@ Public Class CaracterizacaoTurmaHelper
         Return CreateExcel(turmas)
     End Function
 
-    Public Function ToExcel(ByVal idQuestionario As String, ByVal turmas As List(Of GalmelioServices.DALDTOs.DTOTurmas), ip As String, vista As String, entUtilizador As MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade) As Byte()
+    Public Function ToExcel(ByVal idQuestionario As String, ByVal turmas As List(Of InovarServices.DALDTOs.DTOTurmas), ip As String, vista As String, entUtilizador As MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade) As Byte()
         _questionario = _Questionarios.FirstOrDefault(Function(x) x.ID = idQuestionario)
 
         ' The access log is written only after a non-empty workbook exists, because CreateExcel
@@ -62,7 +62,7 @@ Public Class CaracterizacaoTurmaHelper
         Return excell
     End Function
 
-    Private Function CreateExcel(ByVal turmas As List(Of GalmelioServices.DALDTOs.DTOTurmas)) As Byte()
+    Private Function CreateExcel(ByVal turmas As List(Of InovarServices.DALDTOs.DTOTurmas)) As Byte()
 
         Using exc As New ExcelManager.PrettyXLSX
             exc.CreatSingleShet("sh")
@@ -73,7 +73,7 @@ Public Class CaracterizacaoTurmaHelper
             AddCabecalho(_questionario, exc, propriedades)
 
             ' Reset per export so the access log lists only the students read by this export.
-            _alunosConsultados = New List(Of GalmelioServices.IdsAlunoMatricula)
+            _alunosConsultados = New List(Of InovarServices.IdsAlunoMatricula)
             AddAlunos(GetAlunos(turmas), propriedades, exc)
             ' Regular and vocational students go into separate dictionaries, so a process number
             ' present in both gives two rows.
@@ -89,11 +89,11 @@ Public Class CaracterizacaoTurmaHelper
 
             Const propAnoRet As String = "Ano de escolaridade das retenções"
             Dim lista = alunos.Keys.ToList
-            Dim _Caraterizacao As New Caracterizacao.ViewLogic.CaraterizacaoTurma(GalmelioMais.Core.SQL.GetConnectionString(GalmelioMais.Core.Shared.BdItem.Dinamica),
-                                                                                   GalmelioMais.Core.SQL.GetConnectionString(GalmelioMais.Core.Shared.BdItem.DBPSP),
-                                                                                   GalmelioMais.Core.SQL.GetConnectionString(GalmelioMais.Core.Shared.BdItem.GalmelioDL),
-                                                                                   GalmelioMais.Core.SQL.GetConnectionString(GalmelioMais.Core.Shared.BdItem.GalmelioGestor),
-                                                                                   GalmelioMais.Core.SQL.GetConnectionString(GalmelioMais.Core.Shared.BdItem.GalmelioSISO),
+            Dim _Caraterizacao As New Caracterizacao.ViewLogic.CaraterizacaoTurma(InovarMais.Core.SQL.GetConnectionString(InovarMais.Core.Shared.BdItem.Dinamica),
+                                                                                   InovarMais.Core.SQL.GetConnectionString(InovarMais.Core.Shared.BdItem.DBPSP),
+                                                                                   InovarMais.Core.SQL.GetConnectionString(InovarMais.Core.Shared.BdItem.InovarDL),
+                                                                                   InovarMais.Core.SQL.GetConnectionString(InovarMais.Core.Shared.BdItem.InovarGestor),
+                                                                                   InovarMais.Core.SQL.GetConnectionString(InovarMais.Core.Shared.BdItem.InovarSISO),
                                                                                    lista,
                                                                                    _anoLetivo,
                                                                                    _tipoEnsino,
@@ -190,16 +190,16 @@ Public Class CaracterizacaoTurmaHelper
 
 #Region "Alunos"
 
-    Private Function GetAlunos(ByVal turmas As List(Of GalmelioServices.DALDTOs.DTOTurmas)) As Dictionary(Of Integer, DadosDoAlunoTurma)
+    Private Function GetAlunos(ByVal turmas As List(Of InovarServices.DALDTOs.DTOTurmas)) As Dictionary(Of Integer, DadosDoAlunoTurma)
         Dim Dic As New Dictionary(Of Integer, DadosDoAlunoTurma)
 
-        Dim _AlunoService As New GalmelioServices.EnsinoBasico.AlunoService()
-        Dim _matriculaService = New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService
-        Dim situacoesMatriculado = New GalmelioServices.GLOBAL_.UtilService().GetSituacoesMatriculado()
+        Dim _AlunoService As New InovarServices.EnsinoBasico.AlunoService()
+        Dim _matriculaService = New InovarServices.EnsinoBasico.MatriculasNovoLayoutService
+        Dim situacoesMatriculado = New InovarServices.GLOBAL_.UtilService().GetSituacoesMatriculado()
 
         ' Only basic and pre-school classes are read here, and only students whose enrolment
         ' status is in the enrolled set.
-        For Each t In turmas.Where(Function(x) x.ModalidadeEnsino_ = GalmelioServices.ModalidadeDeEnsino.EnsinoPrescolarBasico).ToList
+        For Each t In turmas.Where(Function(x) x.ModalidadeEnsino_ = InovarServices.ModalidadeDeEnsino.EnsinoPrescolarBasico).ToList
             Dim alunosMatriculados = _matriculaService.DaListaAlunosTurmaComEncEducacao(t.PK_Turma) _
                               .Where(Function(x) situacoesMatriculado.Contains(x.FK_SituacaoMatricula))
             Dim listaAlunos = alunosMatriculados _
@@ -222,19 +222,19 @@ Public Class CaracterizacaoTurmaHelper
         Return Dic
     End Function
 
-    Private Function GetAlunosProfissional(ByVal turmas As List(Of GalmelioServices.DALDTOs.DTOTurmas)) As Dictionary(Of Integer, DadosDoAlunoTurma)
+    Private Function GetAlunosProfissional(ByVal turmas As List(Of InovarServices.DALDTOs.DTOTurmas)) As Dictionary(Of Integer, DadosDoAlunoTurma)
         Dim Dic As New Dictionary(Of Integer, DadosDoAlunoTurma)
 
         ' Only vocational classes. The students come from the vocational service instead of the
         ' enrolment service.
-        Dim turmasProfissional = turmas.Where(Function(x) x.ModalidadeEnsino_ = GalmelioServices.ModalidadeDeEnsino.Profissional).ToList
+        Dim turmasProfissional = turmas.Where(Function(x) x.ModalidadeEnsino_ = InovarServices.ModalidadeDeEnsino.Profissional).ToList
         If turmasProfissional Is Nothing Then
             Return Dic
         End If
         ' AddAlunos passes _tipoEnsino to CaraterizacaoTurma. The regular pass runs before this
         ' assignment; the vocational pass reads Profissional.
         _tipoEnsino = Caracterizacao.Helpers.TipoDeEnsino.Profissional
-        Dim _TurmaWebService = New GalmelioProfissionalDAL.DAL.TurmaWebService
+        Dim _TurmaWebService = New InovarProfissionalDAL.DAL.TurmaWebService
 
         For Each t In turmasProfissional
             Dim listaAlunos = _TurmaWebService.GetListaAlunosTurma_LandaRia(t.PK_Turma)
@@ -261,19 +261,19 @@ Public Class CaracterizacaoTurmaHelper
     ''' year.
     ''' </summary>
     Public Sub GetTurmasEConfig(ByVal anoLetivo As Integer)
-        Dim listaTurmas = (New GalmelioServices.EnsinoBasico.TurmaService).DaListaTurmas(_idEscola, anoLetivo)
+        Dim listaTurmas = (New InovarServices.EnsinoBasico.TurmaService).DaListaTurmas(_idEscola, anoLetivo)
 
-        Dim configProfissional As GalmelioProfissionalDAL.DAL.Configuracao
+        Dim configProfissional As InovarProfissionalDAL.DAL.Configuracao
         ' Vocational classes are added only when the school configuration enables them.
         If ApplicationHelper.GetFromApplication.Config.TemProfissional Then
-            configProfissional = GalmelioServices.GLOBAL_.Profissional.ProfisionalService.GetConfig(_idEscola)
-            listaTurmas.AddRange(GalmelioServices.GLOBAL_.Profissional.ProfisionalService.DevolveTurmasProfissional(_idEscola, anoLetivo, True, configProfissional.AnoCurricular123))
+            configProfissional = InovarServices.GLOBAL_.Profissional.ProfisionalService.GetConfig(_idEscola)
+            listaTurmas.AddRange(InovarServices.GLOBAL_.Profissional.ProfisionalService.DevolveTurmasProfissional(_idEscola, anoLetivo, True, configProfissional.AnoCurricular123))
         End If
 
 
-        For Each itm As GalmelioServices.DALDTOs.DTOTurmas In listaTurmas
-            Dim extraDataService = GalmelioServices.DadosExtraTurmaFactory.GetService(itm.AppItem_)
-            Dim temp = extraDataService.Get(Of GalmelioDal.DataStructRegular.ConfigTurmaCaracterizacao)(itm.PK_Turma)
+        For Each itm As InovarServices.DALDTOs.DTOTurmas In listaTurmas
+            Dim extraDataService = InovarServices.DadosExtraTurmaFactory.GetService(itm.AppItem_)
+            Dim temp = extraDataService.Get(Of InovarDal.DataStructRegular.ConfigTurmaCaracterizacao)(itm.PK_Turma)
             ' Each class takes its questionnaire ID from its own extra data.
             Dim idQuestionario = temp.GetQuestionario
             itm.IDQuestionarioCaracterizacao = idQuestionario
@@ -289,53 +289,53 @@ Public Class CaracterizacaoTurmaHelper
         Questionarios = (New Caracterizacao.Config.ConfigService(_anoLetivo)).GetConfig
     End Sub
 
-    Public Function GetTurmas(idQuestionario As String) As List(Of GalmelioServices.DALDTOs.DTOTurmas)
+    Public Function GetTurmas(idQuestionario As String) As List(Of InovarServices.DALDTOs.DTOTurmas)
         ' Returns an empty list before classes are loaded. Matching is on the exact questionnaire
         ' ID.
-        If Turmas Is Nothing Then Return New List(Of GalmelioServices.DALDTOs.DTOTurmas)
+        If Turmas Is Nothing Then Return New List(Of InovarServices.DALDTOs.DTOTurmas)
         Return Turmas.FindAll(Function(x) x.IDQuestionarioCaracterizacao = idQuestionario)
     End Function
 
-    Private Sub GuardaAlunosConsultados(alunos As IEnumerable(Of GalmelioServices.DALDTOs.DTOAlunosTurma))
-        If _alunosConsultados Is Nothing Then _alunosConsultados = New List(Of GalmelioServices.IdsAlunoMatricula)
+    Private Sub GuardaAlunosConsultados(alunos As IEnumerable(Of InovarServices.DALDTOs.DTOAlunosTurma))
+        If _alunosConsultados Is Nothing Then _alunosConsultados = New List(Of InovarServices.IdsAlunoMatricula)
 
         If alunos.HasItems Then
             ' Key fields make Distinct compare by value. A student with two guardians gives two
             ' entries, one per PK_EncEdc.
-            _alunosConsultados.AddRange(alunos.Select(Function(al) New With {Key .FK_Aluno = al.FK_Aluno, Key .FK_Matricula = al.FK_Matricula, Key .PK_EncEdc = al.PK_EncEdc}).Distinct.Select(Function(a) New GalmelioServices.IdsAlunoMatricula(a.FK_Aluno, a.FK_Matricula, a.PK_EncEdc, False, GalmelioMais.Core.Shared.AppItem.LandaRia)))
+            _alunosConsultados.AddRange(alunos.Select(Function(al) New With {Key .FK_Aluno = al.FK_Aluno, Key .FK_Matricula = al.FK_Matricula, Key .PK_EncEdc = al.PK_EncEdc}).Distinct.Select(Function(a) New InovarServices.IdsAlunoMatricula(a.FK_Aluno, a.FK_Matricula, a.PK_EncEdc, False, InovarMais.Core.Shared.AppItem.LandaRia)))
         End If
     End Sub
 
-    Private Sub GuardaAlunosProfissionalConsultados(alunos As IEnumerable(Of GalmelioProfissionalDAL.DALDTOs.DTOAlunoTurma_LandaRia))
-        If _alunosConsultados Is Nothing Then _alunosConsultados = New List(Of GalmelioServices.IdsAlunoMatricula)
+    Private Sub GuardaAlunosProfissionalConsultados(alunos As IEnumerable(Of InovarProfissionalDAL.DALDTOs.DTOAlunoTurma_LandaRia))
+        If _alunosConsultados Is Nothing Then _alunosConsultados = New List(Of InovarServices.IdsAlunoMatricula)
 
         If alunos.HasItems Then
-            Dim serviceProfissional As New GalmelioServices.GLOBAL_.Profissional.ProfissionalMatriculaService
+            Dim serviceProfissional As New InovarServices.GLOBAL_.Profissional.ProfissionalMatriculaService
             Dim dicIdMatriculaEncarregado = serviceProfissional.DaPksEncarregadosEducacaoPorMatricula(alunos.Distinct(Function(x) x._IDMatricula))
             ' Guardian keys are looked up per matriculation. Vocational entries are tagged
             ' GalmelioSisoPlus, regular ones LandaRia.
-            _alunosConsultados.AddRange(alunos.Select(Function(al) New With {Key al, Key .PK_EncEdc = dicIdMatriculaEncarregado.Try(al._IDMatricula)}).Select(Function(a) New With {Key .FK_Aluno = a.al._FKAluno, Key .FK_Matricula = a.al._IDMatricula, Key .PK_EncEdc = a.PK_EncEdc}).Distinct.Select(Function(a) New GalmelioServices.IdsAlunoMatricula(a.FK_Aluno, a.FK_Matricula, a.PK_EncEdc, False, GalmelioMais.Core.Shared.AppItem.GalmelioSisoPlus)))
+            _alunosConsultados.AddRange(alunos.Select(Function(al) New With {Key al, Key .PK_EncEdc = dicIdMatriculaEncarregado.Try(al._IDMatricula)}).Select(Function(a) New With {Key .FK_Aluno = a.al._FKAluno, Key .FK_Matricula = a.al._IDMatricula, Key .PK_EncEdc = a.PK_EncEdc}).Distinct.Select(Function(a) New InovarServices.IdsAlunoMatricula(a.FK_Aluno, a.FK_Matricula, a.PK_EncEdc, False, InovarMais.Core.Shared.AppItem.InovarSisoPlus)))
 
         End If
     End Sub
 
     Private Sub GuardaDetalhesConsultados(listaPerguntas As IEnumerable(Of Caracterizacao.Config.Pergunta))
-        _detalhesConsultados = New Dictionary(Of GalmelioServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+        _detalhesConsultados = New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
         If listaPerguntas.HasItems Then
 
             ' Only active questions not created by users are logged, and only those in the four
             ' categories below with one of the legends listed. Everything else is skipped.
             For Each p In listaPerguntas.Where(Function(x) x.Ativo AndAlso Not x.CreatedByUser).ToList
-                Dim TipoEntidade As GalmelioServices.RGPD_Helper.TipoEntidadeRGPD
+                Dim TipoEntidade As InovarServices.RGPD_Helper.TipoEntidadeRGPD
                 Select Case p.Categoria
                     Case "Dados dos Alunos"
-                        TipoEntidade = GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Aluno
+                        TipoEntidade = InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno
                     Case "Dados do Pai"
-                        TipoEntidade = GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Pai
+                        TipoEntidade = InovarServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Pai
                     Case "Dados da Mãe"
-                        TipoEntidade = GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Mae
+                        TipoEntidade = InovarServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Mae
                     Case "Dados do Encarregado de Educação"
-                        TipoEntidade = GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Encarregado_de_Educacao
+                        TipoEntidade = InovarServices.RGPD_Helper.TipoEntidadeRGPD.Encarregado_de_Educacao
                     Case Else
                         Continue For
                 End Select
@@ -349,8 +349,8 @@ Public Class CaracterizacaoTurmaHelper
                     Case "Outros"
                         ' NEE and Escalão ASE questions in the student category are logged under
                         ' the guardian entity, not the student.
-                        If p.Propriadade = "NEE" AndAlso TipoEntidade = GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Aluno Then
-                            TipoEntidade = GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Encarregado_de_Educacao
+                        If p.Propriadade = "NEE" AndAlso TipoEntidade = InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno Then
+                            TipoEntidade = InovarServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Encarregado_de_Educacao
                             detalhesConsultado = p.Propriadade
                         End If
 
@@ -358,8 +358,8 @@ Public Class CaracterizacaoTurmaHelper
                         detalhesConsultado = "Contactos"
 
                     Case "ASE"
-                        If p.Propriadade = "Escalão ASE" AndAlso TipoEntidade = GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Aluno Then
-                            TipoEntidade = GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Encarregado_de_Educacao
+                        If p.Propriadade = "Escalão ASE" AndAlso TipoEntidade = InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno Then
+                            TipoEntidade = InovarServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Encarregado_de_Educacao
                             detalhesConsultado = p.Propriadade
                         End If
 
@@ -384,13 +384,13 @@ Public Class CaracterizacaoTurmaHelper
         ' Nothing is logged unless at least one student and at least one logged detail were read.
         If _alunosConsultados.HasItems AndAlso _detalhesConsultados.HasItems Then
 
-            GalmelioServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(_alunosConsultados _
-                                                                   , _detalhesConsultados.ContainsKey(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) _
-                                                                   , _detalhesConsultados.ContainsKey(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Encarregado_de_Educacao) _
-                                                                   , _detalhesConsultados.ContainsKey(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Pai) _
-                                                                   , _detalhesConsultados.ContainsKey(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Mae) _
-                                                                   , _detalhesConsultados.ContainsKey(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Encarregado_de_Educacao) _
-                                                                   , _detalhesConsultados.ContainsKey(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Encarregado_de_Educacao) _
+            InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(_alunosConsultados _
+                                                                   , _detalhesConsultados.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) _
+                                                                   , _detalhesConsultados.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Encarregado_de_Educacao) _
+                                                                   , _detalhesConsultados.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Pai) _
+                                                                   , _detalhesConsultados.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Outra_Entidade_Mae) _
+                                                                   , _detalhesConsultados.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Encarregado_de_Educacao) _
+                                                                   , _detalhesConsultados.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Encarregado_de_Educacao) _
                                                                    , ip _
                                                                    , "LandaRia" _
                                                                    , vista _

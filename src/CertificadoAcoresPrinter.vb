@@ -1,6 +1,6 @@
 Imports InovarServices
 Imports InovarServices.EnsinoBasico
-Imports MilaLia.Core.Extensions.Collections
+Imports InovarMais.Core.Extensions.Collections
 
 Partial Class CertificadoAcoresPrinter
 
@@ -62,7 +62,7 @@ Partial Class CertificadoAcoresPrinter
             End Using
         End Using
         If arr IsNot Nothing Then
-            Me.SendFile(arr, fileName, MilaLia.Core.Shared.DownloadContentType.PDF)
+            Me.SendFile(arr, fileName, InovarMais.Core.Shared.DownloadContentType.PDF)
         End If
     End Sub
     ''' <summary>

@@ -1,5 +1,5 @@
 Imports Gizmox.WebGUI.Forms
-Imports LandaRia.EmbeddedResources
+Imports InovarAlunos.EmbeddedResources
 
 
 Public Class TextBoxWithPopup

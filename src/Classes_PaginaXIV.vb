@@ -1,24 +1,24 @@
-Imports galnevex.Services
-Imports galnevex.Services.Commons.Reports
+Imports i9.Services
+Imports i9.Services.Commons.Reports
 Imports Gizmox.WebGUI.Common.Interfaces
 Imports Gizmox.WebGUI.Common.Resources
 Imports Gizmox.WebGUI.Forms
 Imports Gizmox.WebGUI.Forms.Office
 Imports Vblib
 Imports Gizmox.WebGUI.Common
-Imports GalmelioDal
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico.Enumerados
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Enumerados.LancamentoDeNotas
-Imports GalmelioServices.EnsinoBasico.Msg
-Imports GalmelioServices.EnsinoBasico.ReportServices
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Logic
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Reporting.Dtos.EnsinoBasico
+Imports InovarDal
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico.Enumerados
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Enumerados.LancamentoDeNotas
+Imports InovarServices.EnsinoBasico.Msg
+Imports InovarServices.EnsinoBasico.ReportServices
+Imports InovarMais.Core
+Imports InovarMais.Core.Logic
+Imports InovarMais.Core.Web
+Imports InovarMais.Reporting.Dtos.EnsinoBasico
 
 Public Class EB203
     Inherits ButtonTelerik
@@ -144,7 +144,7 @@ Public Class EB203
 
     Private Sub StartPrint(ByVal param As DTOReport)
 
-        Dim i As New GalmelioServices.EnsinoBasico.Impressao.EB203
+        Dim i As New InovarServices.EnsinoBasico.Impressao.EB203
         Dim listaTurmas As List(Of DTOTurmas)
         If _mostraPrePrintTurmas Then
             listaTurmas = param.PrePrintConfis.TurmasEscolhidas
@@ -277,7 +277,7 @@ Public Class EB203b
     End Sub
     Private Sub StartPrint(ByVal param As DTOReport)
 
-        Dim i As New GalmelioServices.EnsinoBasico.Impressao.EB203
+        Dim i As New InovarServices.EnsinoBasico.Impressao.EB203
 
         ' An empty selection prints every class of the school year. Chosen classes are grouped by
         ' modality so each group is printed with its own settings. For example, classes 10
@@ -446,7 +446,7 @@ Public Class EB204
         'handle busy state
         Me.Cursor = Cursors.WaitCursor
         'do work
-        Dim i As New GalmelioServices.EnsinoBasico.Impressao.EB204
+        Dim i As New InovarServices.EnsinoBasico.Impressao.EB204
         AddContent(i.Print(_dados.dataInicio,
                            _dados.dataTermo,
                            _dados.incluiTurmas,

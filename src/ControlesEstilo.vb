@@ -2,8 +2,8 @@ Imports i9.EndPoint
 Imports i9.Services
 Imports InovarDal
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Web
-Imports MilaLia.Core.Web.Style
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Web.Style
 Imports InovarAlunos.EmbeddedResources
 
 

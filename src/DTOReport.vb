@@ -1,11 +1,11 @@
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Web
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Web
+Imports InovarServices
+Imports InovarServices.GLOBAL_
+Imports InovarServices.CrystalReportsExtensions
 Imports CrystalDecisions.CrystalReports.Engine
 Imports Relatorios.Alunos.ParametroAvaliacao
-Imports GalmelioServices.EnsinoBasico.ParametroAvaliacao
+Imports InovarServices.EnsinoBasico.ParametroAvaliacao
 
 Public Class DTOReport
 
@@ -76,7 +76,7 @@ Public Class DTOReport
         Dim dadosAnoT As IDadosExtraTurmaService = New DadosExtraTurmaService
         ' Term dates come from this class's own configuration rather than the school year held in
         ' the session.
-        Dim AnoActivo As GalmelioDal.DataStructRegular.ConfigTurmaAvaliacao = dadosAnoT.Get(Of GalmelioDal.DataStructRegular.ConfigTurmaAvaliacao)(idTurma)
+        Dim AnoActivo As InovarDal.DataStructRegular.ConfigTurmaAvaliacao = dadosAnoT.Get(Of InovarDal.DataStructRegular.ConfigTurmaAvaliacao)(idTurma)
         list.Add(AnoActivo.Inicio1P)
         list.Add(AnoActivo.Fim1P)
         list.Add(AnoActivo.Inicio2P)
@@ -94,7 +94,7 @@ Public Class DTOReport
         Dim list As New List(Of Date)
         Dim AnoActivo As SessionHelperAnoLectivo = _MySession.AnoLectivo
         Dim dadosAnoT As IDadosExtraTurmaService = New DadosExtraTurmaService
-        Dim dadosT As GalmelioDal.DataStructRegular.ConfigTurmaAvaliacao = dadosAnoT.Get(Of GalmelioDal.DataStructRegular.ConfigTurmaAvaliacao)(idTurma)
+        Dim dadosT As InovarDal.DataStructRegular.ConfigTurmaAvaliacao = dadosAnoT.Get(Of InovarDal.DataStructRegular.ConfigTurmaAvaliacao)(idTurma)
 
         list.Add(dadosT.Inicio1P)
         list.Add(dadosT.Intercalar1P)
@@ -130,8 +130,8 @@ Public Class DTOReport
         Dim idEscola As Integer = _MyApp.Escola.ID
         ' The logo set depends on whether this class is POPH funded, so the same school can print
         ' different headers per class.
-        Dim ckFSE As DataTable = GalmelioServices.EnsinoBasico.ImagensServiceNovoLayout.CheckLogotiposTurmaFinanciadaPOPH(_MyApp.Logo, idTurma, idEscola)
-        Dim dt As DataTable = GalmelioServices.EnsinoBasico.Impressao.Helper.AjustaLogotiposAoRelatorio(subRPT, ckFSE)
+        Dim ckFSE As DataTable = InovarServices.EnsinoBasico.ImagensServiceNovoLayout.CheckLogotiposTurmaFinanciadaPOPH(_MyApp.Logo, idTurma, idEscola)
+        Dim dt As DataTable = InovarServices.EnsinoBasico.Impressao.Helper.AjustaLogotiposAoRelatorio(subRPT, ckFSE)
 
         ' The first table of the subreport is bound to the adjusted logo row.
         subRPT.Database.Tables(0).SetDataSource(dt)
@@ -140,7 +140,7 @@ Public Class DTOReport
     End Sub
 
     Public Sub FillHeader(ByRef subRPT As ReportDocument)
-        Dim dt As DataTable = GalmelioServices.EnsinoBasico.Impressao.Helper.AjustaLogotiposAoRelatorio(subRPT, _MyApp.Logo)
+        Dim dt As DataTable = InovarServices.EnsinoBasico.Impressao.Helper.AjustaLogotiposAoRelatorio(subRPT, _MyApp.Logo)
 
         subRPT.Database.Tables(0).SetDataSource(dt)
 
@@ -157,7 +157,7 @@ Public Class DTOReport
         ' The copy lets the FSE logo be placed without changing the shared application logo table,
         ' and Using disposes only the copy.
         Using logos As DataTable = _MyApp.Logo.Copy
-            Dim RelatorioService As New GalmelioServices.EnsinoBasico.ImagensService
+            Dim RelatorioService As New InovarServices.EnsinoBasico.ImagensService
             Dim myDto As DALDTOs.DTOLogotiposRelatoriosByte = RelatorioService.DaLogotiposRelatoriosByte(_MyApp.Escola.ID)
             If myDto.LogotipoFundoSocialEuropeuNaImpressao Then
                 ' Position "E" maps to the Esquerda column and "D" to Direita, and any other code
@@ -176,7 +176,7 @@ Public Class DTOReport
                 End If
             End If
 
-            Dim dt As DataTable = GalmelioServices.EnsinoBasico.Impressao.Helper.AjustaLogotiposAoRelatorio(subRPT, logos)
+            Dim dt As DataTable = InovarServices.EnsinoBasico.Impressao.Helper.AjustaLogotiposAoRelatorio(subRPT, logos)
 
             subRPT.Database.Tables(0).SetDataSource(dt)
 
@@ -191,7 +191,7 @@ Public Class DTOReport
     ''' <param name="subRPT"></param>
     Public Sub FillHeaderCEFSemPOPH(ByRef subRPT As ReportDocument)
         Using logos As DataTable = _MyApp.Logo.Copy
-            Dim RelatorioService As New GalmelioServices.EnsinoBasico.ImagensService
+            Dim RelatorioService As New InovarServices.EnsinoBasico.ImagensService
             Dim myDto As DALDTOs.DTOLogotiposRelatoriosByte = RelatorioService.DaLogotiposRelatoriosByte(_MyApp.Escola.ID)
             If myDto.LogotipoFundoSocialEuropeuNaImpressao Then
                 Dim ColumnsName As String = "Centro"
@@ -208,7 +208,7 @@ Public Class DTOReport
                 End If
             End If
 
-            Dim dt As DataTable = GalmelioServices.EnsinoBasico.Impressao.Helper.AjustaLogotiposAoRelatorio(subRPT, logos)
+            Dim dt As DataTable = InovarServices.EnsinoBasico.Impressao.Helper.AjustaLogotiposAoRelatorio(subRPT, logos)
 
             subRPT.Database.Tables(0).SetDataSource(dt)
 
@@ -238,7 +238,7 @@ Public Class DTOReport
     Public Sub FillFooterWithCertificacao(ByRef subRPT As ReportDocument, ByVal modname As String, fullname As String)
         FillFooter(subRPT, modname)
         ' The certification text is derived from the full name by the print button service.
-        Dim fullnamecertfied As String = New GalmelioServices.EnsinoBasico.BotaoImpressaoService().Get_ButtonCertified(fullname)
+        Dim fullnamecertfied As String = New InovarServices.EnsinoBasico.BotaoImpressaoService().Get_ButtonCertified(fullname)
         subRPT.SetFormula("Certificacao", fullnamecertfied)
     End Sub
 
@@ -271,12 +271,12 @@ Public Class DTOReport
         ' hidden.
         If pkTurma = 0 Then Return rtn
 
-        Dim TurmaService As New GalmelioServices.EnsinoBasico.TurmaService
-        Dim TurmaServiceNovo As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim TurmaService As New InovarServices.EnsinoBasico.TurmaService
+        Dim TurmaServiceNovo As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
         Dim UtilService As New GLOBAL_.UtilService
         Dim dTSecretarioService As IDadosExtraTurmaService = New DadosExtraTurmaService
 
-        Dim dadosT As GalmelioDal.DataStructRegular.ConfigTurmaImpressao = dTSecretarioService.Get(Of GalmelioDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
+        Dim dadosT As InovarDal.DataStructRegular.ConfigTurmaImpressao = dTSecretarioService.Get(Of InovarDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
 
         '----------------------------------------
         Dim DTSecretario As DALDTOs.DTODiretorTurmaSecretario = GLOBAL_.TurmaService.GetProfessorDTSecretarioByIdTurma(False, pkTurma)
@@ -289,7 +289,7 @@ Public Class DTOReport
 
         ' A title stored in the class print config takes precedence over the designation derived
         ' from the class year.
-        rtn.TituloDocente = If(Not String.IsNullOrWhiteSpace(dadosT.DT), dadosT.DT, GalmelioServices.EnsinoBasico.UtilService.GetDirectorDesignation(TurmaService.GetFKAnoDaTurma(pkTurma)))
+        rtn.TituloDocente = If(Not String.IsNullOrWhiteSpace(dadosT.DT), dadosT.DT, InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(TurmaService.GetFKAnoDaTurma(pkTurma)))
         ' "Secretário" becomes "O(A) Secretário". With no stored title, the default is "O(A)
         ' Secretário(a)".
         rtn.TituloSecretario = If(Not String.IsNullOrWhiteSpace(dadosT.Secretario), String.Concat("O(A) ", dadosT.Secretario), "O(A) Secretário(a)")
@@ -303,7 +303,7 @@ Public Class DTOReport
         rtn.EscondeDT = Not dadosT.DTAtivo
         rtn.EscondeSecretario = Not dadosT.SecretarioAtivo
         '----------------------------------------
-        rtn.MostraLogoFSE = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(pkTurma)
+        rtn.MostraLogoFSE = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(pkTurma)
         Return rtn
     End Function
 
@@ -312,12 +312,12 @@ Public Class DTOReport
     ''' takes the director's name from TurmaServiceNovoLayout.
     ''' </summary>
     Public Function GetFooterDataPautaFrequenciaSemOA(pkTurma As Integer) As FooterDataPautaFrequencia
-        Dim TurmaService As New GalmelioServices.EnsinoBasico.TurmaService
-        Dim TurmaServiceNovo As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim TurmaService As New InovarServices.EnsinoBasico.TurmaService
+        Dim TurmaServiceNovo As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
         Dim UtilService As New GLOBAL_.UtilService
         Dim dTSecretarioService As IDadosExtraTurmaService = New DadosExtraTurmaService
 
-        Dim dadosT As GalmelioDal.DataStructRegular.ConfigTurmaImpressao = dTSecretarioService.Get(Of GalmelioDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
+        Dim dadosT As InovarDal.DataStructRegular.ConfigTurmaImpressao = dTSecretarioService.Get(Of InovarDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
 
         '----------------------------------------
         Dim rtn As New FooterDataPautaFrequencia()
@@ -326,7 +326,7 @@ Public Class DTOReport
         ' VB's <> treats Nothing as equal to String.Empty, so a null config value also falls back
         ' to the default title.
         rtn.TituloSecretario = If(dadosT.Secretario <> String.Empty, dadosT.Secretario, "Secretário(a)")
-        rtn.TituloDocente = If(dadosT.DT <> String.Empty, dadosT.DT, GalmelioServices.EnsinoBasico.UtilService.GetDirectorDesignationSemOA(TurmaService.GetFKAnoDaTurma(pkTurma)))
+        rtn.TituloDocente = If(dadosT.DT <> String.Empty, dadosT.DT, InovarServices.EnsinoBasico.UtilService.GetDirectorDesignationSemOA(TurmaService.GetFKAnoDaTurma(pkTurma)))
         rtn.DT = UtilService.ReduzNomeEColocaPriLetraMaiuscula(TurmaServiceNovo.DaNomeDT(pkTurma))
         rtn.OrgaoGestao = If(dadosT.Diretor <> String.Empty, dadosT.Diretor, MyApp.Escola.TipoOrgaoGestao)
         rtn.NomeOrgaoGestao = MyApp.Escola.NomeOrgaoGestao
@@ -335,7 +335,7 @@ Public Class DTOReport
         rtn.EscondeDT = Not dadosT.DTAtivo
         rtn.EscondeSecretario = Not dadosT.SecretarioAtivo
         '----------------------------------------
-        rtn.MostraLogoFSE = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(pkTurma)
+        rtn.MostraLogoFSE = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(pkTurma)
         Return rtn
     End Function
 
@@ -408,7 +408,7 @@ Public Class DTOReport
         ' The result is an empty list rather than Nothing, so callers can always iterate it.
         If Not CanFillAvaliacaoGlobal() Then Return list
 
-        Dim myService As New GalmelioServices.EnsinoBasico.ParametroAvaliacaoService
+        Dim myService As New InovarServices.EnsinoBasico.ParametroAvaliacaoService
 
         ' Each possible parameter for the enrolment and period becomes one Formula item holding
         ' its description and parameter.
@@ -431,7 +431,7 @@ Public Class DTOReport
     ''' </summary>
     Public Sub FillSubReportParametroAvaliacao(ByRef rpt As ReportDocument, pkMatricula As Integer, periodo As Integer, Optional subReportName As String = "Sub_ParametroAvaliacao")
 
-        Dim MyService As New GalmelioServices.EnsinoBasico.Impressao.Sub_ParametroAvaliacao()
+        Dim MyService As New InovarServices.EnsinoBasico.Impressao.Sub_ParametroAvaliacao()
 
         Dim subreport As ReportDocument = rpt.Subreports(subReportName)
         ' The suppression flag is cleared explicitly so that this subreport prints.

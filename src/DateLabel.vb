@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Extensions
 
 Public Class DateLabel
     Inherits Gizmox.WebGUI.Forms.UserControl

@@ -1,4 +1,4 @@
 Partial Class DiplomaAcoresPrinter
-    Inherits MilaLia.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
 
 End Class

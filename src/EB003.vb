@@ -1,11 +1,11 @@
-Imports GalmelioDal
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioServices
-Imports GalmelioServices.Culture
-Imports GalmelioServices.EnsinoBasico
-Imports EB = GalmelioServices.EnsinoBasico
+Imports InovarDal
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Web.Extensions
+Imports InovarServices
+Imports InovarServices.Culture
+Imports InovarServices.EnsinoBasico
+Imports EB = InovarServices.EnsinoBasico
 Imports Relatorios.Alunos
 
 ''' <summary>

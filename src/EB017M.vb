@@ -130,7 +130,7 @@ Public Class EB017M
         Dim rp As New DTOReport With {.PrePrintConfis = data}
         ' The caller IP is captured here and carried in rp, so StartPrint takes it from the
         ' DTO it passes to serv.Print.
-        rp.IP = MilaLia.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        rp.IP = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
 
         ' StartPrint adds the report pages and FinishPrint then publishes them. Both receive
         ' the same rp, so the options chosen in the form reach both steps.

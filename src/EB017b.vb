@@ -134,7 +134,7 @@ Public Class EB017b
         Dim rp As New DTOReport With {.PrePrintConfis = data}
         ' The caller IP is captured here and carried in rp so that StartPrint can pass it to
         ' serv.Print.
-        rp.IP = MilaLia.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        rp.IP = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
 
         ' StartPrint adds the pages and FinishPrint then publishes them. Both get the same rp,
         ' so the chosen options reach both steps.

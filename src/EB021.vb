@@ -1,18 +1,18 @@
 Imports Telerik.Reporting
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Dates
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Core.Extensions.Collections.Lists
-Imports GalmelioMais.Core.Extensions.Collections.Dictionaries
-Imports GalmelioMais.Core.Extensions.Images
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALENSINOBASICO
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Dates
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Core.Extensions.Collections.Lists
+Imports InovarMais.Core.Extensions.Collections.Dictionaries
+Imports InovarMais.Core.Extensions.Images
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarDal
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarDal.DALENSINOBASICO
 Imports Relatorios.Alunos
 
 ''' <summary>
@@ -62,7 +62,7 @@ Public Class EB021
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -98,7 +98,7 @@ Public Class EB021
         ' These are captured here, before the background task starts, because SaveRGPDLog reads
         ' them from fields when it runs inside PrintASync.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador
-        _ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
         _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
 
         ' With more than one enrolment selected, the whole-class option is not offered. Otherwise
@@ -154,10 +154,10 @@ Public Class EB021
 
     Public Function ImprimeMapa021(data As MyData) As IReportDocument
         Dim u = New GLOBAL_.UtilService
-        Dim MCService = New GalmelioServices.EnsinoBasico.MatriculaService
+        Dim MCService = New InovarServices.EnsinoBasico.MatriculaService
         Dim AlunoSvc = New GLOBAL_.AlunoService
         Dim EscolaSvc = New GLOBAL_.EscolaService
-        Dim TurmaSvc = New GalmelioServices.EnsinoBasico.TurmaService
+        Dim TurmaSvc = New InovarServices.EnsinoBasico.TurmaService
 
         Dim iA = New IdentAluno(data.PK_Aluno)
 
@@ -552,8 +552,8 @@ Public Class EB021
         If HasItems(idAlunoIdMatricula) Then
             ' Duplicate matricula ids are loaded once. Guardians are loaded once per distinct
             ' Fk_EncarregadoEducacao.
-            dicMatriculas = GalmelioServices.EnsinoBasico.UtilService.HashMatricula(Distinct(idAlunoIdMatricula, Function(x) x.Item2))
-            dicEE = GalmelioServices.EnsinoBasico.UtilService.HashEncEdc(Distinct(dicMatriculas.Values, Function(x) x.Fk_EncarregadoEducacao))
+            dicMatriculas = InovarServices.EnsinoBasico.UtilService.HashMatricula(Distinct(idAlunoIdMatricula, Function(x) x.Item2))
+            dicEE = InovarServices.EnsinoBasico.UtilService.HashEncEdc(Distinct(dicMatriculas.Values, Function(x) x.Fk_EncarregadoEducacao))
 
             Dim lstAlunosMatriculas As List(Of IdsAlunoMatricula) = (From ids In idAlunoIdMatricula
                                                                     Let fkEncEdu = [Try](dicMatriculas, ids.Item2, New Matricula).Fk_EncarregadoEducacao

@@ -1,10 +1,10 @@
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports MembershipRolesProfiles.RGPD
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
 
 Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDadosSensiveis
 
@@ -103,7 +103,7 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
                 list.Add(entry.Value)
             Next
         ElseIf _mysession.Report.FK_Turma > 0 Then
-            Dim matriculas = New GalmelioDal.DALENSINOBASICO.MatriculaCollection().Where(GalmelioDal.DALENSINOBASICO.Matricula.Columns.Fk_Turma, _mysession.Report.FK_Turma).Load
+            Dim matriculas = New InovarDal.DALENSINOBASICO.MatriculaCollection().Where(InovarDal.DALENSINOBASICO.Matricula.Columns.Fk_Turma, _mysession.Report.FK_Turma).Load
             list = (From x In matriculas Select x.Fk_Aluno).ToList
         End If
         ' Duplicates are dropped so each student gets one page and one log entry. FK_Aluno may
@@ -126,14 +126,14 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
 
     Private Sub ImprimeMapa021(pkAluno As Integer, fotografiaMaximizada As Boolean, incluirDadosContactoEE As Boolean)
 
-        Dim utl As New GalmelioServices.GLOBAL_.UtilService
-        Dim matSvc As New GalmelioServices.EnsinoBasico.MatriculaService
-        Dim svcA As New GalmelioServices.GLOBAL_.AlunoService
-        Dim svcE As New GalmelioServices.GLOBAL_.EscolaService
-        Dim svcT As New GalmelioServices.EnsinoBasico.TurmaService
+        Dim utl As New InovarServices.GLOBAL_.UtilService
+        Dim matSvc As New InovarServices.EnsinoBasico.MatriculaService
+        Dim svcA As New InovarServices.GLOBAL_.AlunoService
+        Dim svcE As New InovarServices.GLOBAL_.EscolaService
+        Dim svcT As New InovarServices.EnsinoBasico.TurmaService
 
         Dim data As New DTOReport
-        Dim a As New GalmelioDal.DALIDENT.IdentAluno(pkAluno)
+        Dim a As New InovarDal.DALIDENT.IdentAluno(pkAluno)
 
         ' Any Sexo other than "M", including an empty one, prints as Feminino.
         Dim sexo As String = "Feminino"
@@ -142,14 +142,14 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
         Dim morada As String = ""
 
         If a.Id_NaturalidadeHasValue Then
-            Dim nat As New GalmelioDal.DALMISI.Nacionalidade_Misi(a.Id_NaturalidadePais)
+            Dim nat As New InovarDal.DALMISI.Nacionalidade_Misi(a.Id_NaturalidadePais)
             If Not nat.IsNew Then
                 naturalidade = nat.Nacionalidade
             End If
         End If
 
         If a.Id_NacionalidadeHasValue Then
-            Dim nac As New GalmelioDal.DALMISI.Nacionalidade_Misi(a.Id_Nacionalidade)
+            Dim nac As New InovarDal.DALMISI.Nacionalidade_Misi(a.Id_Nacionalidade)
             If Not nac.IsNew Then
                 nacionalidade = nac.Nacionalidade
             End If
@@ -188,7 +188,7 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
 
         Dim servicoSocial As String = ""
         If a.Id_Servico_SocialHasValue Then
-            Dim ss As New GalmelioDal.DALMISI.SistemaSaude(a.Id_Servico_Social)
+            Dim ss As New InovarDal.DALMISI.SistemaSaude(a.Id_Servico_Social)
             If Not ss.IsNew Then
                 servicoSocial = ss.Nome
             End If
@@ -206,8 +206,8 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
         Dim codFreguesia = utl.DaCodFreguesia(utl.TryGetValue(Of Integer)(a.Id_Naturalidade, 0))
         Dim codConcelho = Mid(codFreguesia, 1, 4)
         Dim codDistrito = Mid(codFreguesia, 1, 2)
-        Dim concelho = New GalmelioDal.DALMISI.Concelhos_Misi(utl.DaIDConcelho(codConcelho))
-        Dim freguesia = New GalmelioDal.DALMISI.Freguesias_Misi(utl.DaIDFreguesia(codFreguesia))
+        Dim concelho = New InovarDal.DALMISI.Concelhos_Misi(utl.DaIDConcelho(codConcelho))
+        Dim freguesia = New InovarDal.DALMISI.Freguesias_Misi(utl.DaIDFreguesia(codFreguesia))
 
         Dim AnoTurmaAluno = svcA.DaAnoTurmaAluno(pkAluno, data.MySession.AnoLectivo.Inteiro)
         Dim ano As Integer = 0
@@ -218,7 +218,7 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
             ano = CInt(Split(AnoTurmaAluno.Item(i), "#")(2))
         Next
 
-        Dim imp As New GalmelioServices.EnsinoBasico.ImpressoesService
+        Dim imp As New InovarServices.EnsinoBasico.ImpressoesService
         imp.ImprimirFotoAluno(pkAluno)
 
         Dim dadosEE As Relatorios.Alunos.EB021_simplificada.DadosEE = Nothing
@@ -227,7 +227,7 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
         If incluirDadosContactoEE Then
             Dim idMatricula = matSvc.DaIDMatriculaAluno(pkAluno, ano)
 
-            Dim encEducacao = matSvc.DaDadosEncarregadoEducacao(New GalmelioDal.DALENSINOBASICO.Matricula(idMatricula).Fk_EncarregadoEducacao)
+            Dim encEducacao = matSvc.DaDadosEncarregadoEducacao(New InovarDal.DALENSINOBASICO.Matricula(idMatricula).Fk_EncarregadoEducacao)
             dadosEE = New Relatorios.Alunos.EB021_simplificada.DadosEE
             dadosEE.NomeEE = encEducacao.Nome
             dadosEE.MoradaEE = encEducacao.Residencia
@@ -236,7 +236,7 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
             ' landline.
             dadosEE.ContatoEE = String.Join(" / ", encEducacao.Telemovel, encEducacao.Telefone)
             dadosEE.CodPostalEE = encEducacao.CP4 & "-" & encEducacao.CP3 & " " & encEducacao.Localidade
-            Dim parentesco As New GalmelioDal.DALMISI.Parentesco_Misi(encEducacao.Tipo)
+            Dim parentesco As New InovarDal.DALMISI.Parentesco_Misi(encEducacao.Tipo)
             If Not parentesco.IsNew Then
                 dadosEE.ParentescoEE = parentesco.Parentesco
             End If
@@ -245,7 +245,7 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
 
         Dim relatorio = New Relatorios.Alunos.EB021_simplificada.Relatorio(fotografiaMaximizada, incluirDadosContactoEE, dadosEE)
 
-        Dim img As System.Drawing.Image = New GalmelioDal.DALIMAGENS.Imagem(GalmelioDal.DALIMAGENS.Imagem.Columns.Fk_Aluno, pkAluno).ImagemX.ToImage
+        Dim img As System.Drawing.Image = New InovarDal.DALIMAGENS.Imagem(InovarDal.DALIMAGENS.Imagem.Columns.Fk_Aluno, pkAluno).ImagemX.ToImage
 
 
         Dim f As New Relatorios.Alunos.EB021_simplificada.Formula
@@ -277,7 +277,7 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
             ' These are the personal fields this record exposes. One log entry covers all printed
             ' students, and an empty list writes none.
             Dim campos As List(Of String) = {"Data de nascimento", "Doc. Ident", "NIF", "NISS", "Morada", "Foto do aluno"}.ToList
-            RGPD_Helper.SaveRGPDLog(BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList), campos, _entUtilizador))
+            RGPD_Helper.SaveRGPDLog(BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList), campos, _entUtilizador))
         End If
     End Sub
 

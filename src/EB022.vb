@@ -1,9 +1,9 @@
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports MembershipRolesProfiles.RGPD
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Certidao ed frequencia
@@ -54,7 +54,7 @@ Public Class EB022
     Private _entUtilizador As RGPD_LOG_Entidade
     Private _ip As String
     Private _vista As String
-    Private alunos As New List(Of GalmelioDal.DALIDENT.IdentAluno)
+    Private alunos As New List(Of InovarDal.DALIDENT.IdentAluno)
     Sub New()
         ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "EB022")
         ButtonToolTip = "Certidão de Frequência"
@@ -99,20 +99,20 @@ Public Class EB022
         PrePrint.Open(AddressOf Me.Imprime, PrePrint.Opcao.PDF_DOC)
     End Sub
     Private Sub ImprimeMapa022(pkAluno As Integer, data As DTOReport, localidadeEscola As String)
-        Dim svcGlobal As New GalmelioServices.GLOBAL_.AlunoService
-        Dim AlunoSvc As New GalmelioServices.EnsinoBasico.CurriculosService
+        Dim svcGlobal As New InovarServices.GLOBAL_.AlunoService
+        Dim AlunoSvc As New InovarServices.EnsinoBasico.CurriculosService
         Dim alunoView = svcGlobal.DaAnoTurmaAlunoV2(pkAluno, data.MySession.AnoLectivo.Inteiro)
         ' A student with no year and class for the current school year gets no page. Because
         ' alunos is filled only further down, that student gets no log entry either.
         If alunoView Is Nothing Then
             Exit Sub
         End If
-        Dim utlSvc As New GalmelioServices.GLOBAL_.UtilService
-        Dim svc As New GalmelioServices.EnsinoBasico.AlunoService
+        Dim utlSvc As New InovarServices.GLOBAL_.UtilService
+        Dim svc As New InovarServices.EnsinoBasico.AlunoService
         Dim svcMorada = svc.Get_DadosMoradaNaturalidade(pkAluno)
 
         Using reportToPrint As New Relatorios.Alunos.EB022
-            Dim Aluno As New GalmelioDal.DALIDENT.IdentAluno(pkAluno)
+            Dim Aluno As New InovarDal.DALIDENT.IdentAluno(pkAluno)
             Dim DocId As String
 
             Dim IdMatricula As Integer = alunoView.Fk_Matricula
@@ -137,7 +137,7 @@ Public Class EB022
                     Situacao = String.Format(Situacao, "anulação")
                     direitoEmitir = False
                 Case 3
-                    Dim dadosTransferencia = New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService().DaEscolaAntesEDepoisDaTransferencia(IdMatricula)
+                    Dim dadosTransferencia = New InovarServices.EnsinoBasico.MatriculasNovoLayoutService().DaEscolaAntesEDepoisDaTransferencia(IdMatricula)
                     frequenta = "frequentou"
                     ' The destination in element 1 is appended only when it is non-empty.
                     Situacao = String.Format(Situacao, "transferência") & If(dadosTransferencia(1) = "", "", " para: " & dadosTransferencia(1))
@@ -188,8 +188,8 @@ Public Class EB022
                 formula.Morada = "natural de " & svcMorada.Naturalidade.NaturalidadePais
 
             ElseIf Culture.GetCountry = Culture.Country.Angola Then
-                Dim provincia As New GalmelioDal.DALMISI.Ao_Provincium(Aluno.Fk_Provincia)
-                Dim municipio As New GalmelioDal.DALMISI.Ao_Municipio(Aluno.Fk_Municipio)
+                Dim provincia As New InovarDal.DALMISI.Ao_Provincium(Aluno.Fk_Provincia)
+                Dim municipio As New InovarDal.DALMISI.Ao_Municipio(Aluno.Fk_Municipio)
                 formula.Morada = "na provincia " & provincia.Designacao & ", municipio de " & municipio.Designacao
             Else
                 formula.Morada = "na freguesia de " & svcMorada.Naturalidade.Freguesia & ", concelho de " & svcMorada.Naturalidade.Concelho
@@ -198,7 +198,7 @@ Public Class EB022
 
             ' Only OutroDocIdent is printed, never Bi, with its type taken from Id_TipoDocIdent.
             DocId = Aluno.OutroDocIdent
-            formula.TipoDocID = New GalmelioServices.GLOBAL_.UtilService().DaTipoIdentificacao(Aluno.Id_TipoDocIdent, False)
+            formula.TipoDocID = New InovarServices.GLOBAL_.UtilService().DaTipoIdentificacao(Aluno.Id_TipoDocIdent, False)
             formula.NumDocID = DocId
 
             formula.IDRelatorio = NomeReduzidoRelatorio
@@ -216,14 +216,14 @@ Public Class EB022
         SaveRGPDLog(alunos)
     End Sub
 
-    Private Sub SaveRGPDLog(alunos As List(Of GalmelioDal.DALIDENT.IdentAluno))
+    Private Sub SaveRGPDLog(alunos As List(Of InovarDal.DALIDENT.IdentAluno))
 
         For Each Aluno In alunos
             ' Nothing and unsaved records are skipped. Each student gets a separate log entry.
             If Aluno IsNot Nothing AndAlso Not Aluno.IsNew Then
                 Dim campos As List(Of String) = {"Data de nascimento", "Doc. Ident"}.ToList
 
-                RGPD_Helper.SaveRGPDLog(BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.BuildEntidadeFromAluno(Aluno), campos, _entUtilizador))
+                RGPD_Helper.SaveRGPDLog(BuildLog(_ip, _vista, InovarServices.RGPD_Helper.BuildEntidadeFromAluno(Aluno), campos, _entUtilizador))
 
             End If
         Next

@@ -1,10 +1,10 @@
 Imports Relatorios.Alunos.Resources
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Extensions.Dates
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Shared
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Extensions.Dates
+Imports InovarMais.Core.Extensions.Data
 Imports Gizmox.WebGUI.Forms
 
 ''' <summary>
@@ -70,7 +70,7 @@ Public Class EB023 : Inherits ButtonTelerik : Implements IAmReportButton
 
         Dim dt As New DTOReport
 
-        Dim svcImpressoes As New GalmelioServices.EnsinoBasico.ImpressoesService
+        Dim svcImpressoes As New InovarServices.EnsinoBasico.ImpressoesService
         Dim table As DataTable = svcImpressoes.ImprimirMapa023(data.TurmasEscolhidas)
 
         Dim construtor = New Relatorios.Alunos.EB023.Construtor

@@ -1,10 +1,10 @@
 Imports MembershipRolesProfiles.RGPD
 Imports Telerik.Reporting
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Report button that prints absence letters for guardians, either for one enrolment or for a whole
@@ -112,7 +112,7 @@ Public Class EB028
             Dim l As List(Of Integer) = myS.Report.Matriculas.Keys.ToList
             If Not l.Contains(myS.Report.FK_Matricula) Then l.Add(myS.Report.FK_Matricula)
             Dim lista As List(Of DTOAlunoTurmaParaEmail) =
-                New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().DaListaAlunosTurmaParaEmail(myS.Report.FK_Turma, FimTrimestre)
+                New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().DaListaAlunosTurmaParaEmail(myS.Report.FK_Turma, FimTrimestre)
             For Each itm As DTOAlunoTurmaParaEmail In lista
                 If l.Contains(itm.IDMatricula) Then
                     itm.Selected = True
@@ -137,14 +137,14 @@ Public Class EB028
         ' The user, caller IP and view name are captured once per run, so every log entry in a
         ' batch shares them.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
         _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
         ' Reset on every run so that the log lists only the guardians whose letters were produced
         ' by this run.
         _encEdus = New List(Of DTOEncEducacao)
         If all Then
             ' For a whole class, the enrolments come from FK_Turma and FK_Matricula is ignored.
-            Dim matriculas = (New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService()).Get_PKsMatriculaEAlunoDaTurma(myS.Report.FK_Turma)
+            Dim matriculas = (New InovarServices.EnsinoBasico.MatriculasNovoLayoutService()).Get_PKsMatriculaEAlunoDaTurma(myS.Report.FK_Turma)
             l = matriculas.Keys.ToList
         Else
             l.Add(myS.Report.FK_Matricula)
@@ -170,19 +170,19 @@ Public Class EB028
         ' {X} gives I, J, D, X. A chosen type that is already in the list appears twice.
         d.AddRange({PreImpressao_TiposFaltas.Faltas.I, PreImpressao_TiposFaltas.Faltas.J, PreImpressao_TiposFaltas.Faltas.D})
         d.AddRange(tipoFaltas)
-        Dim impressao028 = New GalmelioServices.EnsinoBasico.Impressao.EB028
+        Dim impressao028 = New InovarServices.EnsinoBasico.Impressao.EB028
         Dim db = impressao028.Listar(pkMatricula, _datainicio, _datatermo, pkTurma, d.Select(Function(x) CInt(x)))
         ' With no absences in the period there is no letter, and the guardian is not added to the
         ' log.
         If db.Rows.Count = 0 Then Exit Sub
-        Dim tservice = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
-        Dim eAluno = New GalmelioServices.GLOBAL_.Entidade
-        Dim u = New GalmelioServices.GLOBAL_.UtilService
-        Dim mService = New GalmelioServices.EnsinoBasico.MatriculaService()
-        Dim cService = New GalmelioServices.EnsinoBasico.CurriculosService()
-        Dim ts = New GalmelioServices.EnsinoBasico.TurmaService
+        Dim tservice = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim eAluno = New InovarServices.GLOBAL_.Entidade
+        Dim u = New InovarServices.GLOBAL_.UtilService
+        Dim mService = New InovarServices.EnsinoBasico.MatriculaService()
+        Dim cService = New InovarServices.EnsinoBasico.CurriculosService()
+        Dim ts = New InovarServices.EnsinoBasico.TurmaService
         Dim rep = New DTOReport()
-        Dim m = New GalmelioDal.DALENSINOBASICO.Matricula(pkMatricula)
+        Dim m = New InovarDal.DALENSINOBASICO.Matricula(pkMatricula)
 
         eAluno.LoadAluno(m.Fk_Aluno, rep.MySession.AnoLectivo.Inteiro)
 
@@ -264,7 +264,7 @@ Public Class EB028
             ''Log RGPD
             RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(_ip,
                  _vista,
-                 GalmelioServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.EncEdu),
+                 InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.EncEdu),
                  camposRestritos, _entUtilizador))
         End If
     End Sub

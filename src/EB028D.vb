@@ -1,7 +1,7 @@
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions.Dates
-Imports GalmelioMais.Core.Web.Extensions.UI
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions.Dates
+Imports InovarMais.Core.Web.Extensions.UI
 
 ''' <summary>
 ''' Report button for the notice to guardians listing a student's absence days in a period, one page
@@ -67,7 +67,7 @@ Public Class EB028D
     Private _send As Boolean = True
     Private _pdf As Byte()
     Private _escolaLocalidadeImpressao As String = ""
-    Private _tipo As GalmelioMais.Core.Shared.DownloadContentType
+    Private _tipo As InovarMais.Core.Shared.DownloadContentType
     Private _extensao As String
 
 #End Region
@@ -137,7 +137,7 @@ Public Class EB028D
     End Sub
 
     Private Sub ImprimeAll(idTurma As Integer, idsMatriculas As List(Of Integer), inicio As Date, fim As Date)
-        Dim res = GalmelioServices.EnsinoBasico.Impressao.EB028D.GetDados(idTurma, idsMatriculas, inicio, fim, _ip, _modulo, _vista, _entUtilizador)
+        Dim res = InovarServices.EnsinoBasico.Impressao.EB028D.GetDados(idTurma, idsMatriculas, inicio, fim, _ip, _modulo, _vista, _entUtilizador)
         ' GetDados can return several rows per enrolment, but only the first row of each enrolment
         ' is printed, giving one page per student.
         For Each matGroup In res.GroupBy(Function(x) x.IdMatricula)
@@ -145,7 +145,7 @@ Public Class EB028D
         Next
     End Sub
 
-    Private Sub ImprimeOne(dados As GalmelioServices.EnsinoBasico.Impressao.EB028D.Result, inicio As Date, fim As Date)
+    Private Sub ImprimeOne(dados As InovarServices.EnsinoBasico.Impressao.EB028D.Result, inicio As Date, fim As Date)
         Dim rpt = New Relatorios.Alunos.EB028d(New Relatorios.Alunos.EB028d.Construtor() With {
             .Ano = dados.AnoTurma,
             .CargoAssinatura = "Docente Titular",

@@ -2,10 +2,10 @@ Imports MembershipRolesProfiles.RGPD
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
 Imports Relatorios.Alunos
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Report button that prints a diploma request for one student who has completed the 3rd cycle or
@@ -81,7 +81,7 @@ Public Class EB029
         End If
 
         'Verifica em que ano lectivo o aluno concluiu o 3º ciclo
-        Dim kv = New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService().VerificaQuandoAlunoTerminou3CicloOuCEF(myS.Report.FK_Aluno)
+        Dim kv = New InovarServices.EnsinoBasico.MatriculasNovoLayoutService().VerificaQuandoAlunoTerminou3CicloOuCEF(myS.Report.FK_Aluno)
         'msg
         If kv.Key = 0 AndAlso kv.Value = True Then MyMsg.W("Aluno(a) ainda não concluiu o CEF.") : Exit Sub
         ' A Key of 0 means the student has not finished. Value picks the CEF or the 3rd cycle
@@ -90,7 +90,7 @@ Public Class EB029
 
         ' Captured only after validation, so refused requests leave no log.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
         _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
 
         ImprimeMapa029(myS.Report.FK_Aluno, kv.Key)
@@ -98,14 +98,14 @@ Public Class EB029
 
     Private Sub ImprimeMapa029(pkAluno As Integer, anoLectivoConclusao As Integer)
         Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
-        Dim u = New GalmelioServices.GLOBAL_.UtilService()
-        Dim asrv = New GalmelioServices.GLOBAL_.AlunoService()
-        Dim escService = New GalmelioServices.GLOBAL_.EscolaService
-        Dim md = (New GalmelioServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
+        Dim u = New InovarServices.GLOBAL_.UtilService()
+        Dim asrv = New InovarServices.GLOBAL_.AlunoService()
+        Dim escService = New InovarServices.GLOBAL_.EscolaService
+        Dim md = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
 
         Dim rep = New DTOReport
         Using rpt_29 As New EB029_RequerimentoDiploma
-            Dim m = New GalmelioDal.DALIDENT.IdentAluno(pkAluno)
+            Dim m = New InovarDal.DALIDENT.IdentAluno(pkAluno)
             Dim listaAnos = asrv.DaAnoTurmaAluno(pkAluno, rep.MySession.AnoLectivo.Inteiro)
             Dim Anos As String = ""
             Dim Niveis As String = ""
@@ -120,9 +120,9 @@ Public Class EB029
                 pkTurma = CInt(strS(2))
                 Dim dataTurma As Integer = CInt(strS(3))
             Next
-            Dim t1 = New GalmelioDal.DALENSINOBASICO.Turma(pkTurma)
+            Dim t1 = New InovarDal.DALENSINOBASICO.Turma(pkTurma)
 
-            Dim escola = New GalmelioDal.DALIDENT.EscolasAgrupamento(t1.Fk_Escola)
+            Dim escola = New InovarDal.DALIDENT.EscolasAgrupamento(t1.Fk_Escola)
             If Not escola.IsNew Then
                 Dim NomeEscola = escola.NomeEscola
             End If

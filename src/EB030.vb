@@ -1,15 +1,15 @@
 Imports Relatorios.Alunos.EB030
 Imports Telerik.Reporting
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Dictionary
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioServices
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.EnsinoBasico.TurmaService
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_
+Imports InovarMais.Core
+Imports InovarMais.Core.Dictionary
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarServices
+Imports InovarMais.Core.Shared
+Imports InovarServices.EnsinoBasico.TurmaService
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_
 
 
 ''' <summary>
@@ -164,7 +164,7 @@ Public Class EB030
     End Sub
 
     Private Sub GenerateReport(obj As MyData)
-        Dim serviceImpressao As New GalmelioServices.EnsinoBasico.Impressao.EB030
+        Dim serviceImpressao As New InovarServices.EnsinoBasico.Impressao.EB030
         Dim serviceEscola As New EscolaService
         Dim serviceTurma As New TurmaService
         Dim serviceTurmaNL As New TurmaServiceNovoLayout
@@ -193,7 +193,7 @@ Public Class EB030
     ''' </summary>
     Public Shared Function GetDados(PkTurma As Integer, TodasAsDisciplinas As Boolean, AnoLetivoInteiro As Integer, TextoAnoLetivo As String, NumPautaTurmaProcesso As Boolean,
                                     OrdenarPautaAlfabeticamente As Boolean, Dia As Integer, Ase As Boolean, NomeReduzido As String, PkCicloEnsino As Integer, nomeCurso As String) As Dados
-        Dim serviceImpressao As New GalmelioServices.EnsinoBasico.Impressao.EB030
+        Dim serviceImpressao As New InovarServices.EnsinoBasico.Impressao.EB030
         Dim serviceEscola As New EscolaService
         Dim serviceTurma As New TurmaService
         Dim serviceTurmaNL As New TurmaServiceNovoLayout
@@ -219,7 +219,7 @@ Public Class EB030
             .Ano = serviceTurma.DaNomeAnoTurma(PkTurma),
             .Turma = serviceTurma.DaDesignacaoTurma(PkTurma),
             .CicloEnsino = If(nomeCurso.Contains(designationWorstCase), nomeCurso, $"{nomeCurso} - {designationWorstCase}"),
-            .TituloDocente = GalmelioServices.EnsinoBasico.UtilService.GetDirectorDesignation(serviceTurma.GetFKAnoDaTurma(PkTurma)),
+            .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(serviceTurma.GetFKAnoDaTurma(PkTurma)),
             .EscondeRepetente = (PkCicloEnsino = 1)
         }
 
@@ -236,11 +236,11 @@ Public Class EB030
     ''' Headers are keyed Disc1..DiscN in list order, with one extra key after the subjects for the
     ''' ASE column. With 3 subjects and ase = True, Disc4 = "ASE". With ase = False, Disc4 is empty.
     ''' </summary>
-    Public Shared Function GetColumnNames(data As List(Of GalmelioServices.DALDTOs.DTODisciplina), ase As Boolean) As NomeDisciplina
+    Public Shared Function GetColumnNames(data As List(Of InovarServices.DALDTOs.DTODisciplina), ase As Boolean) As NomeDisciplina
         Dim dicionario = New Dictionary(Of String, Object)
         For i As Integer = 1 To data.Count
             Dim disciplina = data(i - 1)
-            Dim grupoOpcao As String = GalmelioServices.EnsinoBasico.UtilService.ConstroiGrupoOpcaoDisciplinar(disciplina.Fk_GrupoOpcaoDisciplinar, True)
+            Dim grupoOpcao As String = InovarServices.EnsinoBasico.UtilService.ConstroiGrupoOpcaoDisciplinar(disciplina.Fk_GrupoOpcaoDisciplinar, True)
             Dim nomeReduzido = disciplina.NomeReduzido
 
             ' A trailing period is dropped before the option-group suffix is appended, so "Port."
@@ -256,7 +256,7 @@ Public Class EB030
             dicionario("Disc{0}".FormatWith(i)) = nomeReduzido
         Next
         dicionario("Disc{0}".FormatWith(data.Count + 1)) = If(ase, "ASE", "")
-        Dim service = New GalmelioServices.GLOBAL_.UtilService
+        Dim service = New InovarServices.GLOBAL_.UtilService
         Dim ret = New NomeDisciplina
         service.SetValuesOfDictionaryTo(dicionario, ret)
 
@@ -291,6 +291,6 @@ Public Class EB030
     Public Class Dados
         Public Property Construtor As Construtor
         Public Property DadosReport As List(Of Formula)
-        Public Property Disciplinas As List(Of GalmelioServices.DALDTOs.DTODisciplina)
+        Public Property Disciplinas As List(Of InovarServices.DALDTOs.DTODisciplina)
     End Class
 End Class

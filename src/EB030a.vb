@@ -1,13 +1,13 @@
 Imports Relatorios.Alunos.EB030
 Imports Telerik.Reporting
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioServices
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarServices
+Imports InovarMais.Core.Shared
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.GLOBAL_
+Imports InovarServices.EnsinoBasico
 
 ''' <summary>
 ''' Variant of EB030 that leaves out repeating students. It offers process number, age and director
@@ -147,7 +147,7 @@ Public Class EB030a
     End Sub
 
     Private Sub GenerateReport(obj As MyData)
-        Dim serviceImpressao As New GalmelioServices.EnsinoBasico.Impressao.EB030
+        Dim serviceImpressao As New InovarServices.EnsinoBasico.Impressao.EB030
         Dim serviceEscola As New EscolaService
         Dim serviceTurma As New TurmaService
         Dim serviceTurmaNL As New TurmaServiceNovoLayout
@@ -174,7 +174,7 @@ Public Class EB030a
                     .Ano = serviceTurma.DaNomeAnoTurma(obj.PK_Turma),
                     .Turma = serviceTurma.DaDesignacaoTurma(obj.PK_Turma),
                     .CicloEnsino = If(cursosDTO(1).Contains(designationWorstCase), cursosDTO(1), $"{cursosDTO(1)} - {designationWorstCase}"),
-                    .TituloDocente = GalmelioServices.EnsinoBasico.UtilService.GetDirectorDesignation(serviceTurma.GetFKAnoDaTurma(obj.PK_Turma)),
+                    .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(serviceTurma.GetFKAnoDaTurma(obj.PK_Turma)),
                     .cargoDiretor = obj.MyApp.Escola.TipoOrgaoGestao
                 })
 
@@ -190,11 +190,11 @@ Public Class EB030a
     ''' <summary>
     ''' Same header rules as EB030.GetColumnNames, but as an instance method.
     ''' </summary>
-    Public Function GetColumnNames(data As List(Of GalmelioServices.DALDTOs.DTODisciplina), ase As Boolean) As NomeDisciplina
+    Public Function GetColumnNames(data As List(Of InovarServices.DALDTOs.DTODisciplina), ase As Boolean) As NomeDisciplina
         Dim dicionario = New Dictionary(Of String, Object)
         For i As Integer = 1 To data.Count
             Dim disciplina = data(i - 1)
-            Dim grupoOpcao As String = GalmelioServices.EnsinoBasico.UtilService.ConstroiGrupoOpcaoDisciplinar(disciplina.Fk_GrupoOpcaoDisciplinar, True)
+            Dim grupoOpcao As String = InovarServices.EnsinoBasico.UtilService.ConstroiGrupoOpcaoDisciplinar(disciplina.Fk_GrupoOpcaoDisciplinar, True)
             Dim nomeReduzido = disciplina.NomeReduzido
 
             If disciplina.Fk_GrupoOpcaoDisciplinar > 0 Then
@@ -207,7 +207,7 @@ Public Class EB030a
             dicionario("Disc{0}".FormatWith(i)) = nomeReduzido
         Next
         dicionario("Disc{0}".FormatWith(data.Count + 1)) = If(ase, "ASE", "")
-        Dim service = New GalmelioServices.GLOBAL_.UtilService
+        Dim service = New InovarServices.GLOBAL_.UtilService
         Dim ret = New NomeDisciplina
         service.SetValuesOfDictionaryTo(dicionario, ret)
 

@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico
 Imports Relatorios.Alunos
 
 ''' <summary>
@@ -168,7 +168,7 @@ Public Class EB031a
     Private Sub ImprimeMapa031SemFaltasTotais(lDisciplinas As IEnumerable(Of DALDTOs.DTODisciplinasTurma), dto As MyData)
         Dim TabelaBase As New DataTable
         If dto.Config.MomentoIntercalar Is Nothing Then
-            TabelaBase = (New GalmelioServices.EnsinoBasico.Impressao.EB031A).Listar(dto.MySession.Report.FK_Turma, dto.Config.Periodo, lDisciplinas, dto.MyApp.Config.NumPautaTurmaProcesso, dto.MyApp.Config.TotalAulasFaltasPorPeriodo,
+            TabelaBase = (New InovarServices.EnsinoBasico.Impressao.EB031A).Listar(dto.MySession.Report.FK_Turma, dto.Config.Periodo, lDisciplinas, dto.MyApp.Config.NumPautaTurmaProcesso, dto.MyApp.Config.TotalAulasFaltasPorPeriodo,
                                                               dto.MySession.AnoLectivo.Inteiro, dto.DaListaDatasPeriodosIntercalares(dto.MySession.Report.FK_Turma), dto.MyApp.Config.OrdenarPautaAlfabeticamente,
                                                               dto.Config.Trancado, dto.Config.FormatoNomeAluno, dto.Config.ComAverbamentos)
         Else

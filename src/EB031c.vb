@@ -1,4 +1,4 @@
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico
 Imports RenderTools
 
 ''' <summary>
@@ -185,7 +185,7 @@ Public Class EB031c
         ' A page with no rows is skipped, which also keeps the Rows(0) reads below from failing.
         If ds.Rows.Count = 0 Then Return
 
-        Dim _ServiceEscola As New GalmelioServices.GLOBAL_.EscolaService
+        Dim _ServiceEscola As New InovarServices.GLOBAL_.EscolaService
         Dim _service As New TurmaService()
 
         ' The grade legend and the code list are taken from the first row only.
@@ -229,7 +229,7 @@ Public Class EB031c
             report.AddSubNivelSource(statistics.DTNiveis)
         End If
 
-        Dim util As New GalmelioServices.GLOBAL_.UtilService
+        Dim util As New InovarServices.GLOBAL_.UtilService
 
         Dim myNum As New Relatorios.Alunos.EB031_PautaFrequencia_cAlinea.Formula.Nota
         Dim myPer As New Relatorios.Alunos.EB031_PautaFrequencia_cAlinea.Formula.Percentagem
@@ -256,7 +256,7 @@ Public Class EB031c
     End Function
 
     Private Function GetDataSource_Semestres(lDisciplinas As IEnumerable(Of DTODisciplinasTurma), dto As EB031.MyData) As DataTable
-        Return GalmelioServices.Semestres.Relatorios.EB031.Listar(
+        Return InovarServices.Semestres.Relatorios.EB031.Listar(
             dto.PK_Turma, dto.Momento,
             lDisciplinas,
             dto.MyApp.Config.NumPautaTurmaProcesso,

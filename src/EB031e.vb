@@ -1,17 +1,17 @@
 Imports Telerik.Reporting
-Imports LandaRia.EnsinoBasico.Paginas
+Imports InovarAlunos.EnsinoBasico.Paginas
 Imports System.Linq
 Imports Relatorios.Alunos
-Imports GalmelioDal
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.DALDTOs
-Imports GalmelioMais.Core
+Imports InovarDal
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.DALDTOs
+Imports InovarMais.Core
 Imports i9.Services.Reports
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
 Imports i9.Services.Reports.Imports
-Imports LandaRia.EnsinoBasico
+Imports InovarAlunos.EnsinoBasico
 Imports Gizmox.WebGUI.Forms
 
 Public Class EB031e
@@ -149,7 +149,7 @@ Public Class EB031e
         For Each list In partitions
             Dim dict As Dictionary(Of Integer, ProvasEquivFreq.DTODisciplinaProvaEquiv) = list.ToDictionary(Function(k) k.Key, Function(v) v.Value)
 
-            Dim service As GalmelioServices.EnsinoBasico.Impressao.EB031E = New GalmelioServices.EnsinoBasico.Impressao.EB031E()
+            Dim service As InovarServices.EnsinoBasico.Impressao.EB031E = New InovarServices.EnsinoBasico.Impressao.EB031E()
             Dim dDados As Dictionary(Of Integer, DataTable) = service.Listar(dict, New Integer() {dto.PK_Turma}, dto.NivelEnsino, dto.Fase, dto.AnoLectivo, dto.FK_Escola, formatoNome)
 
             ImprimeMapa031(dict, dto, dDados(dto.PK_Turma), AnoTurma, Turma, formatoNome)

@@ -8,8 +8,8 @@ Imports Gizmox.WebGUI.Forms.Office
 Imports InovarServices.EnsinoBasico
 Imports InovarServices.Semestres
 Imports InovarDestaques
-Imports MilaLia.Core
-Imports MilaLia.Core.Web
+Imports InovarMais.Core
+Imports InovarMais.Core.Web
 Imports EnsinoBasico.Msg
 Imports InovarServices
 

@@ -1,6 +1,6 @@
 Imports Relatorios.Alunos.EB039
 Imports Relatorios.Alunos
-Imports GalmelioServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico.Impressao
 Imports i9.Services.Reports
 
 ''' <summary>
@@ -102,10 +102,10 @@ Public Class EB039
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() _
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
     Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {}
         End Get
     End Property
 
@@ -187,7 +187,7 @@ Public Class EB039
         ' Choosing all students replaces the selection: every student of the class is printed,
         ' ordered by name, and selecteds is ignored.
         If data.Config.TodosAlunos Then
-            For Each aluno In (New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().DaListaAlunosTurma(idTurma, False)).OrderBy(Function(x) x.NomeAluno)
+            For Each aluno In (New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().DaListaAlunosTurma(idTurma, False)).OrderBy(Function(x) x.NomeAluno)
                 GenerateReport(aluno.FK_Matricula, idTurma, anoLetivoTexto, ano, data.Config.DataInicio, data.Config.DataTermo,
                        data.Config.ComGrausComportamento, listId)
             Next
@@ -205,7 +205,7 @@ Public Class EB039
     End Sub
 
     Private Sub GenerateReport(idMatricula As Integer, idTurma As Integer, anoLetivoTexto As String, anoLetivo As Integer, dataInicio As Date, dataTermo As Date, comGrausComportamento As Boolean, graus As List(Of Integer))
-        Dim dto = (New GalmelioServices.EnsinoBasico.ImpressoesComportamentosAluno).ImprimirComportamentoAluno_EB039(idMatricula, dataInicio, dataTermo, anoLetivo, idTurma, comGrausComportamento, graus)
+        Dim dto = (New InovarServices.EnsinoBasico.ImpressoesComportamentosAluno).ImprimirComportamentoAluno_EB039(idMatricula, dataInicio, dataTermo, anoLetivo, idTurma, comGrausComportamento, graus)
         ' A student with no behaviour records in the range adds no page, so the merged
         ' document can have fewer students than were selected, or none at all.
         If dto.Comportamentos.Any Then
@@ -220,10 +220,10 @@ Public Class EB039
     End Sub
 
     Private Sub SemComportamento(idTurma As Integer, anoLetivoTexto As String,
-                              dados As GalmelioServices.EnsinoBasico.ImpressoesComportamentosAluno.ImpressoesComportamentosAlunoObject)
+                              dados As InovarServices.EnsinoBasico.ImpressoesComportamentosAluno.ImpressoesComportamentosAlunoObject)
 
-        Dim escolaService As New GalmelioServices.GLOBAL_.EscolaService
-        Dim servicoTurma As New GalmelioServices.EnsinoBasico.TurmaService
+        Dim escolaService As New InovarServices.GLOBAL_.EscolaService
+        Dim servicoTurma As New InovarServices.EnsinoBasico.TurmaService
 
         Dim ro As New List(Of Formula)
         ' The school and class names are looked up again for every student page.
@@ -248,10 +248,10 @@ Public Class EB039
         End Using
     End Sub
     Private Sub ComComportamento(idTurma As Integer, anoLetivoTexto As String,
-                             dados As GalmelioServices.EnsinoBasico.ImpressoesComportamentosAluno.ImpressoesComportamentosAlunoObject)
+                             dados As InovarServices.EnsinoBasico.ImpressoesComportamentosAluno.ImpressoesComportamentosAlunoObject)
 
-        Dim escolaService As New GalmelioServices.GLOBAL_.EscolaService
-        Dim servicoTurma As New GalmelioServices.EnsinoBasico.TurmaService
+        Dim escolaService As New InovarServices.GLOBAL_.EscolaService
+        Dim servicoTurma As New InovarServices.EnsinoBasico.TurmaService
 
         Dim ro As New List(Of EB039b.Formula)
         Dim cround As New EB039b.Construtor With {.AnoLetivo = anoLetivoTexto, _

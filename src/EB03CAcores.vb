@@ -1,7 +1,7 @@
 Imports Relatorios.Alunos
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
+Imports InovarServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.GLOBAL_
 
 ''' <summary>
 ''' Prints the Azores basic-education certificate for the session's FK_Aluno, with no options
@@ -55,10 +55,10 @@ Public Class EB03CAcores
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() _
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
     Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {}
         End Get
     End Property
 
@@ -81,7 +81,7 @@ Public Class EB03CAcores
 
     Private Sub Print()
         Dim s As New DiplomasService
-        Dim cah As New GalmelioServices.EnsinoBasico.CertificadoAcoresPrintHelper
+        Dim cah As New InovarServices.EnsinoBasico.CertificadoAcoresPrintHelper
         Dim app As ApplicationHelper = ApplicationHelper.GetFromApplication()
         Dim ss As SessionHelper = SessionHelper.GetFromSession
         ' The service receives NomeImpressao, but the school name on the object is then

@@ -1,11 +1,11 @@
 Imports Relatorios.Alunos
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
+Imports InovarServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.GLOBAL_
 
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Core
+Imports InovarMais.Core.Web
 
 ''' <summary>
 ''' Prints the 9th-year diploma for the session's FK_Aluno using the MOD0022 print
@@ -59,10 +59,10 @@ Public Class EB03D
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() _
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
     Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {}
         End Get
     End Property
 
@@ -86,8 +86,8 @@ Public Class EB03D
 
         Dim app As ApplicationHelper = ApplicationHelper.GetFromApplication()
         Dim ss As SessionHelper = SessionHelper.GetFromSession
-        Dim dh As GalmelioServices.EnsinoBasico.DiplomaMOD0022PrintHelper = svc.GetConfigImpressaoDiplomaMOD0022
-        Dim dados As GalmelioServices.DALDTOs.DTOInfoToDiplomaMOD0022 = (New DiplomasService).GetInfoToDiplomaMOD0022(ss.Report.FK_Aluno, app.Escola.NomeImpressao)
+        Dim dh As InovarServices.EnsinoBasico.DiplomaMOD0022PrintHelper = svc.GetConfigImpressaoDiplomaMOD0022
+        Dim dados As InovarServices.DALDTOs.DTOInfoToDiplomaMOD0022 = (New DiplomasService).GetInfoToDiplomaMOD0022(ss.Report.FK_Aluno, app.Escola.NomeImpressao)
         ' Nothing means the student has no 9th-year qualification, so printing stops before
         ' any field is filled.
         If dados Is Nothing Then
@@ -108,7 +108,7 @@ Public Class EB03D
         dados.LocalidadeDiploma = app.Escola.LocalidadeImpressao
         ' The month is written as a name. On day 7 of month 3 the parts are "7", the
         ' dictionary entry for key 3, and the four-digit year.
-        dados.DataDoCertificado = New GalmelioServices.DALDTOs.DTOInfoToDiplomaMOD0022.DataCertificado(CStr(DateAndTime.Now.Day), GLOBAL_.UtilService.GetDicionarioMeses()(DateAndTime.Now.Month), CStr(DateAndTime.Now.Year))
+        dados.DataDoCertificado = New InovarServices.DALDTOs.DTOInfoToDiplomaMOD0022.DataCertificado(CStr(DateAndTime.Now.Day), GLOBAL_.UtilService.GetDicionarioMeses()(DateAndTime.Now.Month), CStr(DateAndTime.Now.Year))
 
         ' Checked after the school fields are filled, but a missing completion date still
         ' stops before any printer is created.

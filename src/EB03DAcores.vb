@@ -1,7 +1,7 @@
 Imports Relatorios.Alunos
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
+Imports InovarServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.GLOBAL_
 
 ''' <summary>
 ''' Prints the Azores basic-education diploma for the session's FK_Aluno. The dialog only asks
@@ -56,10 +56,10 @@ Public Class EB03DAcores
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() _
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
     Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {}
         End Get
     End Property
 
@@ -87,7 +87,7 @@ Public Class EB03DAcores
     Private Sub Print(data As PrePrintDTO)
 
         Dim s As New DiplomasService
-        Dim cah As New GalmelioServices.EnsinoBasico.DiplomaAcoresPrintHelper
+        Dim cah As New InovarServices.EnsinoBasico.DiplomaAcoresPrintHelper
         Dim app As ApplicationHelper = ApplicationHelper.GetFromApplication()
         Dim ss As SessionHelper = SessionHelper.GetFromSession
         Dim infoToDiploma As CertificadoInfoAluno = (New DiplomasService).GetInfoToDiploma(ss.Report.FK_Aluno, app.Escola.NomeImpressao)

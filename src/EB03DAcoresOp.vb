@@ -1,7 +1,7 @@
 Imports Relatorios.Alunos
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
+Imports InovarServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.GLOBAL_
 
 ''' <summary>
 ''' Vocational variant of EB03DAcores with the same flow. It derives from ButtonReport and reads
@@ -55,10 +55,10 @@ Public Class EB03DAcoresOp
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() _
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
     Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {}
         End Get
     End Property
 
@@ -89,7 +89,7 @@ Public Class EB03DAcoresOp
     Private Sub Print(data As PrePrintDTO)
 
         Dim s As New DiplomasService
-        Dim cah As New GalmelioServices.EnsinoBasico.DiplomaAcoresPrintHelper
+        Dim cah As New InovarServices.EnsinoBasico.DiplomaAcoresPrintHelper
         Dim app As ApplicationHelper = ApplicationHelper.GetFromApplication()
         Dim ss As SessionHelper = SessionHelper.GetFromSession
         Dim infoToDiploma As CertificadoInfoAluno = (New DiplomasService).GetInfoToDiplomaToProfissionalizante(ss.Report.FK_Aluno, app.Escola.NomeImpressao)

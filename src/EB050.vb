@@ -1,7 +1,7 @@
 Imports System.ComponentModel
 Imports DW
-Imports GalmelioServices
-Imports GalmelioMais.Core.[Shared]
+Imports InovarServices
+Imports InovarMais.Core.[Shared]
 Imports Gizmox.WebGUI.Forms
 
 Public Class EB050
@@ -39,7 +39,7 @@ Public Class EB050
     End Property
 
 
-    ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -299,7 +299,7 @@ Public Class EB050
 
         Me.Cursor = Cursors.WaitCursor
 
-        Dim is050 As New GalmelioServices.EnsinoBasico.ImpressoesService()
+        Dim is050 As New InovarServices.EnsinoBasico.ImpressoesService()
 
         ' With no rows only a warning is shown, and PDF keeps its previous value.
         If Me.DT Is Nothing OrElse Me.DT.Rows.Count = 0 Then

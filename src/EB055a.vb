@@ -1,12 +1,12 @@
 Imports System.Globalization
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDestaques
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico
-Imports galnevex
+Imports InovarDestaques
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports i9
 Imports Relatorios.Alunos
 Imports Telerik.Reporting
 
@@ -61,10 +61,10 @@ Public Class EB055a
         Me.SetActionToPrintClick(AddressOf Print)
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' An empty array ties the report to no teaching level.
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {}
         End Get
     End Property
 
@@ -100,13 +100,13 @@ Public Class EB055a
 
     Private Sub JoinPages(param As Object)
         Dim dadosImpressao As Dados = param
-        Dim professorService As New GalmelioServices.EnsinoBasico.ProfessorService()
+        Dim professorService As New InovarServices.EnsinoBasico.ProfessorService()
         Dim professores As List(Of DTOProfessores) = professorService.DaListaProfessores(dadosImpressao.EscolaId, True)
         Dim anoLetivo As Integer = dadosImpressao.AnoLetivo
 
         For Each item As DTOProfessores In professores
 
-            Dim professorServiceNovoLayout As New GalmelioServices.EnsinoBasico.ProfessorServiceNovoLayout()
+            Dim professorServiceNovoLayout As New InovarServices.EnsinoBasico.ProfessorServiceNovoLayout()
             Dim listaDTO As List(Of DTODisciplinaAnoApoioIndividual) = professorServiceNovoLayout.DaListaDisciplinasAulasApoioIndividuaisProfessor(item.PK_Professor, anoLetivo)
 
             For Each dto As DTODisciplinaAnoApoioIndividual In listaDTO
@@ -129,7 +129,7 @@ Public Class EB055a
         Dim lDTO As List(Of DTO_EB055) = New List(Of DTO_EB055)
         Dim cConstrutorEB055 As Relatorios.Alunos.EB055.Construtor = New Relatorios.Alunos.EB055.Construtor()
 
-        Dim ImpressoesService As GalmelioServices.EnsinoBasico.ImpressoesServiceNovoLayout = New GalmelioServices.EnsinoBasico.ImpressoesServiceNovoLayout()
+        Dim ImpressoesService As InovarServices.EnsinoBasico.ImpressoesServiceNovoLayout = New InovarServices.EnsinoBasico.ImpressoesServiceNovoLayout()
         Using dt As DataTable = ImpressoesService.ImprimirMapa055(IDProfessor, IDDisc, Grupo, NomeDisciplina, DataDe, DataAte, False)
             For Each dtr As DataRow In dt.Rows
                 lDTO.Add(New DTO_EB055(dtr))

@@ -1,30 +1,30 @@
 Imports Gizmox.WebGUI.Forms
 
 Imports Relatorios.Alunos.Enums
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioMais.Core.Shared.Enums
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarMais.Core.Shared.Enums
+Imports InovarServices
+Imports InovarServices.DALDTOs
 
 
 
 Imports Relatorios.Alunos
 Imports Relatorios.Alunos.ParametroAvaliacao
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.GLOBAL_
+Imports InovarServices.EnsinoBasico
+Imports InovarDal.DALENSINOBASICO
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.GLOBAL_
 Imports Telerik.Reporting
-Imports GalmelioDal.DALIDENT
-Imports galnevex.Services.AtividadesExtra
-Imports galnevex.Services.AtividadesExtra.Services
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core
-Imports GalmelioServices.Extensions
-Imports GalmelioMais.Core.Web.Extensions
+Imports InovarDal.DALIDENT
+Imports i9.Services.AtividadesExtra
+Imports i9.Services.AtividadesExtra.Services
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core
+Imports InovarServices.Extensions
+Imports InovarMais.Core.Web.Extensions
 Imports System.Web.UI.WebControls
 Imports EnsinoBasico.Msg
-Imports GalmelioServices.RGPD_Helper
+Imports InovarServices.RGPD_Helper
 Imports MembershipRolesProfiles.RGPD
 Imports MembershipRolesProfiles
 Imports EnsinoBasico.Vars
@@ -137,7 +137,7 @@ Public Class EB056d
         Dim sh = SessionHelper.GetFromSession()
 
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
         ' Reset on every click so the log covers only the guardians printed in this run.
         _encEdus = New List(Of DTOEncEducacao)
@@ -265,7 +265,7 @@ Public Class EB056d
 
     Private Sub ImprimeMapa(obj As MyData)
         Dim tservice = New TurmaService
-        Dim utilSvc = New GalmelioServices.GLOBAL_.UtilService
+        Dim utilSvc = New InovarServices.GLOBAL_.UtilService
 
         ' Pre-school gets no transfer record. The empty text keeps MostraTransita false, and
         ' an empty date adds no suffix.
@@ -276,7 +276,7 @@ Public Class EB056d
             dataTransita = mservice.ListarAverbamentoDoAluno(obj.PK_Matricula, obj.PrePrintConfis.Periodo)
         End If
 
-        Dim matricula = New GalmelioDal.DALENSINOBASICO.Matricula(obj.PK_Matricula)
+        Dim matricula = New InovarDal.DALENSINOBASICO.Matricula(obj.PK_Matricula)
         Dim aluno = New IdentAluno(matricula.Fk_Aluno)
 
 
@@ -286,7 +286,7 @@ Public Class EB056d
 
         Dim datas = Helper.BuildDatasPeriodos(obj.PrePrintConfis.Periodo, obj.ListaDatasPeriodos, True)
 
-        Using dt = New GalmelioServices.EnsinoBasico.Impressao.EB056().Listar_Basico(matricula.Fk_Turma, obj.PK_Matricula, obj.PrePrintConfis.Periodo, obj.MySession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(matricula.Fk_Turma), _comParametros, True, obj.comAlineas, datas.DataTermo)
+        Using dt = New InovarServices.EnsinoBasico.Impressao.EB056().Listar_Basico(matricula.Fk_Turma, obj.PK_Matricula, obj.PrePrintConfis.Periodo, obj.MySession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(matricula.Fk_Turma), _comParametros, True, obj.comAlineas, datas.DataTermo)
             ConsultaService.GetAvaliacaoParaReports(dt, matricula.Fk_Aluno, obj.MySession.AnoLectivo.Inteiro, obj.PrePrintConfis.Periodo, datas.DataInicio, datas.DataTermo, True, "Disciplina", "SinteseDescritiva", "Avaliacao_Qualitativa", "F_Justificadas", "F_InJustificadas", "F_Total")
 
             Dim anoEscolarNivel = New NomeAnoEscolar(matricula.Fk_Nivel)
@@ -312,10 +312,10 @@ Public Class EB056d
 
             If dt.Rows.Count > 0 Then
                 ' Only the first row's Alinea value is used; with no rows it stays empty.
-                alineas = GalmelioMais.Core.Extensions.Data.DataRows.Try(dt.Rows(0), "Alinea")
+                alineas = InovarMais.Core.Extensions.Data.DataRows.Try(dt.Rows(0), "Alinea")
             End If
 
-            Dim equipa = New GalmelioServices.EnsinoBasico.ProfessorService().DaEquipaPedagogicaSinteses(matricula.Pk_Matricula, obj.PrePrintConfis.Periodo)
+            Dim equipa = New InovarServices.EnsinoBasico.ProfessorService().DaEquipaPedagogicaSinteses(matricula.Pk_Matricula, obj.PrePrintConfis.Periodo)
 
 
             Dim nivel As String
@@ -343,7 +343,7 @@ Public Class EB056d
             .Nivel = nivel,
             .NProcesso = If(obj.PrePrintConfis.NumeroAluno = 0, aluno.NumeroProcesso, matricula.NumeroOrdemTurma),
             .Periodo = periodo.Nome,
-            .TituloDocente = GalmelioServices.EnsinoBasico.UtilService.GetDirectorDesignation(matricula.Fk_Nivel),
+            .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(matricula.Fk_Nivel),
             .Transita = dataTransita.Item2 & If(utilSvc.EData(dataTransita.Item3), " - " & dataTransita.Item3, ""),
             .Turma = tservice.DaDesignacaoTurma(matricula.Fk_Turma),
             .PAF = habilitacao.Paf,

@@ -2,13 +2,13 @@ Imports Telerik.Reporting
 Imports Relatorios.Alunos
 Imports Relatorios.Common
 Imports System.Xml.Serialization
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Shared
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
+Imports InovarServices
 
 '{-----------------------------------------------------------------------------------}
 Public Class EB058e
@@ -49,9 +49,9 @@ Public Class EB058e
     End Sub
     'Sobreescrever se for necessário filtrar os niveis de ensino a que se aplica
     '{-----------------------------------------------------------------------------------}
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements Relatorios.Common.IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements Relatorios.Common.IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino._1_Ciclo, GalmelioServices.EnsinoBasico.NivelEnsino._2_Ciclo, GalmelioServices.EnsinoBasico.NivelEnsino._3_Ciclo, GalmelioServices.EnsinoBasico.NivelEnsino._CEF, GalmelioServices.EnsinoBasico.NivelEnsino._Pre_Escolar_HC1a, GalmelioServices.EnsinoBasico.NivelEnsino._Pre_Escolar_HC3a, GalmelioServices.EnsinoBasico.NivelEnsino._UNECA}
+            Return {InovarServices.EnsinoBasico.NivelEnsino._1_Ciclo, InovarServices.EnsinoBasico.NivelEnsino._2_Ciclo, InovarServices.EnsinoBasico.NivelEnsino._3_Ciclo, InovarServices.EnsinoBasico.NivelEnsino._CEF, InovarServices.EnsinoBasico.NivelEnsino._Pre_Escolar_HC1a, InovarServices.EnsinoBasico.NivelEnsino._Pre_Escolar_HC3a, InovarServices.EnsinoBasico.NivelEnsino._UNECA}
         End Get
     End Property
 
@@ -133,16 +133,16 @@ Public Class EB058e
 
         Dim DS As DTOReport = New DTOReport()
 
-        Dim servicoImpressao As New GalmelioServices.EnsinoBasico.Impressao.EB009E()
-        Dim servicoEscola As New GalmelioServices.GLOBAL_.EscolaService
-        Dim servicoTurma As New GalmelioServices.EnsinoBasico.TurmaService
-        Dim servicoTurmaNova As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
-        Dim servicoProfessor As New GalmelioServices.EnsinoBasico.ProfessorService
+        Dim servicoImpressao As New InovarServices.EnsinoBasico.Impressao.EB009E()
+        Dim servicoEscola As New InovarServices.GLOBAL_.EscolaService
+        Dim servicoTurma As New InovarServices.EnsinoBasico.TurmaService
+        Dim servicoTurmaNova As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim servicoProfessor As New InovarServices.EnsinoBasico.ProfessorService
 
         Dim anoCicloParaTitulo As String = ""
         Dim DirectorTurma As String
-        Dim ProfessoresInscritos As List(Of GalmelioServices.DALDTOs.DTOProfessores) = servicoProfessor.DaListaProfessoresTurma(pkTurma)
-        Dim AnosInscritos As Generic.Dictionary(Of GalmelioServices.EnsinoBasico.NivelEnsino, Boolean)
+        Dim ProfessoresInscritos As List(Of InovarServices.DALDTOs.DTOProfessores) = servicoProfessor.DaListaProfessoresTurma(pkTurma)
+        Dim AnosInscritos As Generic.Dictionary(Of InovarServices.EnsinoBasico.NivelEnsino, Boolean)
 
         AnosInscritos = servicoTurmaNova.VerificaAnoTurmaPelaTurma(pkTurma)
         DirectorTurma = servicoTurmaNova.DaDirectorTurma(pkTurma)
@@ -157,20 +157,20 @@ Public Class EB058e
         ' these, such as 1st cycle or pre-school, keep an empty title. Indexing AnosInscritos
         ' throws if a key is absent, so the dictionary must hold all four levels.
         Select Case True
-            Case AnosInscritos(GalmelioServices.EnsinoBasico.NivelEnsino._2_Ciclo)
+            Case AnosInscritos(InovarServices.EnsinoBasico.NivelEnsino._2_Ciclo)
                 anoCicloParaTitulo = "2º CICLO"
-            Case AnosInscritos(GalmelioServices.EnsinoBasico.NivelEnsino._3_Ciclo)
+            Case AnosInscritos(InovarServices.EnsinoBasico.NivelEnsino._3_Ciclo)
                 anoCicloParaTitulo = "3º CICLO"
                 '== Anos Fora da Escola 
                 'CEF
-            Case AnosInscritos(GalmelioServices.EnsinoBasico.NivelEnsino._CEF)
+            Case AnosInscritos(InovarServices.EnsinoBasico.NivelEnsino._CEF)
                 anoCicloParaTitulo = "CEF"
                 'UNECA
-            Case AnosInscritos(GalmelioServices.EnsinoBasico.NivelEnsino._UNECA)
+            Case AnosInscritos(InovarServices.EnsinoBasico.NivelEnsino._UNECA)
                 anoCicloParaTitulo = "UNECA"
         End Select
 
-        Dim rel = New Relatorios.Alunos.EB058e(New Relatorios.Alunos.EB058e.Construtor() With {.IDRelatorio = Me.NomeReduzidoRelatorio, .AnoLetivo = DS.MySession.AnoLectivo.Texto, .Ciclo = anoCicloParaTitulo, .Turma = servicoTurma.DaNomeTurmaComAno(pkTurma, True), .Escola = servicoEscola.DaNomeEscolaPelaTurma(pkTurma), .DiretorTurma = DirectorTurma, .TituloDocente = GalmelioServices.EnsinoBasico.UtilService.GetDirectorDesignation(servicoTurma.GetFKAnoDaTurma(pkTurma)), .CursoEcoFinanciado = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(pkTurma), .MostraEMR = comEMR, .MostraPLNM = comPLNM})
+        Dim rel = New Relatorios.Alunos.EB058e(New Relatorios.Alunos.EB058e.Construtor() With {.IDRelatorio = Me.NomeReduzidoRelatorio, .AnoLetivo = DS.MySession.AnoLectivo.Texto, .Ciclo = anoCicloParaTitulo, .Turma = servicoTurma.DaNomeTurmaComAno(pkTurma, True), .Escola = servicoEscola.DaNomeEscolaPelaTurma(pkTurma), .DiretorTurma = DirectorTurma, .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(servicoTurma.GetFKAnoDaTurma(pkTurma)), .CursoEcoFinanciado = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(pkTurma), .MostraEMR = comEMR, .MostraPLNM = comPLNM})
 
         Using tabela = servicoImpressao.Listar(pkTurma:=pkTurma,
                                                AnoLetivo:=DS.MySession.AnoLectivo.Inteiro,
@@ -264,7 +264,7 @@ Public Class EB067_Aluno
     ''' <returns></returns>
     ''' <remarks></remarks>
     '{-----------------------------------------------------------------------------------}
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -411,7 +411,7 @@ Public Class EB067_Aluno
 
         Using rel As New EB067_HLT("EB067")
 
-            Dim hb As New GalmelioServices.Consulta.Impressao.EB067_Aluno
+            Dim hb As New InovarServices.Consulta.Impressao.EB067_Aluno
             Dim mytabela As Relatorios.Alunos.EB067_HLT_PR.Formula = hb.GetFormula(idMatricula, Me._appItem, dataSemana, False, False, novaVersaoHorario)
 
             mytabela.FromConsulta = True
@@ -445,9 +445,9 @@ Public Class EB067_Aluno
 
 
         If (_appItem = AppItem.LandaRia) Then
-            Dim servMat As New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService()
+            Dim servMat As New InovarServices.EnsinoBasico.MatriculasNovoLayoutService()
             For Each r As DataRow In servMat.DaListaAlunosTurma(PKTurma, False).Rows
-                Dim idMatr As Integer = DataRows.Try(Of Integer)(r, GalmelioDal.DALENSINOBASICO.Matricula.Columns.Pk_Matricula, 0)
+                Dim idMatr As Integer = DataRows.Try(Of Integer)(r, InovarDal.DALENSINOBASICO.Matricula.Columns.Pk_Matricula, 0)
                 If (idMatr > 0) Then
                     If Not myReturn.Contains(idMatr) Then
                         myReturn.Add(idMatr)
@@ -455,9 +455,9 @@ Public Class EB067_Aluno
                 End If
             Next
 
-        ElseIf (_appItem = AppItem.GalmelioProfissional) Then
+        ElseIf (_appItem = AppItem.InovarProfissional) Then
 
-            Dim servTurm As New GalmelioProfissionalDAL.DAL.TurmaWebService()
+            Dim servTurm As New InovarProfissionalDAL.DAL.TurmaWebService()
             For Each dtoAluno In servTurm.GetListaAlunosTurma_LandaRia(PKTurma)
                 Dim idMatr As Integer = dtoAluno._IDMatricula
                 If (idMatr > 0) Then

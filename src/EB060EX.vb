@@ -1,16 +1,16 @@
 Imports Docs.Printing
-Imports LorroTix
-Imports LorroTix.DALENSINOBASICO
-Imports LorroTix.DALIDENT
-Imports LorroTix.IdentOrmModel
-Imports MilaLia.Core.Extensions.Data
-Imports MilaLia.Core.Shared
-Imports MilaLia.Reporting
-Imports TalroZo
-Imports TalroZo.DALDTOs
-Imports TalroZo.EnsinoBasico
-Imports TalroZo.EnsinoBasico.Impressao
-Imports TalroZo.Semestres
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.IdentOrmModel
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Shared
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.Semestres
 Imports MembershipRolesProfiles.RGPD
 Imports Relatorios.Alunos
 Imports RGPD
@@ -202,7 +202,7 @@ Public Class EB060EX
 
             dtMapa = New RegistoAvaliacaoService().EB060Ex(pkMatricula, periodo, _acores, True)
         Else
-            dtMapa = New TalroZo.Semestres.Relatorios.EB060ex().EB060Ex(pkMatricula, momento, _acores, True)
+            dtMapa = New InovarServices.Semestres.Relatorios.EB060ex().EB060Ex(pkMatricula, momento, _acores, True)
             ' From here on the semester moment's id stands in for the period, so the
             ' extra-activities lookup, the pedagogical team synthesis and the global
             ' assessment are all keyed by the moment, not by the chosen period.
@@ -221,7 +221,7 @@ Public Class EB060EX
 
         Dim eqPedagogicaSintese = New ProfessorService().DaEquipaPedagogicaSinteses(pkMatricula, periodo)
 
-        Dim identity = New TalroZo.GLOBAL_.AlunoService().GetIdentificacaoSimples(myMatricula.Fk_Aluno)
+        Dim identity = New InovarServices.GLOBAL_.AlunoService().GetIdentificacaoSimples(myMatricula.Fk_Aluno)
 
 
         Dim NomeTurma As String = ""
@@ -232,7 +232,7 @@ Public Class EB060EX
         NomeTurma = dTurma.Designacao
         'Get Nivel
         Dim NivelAluno As New NomeAnoEscolar(myMatricula.Fk_Nivel)
-        Dim dic As Dictionary(Of TalroZo.EnsinoBasico.NivelEnsino, Boolean) = tService.VerificaNivel(NivelAluno.Fk_NivelEnsino)
+        Dim dic As Dictionary(Of InovarServices.EnsinoBasico.NivelEnsino, Boolean) = tService.VerificaNivel(NivelAluno.Fk_NivelEnsino)
 
         Dim EncEd As String = ""
         Dim ResidenciaEE As String = ""

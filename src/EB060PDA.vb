@@ -1,24 +1,24 @@
 Imports InovarDal
 Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.DALIDENT
-Imports MilaLia.Core.Web
-Imports MilaLia.Reporting
+Imports InovarMais.Core.Web
+Imports InovarMais.Reporting
 Imports InovarServices.EnsinoBasico
-Imports galnevex.Services.AtividadesExtra
-Imports galnevex.Services.AtividadesExtra.Services
+Imports i9.Services.AtividadesExtra
+Imports i9.Services.AtividadesExtra.Services
 Imports InovarServices
 Imports InovarServices.EnsinoBasico.Impressao
 Imports InovarServices.DALDTOs
 Imports InovarServices.Semestres
-Imports MilaLia.Core.Extensions
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
 
 ''' <summary>
 ''' Report button for the pre-school and first-cycle assessment record. It also logs
 ''' data-protection access when the guardian's address is printed.
 ''' </summary>
 Public Class EB060PDA
-    Inherits MilaLia.Core.Web.ButtonTelerik
+    Inherits InovarMais.Core.Web.ButtonTelerik
     Implements IAmReportButton
     Implements IHaveDadosSensiveis
     Implements IAmReportComunicacoes
@@ -26,7 +26,7 @@ Public Class EB060PDA
 #Region "CONSTRUTOR"
 
     Sub New()
-        ButtonText = MilaLia.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB060PDA")
+        ButtonText = InovarMais.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB060PDA")
         ButtonToolTip = "Registo de avaliação (Pré e 1º Ciclo) com faltas, classificação e PDAs"
         Me.SetActionToPrintClick(New Action(AddressOf Print))
     End Sub
@@ -41,7 +41,7 @@ Public Class EB060PDA
     End Property
     Public ReadOnly Property NomeReduzidoRelatorio() As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
-            Return MilaLia.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
+            Return InovarMais.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
         End Get
     End Property
 
@@ -130,7 +130,7 @@ Public Class EB060PDA
     ''' Builds one pupil's page and adds it to the report. It needs _mysession set and _encEdus
     ''' created by SetDadosRGPD first, because it reads the first and appends to the second.
     ''' </summary>
-    Private Sub ImprimeMapa(pkmatricula As Integer, tipo As MilaLia.Core.Shared.DownloadContentType, periodo As Integer, fillPDA As Boolean, notasNosDominios As Boolean, mostraDominio As Boolean, carregaAverbamento As Boolean, comAvaliacoesGlobais As Boolean, impressaoContinua As Boolean, numeroAluno As Impressao.PreImpressao_NumeroAluno.NumeroAluno, comMorada As Boolean, comAlineas As Boolean, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, dtoR As DTOReport)
+    Private Sub ImprimeMapa(pkmatricula As Integer, tipo As InovarMais.Core.Shared.DownloadContentType, periodo As Integer, fillPDA As Boolean, notasNosDominios As Boolean, mostraDominio As Boolean, carregaAverbamento As Boolean, comAvaliacoesGlobais As Boolean, impressaoContinua As Boolean, numeroAluno As Impressao.PreImpressao_NumeroAluno.NumeroAluno, comMorada As Boolean, comAlineas As Boolean, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, dtoR As DTOReport)
         Dim mat As New InovarDal.DALENSINOBASICO.Matricula(pkmatricula)
 
         Dim pdaService As New PDAsService
@@ -323,7 +323,7 @@ Public Class EB060PDA
 
     Private Sub SaveRGPDLog(encEdus As IEnumerable(Of DTOEncEducacao))
         ' Only the "Morada" field is recorded as accessed.
-        MyBase.RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, MilaLia.Core.Shared.BdItem.Inovar), {"Morada"}.ToList)
+        MyBase.RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Inovar), {"Morada"}.ToList)
     End Sub
 
 #End Region

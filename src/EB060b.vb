@@ -3,7 +3,7 @@ Imports InovarServices
 Imports InovarServices.DALDTOs
 Imports InovarServices.EnsinoBasico
 Imports InovarServices.Enumerados
-Imports MilaLia.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Data
 Imports Relatorios.Alunos
 Imports Relatorios.Common.Generic
 Imports InovarAlunos.Enumerados
@@ -178,7 +178,7 @@ Public Class EB060b
 
     End Sub
 
-    Private Sub ImprimeMapa(pkMatricula As Integer, tipo As MilaLia.Core.Shared.DownloadContentType, periodo As Integer, fillPDA As Boolean, carregaAverbamento As Boolean, mostraAvaliacoesGlobais As Boolean, impressaoContinua As Boolean, numeroAluno As PreImpressao_NumeroAluno.NumeroAluno, comMorada As Boolean, comAlienas As Boolean, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo)
+    Private Sub ImprimeMapa(pkMatricula As Integer, tipo As InovarMais.Core.Shared.DownloadContentType, periodo As Integer, fillPDA As Boolean, carregaAverbamento As Boolean, mostraAvaliacoesGlobais As Boolean, impressaoContinua As Boolean, numeroAluno As PreImpressao_NumeroAluno.NumeroAluno, comMorada As Boolean, comAlienas As Boolean, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo)
         Dim dalMatricula As New InovarDal.DALENSINOBASICO.Matricula(pkMatricula)
         Dim s_Ciclo As String = (New InovarServices.EnsinoBasico.TurmaServiceNovoLayout).DaNivelEnsinoTurma(dalMatricula.Fk_Turma)
         Dim hasCalculoAulas As Boolean = Me._mysession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(dalMatricula.Fk_Turma)
@@ -208,7 +208,7 @@ Public Class EB060b
         End If
 
         ' dt and its column names are passed in. This call stays before dt is added to the report.
-        galnevex.Services.AtividadesExtra.Services.ConsultaService.GetAvaliacaoParaReports(dt, dalMatricula.Fk_Aluno, Me._mysession.AnoLectivo.Inteiro, periodo, dataInicio, dataTermo, True,
+        i9.Services.AtividadesExtra.Services.ConsultaService.GetAvaliacaoParaReports(dt, dalMatricula.Fk_Aluno, Me._mysession.AnoLectivo.Inteiro, periodo, dataInicio, dataTermo, True,
                                       "Disciplina",
                                       "SinteseDescritiva", "Avaliacao_Qualitativa",
                                       "F_Justificadas", "F_InJustificadas", "F_Total")
@@ -346,7 +346,7 @@ Public Class EB060b
     End Sub
 
     Private Sub SaveRGPDLog(encEdus As IEnumerable(Of DTOEncEducacao))
-        Me.RGPD_SaveLog(RGPD_Helper.GetEntidadesFromEncEdus(encEdus, MilaLia.Core.Shared.BdItem.Encarregado_Educacao), {"Morada"}.ToList)
+        Me.RGPD_SaveLog(RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Encarregado_Educacao), {"Morada"}.ToList)
     End Sub
 
 #End Region

@@ -1,13 +1,13 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports galnevex.Services.Reports
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioDal
-Imports GalmelioDal.IdentOrmModel
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions.UI
+Imports i9.Services.Reports
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarDal
+Imports InovarDal.IdentOrmModel
 
 Public Class EB061Ex
     Inherits ButtonTelerik
@@ -110,7 +110,7 @@ Public Class EB061Ex
 
         If options.TodosAlunos Then
             'Imprimir para todos os alunos
-            For Each aluno As DALDTOs.DTOAlunoDaTurmaEDisciplina In (New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout).DaListaAlunosTurma(sessao.Report.FK_Turma, False).OrderBy(Function(x) x.NomeAluno)
+            For Each aluno As DALDTOs.DTOAlunoDaTurmaEDisciplina In (New InovarServices.EnsinoBasico.TurmaServiceNovoLayout).DaListaAlunosTurma(sessao.Report.FK_Turma, False).OrderBy(Function(x) x.NomeAluno)
                 ImprimeMapa(aluno.FK_Matricula, sessao.Report.FK_Turma, options.Formato, options.Periodo, options.ComAverbamentos, options.ImpressaoContinua, options.ComMorada, options.Alineas, options.Momento)
             Next
         Else
@@ -146,10 +146,10 @@ Public Class EB061Ex
     End Sub
 
     Private Sub ImprimeMapa(pkMatricula As Integer, pkTurma As Integer, tipo As DownloadContentType, periodo As Integer, comAverbamento As Boolean, impressaoContinua As Boolean, comMorada As Boolean, comAlineas As Boolean, momento As OrganizacaoPeriodo)
-        Dim matBll As New GalmelioServices.EnsinoBasico.MatriculaService
-        Dim bllProf As New GalmelioServices.EnsinoBasico.ProfessorService
+        Dim matBll As New InovarServices.EnsinoBasico.MatriculaService
+        Dim bllProf As New InovarServices.EnsinoBasico.ProfessorService
         Dim bllTur As New TurmaService
-        Dim nivel As String = (New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout).DaNivelEnsinoTurma(pkTurma)
+        Dim nivel As String = (New InovarServices.EnsinoBasico.TurmaServiceNovoLayout).DaNivelEnsinoTurma(pkTurma)
         Dim objMat As New DALENSINOBASICO.Matricula(pkMatricula)
         Dim sessao = SessionHelper.GetFromSession
         Dim codAppSettings = ApplicationHelper.GetFromApplication
@@ -160,7 +160,7 @@ Public Class EB061Ex
 
         Dim dt0 As New Data.DataTable
         If momento Is Nothing Then
-            dt0 = New GalmelioServices.EnsinoBasico.Impressao.EB061().Listar(pkMatricula, periodo, pkTurma, calcAulasConfigTurma, codAppSettings.Escola.Acores, True, True, comAlineas)
+            dt0 = New InovarServices.EnsinoBasico.Impressao.EB061().Listar(pkMatricula, periodo, pkTurma, calcAulasConfigTurma, codAppSettings.Escola.Acores, True, True, comAlineas)
         Else
             dt0 = (New Semestres.Relatorios.EB061()).Listar(pkMatricula, momento, pkTurma, calcAulasConfigTurma, codAppSettings.Escola.Acores, True, True, comAlineas)
             stringPeriodo = SemestresReportsHelper.GetNomeMomento(momento.Id)
@@ -170,7 +170,7 @@ Public Class EB061Ex
         End If
         Dim objSint As DALENSINOBASICO.EquipaPedagogicaSintese = bllProf.DaEquipaPedagogicaSinteses(objMat.Pk_Matricula, periodo)
         'Dados do aluno
-        Dim nomeAluno As String = New GalmelioServices.EnsinoBasico.AlunoService().ListarNomeAluno(objMat.Fk_Aluno)
+        Dim nomeAluno As String = New InovarServices.EnsinoBasico.AlunoService().ListarNomeAluno(objMat.Fk_Aluno)
 
         'Dados do Enc Educacao
         Dim dtEncEdu As DALDTOs.DTOEncEducacao = matBll.DaDadosEncarregadoEducacao(objMat.Fk_EncarregadoEducacao)
@@ -203,11 +203,11 @@ Public Class EB061Ex
             FaltasInjustificadas = dt0.Rows(0).Try("FInjustificadas", 0)
         End If
         'Transita
-        Dim BllMatNovoLayout As New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService
+        Dim BllMatNovoLayout As New InovarServices.EnsinoBasico.MatriculasNovoLayoutService
         Dim Transita As String = BllMatNovoLayout.ListarMencaoByIdMatricula(objMat.Pk_Matricula, pkTurma)
         'FIM Transita
 
-        Dim isPorDia As Boolean = New GalmelioServices.EnsinoBasico.PDAsService().PorDia(pkTurma)
+        Dim isPorDia As Boolean = New InovarServices.EnsinoBasico.PDAsService().PorDia(pkTurma)
         ' The labels switch between masculine and feminine forms to agree with "dias" or
         ' "aulas", depending on whether the turma counts by day.
         Dim AulasOuDias As String = If(isPorDia, "DIAS DE AULAS", "AULAS")
@@ -215,7 +215,7 @@ Public Class EB061Ex
         Dim AulasOuDiasDadas As String = If(isPorDia, "Dados", "Dadas")
         Dim AulasOuDiasAssistidas As String = If(isPorDia, "Assistidos", "Assistidas")
 
-        Dim AnoAluno = GalmelioServices.EnsinoBasico.Impressao.EB061.DaAnoAluno(objMat)
+        Dim AnoAluno = InovarServices.EnsinoBasico.Impressao.EB061.DaAnoAluno(objMat)
 
         Dim row = New Relatorios.Alunos.EB061_EX.Construtor() With {
             .IDRelatorio = NomeReduzidoRelatorio,
@@ -242,7 +242,7 @@ Public Class EB061Ex
             .FJustificadas = FaltasJustificadas,
             .FInjustificadas = FaltasInjustificadas,
             .FTotal = (FaltasJustificadas + FaltasInjustificadas),
-            .TituloDocente = GalmelioServices.EnsinoBasico.UtilService.GetDirectorDesignation(objMat.Fk_Nivel),
+            .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(objMat.Fk_Nivel),
             .Transita = Transita
         }
 
@@ -261,7 +261,7 @@ Public Class EB061Ex
     Private Sub SaveRGPDLog(encEdus As IEnumerable(Of DALDTOs.DTOEncEducacao))
         If encEdus.HasItems() Then
             Dim fields = {"Morada"}.ToList
-            Dim entidades = GalmelioServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.EncarregadoEducacao)
+            Dim entidades = InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.EncarregadoEducacao)
             Dim list = RGPD_Helper.BuildLog(_ip, _vista, entidades, fields, _entUtilizador)
             RGPD_Helper.SaveRGPDLog(list)
         End If
@@ -438,8 +438,8 @@ Public Class EB062
             Dim fields = {"Morada", "Contactos"}.ToList
             ' A guardian with students in several selected turmas is logged once.
             Dim queryAlus = idsEncEdu.Distinct().ToList()
-            Dim entidades = GalmelioServices.RGPD_Helper.GetEntidadesFromEncEdus(queryAlus)
-            Dim list = GalmelioServices.RGPD_Helper.BuildLog(_ip, "LandaRia", _vista, _entUtilizador, entidades, fields)
+            Dim entidades = InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(queryAlus)
+            Dim list = InovarServices.RGPD_Helper.BuildLog(_ip, "LandaRia", _vista, _entUtilizador, entidades, fields)
             RGPD_Helper.SaveRGPDLog(list)
         End If
     End Sub

@@ -1,7 +1,7 @@
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.GLOBAL_
+Imports InovarMais.Core.Extensions
 Imports Relatorios.Alunos.EB077.NomeDisciplinas
 
 ''' <summary>
@@ -113,8 +113,8 @@ Public Class EB077
     _pdf = PublishWithFileName(_send, options, NomeReduzidoRelatorio)
   End Sub
 
-  Private Sub Imprime(pkTurma As Integer, dataInicio As Date, dataTermo As Date, comFaltasApoio As Boolean, comFaltasAtv As Boolean, format As GalmelioMais.Core.[Shared].DownloadContentType)
-    Dim serv = New GalmelioServices.EnsinoBasico.Impressao.EB077()
+  Private Sub Imprime(pkTurma As Integer, dataInicio As Date, dataTermo As Date, comFaltasApoio As Boolean, comFaltasAtv As Boolean, format As InovarMais.Core.[Shared].DownloadContentType)
+    Dim serv = New InovarServices.EnsinoBasico.Impressao.EB077()
     Dim escolaService = New EscolaService()
     Dim tservice = New TurmaService()
     Dim app = ApplicationHelper.GetFromApplication()
@@ -131,7 +131,7 @@ Public Class EB077
         .DataInicio = dataInicio.To_ddmmyyyy_ZeroPadded(),
         .DataTermo = dataTermo.To_ddmmyyyy_ZeroPadded(),
         .OrgaoGestao = app.Escola.TipoOrgaoGestao & ":",
-        .TituloDocente = GalmelioServices.EnsinoBasico.UtilService.GetDirectorDesignation(tservice.GetFKAnoDaTurma(pkTurma)),
+        .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(tservice.GetFKAnoDaTurma(pkTurma)),
         .LocalidadeEscola = UtilsNewLayout.GetLocalidadeEscola()
     })
 
@@ -144,7 +144,7 @@ Public Class EB077
       End If
     Next
 
-    Dim servGlobal As New GalmelioServices.GLOBAL_.UtilService
+    Dim servGlobal As New InovarServices.GLOBAL_.UtilService
 
 
     Dim R77 As New Relatorios.Alunos.EB077.NomeDisciplinas

@@ -1,5 +1,5 @@
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Extensions.Data
 Imports Relatorios.Alunos.EB078
 
 ''' <summary>
@@ -107,7 +107,7 @@ Public Class EB078
         If(app.Config.NumPautaTurmaProcesso = True,
            "Processo",
            "Nome")
-    dtFinal = GalmelioServices.GLOBAL_.UtilService.SortDT(Of Integer)(dtFinal, campoUsarOrdenar, True)
+    dtFinal = InovarServices.GLOBAL_.UtilService.SortDT(Of Integer)(dtFinal, campoUsarOrdenar, True)
     dtFinal.AcceptChanges()
 
 
@@ -116,7 +116,7 @@ Public Class EB078
     Dim forms = dtFinal.ToTypedList(Of Formula)
     report.SetToReport(forms)
 
-    _pdf = PublishWithFileName(report, _send, GalmelioMais.Core.[Shared].DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
+    _pdf = PublishWithFileName(report, _send, InovarMais.Core.[Shared].DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
     dtFinal.Dispose()
     Cursor = Gizmox.WebGUI.Forms.Cursors.Default
   End Sub

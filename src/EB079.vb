@@ -1,7 +1,7 @@
 Imports Relatorios.Alunos
 Imports Telerik.Reporting.Processing
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Extensions.Data
 
 Public Class EB079
     Inherits ButtonTelerik
@@ -46,9 +46,9 @@ Public Class EB079
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {Global.GalmelioServices.EnsinoBasico.NivelEnsino.BasicoMaisSecundario}
+            Return {Global.InovarServices.EnsinoBasico.NivelEnsino.BasicoMaisSecundario}
         End Get
     End Property
 
@@ -109,7 +109,7 @@ Public Class EB079
 
         ' This is read once before the class loop, so every class in one print uses the same
         ' value.
-        Dim verificaRF = New Global.GalmelioDal.DALENSINOBASICO.Configuracao(Global.GalmelioDal.DALENSINOBASICO.Configuracao.Columns.Fk_Escola, 1).VerificaRF
+        Dim verificaRF = New Global.InovarDal.DALENSINOBASICO.Configuracao(Global.InovarDal.DALENSINOBASICO.Configuracao.Columns.Fk_Escola, 1).VerificaRF
 
         ' A multi-class selection takes precedence over FK_Turma. Each class is printed in
         ' turn, and its pages accumulate for the single publish below.
@@ -127,7 +127,7 @@ Public Class EB079
     End Sub
 
 
-    Private Sub StartImprimePautaAvaliacao(ByVal pkTurma As Integer, ByVal periodo As Integer, ByVal momento As Global.GalmelioDal.IdentOrmModel.OrganizacaoPeriodo, ByVal tipo As GalmelioMais.Core.Shared.DownloadContentType, ByVal trancado As Boolean, ByVal faltasporcurso As Boolean, ByVal sombreado As Boolean, ByVal comFaltasRecuperadas As Boolean, ByVal mostrarFaltas As Boolean, ByVal totalAulasFaltasPorPeriodo As Boolean, ByVal ordenarPautaAlfabeticamente As Boolean, ByVal numPautaTurmaProcesso As Boolean, ByVal idEscola As Integer, ByVal isAzores As Boolean, ByVal verificaRF As Boolean, ByVal formatoNome As GalmelioServices.FormatoNomeAluno)
+    Private Sub StartImprimePautaAvaliacao(ByVal pkTurma As Integer, ByVal periodo As Integer, ByVal momento As Global.InovarDal.IdentOrmModel.OrganizacaoPeriodo, ByVal tipo As InovarMais.Core.Shared.DownloadContentType, ByVal trancado As Boolean, ByVal faltasporcurso As Boolean, ByVal sombreado As Boolean, ByVal comFaltasRecuperadas As Boolean, ByVal mostrarFaltas As Boolean, ByVal totalAulasFaltasPorPeriodo As Boolean, ByVal ordenarPautaAlfabeticamente As Boolean, ByVal numPautaTurmaProcesso As Boolean, ByVal idEscola As Integer, ByVal isAzores As Boolean, ByVal verificaRF As Boolean, ByVal formatoNome As InovarServices.FormatoNomeAluno)
         Dim dts As New List(Of DataTable)
         ' This is computed once per class and shared by every table that class returns.
         Dim nomePeriodo = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(momento, periodo)
@@ -136,12 +136,12 @@ Public Class EB079
         ' moment. Without one, the dates of the numbered period are looked up first. Both
         ' paths return a list of tables.
         If momento IsNot Nothing Then
-            dts = Global.GalmelioServices.Semestres.Relatorios.EB079.GetReport(pkTurma, momento, ordenarPautaAlfabeticamente, numPautaTurmaProcesso, trancado, faltasporcurso, idEscola, isAzores, comFaltasRecuperadas, FaltasRecuperadasParaOutraColuna, verificaRF, formatoNome)
+            dts = Global.InovarServices.Semestres.Relatorios.EB079.GetReport(pkTurma, momento, ordenarPautaAlfabeticamente, numPautaTurmaProcesso, trancado, faltasporcurso, idEscola, isAzores, comFaltasRecuperadas, FaltasRecuperadasParaOutraColuna, verificaRF, formatoNome)
         Else
             ' The start, end and DataMaxSituacaoEF dates all come from this one lookup for the
             ' class and period.
-            Dim datasPeriodo = Global.GalmelioServices.EnsinoBasico.Impressao.Helper.GetDatasSemestresOuPeriodos(pkTurma, periodo, UtilsNewLayout.DaListaDatasPeriodos, totalAulasFaltasPorPeriodo)
-            dts = New Global.GalmelioServices.EnsinoBasico.Impressao.EB079().GetReport(pkTurma, periodo, datasPeriodo.DataInicio, datasPeriodo.DataTermo, datasPeriodo.DataMaxSituacaoEF, ordenarPautaAlfabeticamente, numPautaTurmaProcesso, trancado, faltasporcurso, idEscola, isAzores, comFaltasRecuperadas, FaltasRecuperadasParaOutraColuna, verificaRF, formatoNome)
+            Dim datasPeriodo = Global.InovarServices.EnsinoBasico.Impressao.Helper.GetDatasSemestresOuPeriodos(pkTurma, periodo, UtilsNewLayout.DaListaDatasPeriodos, totalAulasFaltasPorPeriodo)
+            dts = New Global.InovarServices.EnsinoBasico.Impressao.EB079().GetReport(pkTurma, periodo, datasPeriodo.DataInicio, datasPeriodo.DataTermo, datasPeriodo.DataMaxSituacaoEF, ordenarPautaAlfabeticamente, numPautaTurmaProcesso, trancado, faltasporcurso, idEscola, isAzores, comFaltasRecuperadas, FaltasRecuperadasParaOutraColuna, verificaRF, formatoNome)
         End If
 
         ' Each table is printed on its own. An empty table is skipped inside the call, so a
@@ -158,7 +158,7 @@ Public Class EB079
     ''' This overload takes the observation text directly instead of looking it up by period.
     ''' Otherwise its steps match the period overload below.
     ''' </summary>
-    Private Sub ImprimePautaAvaliacao(ByVal dt As DataTable, ByVal pkTurma As Integer, ByVal obsTurma As String, ByVal tipo As Global.GalmelioMais.Core.Shared.DownloadContentType, ByVal trancado As Boolean, ByVal faltasporcurso As Boolean, ByVal sombreado As Boolean, ByVal comFaltasRecuperadas As Boolean, ByVal mostrarFaltas As Boolean, nomePeriodo As String)
+    Private Sub ImprimePautaAvaliacao(ByVal dt As DataTable, ByVal pkTurma As Integer, ByVal obsTurma As String, ByVal tipo As Global.InovarMais.Core.Shared.DownloadContentType, ByVal trancado As Boolean, ByVal faltasporcurso As Boolean, ByVal sombreado As Boolean, ByVal comFaltasRecuperadas As Boolean, ByVal mostrarFaltas As Boolean, nomePeriodo As String)
         If dt.Rows.Count = 0 Then
             Return
         End If
@@ -166,7 +166,7 @@ Public Class EB079
         Dim dtoReportBase As New DTOReport
         Dim service As New TurmaService
         Dim serviceCurriculos As New CurriculosServiceNovoLayout
-        Dim serviceEscola = New Global.GalmelioServices.GLOBAL_.EscolaService
+        Dim serviceEscola = New Global.InovarServices.GLOBAL_.EscolaService
         Dim observacoes = obsTurma
         Dim legenda = CStr(dt.Rows(0)("Legenda"))
 
@@ -218,7 +218,7 @@ Public Class EB079
              )
 
             ' The Excel flag is passed only to the separate-column layout.
-            relatorioTmp.AddSource(dt, tipo = GalmelioMais.Core.Shared.DownloadContentType.Excel)
+            relatorioTmp.AddSource(dt, tipo = InovarMais.Core.Shared.DownloadContentType.Excel)
 
             AddPage(relatorioTmp, tipo, False)
 
@@ -268,7 +268,7 @@ Public Class EB079
         dt.Dispose()
     End Sub
 
-    Private Sub ImprimePautaAvaliacao(ByVal dt As DataTable, ByVal pkTurma As Integer, ByVal periodo As Integer, ByVal tipo As Global.GalmelioMais.Core.Shared.DownloadContentType, ByVal trancado As Boolean, ByVal faltasporcurso As Boolean, ByVal sombreado As Boolean, ByVal comFaltasRecuperadas As Boolean, ByVal mostrarFaltas As Boolean, nomePeriodo As String)
+    Private Sub ImprimePautaAvaliacao(ByVal dt As DataTable, ByVal pkTurma As Integer, ByVal periodo As Integer, ByVal tipo As Global.InovarMais.Core.Shared.DownloadContentType, ByVal trancado As Boolean, ByVal faltasporcurso As Boolean, ByVal sombreado As Boolean, ByVal comFaltasRecuperadas As Boolean, ByVal mostrarFaltas As Boolean, nomePeriodo As String)
         Dim dtoReportBase As New DTOReport
         ' An empty table adds no page and is left undisposed.
         If dt.Rows.Count = 0 Then
@@ -277,7 +277,7 @@ Public Class EB079
 
         Dim service As New TurmaService
         Dim serviceCurriculos As New CurriculosServiceNovoLayout
-        Dim serviceEscola = New Global.GalmelioServices.GLOBAL_.EscolaService
+        Dim serviceEscola = New Global.InovarServices.GLOBAL_.EscolaService
         ' periodo is 1-based and the observations list is 0-based, so period 2 reads index 1.
         ' A period of 0, or one past the end of the list, throws here before any page is
         ' added.
@@ -343,7 +343,7 @@ Public Class EB079
 
             ' The second argument is True only when Excel output was chosen. The EB079 layout
             ' below takes no such flag.
-            relatorioTmp.AddSource(dt, tipo = GalmelioMais.Core.Shared.DownloadContentType.Excel)
+            relatorioTmp.AddSource(dt, tipo = InovarMais.Core.Shared.DownloadContentType.Excel)
 
             AddPage(relatorioTmp, tipo, False)
         Else

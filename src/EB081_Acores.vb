@@ -1,7 +1,7 @@
 Imports System.IO
-Imports MilaLia.Core
-Imports MilaLia.Core.Extensions
-Imports MilaLia.Core.Extensions.Data
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
 
 ''' <summary>
 ''' Report button for exit-authorization sheets. It prints one report per selected class, two
@@ -15,7 +15,7 @@ Public Class EB081_Acores
     Dim _pdf As Byte()
     Dim _erro As String
     Dim _lpdf As List(Of Stream)
-    Dim _tipo As MilaLia.Core.Shared.DownloadContentType
+    Dim _tipo As InovarMais.Core.Shared.DownloadContentType
     Dim _extensao As String
     ''' <summary>
     ''' Carries the class keys into the async task. PK_Turma is writable because the multi-class

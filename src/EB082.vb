@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Extensions.Data
-Imports MilaLia.Core.Extensions.Dates
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Dates
 
 ''' <summary>
 ''' Print button for the EB082 report. It needs a teacher, a subject and a support group in the
@@ -90,7 +90,7 @@ Public Class EB082
         End With
     End Sub
 
-    Private Sub Imprime(ByVal dataInicio As Date, ByVal dataTermo As Date, formato As MilaLia.Core.Shared.DownloadContentType)
+    Private Sub Imprime(ByVal dataInicio As Date, ByVal dataTermo As Date, formato As InovarMais.Core.Shared.DownloadContentType)
         Me.Cursor = Cursors.WaitCursor
 
         Dim oImpressoesService As New InovarServices.EnsinoBasico.ImpressoesServiceNovoLayout
@@ -130,7 +130,7 @@ Public Class EB082
         oReport.AddSource(list)
 
         ' Any format other than PDF gets the ".xls" extension.
-        PublishWithFileName(oReport, _send, formato, If(formato = MilaLia.Core.Shared.DownloadContentType.PDF, ".pdf", ".xls"), NomeReduzidoRelatorio)
+        PublishWithFileName(oReport, _send, formato, If(formato = InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", ".xls"), NomeReduzidoRelatorio)
 
         dt.Dispose()
 

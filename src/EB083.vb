@@ -1,9 +1,9 @@
 Imports InovarServices
 Imports InovarServices.EnsinoBasico
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Data
 Imports System.IO
-Imports MilaLia.Core.Extensions.Dates
+Imports InovarMais.Core.Extensions.Dates
 
 ''' <summary>
 ''' Print button for the EB083 report of hours taught. It adds one PDF page per selected class
@@ -110,7 +110,7 @@ Public Class EB083
 
         ' Publishing happens once, after every class has added its page. The output is always
         ' PDF, whatever the user could pick elsewhere.
-        PublishWithFileName(_send, MilaLia.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio, False)
+        PublishWithFileName(_send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio, False)
         _pdf = Nothing
     End Sub
 
@@ -143,7 +143,7 @@ Public Class EB083
 
         ' The page is accumulated rather than published. DatasEscolhidas publishes after the
         ' loop.
-        AddPage(oReport, MilaLia.Core.Shared.DownloadContentType.PDF, False)
+        AddPage(oReport, InovarMais.Core.Shared.DownloadContentType.PDF, False)
 
         dt.Dispose()
     End Sub

@@ -1,10 +1,10 @@
 Imports InovarServices
 Imports InovarServices.EnsinoBasico
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Extensions
-Imports MilaLia.Core.Extensions.Data
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
 Imports InovarServices.DALDTOs
-Imports MilaLia.Core.Extensions.Dates
+Imports InovarMais.Core.Extensions.Dates
 
 ''' <summary>
 ''' Print button for the EB084 report of hours attended per subject. Each class becomes one or
@@ -101,7 +101,7 @@ Public Class EB084
     End Sub
 
 
-    Private Sub GeraRelatorio(ByVal pkTurma As Integer, inicio As Date, termo As Date, formato As MilaLia.Core.Shared.DownloadContentType, numHorasMinimoParaContarComoDia As Double, nomeAbreviado As Boolean, IncluirECT As Boolean)
+    Private Sub GeraRelatorio(ByVal pkTurma As Integer, inicio As Date, termo As Date, formato As InovarMais.Core.Shared.DownloadContentType, numHorasMinimoParaContarComoDia As Double, nomeAbreviado As Boolean, IncluirECT As Boolean)
 
         Dim impService As New InovarServices.EnsinoBasico.ImpressoesService
         Dim oAppHelper As ApplicationHelper = ApplicationHelper.GetFromApplication
@@ -167,7 +167,7 @@ Public Class EB084
 
     End Sub
 
-    Private Sub ImprimeMapa_Telerik(lDiscp As List(Of DTODisciplina), dt As DataTable, pkTurma As Integer, dataInicio As Date, dataTermo As Date, formato As MilaLia.Core.Shared.DownloadContentType, numHorasMinimoParaContarComoDia As Double, nomeAbreviado As Boolean)
+    Private Sub ImprimeMapa_Telerik(lDiscp As List(Of DTODisciplina), dt As DataTable, pkTurma As Integer, dataInicio As Date, dataTermo As Date, formato As InovarMais.Core.Shared.DownloadContentType, numHorasMinimoParaContarComoDia As Double, nomeAbreviado As Boolean)
 
         Dim oSessionHelper As SessionHelper = SessionHelper.GetFromSession
         ' An empty table adds no page.

@@ -1,8 +1,8 @@
 Imports InovarServices
 Imports InovarServices.EnsinoBasico
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Extensions.Data
-Imports MilaLia.Core.Extensions.Numbers
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Numbers
 Imports System.Math
 Imports System.Web
 Imports InovarServices.GLOBAL_
@@ -186,7 +186,7 @@ Public Class EB085
 
         oReport.AddSource(list)
         ' Any format other than PDF gets the ".xls" extension.
-        PublishWithFileName(oReport, _send, data.Formato, If(data.Formato = MilaLia.Core.Shared.DownloadContentType.PDF, ".pdf", ".xls"), NomeReduzidoRelatorio)
+        PublishWithFileName(oReport, _send, data.Formato, If(data.Formato = InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", ".xls"), NomeReduzidoRelatorio)
 
         Me.Cursor = Cursors.Default
     End Sub

@@ -1,19 +1,19 @@
 Imports System.Collections.Generic
 Imports System.Linq
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioProfissionalDAL2.Model
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioMais.Reporting
-Imports GalmelioMais.Reporting.Shared
-Imports GalmelioMais.Reporting.Utils
+Imports InovarDal
+Imports InovarDal.DALIDENT
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarProfissionalDAL2.Model
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarMais.Reporting
+Imports InovarMais.Reporting.Shared
+Imports InovarMais.Reporting.Utils
 Imports System
 
 ''' <summary>
@@ -162,7 +162,7 @@ Public Class EB098 : Inherits ButtonTelerik : Implements IAmReportButton
         Dim crystalService = New ImpressoesService
         Dim professorService = New ProfessorService
         Dim sumarioService = New FaltaSumarios
-        Dim utilService = New GalmelioServices.GLOBAL_.UtilService
+        Dim utilService = New InovarServices.GLOBAL_.UtilService
         Dim cotrutorEB098 = New Relatorios.Alunos.EB098.Construtor With {
             .IDRelatorio = "EB098",
             .DataDeXaY = CStr(data.Config.DataInicio) & " a " & data.Config.DataTermo.To_ddmmyyyy_ZeroPadded,

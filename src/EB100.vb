@@ -1,11 +1,11 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports System.IO
-Imports GalmelioMais.Reporting.Shared
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Web.Extensions.UI
+Imports InovarMais.Reporting.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
 Imports System.Linq
 Imports System.Collections.Generic
 Imports System
@@ -107,7 +107,7 @@ Public Class EB100 : Inherits ButtonTelerik : Implements IAmReportButton : Imple
         myTaks.Run(AddressOf StartPrint, _data, AddressOf FinishPrint, _data)
     End Sub
     Private Sub StartPrint(param As DTOReport)
-        Dim oReport As New GalmelioServices.EnsinoBasico.Impressao.EB100
+        Dim oReport As New InovarServices.EnsinoBasico.Impressao.EB100
         ' Students picked in the session, taken from the Matriculas values.
         Dim lstMatriculasId = param.MySession.Report.Matriculas.Values.ToList
         Dim turmaId = param.MySession.Report.FK_Turma
@@ -120,7 +120,7 @@ Public Class EB100 : Inherits ButtonTelerik : Implements IAmReportButton : Imple
         ' This short-plus-long name is passed to the print call. The Input's Id gets only the
         ' short name.
         Dim Id = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
-        AddPage(oReport.Print(New GalmelioServices.EnsinoBasico.Impressao.EB100.Input() With {
+        AddPage(oReport.Print(New InovarServices.EnsinoBasico.Impressao.EB100.Input() With {
                                       .AlunosId = lstMatriculasId,
                                       .BoletimNoTitulo = param.PrePrintConfis.TituloBoletimMatricula,
                                       .Comentario = param.PrePrintConfis.TextoBoletimRenovacao,

@@ -1,4 +1,4 @@
-Imports MilaLia.Reporting
+Imports InovarMais.Reporting
 Imports InovarServices.EnsinoBasico
 Imports InovarServices.EnsinoBasico.Impressao
 Imports InovarServices.EnsinoBasico.Impressao.EB113
@@ -7,7 +7,7 @@ Imports InovarServices.EnsinoBasico.Impressao.EB113
 ''' or several classes.
 ''' </summary>
 Public Class EB113P
-    Inherits MilaLia.Core.Web.ButtonTelerik
+    Inherits InovarMais.Core.Web.ButtonTelerik
     Implements IAmReportButton
 
     ''' <summary>
@@ -27,7 +27,7 @@ Public Class EB113P
 #Region "CONSTRUTOR"
 
     Public Sub New()
-        Me.ButtonText = MilaLia.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB113P")
+        Me.ButtonText = InovarMais.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB113P")
         Me.ButtonToolTip = "Registo de comportamentos dos alunos por turma (Profissional)"
         Me.SetActionToPrintClick(New Action(AddressOf Print))
     End Sub
@@ -49,7 +49,7 @@ Public Class EB113P
     End Property
     Public ReadOnly Property NomeReduzidoRelatorio() As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
-            Return MilaLia.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
+            Return InovarMais.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
         End Get
     End Property
 
@@ -100,13 +100,13 @@ Public Class EB113P
     End Sub
 
     Private Sub Print()
-        Dim _mysession = MilaLia.Core.Web.SessionHelper.GetFromSession
+        Dim _mysession = InovarMais.Core.Web.SessionHelper.GetFromSession
 
         ' Stops when neither a current class nor a class list has been chosen.
         If _mysession.Report.FK_Turma = 0 AndAlso
             _mysession.Report.Turmas.Count = 0 Then
 
-            MilaLia.Core.MyMsg.W(MilaLia.Core.MyMsg.MyWarnings.NaoSelecionouATurma)
+            InovarMais.Core.MyMsg.W(InovarMais.Core.MyMsg.MyWarnings.NaoSelecionouATurma)
             Return
         End If
 
@@ -155,7 +155,7 @@ Public Class EB113P
 
         ' StartPrint runs with data and then FinishPrint runs with dto. dto carries the
         ' pre-print configuration so FinishPrint knows the format and extension.
-        Dim c As New MilaLia.Core.Web.ASyncTask(300, "", Nothing)
+        Dim c As New InovarMais.Core.Web.ASyncTask(300, "", Nothing)
         c.Run(AddressOf StartPrint, data, AddressOf FinishPrint, dto)
     End Sub
 
@@ -176,7 +176,7 @@ Public Class EB113P
                     .anoLetivo = param.anoLetivo,
                     .pksturmas = param.pksturmas,
                     .Graus = param.Graus
-                   }, MilaLia.Core.Shared.AppItem.App))
+                   }, InovarMais.Core.Shared.AppItem.App))
 
                 ' The two layouts are mutually exclusive. Returning here stops the layout
                 ' without behaviours from also being added.
@@ -193,7 +193,7 @@ Public Class EB113P
                     .anoLetivo = param.anoLetivo,
                     .pksturmas = param.pksturmas,
                     .Graus = param.Graus
-            }, MilaLia.Core.Shared.AppItem.App))
+            }, InovarMais.Core.Shared.AppItem.App))
 
         End If
     End Sub

@@ -1,7 +1,7 @@
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico
 Imports Relatorios.Alunos
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Report button that lists, per day of the chosen range, lessons whose summary was not written or
@@ -20,7 +20,7 @@ Public Class EB114
     End Property
     Public Sub New()
         MyBase.New
-        ButtonText = GalmelioServices.Reports.PrintHelper.DevolveNomeRelatorioComCertificacao(ToString(), "EB114")
+        ButtonText = InovarServices.Reports.PrintHelper.DevolveNomeRelatorioComCertificacao(ToString(), "EB114")
         ButtonToolTip = "Relação de sumários não elaborados por professor"
 
         SetActionToPrintClick(AddressOf Print)
@@ -45,7 +45,7 @@ Public Class EB114
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -86,7 +86,7 @@ Public Class EB114
 
     Private Sub StartASyncTaskToGenerateReportsPages(args As Object())
 
-        Dim profs As New GalmelioServices.FaltaSumarios
+        Dim profs As New InovarServices.FaltaSumarios
 
         ' Indexes follow the array built in Imprime: options first, then the DTOReport.
         Dim opcoes As PrePrintDTO = DirectCast(args(0), PrePrintDTO)
@@ -94,7 +94,7 @@ Public Class EB114
 
         ' The sort by date, teacher and start time decides which shift of a paired lesson is
         ' reached first and so which partner gets skipped later.
-        Dim Sumarios As List(Of GalmelioServices.FaltaSumarios.DTOFaltasSumarios) = profs.FaltasProfessoresSumariosEntreDatas(opcoes.DataInicio, opcoes.DataTermo, DTOReport.MySession.AnoLectivo.Inicio1PGlobal, False, DTOReport.MyApp.Config.NumPautaTurmaProcesso, opcoes.HoraInicioHoraTermo).OrderBy(Function(x) x.DataSumario).ThenBy(Function(x) x.ProfessorOriginal).ThenBy(Function(x) x.HoraInicio).ToList
+        Dim Sumarios As List(Of InovarServices.FaltaSumarios.DTOFaltasSumarios) = profs.FaltasProfessoresSumariosEntreDatas(opcoes.DataInicio, opcoes.DataTermo, DTOReport.MySession.AnoLectivo.Inicio1PGlobal, False, DTOReport.MyApp.Config.NumPautaTurmaProcesso, opcoes.HoraInicioHoraTermo).OrderBy(Function(x) x.DataSumario).ThenBy(Function(x) x.ProfessorOriginal).ThenBy(Function(x) x.HoraInicio).ToList
 
         ' Exact type match on the overridable GetReportType; a type matching neither branch adds
         ' no pages, and the published result then has no pages.
@@ -111,7 +111,7 @@ Public Class EB114
     ''' <summary>
     ''' One page per day that has at least one row to report.
     ''' </summary>
-    Private Sub Implementa_EB114(Sumarios As List(Of GalmelioServices.FaltaSumarios.DTOFaltasSumarios), opcoes As PrePrintDTO)
+    Private Sub Implementa_EB114(Sumarios As List(Of InovarServices.FaltaSumarios.DTOFaltasSumarios), opcoes As PrePrintDTO)
         ' Lives across all days of the range, so a slot key added here is skipped on every later
         ' day too, not only the current one.
         Dim HorarioJaCheioNoPeriodo As New List(Of Integer)
@@ -128,7 +128,7 @@ Public Class EB114
 
                     ' Searches the whole range, not only this day, and matches the full
                     ' DataSumario value, time included.
-                    Dim professor1turno As GalmelioServices.FaltaSumarios.DTOFaltasSumarios = Sumarios.FirstOrDefault(Function(x) x.DataSumario = í.DataSumario AndAlso x.HoraInicio = í.HoraInicio AndAlso x.PK_ProfessorOriginal = í.PK_ProfessorOriginal AndAlso x.Turno <> í.Turno)
+                    Dim professor1turno As InovarServices.FaltaSumarios.DTOFaltasSumarios = Sumarios.FirstOrDefault(Function(x) x.DataSumario = í.DataSumario AndAlso x.HoraInicio = í.HoraInicio AndAlso x.PK_ProfessorOriginal = í.PK_ProfessorOriginal AndAlso x.Turno <> í.Turno)
 
                     Dim NomeDisciplina As String = ""
 
@@ -190,7 +190,7 @@ Public Class EB114
 
     End Sub
 
-    Private Sub Implementa_EB144(Sumarios As List(Of GalmelioServices.FaltaSumarios.DTOFaltasSumarios), opcoes As PrePrintDTO)
+    Private Sub Implementa_EB144(Sumarios As List(Of InovarServices.FaltaSumarios.DTOFaltasSumarios), opcoes As PrePrintDTO)
 
         Dim HorarioJaCheioNoPeriodo As New List(Of Integer)
 
@@ -201,7 +201,7 @@ Public Class EB114
                 If Not í.SumarioFeito OrElse Not í.ProfessorNaoFaltou Then
 
                     If Not HorarioJaCheioNoPeriodo.Contains(í.PK_Horario) Then
-                        Dim professor1turno As GalmelioServices.FaltaSumarios.DTOFaltasSumarios = Sumarios.FirstOrDefault(Function(x) x.DataSumario = í.DataSumario AndAlso x.HoraInicio = í.HoraInicio AndAlso x.PK_ProfessorOriginal = í.PK_ProfessorOriginal AndAlso x.Turno <> í.Turno)
+                        Dim professor1turno As InovarServices.FaltaSumarios.DTOFaltasSumarios = Sumarios.FirstOrDefault(Function(x) x.DataSumario = í.DataSumario AndAlso x.HoraInicio = í.HoraInicio AndAlso x.PK_ProfessorOriginal = í.PK_ProfessorOriginal AndAlso x.Turno <> í.Turno)
 
                         Dim NomeDisciplina As String = ""
 

@@ -1,6 +1,6 @@
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions.Collections
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions.Collections
 
 ''' <summary>
 ''' Interim assessment register for class directors. It produces one set of pages per subject,
@@ -55,7 +55,7 @@ Public Class EB115
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -126,14 +126,14 @@ Public Class EB115
         ' Every period in the range is checked before any page is built. One missing interim
         ' date aborts the whole report, and _pdf keeps its previous value.
         For i As Int32 = c1 To c2
-            If Not GalmelioServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(i, sh.Report.FK_Turma) Then
+            If Not InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(i, sh.Report.FK_Turma) Then
                 MyMsg.W("Não é possível imprimir este relatório porque a data intercalar do período não está definida.")
                 Return
             End If
         Next
 
-        Dim srcCurriculoService As New GalmelioServices.EnsinoBasico.CurriculosService
-        Dim srcTurmaService As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim srcCurriculoService As New InovarServices.EnsinoBasico.CurriculosService
+        Dim srcTurmaService As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
 
         If (_printAllDiscip) Then
             ' Clears the user's subject selection so the class's full list replaces it. The
@@ -157,7 +157,7 @@ Public Class EB115
             Dim pars = srcCurriculoService.
                 DaListaParametrosDisciplinaCurriculoBasicoOuSecundario(pkMatriz, sh.AnoLectivo.Inteiro)
 
-            Dim colunas As New List(Of GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder)
+            Dim colunas As New List(Of InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder)
             ' Column order per period is: for each area, an optional domain header, then that
             ' area's parameters; the period's level column comes last. Example: 2 areas with 2
             ' and 3 parameters, dominios on, all periods: (1+2)+(1+3)+1 = 8 columns per
@@ -170,10 +170,10 @@ Public Class EB115
                     ' area. d cannot be Nothing, because ipk came from pars. An empty domain
                     ' name prints as "Sem Domínio".
                     If (dominios) Then
-                        Dim d As GalmelioServices.DALDTOs.DTOParametroCurriculoDisciplina =
+                        Dim d As InovarServices.DALDTOs.DTOParametroCurriculoDisciplina =
                             pars.Where(Function(pp) pp.FK_AreaParametroCurriculoDisciplina = copyIpk).FirstOrDefault()
 
-                        colunas.Add(New GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder(copyIpk, 0,
+                        colunas.Add(New InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder(copyIpk, 0,
                                                                                      If(d.Nome_Dominio = "",
                                                                                         "Sem Domínio",
                                                                                         d.Nome_Dominio),
@@ -181,10 +181,10 @@ Public Class EB115
                                                                                      x))
                     End If
 
-                    For Each k As GalmelioServices.DALDTOs.DTOParametroCurriculoDisciplina In
+                    For Each k As InovarServices.DALDTOs.DTOParametroCurriculoDisciplina In
                         pars.Where(Function(pp) pp.FK_AreaParametroCurriculoDisciplina = copyIpk)
 
-                        colunas.Add(New GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder(copyIpk,
+                        colunas.Add(New InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder(copyIpk,
                                                                                      k.PK_ParametroCurriculoDisciplina,
                                                                                      k.Parametro,
                                                                                      k.FK_MatrizCurricular, False, False,
@@ -194,7 +194,7 @@ Public Class EB115
 
                 ' Area 0 and parameter 0 with the last flag True mark the per-period level
                 ' column. It is added even when the subject has no parameters.
-                colunas.Add(New GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder(
+                colunas.Add(New InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder(
                             0, 0, "Nível do " & x & "º Período", pkMatriz, False, True, x))
             Next
 
@@ -207,10 +207,10 @@ Public Class EB115
         _pdf = PublishWithFileName(_send, DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio, False)
     End Sub
 
-    Private Sub Generate(pkturma As Integer, pkdisciplina As Integer, colunas As List(Of GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder), soMatriculados As Boolean)
-        Dim dto As GalmelioServices.EnsinoBasico.Impressao.EB115.DTO = New GalmelioServices.EnsinoBasico.Impressao.EB115().Listar(pkturma, pkdisciplina, colunas, soMatriculados)
+    Private Sub Generate(pkturma As Integer, pkdisciplina As Integer, colunas As List(Of InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder), soMatriculados As Boolean)
+        Dim dto As InovarServices.EnsinoBasico.Impressao.EB115.DTO = New InovarServices.EnsinoBasico.Impressao.EB115().Listar(pkturma, pkdisciplina, colunas, soMatriculados)
 
-        Dim usf As New GalmelioServices.GLOBAL_.UtilService
+        Dim usf As New InovarServices.GLOBAL_.UtilService
         Dim pc As New Relatorios.Alunos.EB115.PintarColunas()
         Dim fp As New Relatorios.Alunos.EB115.Formula.Parametros()
 
@@ -240,11 +240,11 @@ Public Class EB115
     ''' Same column layout as Imprime, but driven by the chosen periods. No HasDataIntercalar
     ''' check runs here.
     ''' </summary>
-    Private Sub ImprimeSemestres(periodos As List(Of GalmelioDal.IdentOrmModel.OrganizacaoPeriodo), dominios As Boolean, soMatriculados As Boolean)
+    Private Sub ImprimeSemestres(periodos As List(Of InovarDal.IdentOrmModel.OrganizacaoPeriodo), dominios As Boolean, soMatriculados As Boolean)
         Dim sh As SessionHelper = SessionHelper.GetFromSession()
 
-        Dim srcCurriculoService As New GalmelioServices.EnsinoBasico.CurriculosService
-        Dim srcTurmaService As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim srcCurriculoService As New InovarServices.EnsinoBasico.CurriculosService
+        Dim srcTurmaService As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
 
         If (_printAllDiscip) Then
             sh.Report.ResetDisciplinas()
@@ -261,24 +261,24 @@ Public Class EB115
             Dim pkMatriz As Integer = srcTurmaService.DaPKMatrizCurricular(sh.Report.FK_Turma, pkDis)
             ' Loaded per subject only to pass the discipline group and type on to
             ' ListarSemestre.
-            Dim whis As New GalmelioDal.DALENSINOBASICO.CorrespondenciaTipoDisciplinasSecundario(GalmelioDal.DALENSINOBASICO.CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_MatrizCurricular, pkMatriz)
-            Dim matrizCurricular As New GalmelioDal.DALENSINOBASICO.MatrizCurricular(pkMatriz)
+            Dim whis As New InovarDal.DALENSINOBASICO.CorrespondenciaTipoDisciplinasSecundario(InovarDal.DALENSINOBASICO.CorrespondenciaTipoDisciplinasSecundario.Columns.Fk_MatrizCurricular, pkMatriz)
+            Dim matrizCurricular As New InovarDal.DALENSINOBASICO.MatrizCurricular(pkMatriz)
 
             Dim pars = srcCurriculoService.
                 DaListaParametrosDisciplinaCurriculoBasicoOuSecundario(pkMatriz, sh.AnoLectivo.Inteiro)
 
-            Dim colunas As New List(Of GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder)
+            Dim colunas As New List(Of InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder)
             ' An empty periodos list yields no columns, so every subject is skipped and the
             ' published file has no pages from this run.
-            For Each periodo As GalmelioDal.IdentOrmModel.OrganizacaoPeriodo In periodos
+            For Each periodo As InovarDal.IdentOrmModel.OrganizacaoPeriodo In periodos
                 For Each ipk As Int32 In pars.Select(Function(i) i.FK_AreaParametroCurriculoDisciplina).Distinct
                     Dim copyIpk As Int32 = ipk
 
                     If (dominios) Then
-                        Dim d As GalmelioServices.DALDTOs.DTOParametroCurriculoDisciplina =
+                        Dim d As InovarServices.DALDTOs.DTOParametroCurriculoDisciplina =
                             pars.Where(Function(pp) pp.FK_AreaParametroCurriculoDisciplina = copyIpk).FirstOrDefault()
 
-                        colunas.Add(New GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder(copyIpk, 0,
+                        colunas.Add(New InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder(copyIpk, 0,
                                                                                      If(d.Nome_Dominio = "",
                                                                                         "Sem Domínio",
                                                                                         d.Nome_Dominio),
@@ -286,10 +286,10 @@ Public Class EB115
                                                                                      periodo))
                     End If
 
-                    For Each k As GalmelioServices.DALDTOs.DTOParametroCurriculoDisciplina In
+                    For Each k As InovarServices.DALDTOs.DTOParametroCurriculoDisciplina In
                         pars.Where(Function(pp) pp.FK_AreaParametroCurriculoDisciplina = copyIpk)
 
-                        colunas.Add(New GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder(copyIpk,
+                        colunas.Add(New InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder(copyIpk,
                                                                                      k.PK_ParametroCurriculoDisciplina,
                                                                                      k.Parametro,
                                                                                      k.FK_MatrizCurricular, False, False,
@@ -299,7 +299,7 @@ Public Class EB115
 
                 ' The caption comes from the period's own short interim name rather than a
                 ' period number.
-                colunas.Add(New GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder(
+                colunas.Add(New InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder(
                             0, 0, ("Nível do " & periodo.DesignacaoExtensaIntercalarCurta), pkMatriz, False, True, periodo))
             Next
 
@@ -311,10 +311,10 @@ Public Class EB115
         _pdf = PublishWithFileName(_send, DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio, False)
     End Sub
 
-    Private Sub GenerateSemestre(pkturma As Integer, pkdisciplina As Integer, colunas As List(Of GalmelioServices.EnsinoBasico.Impressao.EB115.DTOBuilder), soMatriculados As Boolean, pkGrupo As Integer, pkTipo As Integer)
-        Dim dto As GalmelioServices.EnsinoBasico.Impressao.EB115.DTO = New GalmelioServices.EnsinoBasico.Impressao.EB115().ListarSemestre(pkturma, pkdisciplina, colunas, soMatriculados, pkGrupo, pkTipo)
+    Private Sub GenerateSemestre(pkturma As Integer, pkdisciplina As Integer, colunas As List(Of InovarServices.EnsinoBasico.Impressao.EB115.DTOBuilder), soMatriculados As Boolean, pkGrupo As Integer, pkTipo As Integer)
+        Dim dto As InovarServices.EnsinoBasico.Impressao.EB115.DTO = New InovarServices.EnsinoBasico.Impressao.EB115().ListarSemestre(pkturma, pkdisciplina, colunas, soMatriculados, pkGrupo, pkTipo)
 
-        Dim usf As New GalmelioServices.GLOBAL_.UtilService
+        Dim usf As New InovarServices.GLOBAL_.UtilService
         Dim pc As New Relatorios.Alunos.EB115.PintarColunas()
         Dim fp As New Relatorios.Alunos.EB115.Formula.Parametros()
 

@@ -1,4 +1,4 @@
-Imports GalmelioMais.Reporting
+Imports InovarMais.Reporting
 Imports Relatorios.Alunos
 Imports i9.Services
 

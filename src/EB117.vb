@@ -1,6 +1,6 @@
 Imports Relatorios.Alunos
 Imports i9.Services
-Imports GalmelioMais.Reporting
+Imports InovarMais.Reporting
 
 ''' <summary>
 ''' Report button for the same list over a date range, built in an ASyncTask and published with

@@ -1,6 +1,6 @@
 Imports Relatorios.Alunos
 Imports i9.Services
-Imports GalmelioMais.Reporting
+Imports InovarMais.Reporting
 
 ''' <summary>
 ''' Report button for the same list per teacher, with one page for each teacher in Professores.

@@ -1,11 +1,11 @@
 Imports System.Linq
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDestaques
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Reporting
-Imports GalmelioMais.Reporting.EB
-Imports GalmelioServices
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarDestaques
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Reporting
+Imports InovarMais.Reporting.EB
+Imports InovarServices
+Imports InovarServices.CrystalReportsExtensions
 Imports Relatorios
 Imports System.Collections.Generic
 Imports System.IO
@@ -13,10 +13,10 @@ Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
 Imports DW
 Imports DW.Entities
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioMais.Core.Charts
-Imports GalmelioMais.Core.Shared
-Imports galnevex.Services
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarMais.Core.Charts
+Imports InovarMais.Core.Shared
+Imports i9.Services
 
 ''' <summary>
 ''' Button for report EB135b, the end-of-period report for one grade year. It validates input,

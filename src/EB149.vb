@@ -4,10 +4,10 @@ Imports System.Data
 Imports System.Linq
 Imports Gizmox.WebGUI.Forms
 Imports CrystalDecisions.Shared
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
 Imports CrystalDecisions.CrystalReports.Engine
 
 
@@ -37,7 +37,7 @@ Implements IAmReportButton
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return New Inovarservices.EnsinoBasico.NivelEnsino() {}
         End Get
@@ -158,8 +158,8 @@ Public Class ImpressaoRefeicoesVM
 
 #Region "Atributos"
 
-    Private sRefeicoes As New GalmelioServices.RefeicoesEscolares.RefeicoesService
-    Private ListaRefeicoes As List(Of GalmelioServices.RefeicoesEscolares.RefeicoesMatricula)
+    Private sRefeicoes As New InovarServices.RefeicoesEscolares.RefeicoesService
+    Private ListaRefeicoes As List(Of InovarServices.RefeicoesEscolares.RefeicoesMatricula)
     Private ListaMatriculas As New List(Of Integer)
     Private HashMatriculasProcessos As Dictionary(Of Integer, Integer)
 
@@ -220,7 +220,7 @@ Public Class ImpressaoRefeicoesVM
     Private Function GetlTurmas() As List(Of Integer)
 
         Dim _IDEscola As Integer = ApplicationHelper.GetFromApplication.Escola.ID
-        Dim _TmpListaTurmas = (New GalmelioServices.EnsinoBasico.TurmaService).DaListaTurmas(_IDEscola, _anoLetivo)
+        Dim _TmpListaTurmas = (New InovarServices.EnsinoBasico.TurmaService).DaListaTurmas(_IDEscola, _anoLetivo)
         ' Distinct keeps a class from being loaded twice when the list repeats it.
         Return _TmpListaTurmas.Select(Function(x As DTOTurmas) x.PK_Turma).Distinct.ToList
 
@@ -234,7 +234,7 @@ Public Class ImpressaoRefeicoesVM
 
         Dim listaAnos As New List(Of Integer)
 
-        For Each _Turma In GalmelioServices.RefeicoesEscolares.RefeicoesService.GetListaDeTurmas(anoLetivo).OrderBy(Function(x) x.IDAno)
+        For Each _Turma In InovarServices.RefeicoesEscolares.RefeicoesService.GetListaDeTurmas(anoLetivo).OrderBy(Function(x) x.IDAno)
 
             ' GetListaDeTurmas returns one entry per class, so years repeat. Only the first is
             ' kept, and the label is built from NomeAno, e.g. "5" gives "5º ano".
@@ -254,7 +254,7 @@ Public Class ImpressaoRefeicoesVM
         Dim listaTurmas As New List(Of Integer)
         Dim lista As New List(Of RefeicoesEscolares.RefeicoesService.Turma)
 
-        For Each _Turma In GalmelioServices.RefeicoesEscolares.RefeicoesService.GetListaDeTurmas(anoLetivo).Where(Function(x) x.IDAno = idAno).OrderBy(Function(x) x.Nome)
+        For Each _Turma In InovarServices.RefeicoesEscolares.RefeicoesService.GetListaDeTurmas(anoLetivo).Where(Function(x) x.IDAno = idAno).OrderBy(Function(x) x.Nome)
 
             ' Class IDs can repeat. The first entry in name order is kept.
             If Not listaTurmas.Contains(_Turma.IDTurma) Then
@@ -272,9 +272,9 @@ Public Class ImpressaoRefeicoesVM
         Return RefeicoesEscolares.RefeicoesService.GetNomeTurma(idTurma)
     End Function
 
-    Private Function HashRegimes() As Dictionary(Of GalmelioServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar, String)
+    Private Function HashRegimes() As Dictionary(Of InovarServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar, String)
 
-        Dim Regimes As New Dictionary(Of GalmelioServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar, String)
+        Dim Regimes As New Dictionary(Of InovarServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar, String)
 
         ' Key 0 shows "--" for enrolments with no regime.
         Regimes(0) = "--"
@@ -306,9 +306,9 @@ Public Class ImpressaoRefeicoesVM
 
         ' The values 1, 2 and 3 match the keys in HashRegimes: 1 "Do colégio", 2 "Traz de casa", 3
         ' "Almoça em casa". The variable names are only labels for these keys.
-        Dim Almoco As GalmelioServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar = 1
-        Dim AlmocoFora As GalmelioServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar = 2
-        Dim Lanche As GalmelioServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar = 3
+        Dim Almoco As InovarServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar = 1
+        Dim AlmocoFora As InovarServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar = 2
+        Dim Lanche As InovarServices.RefeicoesEscolares.RefeicoesMatricula.RegimeAlimentar = 3
         Dim Regimes = HashRegimes()
 
         ' Regime value 1 ("Do colégio" in HashRegimes). An enrolment whose record matches more

@@ -1,7 +1,7 @@
-Imports GalmelioServices
+Imports InovarServices
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
 
 Public Class EB151
     Inherits ButtonTelerik
@@ -59,7 +59,7 @@ Public Class EB151
     ''' Niveis de ensino do relatório
     ''' </summary>
     ''' <returns></returns>
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -111,7 +111,7 @@ Public Class EB151
                 Dim appHelper = ApplicationHelper.GetFromApplication()
                 ' The options form is filled with every pupil of the session's class. They are
                 ' sorted by the same configuration the class lists use.
-                Dim items = (New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout()).DaListaAlunosTurma(mySession.Report.FK_Turma, False)
+                Dim items = (New InovarServices.EnsinoBasico.TurmaServiceNovoLayout()).DaListaAlunosTurma(mySession.Report.FK_Turma, False)
                 Utils.SetStudentsSorted(items, Function(x) x.NomeAluno, Function(x) x.Ordem, Function(x) x.Processo, appHelper.Config.OrdenarPautaAlfabeticamente, appHelper.Config.NumPautaTurmaProcesso)
 
                 Dim dados = New List(Of DadosAmbitoServicoTransporteEscolar)
@@ -190,7 +190,7 @@ Public Class EB151
             ' The user, IP and view name are captured here, before the background task starts.
             ' SaveRGPDLog uses these fields from PrintReport.
             _entUtilizador = RGPD_Helper.GetEntidadeUtilizador
-            _ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+            _ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
             _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
 
             Dim asyncTask As New ASyncTask
@@ -215,7 +215,7 @@ Public Class EB151
 
             idsAlunos = dadosOpcoes.Select(Function(x) x.IdAluno).Distinct().ToList()
             ' Keys are enrolment ids and values are pupil ids, as the loop below reads them.
-            Ids_Matriculas = GalmelioServices.EnsinoBasico.Impressao.EB151.Service.GetIdsMatriculas(idsAlunos, _fkTurma, myData.AnoLectivo, myData.App)
+            Ids_Matriculas = InovarServices.EnsinoBasico.Impressao.EB151.Service.GetIdsMatriculas(idsAlunos, _fkTurma, myData.AnoLectivo, myData.App)
 
             ' When the lookup returns Nothing, no page is generated and nothing is logged.
             If Ids_Matriculas IsNot Nothing Then
@@ -253,7 +253,7 @@ Public Class EB151
             .TextoOutro = If(dadosOpcoes.OpcaoMotivo = DadosAmbitoServicoTransporteEscolar.MotivosPasseEscolar.OutroMotivo, dadosOpcoes.OutroMotivo, "")
         }
 
-        Dim dados As GalmelioServices.EnsinoBasico.Impressao.EB151.Dados = GalmelioServices.EnsinoBasico.Impressao.EB151.Service.GetDados(data.App, dadosOpcoes.IdAluno, dadosOpcoes.IdMatricula, data.ClassID, data.AnoLectivo)
+        Dim dados As InovarServices.EnsinoBasico.Impressao.EB151.Dados = InovarServices.EnsinoBasico.Impressao.EB151.Service.GetDados(data.App, dadosOpcoes.IdAluno, dadosOpcoes.IdMatricula, data.ClassID, data.AnoLectivo)
 
         Using report As New Relatorios.Alunos.EB151.Relatorio(dados.TurmaFinanciada, motivosAmbito)
             Dim f As New Relatorios.Alunos.EB151.Formula With {

@@ -62,9 +62,9 @@ Public Class EB152
         Print()
     End Sub
 
-    Public Overridable ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public Overridable ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Cursos_EFA}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Cursos_EFA}
         End Get
     End Property
 
@@ -120,7 +120,7 @@ Public Class EB152
     Public Overridable Function GetPrePrintOptions() As Tuple(Of PrePrint.Opcao, Object())()
         Return {
             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.PDF_DOC_Excel, {}),
-            If(GalmelioServices.Semestres.MomentosAvaliacaoHelper.VerificaTurmaUsaSemestres(_mysession.Report.Turmas.First.Key),
+            If(InovarServices.Semestres.MomentosAvaliacaoHelper.VerificaTurmaUsaSemestres(_mysession.Report.Turmas.First.Key),
               Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.Momentos, {}),
               Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.PeriodoOuGlobal, {})),
             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ComAverbamento, {}),
@@ -144,11 +144,11 @@ Public Class EB152
     ''' ToStringPeriodo alone.
     ''' </summary>
     Private Sub Generate(data As DTOReport)
-        Dim relatorios As New GalmelioServices.EnsinoBasico.Impressao.EB152()
+        Dim relatorios As New InovarServices.EnsinoBasico.Impressao.EB152()
 
         If Me.IsProfissionalizante Then
 
-            Dim parametros As New GalmelioServices.EnsinoBasico.Impressao.EB152.Input With {
+            Dim parametros As New InovarServices.EnsinoBasico.Impressao.EB152.Input With {
             .Id = NomeReduzidoRelatorio,
             .Periodo = data.PrePrintConfis.Periodo,
             .TodoAno = data.PrePrintConfis.PeriodoGlobal,
@@ -156,7 +156,7 @@ Public Class EB152
             .TurmaId = data.MySession.Report.FK_Turma,
             .ComAvaliacoesDeOutrosAnos = data.PrePrintConfis.ComAvaliacoesDeOutroAno,
             .ComAverbamento = data.PrePrintConfis.ComAverbamentos,
-            .ComFaltasEm = GalmelioServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Segundo,
+            .ComFaltasEm = InovarServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Segundo,
             .ContentType = data.PrePrintConfis.Formato,
             .MostrarFaltas = data.PrePrintConfis.MostraFaltasPautas
         }
@@ -172,7 +172,7 @@ Public Class EB152
                 ' Each class adds its pages to this button's report, so all selected classes
                 ' end up in the one file published by SendReport.
                 For Each x In data.MySession.Report.Turmas
-                    Dim parametros As New GalmelioServices.EnsinoBasico.Impressao.EB152.InputCEF With {
+                    Dim parametros As New InovarServices.EnsinoBasico.Impressao.EB152.InputCEF With {
                         .Id = NomeReduzidoRelatorio,
                         .Periodo = data.PrePrintConfis.Periodo,
                         .TodoAno = data.PrePrintConfis.PeriodoGlobal,
@@ -180,7 +180,7 @@ Public Class EB152
                         .TurmaId = x.Key,
                         .ComAvaliacoesDeOutrosAnos = data.PrePrintConfis.ComAvaliacoesDeOutroAno,
                         .ComAverbamento = data.PrePrintConfis.ComAverbamentos,
-                        .ComFaltasEm = GalmelioServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Segundo,
+                        .ComFaltasEm = InovarServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Segundo,
                         .ContentType = data.PrePrintConfis.Formato,
                         .MostrarFaltas = data.PrePrintConfis.MostraFaltasPautas,
                         .Momento = data.PrePrintConfis.Momento
@@ -191,7 +191,7 @@ Public Class EB152
 
             Else
 
-                Dim parametros As New GalmelioServices.EnsinoBasico.Impressao.EB152.Input With {
+                Dim parametros As New InovarServices.EnsinoBasico.Impressao.EB152.Input With {
                     .Id = NomeReduzidoRelatorio,
                     .Periodo = data.PrePrintConfis.Periodo,
                     .TodoAno = data.PrePrintConfis.PeriodoGlobal,
@@ -199,7 +199,7 @@ Public Class EB152
                     .TurmaId = data.MySession.Report.FK_Turma,
                     .ComAvaliacoesDeOutrosAnos = data.PrePrintConfis.ComAvaliacoesDeOutroAno,
                     .ComAverbamento = data.PrePrintConfis.ComAverbamentos,
-                    .ComFaltasEm = GalmelioServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Segundo,
+                    .ComFaltasEm = InovarServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Segundo,
                     .ContentType = data.PrePrintConfis.Formato,
                     .MostrarFaltas = data.PrePrintConfis.MostraFaltasPautas
                 }
@@ -258,11 +258,11 @@ Public Class EB152a
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {
-                GalmelioServices.EnsinoBasico.NivelEnsino.Cursos_EFA,
-                GalmelioServices.EnsinoBasico.NivelEnsino.Ensino_Profissional
+                InovarServices.EnsinoBasico.NivelEnsino.Cursos_EFA,
+                InovarServices.EnsinoBasico.NivelEnsino.Ensino_Profissional
             }
         End Get
     End Property
@@ -303,18 +303,18 @@ Public Class EB152a
     End Sub
 
     Private Sub Generate(data As DTOReport)
-        Dim relatorios As New GalmelioServices.EnsinoBasico.Impressao.EB152()
+        Dim relatorios As New InovarServices.EnsinoBasico.Impressao.EB152()
 
         ' ComFaltasEm is Primeiro when FJFI is ticked and Nenhuma otherwise, whereas EB152
         ' always uses Segundo.
-        Dim parametros As New GalmelioServices.EnsinoBasico.Impressao.EB152.Input With {
+        Dim parametros As New InovarServices.EnsinoBasico.Impressao.EB152.Input With {
             .Id = NomeReduzidoRelatorio,
             .Periodo = data.PrePrintConfis.Periodo,
             .DescricaoPeriodo = UiExtensions.ToStringPeriodo(data.PrePrintConfis.Periodo, False),
             .TurmaId = data.MySession.Report.FK_Turma,
             .ComAvaliacoesDeOutrosAnos = data.PrePrintConfis.ComAvaliacoesDeOutroAno,
             .ComAverbamento = data.PrePrintConfis.ComAverbamentos,
-            .ComFaltasEm = If(data.PrePrintConfis.ComFJFIEmVezFT, GalmelioServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Primeiro, GalmelioServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Nenhuma),
+            .ComFaltasEm = If(data.PrePrintConfis.ComFJFIEmVezFT, InovarServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Primeiro, InovarServices.EnsinoBasico.Impressao.EB152.ConfiguracaoColunas.Nenhuma),
             .ContentType = data.PrePrintConfis.Formato,
             .MostrarFaltas = data.PrePrintConfis.MostraFaltasPautas
         }
@@ -340,11 +340,11 @@ Public Class EB152p
         IsProfissionalizante = True
     End Sub
 
-    Public Overrides ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino()
+    Public Overrides ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino()
         Get
             Return {
-                GalmelioServices.EnsinoBasico.NivelEnsino.Cursos_EFA,
-                GalmelioServices.EnsinoBasico.NivelEnsino.Ensino_Profissional
+                InovarServices.EnsinoBasico.NivelEnsino.Cursos_EFA,
+                InovarServices.EnsinoBasico.NivelEnsino.Ensino_Profissional
             }
         End Get
     End Property

@@ -2,7 +2,7 @@ Imports System.Web
 Imports Relatorios.Alunos.EB153
 Imports Telerik.Reporting
 Imports Relatorios.Common
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Sheet for one module/UFCD of one subject in one class. Both a class and a subject must be
@@ -57,12 +57,12 @@ Public Class EB153
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {
-                GalmelioServices.EnsinoBasico.NivelEnsino.Cursos_EFA,
-                GalmelioServices.EnsinoBasico.NivelEnsino.Cursos_Vocacionais,
-                GalmelioServices.EnsinoBasico.NivelEnsino.Ensino_Profissional
+                InovarServices.EnsinoBasico.NivelEnsino.Cursos_EFA,
+                InovarServices.EnsinoBasico.NivelEnsino.Cursos_Vocacionais,
+                InovarServices.EnsinoBasico.NivelEnsino.Ensino_Profissional
             }
         End Get
     End Property
@@ -141,10 +141,10 @@ Public Class EB153
 
     Private Sub GeneratePageReport(reportData As Report, data As PrePrintDTO)
 
-        Dim Modulos As New GalmelioServices.EnsinoBasico.Impressao.EB153
-        Dim cvs As New GalmelioServices.EnsinoBasico.Vocacional.CursoService
-        Dim curriculo As New GalmelioServices.EnsinoBasico.CurriculosServiceNovoLayout
-        Dim ts As New GalmelioServices.EnsinoBasico.TurmaService
+        Dim Modulos As New InovarServices.EnsinoBasico.Impressao.EB153
+        Dim cvs As New InovarServices.EnsinoBasico.Vocacional.CursoService
+        Dim curriculo As New InovarServices.EnsinoBasico.CurriculosServiceNovoLayout
+        Dim ts As New InovarServices.EnsinoBasico.TurmaService
 
         ' Ten UFCD slots by default, and three for vocational secondary classes. The secondary
         ' check sits inside the vocational one, so a class flagged only as secondary keeps
@@ -153,10 +153,10 @@ Public Class EB153
         Dim usaDescricaoUFCD = False
 
 
-        Dim isEFA = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().VerificaAnoTurmaPelaTurma(reportData.PK_Turma)
+        Dim isEFA = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().VerificaAnoTurmaPelaTurma(reportData.PK_Turma)
 
-        If isEFA(GalmelioServices.EnsinoBasico.NivelEnsino.Cursos_Vocacionais) Then
-            If isEFA(GalmelioServices.EnsinoBasico.NivelEnsino.Cursos_Vocacionais_Secundario) Then
+        If isEFA(InovarServices.EnsinoBasico.NivelEnsino.Cursos_Vocacionais) Then
+            If isEFA(InovarServices.EnsinoBasico.NivelEnsino.Cursos_Vocacionais_Secundario) Then
                 QtdUFCDTotal = 3
             End If
             ' Set for every vocational class, secondary or not. It switches the module label
@@ -181,7 +181,7 @@ Public Class EB153
         d.Turma = ts.DaDesignacaoTurma(reportData.PK_Turma)
         d.NomeDisciplina = disciplina.NomeExtenso
         d.NomeModulo = numeroOuCodigoModulo & " - " & modulo.Descricao
-        d.CursoEcoFinanciado = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(reportData.PK_Turma)
+        d.CursoEcoFinanciado = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(reportData.PK_Turma)
         d.CargoDireccao = reportData.MyApp.Escola.TipoOrgaoGestao
         d.DataProfessor = data.DataAvaliacaoModuloVocacional.To_ddmmyyyy_ZeroPadded
         d.IDRelatorio = NomeReduzidoRelatorio

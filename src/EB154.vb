@@ -49,7 +49,7 @@ Public Class EB154
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -95,8 +95,8 @@ Public Class EB154
     Private Sub Print(idTurma As Integer)
         Dim data As New DTOReport
 
-        Dim ts As New GalmelioServices.EnsinoBasico.TurmaService
-        Dim relatoriosEB154 = New GalmelioServices.EnsinoBasico.Impressao.EB154(idTurma)
+        Dim ts As New InovarServices.EnsinoBasico.TurmaService
+        Dim relatoriosEB154 = New InovarServices.EnsinoBasico.Impressao.EB154(idTurma)
 
         ' The student count is the row count of AlunosEnvolvidos, the same table that feeds
         ' the second subreport.
@@ -119,7 +119,7 @@ Public Class EB154
 
             r.SetToReport()
 
-            _pdf = PublishWithFileName(r, _send, GalmelioMais.Core.[Shared].DownloadContentType.Highpdf, ".pdf", NomeReduzidoRelatorio)
+            _pdf = PublishWithFileName(r, _send, InovarMais.Core.[Shared].DownloadContentType.Highpdf, ".pdf", NomeReduzidoRelatorio)
         End Using
 
     End Sub

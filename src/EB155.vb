@@ -1,8 +1,8 @@
 Imports Relatorios.Alunos.EB155
 Imports Relatorios.Common
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 
 ''' <summary>
 ''' Absence report per student and module. It is offered only for

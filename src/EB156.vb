@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports Relatorios.Alunos.EB156
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
 
 ''' <summary>
 ''' Information sheet per student with grades, assessment parameters, support measures and

@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports Relatorios.Alunos.EB157
 
 ''' <summary>
@@ -104,7 +104,7 @@ Public Class EB157 : Inherits ButtonTelerik : Implements IAmReportButton
         Me.Cursor = Cursors.Default
         ' One PDF is published with a page for each class that had absences. If no class had
         ' any, nothing was added.
-        _pdf = PublishWithFileName(_send, GalmelioMais.Core.Shared.DownloadContentType.PDF, ".pdf", Me.NomeReduzidoRelatorio, False)
+        _pdf = PublishWithFileName(_send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", Me.NomeReduzidoRelatorio, False)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -128,7 +128,7 @@ Public Class EB157 : Inherits ButtonTelerik : Implements IAmReportButton
           }
         Using rpt As New Relatorios.Alunos.EB157(Construtor)
             rpt.AddSource(dt)
-            AddPage(rpt, GalmelioMais.Core.Shared.DownloadContentType.PDF, False)
+            AddPage(rpt, InovarMais.Core.Shared.DownloadContentType.PDF, False)
         End Using
         ' The table is released here, after the Using block has already disposed the report
         ' that used it.

@@ -1,9 +1,9 @@
 Imports CrystalDecisions.CrystalReports.Engine
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Impressao
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Impressao
 
 ''' <summary>
 ''' Report button that prints the attendance map for one or more classes, either for a calendar

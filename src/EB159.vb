@@ -1,13 +1,13 @@
 Imports CrystalDecisions.CrystalReports.Engine
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Impressao
+Imports InovarDal
+Imports InovarDal.DALIDENT
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Impressao
 
 ''' <summary>
 ''' Report button for a student's individual record. Each enrolment of the student produces a page,
@@ -218,7 +218,7 @@ Public Class EB159
             rpt.SetFormula("Transita", transitou)
 
             'Disciplinas/modulos
-            Dim rep As New GalmelioServices.EnsinoBasico.Impressao.EB159
+            Dim rep As New InovarServices.EnsinoBasico.Impressao.EB159
             Dim legenda As String = ""
 
             ' The subject and module data comes from all subjects of the chosen course, all
@@ -259,7 +259,7 @@ Public Class EB159
             }.ToList
             ' Distinct means a student with several enrolments is logged once. For example, two
             ' enrolments of student 7 produce one entity.
-            Dim logs As List(Of MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade) = RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), camposEncriptados, _entUtilizador)
+            Dim logs As List(Of MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade) = RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), camposEncriptados, _entUtilizador)
             RGPD_Helper.SaveRGPDLog(logs)
         End If
     End Sub

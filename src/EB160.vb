@@ -2,17 +2,17 @@ Imports System.IO
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioServices
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarServices
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarServices.EnsinoBasico
 Imports ICSharpCode.SharpZipLib
 Imports MembershipRolesProfiles.RGPD
 Imports EnsinoBasico.Msg
-Imports GalmelioServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico.Impressao
 
 
 #Region " Relação de Docentes "
@@ -163,7 +163,7 @@ Public Class EB160
     End Sub
 
     Private Function Imprime(data As MyData, fkTurma As Integer) As List(Of Integer)
-        Dim ds_Escola = New GalmelioServices.EnsinoBasico.Impressao.EB160().ListaProfessores(fkTurma)
+        Dim ds_Escola = New InovarServices.EnsinoBasico.Impressao.EB160().ListaProfessores(fkTurma)
 
         Dim idsProfs As New List(Of Integer)
 
@@ -180,9 +180,9 @@ Public Class EB160
             ' other reports in this file.
             data.FillHeader(report.Subreports(0))
 
-            Dim turma As New GalmelioDal.DALENSINOBASICO.Turma(fkTurma)
-            Dim director As New GalmelioDal.DALIDENT.Professor(turma.Fk_ProfessorDirectorTurma)
-            report.SetFormula("Ano", New GalmelioServices.EnsinoBasico.TurmaService().DaNomeAnoTurma(turma.Pk_Turma))
+            Dim turma As New InovarDal.DALENSINOBASICO.Turma(fkTurma)
+            Dim director As New InovarDal.DALIDENT.Professor(turma.Fk_ProfessorDirectorTurma)
+            report.SetFormula("Ano", New InovarServices.EnsinoBasico.TurmaService().DaNomeAnoTurma(turma.Pk_Turma))
             ' The school year shows as the start year, a slash and the third and fourth digits of
             ' the next year. Mid assumes a four-digit year.
             report.SetFormula("AnoLectivo", turma.AnoLectivo & "/" & Mid((turma.AnoLectivo + 1).ToString(), 3, 2))
@@ -211,7 +211,7 @@ Public Class EB160
             NameOf(Dados_Sensiveis_Professores.Telefone)
         }
 
-        Dim log = RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.GetEntidadeFromDocentes(idsProfs), toSave, _entUtilizador)
+        Dim log = RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromDocentes(idsProfs), toSave, _entUtilizador)
         RGPD_Helper.SaveRGPDLog(log)
     End Sub
 End Class
@@ -298,7 +298,7 @@ Public Class EB161
     End Sub
 
     Private Sub GenerateReport(data As MyData)
-        Dim dsDatas = New GalmelioServices.EnsinoBasico.Impressao.EB161()
+        Dim dsDatas = New InovarServices.EnsinoBasico.Impressao.EB161()
 
         Using report = New EB161_DatasReunioes()
             ' The numeric school year drives the query, while the text form is what the report
@@ -426,14 +426,14 @@ Public Class EB162
     End Sub
 
     Private Sub GenerateReport(data As MyData)
-        Dim dsPropostas = New GalmelioServices.EnsinoBasico.Impressao.EB162()
+        Dim dsPropostas = New InovarServices.EnsinoBasico.Impressao.EB162()
 
         Using report = New EB162_PropostaAvaliacao()
 
             report.Subreports(0).SetFormula("NomeEscola", data.MyApp.Escola.NomeImpressao)
 
-            Dim turma = New GalmelioDal.DALENSINOBASICO.Turma(data.MySession.Report.FK_Turma)
-            report.SetFormula("Ano", New GalmelioServices.EnsinoBasico.TurmaService().DaNomeAnoTurma(turma.Pk_Turma))
+            Dim turma = New InovarDal.DALENSINOBASICO.Turma(data.MySession.Report.FK_Turma)
+            report.SetFormula("Ano", New InovarServices.EnsinoBasico.TurmaService().DaNomeAnoTurma(turma.Pk_Turma))
             report.SetFormula("AnoLectivo", data.MySession.AnoLectivo.Texto)
             report.SetFormula("Disciplina", data.MySession.Report.Reporting_Nome_Disciplina)
 
@@ -548,7 +548,7 @@ Public Class EB163
     End Sub
 
     Protected Overridable Function GetData(data As PrePrintDTO) As DataTable
-        Dim ds = New GalmelioServices.EnsinoBasico.Impressao.EB163()
+        Dim ds = New InovarServices.EnsinoBasico.Impressao.EB163()
         Return ds.Listar(data.PK_EscolaAgrupamento, SessionHelper.GetFromSession().AnoLectivo.Inteiro)
     End Function
 
@@ -573,7 +573,7 @@ Public Class EB163a
     End Function
 
     Protected Overrides Function GetData(data As PrePrintDTO) As DataTable
-        Dim ds = New GalmelioServices.EnsinoBasico.Impressao.EB163()
+        Dim ds = New InovarServices.EnsinoBasico.Impressao.EB163()
         Return ds.ListarTodos(SessionHelper.GetFromSession().AnoLectivo.Inteiro)
     End Function
 End Class

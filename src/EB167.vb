@@ -1,18 +1,18 @@
-Imports GalmelioMais.Reporting
+Imports InovarMais.Reporting
 Imports CrystalDecisions.CrystalReports.Engine
-Imports GalmelioDestaques.FB
-Imports GalmelioDestaques.FB.FBView
+Imports InovarDestaques.FB
+Imports InovarDestaques.FB.FBView
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices
-Imports GalmelioMais.Core.Shared
+Imports InovarServices.EnsinoBasico
+Imports InovarServices
+Imports InovarMais.Core.Shared
 Imports Relatorios.Alunos
-Imports galnevex.Services
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioMais.Core.Web
-Imports GalmelioSisoDal
-Imports GalmelioMais.Reporting.EnsinoBasico
+Imports i9.Services
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarMais.Core.Web
+Imports InovarSisoDal
+Imports InovarMais.Reporting.EnsinoBasico
 
 #Region "Alunos"
 
@@ -63,7 +63,7 @@ Public Class EB167
         Print()
     End Sub
 
-    ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {NivelEnsino.OGB, NivelEnsino.OᶉGB}
         End Get
@@ -113,10 +113,10 @@ Public Class EB167
     End Class
 
     Private Sub Generate(data As MyData)
-        Dim txMapas = New GalmelioServices.EnsinoBasico.Impressao.EB167
-        Dim ts = New GalmelioServices.EnsinoBasico.TurmaService
-        Dim ms = New GalmelioServices.EnsinoBasico.MatriculaService
-        Dim tsNovoLayout = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim txMapas = New InovarServices.EnsinoBasico.Impressao.EB167
+        Dim ts = New InovarServices.EnsinoBasico.TurmaService
+        Dim ms = New InovarServices.EnsinoBasico.MatriculaService
+        Dim tsNovoLayout = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
         ' The class, and so the heading's class name and year flag, comes from the first
         ' selected enrolment only. The other enrolments are listed under that one heading.
         Dim pkTurma = ms.Get_PKTurma(data.MySession.Report.Matriculas.FirstOrDefault().Key)

@@ -1,15 +1,15 @@
-Imports GalmelioProfissionalDAL
-Imports galnevex.Services.AtividadesExtra
-Imports galnevex.Services
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.MatriculaService
-Imports GalmelioServices.EnsinoBasico.Impressao.EB170
+Imports InovarProfissionalDAL
+Imports i9.Services.AtividadesExtra
+Imports i9.Services
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.MatriculaService
+Imports InovarServices.EnsinoBasico.Impressao.EB170
 Imports Relatorios.Alunos.EB170
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioServices.Extensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarServices.Extensions
 
 ''' <summary>
 ''' Qualifications certificate for vocational students. It warns before printing students with
@@ -134,7 +134,7 @@ Public Class EB170
     End Sub
 
     Private Sub CheckModulosConcluidos()
-        Dim service As New GalmelioServices.EnsinoBasico.MatriculaService
+        Dim service As New InovarServices.EnsinoBasico.MatriculaService
         Dim result As New List(Of Helper)
         ' Reset on every run. Otherwise a warning from an earlier print would carry over to this
         ' instance.
@@ -202,14 +202,14 @@ Public Class EB170
     End Sub
 
     Private Sub Generate(data As List(Of Helper))
-        Dim service As New GalmelioServices.EnsinoBasico.Vocacional.MatriculaService
-        Dim nivel As New GalmelioServices.GLOBAL_.MISI.NivelEnsino
+        Dim service As New InovarServices.EnsinoBasico.Vocacional.MatriculaService
+        Dim nivel As New InovarServices.GLOBAL_.MISI.NivelEnsino
         Dim auxAnos As New Dictionary(Of Integer, Boolean)
 
         For Each item In data
-            Dim allAnos As List(Of GalmelioServices.EnsinoBasico.Vocacional.MatriculaService.MatriculaAluno) = service.ListarMatriculasDoAluno(item.PkAluno, item.PkCurso)
+            Dim allAnos As List(Of InovarServices.EnsinoBasico.Vocacional.MatriculaService.MatriculaAluno) = service.ListarMatriculasDoAluno(item.PkAluno, item.PkCurso)
             ' Takes the highest school year. A tie is broken by the latest enrolment date.
-            Dim anoMat As GalmelioServices.EnsinoBasico.Vocacional.MatriculaService.MatriculaAluno = allAnos.OrderByDescending(Function(x) x.fkAno).ThenByDescending(Function(x) x.UltimaDataMatricula).FirstOrDefault
+            Dim anoMat As InovarServices.EnsinoBasico.Vocacional.MatriculaService.MatriculaAluno = allAnos.OrderByDescending(Function(x) x.fkAno).ThenByDescending(Function(x) x.UltimaDataMatricula).FirstOrDefault
 
             ' Students with no enrolment in the course get no page. They are also left out of the
             ' RGPD log.
@@ -234,18 +234,18 @@ Public Class EB170
                                     helper As Impressao.EB170,
                                     semTodosModsConcluidos As Boolean, isUltimoAno As Boolean)
 
-        Dim servAluno As New GalmelioServices.EnsinoBasico.AlunoService
-        Dim servGlobalAluno As New GalmelioServices.GLOBAL_.AlunoService
-        Dim servUtil As New GalmelioServices.GLOBAL_.UtilService
-        Dim servMat As New GalmelioServices.EnsinoBasico.MatriculaService
+        Dim servAluno As New InovarServices.EnsinoBasico.AlunoService
+        Dim servGlobalAluno As New InovarServices.GLOBAL_.AlunoService
+        Dim servUtil As New InovarServices.GLOBAL_.UtilService
+        Dim servMat As New InovarServices.EnsinoBasico.MatriculaService
         Dim servCurrics As New CurriculosService
         Dim servTurma As New TurmaServiceNovoLayout
 
         Dim pkTurma As Integer = servMat.Get_PKTurma(pkMatricula)
 
-        Dim moradaNat As GalmelioServices.DALDTOs.DTOMoradaNaturalidadeAluno = servAluno.Get_DadosMoradaNaturalidade(pkAluno)
-        Dim curso As GalmelioServices.DALDTOs.DTOCursoTurma = servCurrics.DaCursoDaTurma(pkTurma)
-        Dim aluno As GalmelioDal.DALIDENT.IdentAluno = servGlobalAluno.DaDadosAlunoPeloPK(pkAluno)
+        Dim moradaNat As InovarServices.DALDTOs.DTOMoradaNaturalidadeAluno = servAluno.Get_DadosMoradaNaturalidade(pkAluno)
+        Dim curso As InovarServices.DALDTOs.DTOCursoTurma = servCurrics.DaCursoDaTurma(pkTurma)
+        Dim aluno As InovarDal.DALIDENT.IdentAluno = servGlobalAluno.DaDadosAlunoPeloPK(pkAluno)
         Dim concluiu As Boolean = False
 
         ' In the last year of the cycle, completion comes from the cycle check. Otherwise it comes
@@ -259,7 +259,7 @@ Public Class EB170
         End If
 
         Dim servNivel As Dictionary(Of NivelEnsino, Boolean) = servTurma.VerificaNivel(curso.FK_NivelEnsino)
-        Dim notaProj As GalmelioServices.EnsinoBasico.MatriculaService.DTONotaProjectoPAF = servMat.ListarNotaEProjectoPAF(pkMatricula)
+        Dim notaProj As InovarServices.EnsinoBasico.MatriculaService.DTONotaProjectoPAF = servMat.ListarNotaEProjectoPAF(pkMatricula)
         Dim nivelVoc As String = ""
         ' Order matters: when both levels are true, the 11-or-more level wins with "1".
         If servNivel(NivelEnsino.Vocacional_11_AnosOuMais) Then
@@ -324,7 +324,7 @@ Public Class EB170
         }.ToList
 
         ' Duplicate student ids are collapsed before the entities are resolved.
-        Dim ents = GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList)
+        Dim ents = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList)
 
         Dim log = RGPD_Helper.BuildLog(_ip, _vista, ents, camposSensiveis, _entUtilizador)
         RGPD_Helper.SaveRGPDLog(log)
@@ -425,6 +425,6 @@ Public Class EB171
 
         ' Called once all meetings are added, before publishing.
         report.SetToReport()
-        _pdf = PublishWithFileName(report, _send, GalmelioMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
+        _pdf = PublishWithFileName(report, _send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
     End Sub
 End Class

@@ -1,11 +1,11 @@
 Imports System.Collections.Generic
 Imports Gizmox.WebGUI.Common.Resources
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports System.Linq
-Imports GalmelioServices.EnsinoBasico.Vocacional
-Imports GalmelioServices.DALDTOs
+Imports InovarServices.EnsinoBasico.Vocacional
+Imports InovarServices.DALDTOs
 Imports Relatorios.Alunos
 
 
@@ -87,7 +87,7 @@ Public Class EB172
 
     Private Sub Imprime(data As PrePrintDTO)
         ' Any format other than Excel5 produces a PDF.
-        Dim excel As Boolean = data.Formato = GalmelioMais.Core.Shared.DownloadContentType.Excel5
+        Dim excel As Boolean = data.Formato = InovarMais.Core.Shared.DownloadContentType.Excel5
         If data.CargaModulos = True Then
             GenerateA(excel)
         Else
@@ -138,9 +138,9 @@ Public Class EB172
         Next
         report.SetToReport()
         If Excel Then
-            _PDF = Me.PublishWithFileName(report, _send, GalmelioMais.Core.Shared.DownloadContentType.Excel5, ".xls", NomeReduzidoRelatorio)
+            _PDF = Me.PublishWithFileName(report, _send, InovarMais.Core.Shared.DownloadContentType.Excel5, ".xls", NomeReduzidoRelatorio)
         Else
-            _PDF = Me.PublishWithFileName(report, _send, GalmelioMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
+            _PDF = Me.PublishWithFileName(report, _send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
         End If
     End Sub
 
@@ -200,9 +200,9 @@ Public Class EB172
         Next
         report.SetToReport()
         If Excel Then
-            _PDF = Me.PublishWithFileName(report, _send, GalmelioMais.Core.Shared.DownloadContentType.Excel5, ".xls", NomeReduzidoRelatorio)
+            _PDF = Me.PublishWithFileName(report, _send, InovarMais.Core.Shared.DownloadContentType.Excel5, ".xls", NomeReduzidoRelatorio)
         Else
-            _PDF = Me.PublishWithFileName(report, _send, GalmelioMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
+            _PDF = Me.PublishWithFileName(report, _send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
         End If
     End Sub
 

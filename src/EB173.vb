@@ -1,8 +1,8 @@
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.EnsinoBasico.Impressao.EB173
+Imports InovarMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico.Impressao.EB173
 Imports System.Collections.Generic
 
 
@@ -91,7 +91,7 @@ Public Class EB173
 #Region "Geração para um aluno"
     Private Sub Print(conf As PrePrintDTO)
         Dim mysession As SessionHelper = SessionHelper.GetFromSession
-        Dim impressao = New GalmelioServices.EnsinoBasico.Impressao.EB173()
+        Dim impressao = New InovarServices.EnsinoBasico.Impressao.EB173()
         If conf.TodosAlunos Then
             ' Reference date for the class list, kept as-is when Periodo is neither 1 nor 2.
             Dim dataInicio As New DateTime(3000, 1, 1)
@@ -122,11 +122,11 @@ Public Class EB173
             ' Pages follow the order set here.
             Utils.SetStudentsSorted(list, Function(x) x.NomeAluno, Function(x) x.Ordem, Function(x) x.Processo)
             For Each aluno In list
-                AddPage(impressao.Generate(conf.Periodo, aluno.PK_Aluno, mysession.AnoLectivo.Inteiro, IsAvaliacaoFinal), GalmelioMais.Core.Shared.DownloadContentType.PDF, False)
+                AddPage(impressao.Generate(conf.Periodo, aluno.PK_Aluno, mysession.AnoLectivo.Inteiro, IsAvaliacaoFinal), InovarMais.Core.Shared.DownloadContentType.PDF, False)
             Next
 
             ' All students' pages are published together as one PDF.
-            _PDF = PublishWithFileName(_send, GalmelioMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio, False)
+            _PDF = PublishWithFileName(_send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio, False)
         Else
             ' The single-student path reads FK_Aluno only.
             PrintOne(mysession.Report.FK_Aluno, conf.Periodo, mysession.AnoLectivo.Inteiro)
@@ -140,8 +140,8 @@ Public Class EB173
 
 
     Protected Sub PrintOne(idAluno As Integer, periodo As Integer, anoLetivo As Integer)
-        Dim impressao = New GalmelioServices.EnsinoBasico.Impressao.EB173()
-        _PDF = Me.PublishWithFileName(impressao.Generate(periodo, idAluno, anoLetivo, IsAvaliacaoFinal), _send, GalmelioMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
+        Dim impressao = New InovarServices.EnsinoBasico.Impressao.EB173()
+        _PDF = Me.PublishWithFileName(impressao.Generate(periodo, idAluno, anoLetivo, IsAvaliacaoFinal), _send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
 
     End Sub
 

@@ -1,7 +1,7 @@
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.EnsinoBasico.Impressao.EB174
-Imports GalmelioDestaques
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico.Impressao.EB174
+Imports InovarDestaques
 
 ''' <summary>
 ''' Teacher absence list for a date range chosen in the pre-print dialog, output as PDF, DOC or
@@ -79,10 +79,10 @@ Public Class EB174
     End Sub
 
     Private Sub Generate(data As DTOReport)
-        Dim impressao = New GalmelioServices.EnsinoBasico.Impressao.EB174()
+        Dim impressao = New InovarServices.EnsinoBasico.Impressao.EB174()
         ' Dates, format and file id come from the dialog; the remaining arguments come from the
         ' data.MyApp configuration.
-        AddPage(impressao.Listar(New GalmelioServices.EnsinoBasico.Impressao.EB174.Input With {.Begin = data.PrePrintConfis.DataInicio,
+        AddPage(impressao.Listar(New InovarServices.EnsinoBasico.Impressao.EB174.Input With {.Begin = data.PrePrintConfis.DataInicio,
                                                                                 .Finish = data.PrePrintConfis.DataTermo,
                                                                                 .ContentType = data.PrePrintConfis.Formato,
                                                                                 .Id = Me.NomeReduzidoRelatorio},

@@ -1,8 +1,8 @@
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.EnsinoBasico.Impressao.EB175
-Imports GalmelioDestaques
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico.Impressao.EB175
+Imports InovarDestaques
 
 ''' <summary>
 ''' Planned versus taught hours per module for every class selected in the report.
@@ -89,9 +89,9 @@ Public Class EB175
     End Sub
 
     Private Sub Generate(data As DTOReport)
-        Dim impressao = New GalmelioServices.EnsinoBasico.Impressao.EB175()
+        Dim impressao = New InovarServices.EnsinoBasico.Impressao.EB175()
         ' TurmasId takes the keys of the selected classes, so all of them go into the same output.
-        AddPage(impressao.Listar(New GalmelioServices.EnsinoBasico.Impressao.EB175.Input With {.ContentType = data.PrePrintConfis.Formato,
+        AddPage(impressao.Listar(New InovarServices.EnsinoBasico.Impressao.EB175.Input With {.ContentType = data.PrePrintConfis.Formato,
                                                                                 .Id = Me.NomeReduzidoRelatorio,
                                                                                 .TurmasId = data.MySession.Report.Turmas.Keys}))
 

@@ -2,11 +2,11 @@ Imports Gizmox.WebGUI.Forms
 Imports Telerik.Reporting
 Imports Relatorios.Alunos
 Imports System.Data.SqlClient
-Imports GalmelioDestaques.classesLigeiras
+Imports InovarDestaques.classesLigeiras
 Imports Gizmox.WebGUI.Common
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarServices
 
 Public Class EB176
     Inherits ButtonTelerik
@@ -49,9 +49,9 @@ Public Class EB176
     ''' <summary>
     ''' An empty array: this report is not tied to any teaching level.
     ''' </summary>
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {}
         End Get
     End Property
     ''' <summary>
@@ -83,7 +83,7 @@ Public Class EB176
          )
     End Sub
     Private Sub Print(conf As PrePrintDTO)
-        Dim l = (New GalmelioServices.EnsinoBasico.CalendarioReunioesService(ApplicationHelper.GetFromApplication().Config.TemProfissional)).GetListTurmasComCalendario(conf.IDMomento)
+        Dim l = (New InovarServices.EnsinoBasico.CalendarioReunioesService(ApplicationHelper.GetFromApplication().Config.TemProfissional)).GetListTurmasComCalendario(conf.IDMomento)
         Dim gggh As List(Of Helper) = Convert(l)
         ' Sorting happens here, while Dia still holds both date and start time. The Generate
         ' methods turn it into a dd/mm/yyyy string, which would sort wrongly: "02/03/2024"
@@ -257,20 +257,20 @@ Public Class EB176
         Public Property Sala As String
     End Class
 
-    Private Function Convert(l As List(Of GalmelioServices.DALDTOs.DTOCalendarioDeReunioes)) As List(Of Helper)
+    Private Function Convert(l As List(Of InovarServices.DALDTOs.DTOCalendarioDeReunioes)) As List(Of Helper)
         ' Class names, schools and years are looked up for the session's school year. The
         ' meetings themselves are chosen by conf.IDMomento, so both must refer to the same
         ' year for rows to match.
         Dim idano As Integer = SessionHelper.GetFromSession().AnoLectivo.Inteiro
 
 
-        Dim CTS As GalmelioServices.EnsinoBasico.EscalonarReunioesService
-        CTS = New GalmelioServices.EnsinoBasico.EscalonarReunioesService()
-        Dim crs = New GalmelioServices.EnsinoBasico.CalendarioReunioesService(ApplicationHelper.GetFromApplication().Config.TemProfissional)
+        Dim CTS As InovarServices.EnsinoBasico.EscalonarReunioesService
+        CTS = New InovarServices.EnsinoBasico.EscalonarReunioesService()
+        Dim crs = New InovarServices.EnsinoBasico.CalendarioReunioesService(ApplicationHelper.GetFromApplication().Config.TemProfissional)
 
         Dim hashR As Dictionary(Of Integer, String) = crs.GetDicIDProfessorNomeRegular()
         Dim hashP As Dictionary(Of Integer, String) = crs.GetDicIDProfessorNomeProfissional()
-        Dim hashSalas_ As Dictionary(Of Integer, String) = GalmelioServices.GLOBAL_.SalasService.HashSalasSimples()
+        Dim hashSalas_ As Dictionary(Of Integer, String) = InovarServices.GLOBAL_.SalasService.HashSalasSimples()
         Dim hashTurmaEscola As Dictionary(Of String, String) = CTS.GetDicIDTurmaSiglaEscola(idano)
         Dim hashTurmaNome As Dictionary(Of String, String) = CTS.GetDicIDTurmaNome(idano)
         Dim hashAno As Dictionary(Of String, Integer) = CTS.GetDicAnoTurmas(idano)
@@ -280,7 +280,7 @@ Public Class EB176
         ' A meeting is kept only if its TurmaAplicacao is found in all three class
         ' dictionaries for the session's school year. Any other meeting is dropped from the
         ' report without notice.
-        For Each e As GalmelioServices.DALDTOs.DTOCalendarioDeReunioes In l
+        For Each e As InovarServices.DALDTOs.DTOCalendarioDeReunioes In l
             If hashTurmaNome.ContainsKey(e.TurmaAplicacao) AndAlso hashAno.ContainsKey(e.TurmaAplicacao) AndAlso hashTurmaEscola.ContainsKey(e.TurmaAplicacao) Then
                 Dim idAnoTurma As Integer = hashAno(e.TurmaAplicacao)
                 Dim ano As String = ""
@@ -289,7 +289,7 @@ Public Class EB176
                 ' Lookups that find nothing print "--" for room, chair and secretary. A year
                 ' with no match prints an empty string instead.
                 Dim sala As String = If(hashSalas_.ContainsKey(e.IDSala), hashSalas_(e.IDSala), "--")
-                Dim IDGrupoProjetoOuCurso As GalmelioMais.Core.Shared.AppItem = GalmelioMais.Core.Shared.AppItem.GrupoDocenciaRegular
+                Dim IDGrupoProjetoOuCurso As InovarMais.Core.Shared.AppItem = InovarMais.Core.Shared.AppItem.GrupoDocenciaRegular
 
                 If e.Regular Then
                     presidente = If(hashR.ContainsKey(e.IDProfessorPresidente), hashR(e.IDProfessorPresidente), "--")
@@ -307,11 +307,11 @@ Public Class EB176
                     End If
                     ' This choice of group also decides which aggregated classes
                     ' GetAgregadasAMim returns below.
-                    IDGrupoProjetoOuCurso = GalmelioMais.Core.Shared.AppItem.GrupoOutros
+                    IDGrupoProjetoOuCurso = InovarMais.Core.Shared.AppItem.GrupoOutros
                 End If
 
                 Dim turma As String = hashTurmaNome(e.TurmaAplicacao)
-                Dim agregadas = GalmelioServices.EnsinoBasico.RestricoesTurmasAgrupadasService.GetAgregadasAMim(e.IDTurma, IDGrupoProjetoOuCurso, idano)
+                Dim agregadas = InovarServices.EnsinoBasico.RestricoesTurmasAgrupadasService.GetAgregadasAMim(e.IDTurma, IDGrupoProjetoOuCurso, idano)
                 ' The class's own name comes first, and each aggregated class goes on a new
                 ' line with " ano" removed. The report cell therefore lists every class that
                 ' shares the meeting.
@@ -325,7 +325,7 @@ Public Class EB176
                 Dim tmp = New Helper With {
                     .Ano = ano,
                     .Dia = CDate(e.Data).AddTime(e.HoraInicio),
-                    .Escola = GalmelioMais.Core.Extensions.Collections.Dictionaries.[Try](hashTurmaEscola, e.TurmaAplicacao, ""),
+                    .Escola = InovarMais.Core.Extensions.Collections.Dictionaries.[Try](hashTurmaEscola, e.TurmaAplicacao, ""),
                     .Hora = e.HoraInicio,
                     .Presidente = presidente,
                     .Sala = sala,

@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Reporting
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Reporting
+Imports InovarServices.EnsinoBasico
 Imports Relatorios.Alunos
 
 ''' <summary>
@@ -255,7 +255,7 @@ Public Class EB177
         Public Property Sala As String
     End Class
 
-    Private Function Convert(l As List(Of GalmelioServices.DALDTOs.DTOCalendarioDeReunioes)) As List(Of Helper)
+    Private Function Convert(l As List(Of InovarServices.DALDTOs.DTOCalendarioDeReunioes)) As List(Of Helper)
         ' The class name, school and level lookups are all built for the session's current
         ' school year.
         Dim anoActual As Integer = SessionHelper.GetFromSession.AnoLectivo.Inteiro
@@ -267,7 +267,7 @@ Public Class EB177
 
         Dim _dicPP As Dictionary(Of Integer, String) = _service2.GetDicIDProfessorNomeProfissional()
 
-        Dim _dicS As Dictionary(Of Integer, String) = GalmelioServices.GLOBAL_.SalasService.HashSalasSimples()
+        Dim _dicS As Dictionary(Of Integer, String) = InovarServices.GLOBAL_.SalasService.HashSalasSimples()
         Dim _dicE As Dictionary(Of String, String) = _service.GetDicIDTurmaSiglaEscola(anoActual)
         Dim _dicT As Dictionary(Of String, String) = _service.GetDicIDTurmaNome(anoActual)
         Dim _dicNi As Dictionary(Of String, Integer) = _service.GetDicAnoTurmas(anoActual)

@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Reporting
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Reporting
+Imports InovarServices.EnsinoBasico
 
 ''' <summary>
 ''' Report button for the subjects-only schedule of the classes selected in the session, as PDF,
@@ -91,11 +91,11 @@ Public Class EB178
     End Sub
 
     Private Sub Generate(data As DTOReport)
-        Dim service = New GalmelioServices.EnsinoBasico.Impressao.EB178()
+        Dim service = New InovarServices.EnsinoBasico.Impressao.EB178()
 
         ' Uses the keys of the same class selection checked in Print() and the count setting
         ' from the application config.
-        AddPage(service.Listar(New GalmelioServices.EnsinoBasico.Impressao.EB178.Input With {
+        AddPage(service.Listar(New InovarServices.EnsinoBasico.Impressao.EB178.Input With {
                                .ContentType = data.PrePrintConfis.Formato,
                                .Id = NomeReduzidoRelatorio,
                                .TurmasId = data.MySession.Report.Turmas.Keys,

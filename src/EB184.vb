@@ -1,12 +1,12 @@
-Imports LandaRia.EmbeddedResources.Templates
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALMISI
-Imports GalmelioMais.Core.[Shared]
+Imports InovarAlunos.EmbeddedResources.Templates
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.MatriculasNovoLayoutService
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALMISI
+Imports InovarMais.Core.[Shared]
 Imports Relatorios.Alunos
 
 ''' <summary>

@@ -3,8 +3,8 @@ Imports InovarServices.GLOBAL_
 Imports InovarServices.DALDTOs
 Imports TelerikReports = Telerik.Reporting
 Imports Relatorios.Alunos
-Imports MilaLia.Core.Extensions
-Imports MilaLia.Core.Extensions.Data
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
 Imports InovarServices
 
 

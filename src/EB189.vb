@@ -1,17 +1,17 @@
-Imports LandaRia.Relatorios
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALINOVAR
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Vocacional
+Imports InovarAlunos.Relatorios
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALINOVAR
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Vocacional
 Imports MembershipRolesProfiles.RGPD
 Imports Relatorios.Alunos.EB189
 
@@ -55,7 +55,7 @@ Public Class EB189
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' An empty array, meaning no teaching levels are listed for this report.
             Return New NivelEnsino() {}
@@ -104,7 +104,7 @@ Public Class EB189
         Dim l As New List(Of Formula)
 
         Dim objAluno As New IdentAluno(alunoID)
-        Dim ServiceMoradaNaturalidade As New GalmelioServices.EnsinoBasico.AlunoService()
+        Dim ServiceMoradaNaturalidade As New InovarServices.EnsinoBasico.AlunoService()
         Dim alunoDadosMNat As DTOMoradaNaturalidadeAluno = ServiceMoradaNaturalidade.Get_DadosMoradaNaturalidade(alunoID)
         Dim habilitacoes = New HabilitacaoService().GetHabilitacao(alunoID)
         ' The course comes from the session selection. If several qualifications share it, the
@@ -223,7 +223,7 @@ Public Class EB189
         ' These are the personal fields recorded as viewed: date of birth and identity
         ' document.
         Dim camposAuditar As List(Of String) = {"Data de nascimento", "Doc. Ident"}.ToList
-        Dim rgpdLog = RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.BuildEntidadeFromAluno(aluno), camposAuditar, _entUtilizador)
+        Dim rgpdLog = RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.BuildEntidadeFromAluno(aluno), camposAuditar, _entUtilizador)
         RGPD_Helper.SaveRGPDLog(rgpdLog)
     End Sub
 
@@ -259,7 +259,7 @@ Public Class EB190
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return New NivelEnsino() {}
         End Get
@@ -295,7 +295,7 @@ Public Class EB190
     End Sub
 
     Private Function GetData(data As PrePrintDTO) As MyData
-        Dim srv As New GalmelioServices.EnsinoBasico.TurmaService()
+        Dim srv As New InovarServices.EnsinoBasico.TurmaService()
         Dim turmasAlunos As New Dictionary(Of String, List(Of Integer))
         Dim session As SessionHelper = SessionHelper.GetFromSession
         Dim todasTurmas As Dictionary(Of Integer, String) = New Dictionary(Of Integer, String)
@@ -320,7 +320,7 @@ Public Class EB190
             Dim alunosIDs As New List(Of Integer)
 
             If data.TodosAlunos Then
-                Dim srvMatricula As New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService()
+                Dim srvMatricula As New InovarServices.EnsinoBasico.MatriculasNovoLayoutService()
                 Dim ma = srvMatricula.Get_PKsMatriculaEAlunoDaTurma(t.Key)
                 For Each m In ma
                     alunosIDs.Add(m.Value)
@@ -340,14 +340,14 @@ Public Class EB190
     End Function
 
     Private Sub GenerateReport(data As MyData)
-        Dim srvMatricula As New GalmelioServices.EnsinoBasico.MatriculaService()
+        Dim srvMatricula As New InovarServices.EnsinoBasico.MatriculaService()
         Dim relatorio As New Relatorios.Alunos.EB190.Relatorio
         Dim l As New List(Of Relatorios.Alunos.EB190.Relatorio.Formula)
 
         For Each turma In data.TurmasAlunos
             For Each alunoID In turma.Value
                 Dim objAluno As New IdentAluno(alunoID)
-                Dim srv As New GalmelioServices.EnsinoBasico.MatriculaService()
+                Dim srv As New InovarServices.EnsinoBasico.MatriculaService()
                 ' The enrolment is taken for the session's school year, captured in GetData.
                 Dim matID As Integer = srv.GetPKMatricula(alunoID, data.AnoLetivo)
                 Dim encInfo As DTOEncEducacao = srv.DaDadosEncarregadoEducacaoPelaMatricula(matID)

@@ -1,10 +1,10 @@
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALIMAGENS
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarDal
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALIMAGENS
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 
 Public Class EB191
 	Inherits ButtonTelerik
@@ -109,7 +109,7 @@ Public Class EB191
 			'nesta impressão estou a filtrar só as turmas do EB
 
 
-			For Each x In New GalmelioServices.EnsinoBasico.TurmaService().DaListaTurmas(1, helper.AnoLectivo.Inteiro)
+			For Each x In New InovarServices.EnsinoBasico.TurmaService().DaListaTurmas(1, helper.AnoLectivo.Inteiro)
 				turmas_nome(x.PK_Turma) = x.NomeTurma
 			Next
 			data.TodosAlunos = True
@@ -125,7 +125,7 @@ Public Class EB191
 			Dim PK_Alunos As New List(Of Integer)
 
 			If data.TodosAlunos Then
-				Dim matriculasService As New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService
+				Dim matriculasService As New InovarServices.EnsinoBasico.MatriculasNovoLayoutService
 				For Each elem In matriculasService.Get_PKsMatriculaEAlunoDaTurma(turma.Key)
 					PK_Alunos.Add(elem.Value)
 				Next
@@ -156,7 +156,7 @@ Public Class EB191
 	End Function
 
 	Private Sub GenerateReport(data As MyData)
-		Dim ms As New GalmelioServices.EnsinoBasico.MatriculaService
+		Dim ms As New InovarServices.EnsinoBasico.MatriculaService
 
 		Dim util As New GLOBAL_.UtilService
 		Dim rpt As New Relatorios.Alunos.EB191.Relatorio

@@ -1,9 +1,9 @@
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALIMAGENS
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALIMAGENS
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 
 Public Class EB192
 	Inherits ButtonTelerik
@@ -93,7 +93,7 @@ Public Class EB192
 	End Class
 
 	Private Function GetData(data As PrePrintDTO) As MyData
-		Dim ts As New GalmelioServices.EnsinoBasico.TurmaService
+		Dim ts As New InovarServices.EnsinoBasico.TurmaService
 		Dim _return As New Dictionary(Of String, List(Of Integer))
 
 
@@ -123,7 +123,7 @@ Public Class EB192
 			Dim PK_Alunos As New List(Of Integer)
 
 			If data.TodosAlunos Then
-				For Each elem In New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService().Get_PKsMatriculaEAlunoDaTurma(itm.Key)
+				For Each elem In New InovarServices.EnsinoBasico.MatriculasNovoLayoutService().Get_PKsMatriculaEAlunoDaTurma(itm.Key)
 					PK_Alunos.Add(elem.Value)
 				Next
 			ElseIf helper.Report.FK_Aluno > 0 Then
@@ -144,7 +144,7 @@ Public Class EB192
 
 		Dim all_alunos = data.TurmasAlunos.SelectMany(Function(x) x.Value)
 		' Identities for every selected student are fetched in one call before the loop.
-		Dim dic_identAlunos As Dictionary(Of Integer, IdentAluno) = GalmelioServices.EnsinoBasico.UtilService.DaIdentAlunos(all_alunos)
+		Dim dic_identAlunos As Dictionary(Of Integer, IdentAluno) = InovarServices.EnsinoBasico.UtilService.DaIdentAlunos(all_alunos)
 
 
 		For Each turma In data.TurmasAlunos

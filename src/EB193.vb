@@ -1,6 +1,6 @@
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 
 Public Class EB193
 	Inherits ButtonReport
@@ -68,7 +68,7 @@ Public Class EB193
 		' User entity, caller IP and view name are kept in fields because StartPrint, run through
 		' ASyncTask, passes them to ToExcel.
 		_entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-		_ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+		_ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
 		_vista = NomeReduzidoRelatorio & " Recolha de dados iniciais"
 
 		' This is rebuilt on every Print for the session school year and the application school,

@@ -1,6 +1,6 @@
 Imports i9.Services.Reports
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Shared
 
 Public Class EB199
     Inherits ButtonTelerik
@@ -46,7 +46,7 @@ Public Class EB199
     End Sub
 
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -82,7 +82,7 @@ Public Class EB199
     End Sub
 
     Private Sub PrePrint(folhaSeparada As Boolean, comrodape As Boolean, tipo As DownloadContentType, extensao As String, lDisciplinas As List(Of Integer), comAnexo As Boolean, comDataImpressao As Boolean, logosUsamConfigGeral As Boolean, nomeReduzido As Boolean)
-        Dim p As GalmelioServices.EnsinoBasico.Impressao.EB199.Input
+        Dim p As InovarServices.EnsinoBasico.Impressao.EB199.Input
         Me.Cursor = Cursors.WaitCursor
         Dim user As SessionHelper = SessionHelper.GetFromSession
         p = Reports.EB199.GetDtoInput(ReportingHelper.PK_ReuniaoEncarregadoEducacao, user.AnoLectivo.Inteiro, user.Report.FK_Turma, folhaSeparada, comrodape, comAnexo, comDataImpressao, tipo, nomeReduzido)
@@ -95,8 +95,8 @@ Public Class EB199
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub StartPrintAsync(opcoes As GalmelioServices.EnsinoBasico.Impressao.EB199.Input)
-        Dim iReport = New GalmelioServices.EnsinoBasico.Impressao.EB199
+    Private Sub StartPrintAsync(opcoes As InovarServices.EnsinoBasico.Impressao.EB199.Input)
+        Dim iReport = New InovarServices.EnsinoBasico.Impressao.EB199
         AddPage(iReport.Imprime(opcoes), opcoes.Formato)
     End Sub
 

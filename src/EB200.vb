@@ -38,7 +38,7 @@ Public Class EB200
     End Sub
 
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -69,20 +69,20 @@ Public Class EB200
     Private Sub StartPrinting(data As PrePrintDTO)
         ' The caller IP is taken from this control before the task runs and travels in the DTO
         ' with the chosen options.
-        Dim param As New DTOReport With {.PrePrintConfis = data, .IP = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)}
+        Dim param As New DTOReport With {.PrePrintConfis = data, .IP = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)}
         Dim tarefa = New ASyncTask()
         tarefa.Run(AddressOf StartPrint, param, AddressOf FinishPrint, param)
     End Sub
 
     Private Sub StartPrint(param As DTOReport)
-        Dim dto As New GalmelioServices.EnsinoBasico.Impressao.EB200.Input With {
+        Dim dto As New InovarServices.EnsinoBasico.Impressao.EB200.Input With {
                 .AnoLetivo = param.MySession.AnoLectivo.Inteiro,
                 .AnoLetivoTexto = param.MySession.AnoLectivo.Texto,
                 .Data = param.PrePrintConfis.Data,
                 .Id = Me.NomeReduzidoRelatorio,
                 .ContentType = param.PrePrintConfis.Formato
         }
-        Dim iReport As New GalmelioServices.EnsinoBasico.Impressao.EB200
+        Dim iReport As New InovarServices.EnsinoBasico.Impressao.EB200
         Dim degredo As String = Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio
         ' The service receives the caller IP, the short and long report names joined by a space,
         ' and the user's entity. Its output becomes a page in the chosen format.

@@ -38,7 +38,7 @@ Public Class EB201
     End Sub
 
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -68,20 +68,20 @@ Public Class EB201
     Private Sub StartPrinting(data As PrePrintDTO)
         ' The caller IP is read from this control before the task runs and passed to the worker
         ' inside the DTO.
-        Dim param As New DTOReport With {.PrePrintConfis = data, .IP = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)}
+        Dim param As New DTOReport With {.PrePrintConfis = data, .IP = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)}
         Dim tarefa = New ASyncTask
         tarefa.Run(AddressOf StartPrint, param, AddressOf FinishPrint, param)
     End Sub
 
     Private Sub StartPrint(param As DTOReport)
-        Dim dto As New GalmelioServices.EnsinoBasico.Impressao.EB201.Input With {
+        Dim dto As New InovarServices.EnsinoBasico.Impressao.EB201.Input With {
                 .AnoLetivo = param.MySession.AnoLectivo.Inteiro,
                 .AnoLetivoTexto = param.MySession.AnoLectivo.Texto,
                 .IdVacina = param.PrePrintConfis.IdVacina,
                 .Id = Me.NomeReduzidoRelatorio,
                 .ContentType = param.PrePrintConfis.Formato
         }
-        Dim iReport As New GalmelioServices.EnsinoBasico.Impressao.EB201
+        Dim iReport As New InovarServices.EnsinoBasico.Impressao.EB201
         Dim degredo As String = Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio
         ' The service receives the caller IP, the short and long report names joined by a space,
         ' and the user's entity. Its output becomes a page in the chosen format.

@@ -1197,7 +1197,7 @@ Public Class EB205
         Dim request As New RestRequest("api/report/plano", Method.POST)
 
         request.AddHeader("apikey", "YOUR_API_KEY")
-        request.AddHeader("RequestAppKey", galnevex.endpoint.api.LigacoesAutoService.GetMyKeyToSend(AppItem.EnsinoBasico, AppItem.WSPAA))
+        request.AddHeader("RequestAppKey", i9.endpoint.api.LigacoesAutoService.GetMyKeyToSend(AppItem.EnsinoBasico, AppItem.WSPAA))
 
         ' Only idTurma, app and anoLetivo are set by the caller. The other options are sent with
         ' their defaults: Total, AlturaRealizacao, PDF and 0.

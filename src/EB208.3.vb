@@ -1,22 +1,22 @@
 Imports System.Collections.Generic
 Imports System.Drawing
 Imports System.Linq
-Imports GalmelioServices.DTO
+Imports InovarServices.DTO
 
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
-Imports GalmelioDal
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Data
-Imports GalmelioMais.Core.Data.Entities
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_.Traducao.ObjetoDominio.Enums
-Imports GalmelioServices.GLOBAL_.Profissional
-Imports GalmelioServices.Semestres.Criterios
-Imports GalmelioServices.Semestres
-Imports GalmelioMais.Core.Properties
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarDal
+Imports InovarDal.IdentOrmModel
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Data
+Imports InovarMais.Core.Data.Entities
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_.Traducao.ObjetoDominio.Enums
+Imports InovarServices.GLOBAL_.Profissional
+Imports InovarServices.Semestres.Criterios
+Imports InovarServices.Semestres
+Imports InovarMais.Core.Properties
 
 Partial Public Class EB208
     Inherits ButtonTelerik
@@ -56,13 +56,13 @@ Partial Public Class EB208
                                        GetById(idOrganizacao)
                 ' Any type other than Quadrimestre or Trimestre, such as Semestre, leaves
                 ' organizacao as Nenhum.
-                If (organizacaoModel.Tipo = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Quadrimestre) Then
+                If (organizacaoModel.Tipo = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Quadrimestre) Then
 
                     organizacao = Relatorios.Alunos.Enums.Organizacao.Quadrimestre
 
                 End If
 
-                If (organizacaoModel.Tipo = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Trimestre) Then
+                If (organizacaoModel.Tipo = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Trimestre) Then
 
                     organizacao = Relatorios.Alunos.Enums.Organizacao.Trimestre
                 End If
@@ -71,7 +71,7 @@ Partial Public Class EB208
         Else
             'rever, estamos a cair no modelo que existia antigamente.
             Dim idOrg = DataAcessFactorys.OrganizacaoFactory.
-                 GetIdByAnoLetivoETipo(dados.AnoLetivo, GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Semestre)
+                 GetIdByAnoLetivoETipo(dados.AnoLetivo, InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Semestre)
             ' An id of 0 or less means none exists for the year, so idOrganizacao stays 0.
             If (idOrg > 0) Then
 
@@ -153,7 +153,7 @@ Partial Public Class EB208
         Else
 
 
-            Dim baseDados = GalmelioServices.Semestres.Criterios.Service.GetByTurma(dados.IdTurma,
+            Dim baseDados = InovarServices.Semestres.Criterios.Service.GetByTurma(dados.IdTurma,
                                                                                   dados.AnoLetivo,
                                                                                   idOrganizacao,
                                                                                   dados.Aplicacao)

@@ -3,27 +3,27 @@ Imports System.Web
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
 
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared.AppItemIdentifier
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioMais.Reporting.TelerikReportExtensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared.AppItemIdentifier
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.IdentOrmModel
+Imports InovarMais.Reporting.TelerikReportExtensions
 Imports Configuration.Connection
-Imports CurrentContext = GalmelioDal.IdentOrmModel.CurrentContext
+Imports CurrentContext = InovarDal.IdentOrmModel.CurrentContext
 Imports Telerik.Reporting
-Imports GalmelioServices.ProfissionalServiceFactory
-Imports LandaRia.Commons.EmbeddedReports
-Imports LandaRia.Commons.CodigosSIGES
-Imports GalmelioDal.Relatorios
+Imports InovarServices.ProfissionalServiceFactory
+Imports InovarAlunos.Commons.EmbeddedReports
+Imports InovarAlunos.Commons.CodigosSIGES
+Imports InovarDal.Relatorios
 Imports EnumerablesEnsinoProfissional.CodigosBNE
-Imports GalmelioDal.DataAcess.DAO.Profissionalizante
-Imports GalmelioDal.DataAcessFactorys.CursosTecnicosFactorys
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.Profissional
-Imports GalmelioDal.DataAcess.DataStruct
+Imports InovarDal.DataAcess.DAO.Profissionalizante
+Imports InovarDal.DataAcessFactorys.CursosTecnicosFactorys
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.Profissional
+Imports InovarDal.DataAcess.DataStruct
 Imports Galmelio.WebSistema
-Imports GalmelioDal.NH.DAO
-Imports GalmelioDal.NH
+Imports InovarDal.NH.DAO
+Imports InovarDal.NH
 
 Partial Public Class EB208
 
@@ -46,9 +46,9 @@ Partial Public Class EB208
         Dim periodos As New List(Of Integer)
 
 
-        Dim usaSemestres = GalmelioServices.Semestres.MomentosAvaliacaoHelper.VerificaTurmaUsaSemestres(idTurma)
+        Dim usaSemestres = InovarServices.Semestres.MomentosAvaliacaoHelper.VerificaTurmaUsaSemestres(idTurma)
         If usaSemestres Then
-            Dim config = DirectCast(New GalmelioServices.DadosExtraTurmaService(), GalmelioServices.IDadosExtraTurmaService).Get(Of GalmelioDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres)(idTurma)
+            Dim config = DirectCast(New InovarServices.DadosExtraTurmaService(), InovarServices.IDadosExtraTurmaService).Get(Of InovarDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres)(idTurma)
             If config IsNot Nothing Then
                 org = config.IdOrganizacao
                 Dim organ = OrganizacaoFactory.GetById(org)
@@ -80,15 +80,15 @@ Partial Public Class EB208
             valNovo.Modulo = ""
             valNovo.Organizacao = tipoOrg
             Dim critrs As New List(Of Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados.Criterio)
-            Dim crit = GalmelioServices.Semestres.Criterios.Service.GetCriteriosDaTurmaDisciplina(idTurma, item.Pk_Disciplina, item.FK_TipoDisciplina, item.Fk_GrupoOpcaoDisciplinar, anoLetivo, org, 0, GalmelioMais.Core.Shared.AppItem.DevolucoesTrabalhos)
+            Dim crit = InovarServices.Semestres.Criterios.Service.GetCriteriosDaTurmaDisciplina(idTurma, item.Pk_Disciplina, item.FK_TipoDisciplina, item.Fk_GrupoOpcaoDisciplinar, anoLetivo, org, 0, InovarMais.Core.Shared.AppItem.DevolucoesTrabalhos)
             ' Subjects with no criteria produce no entry at all, so the report lists only subjects
             ' that have criteria.
             If crit.Any Then
                 If usaSemestres Then
-                    For Each paEnsSemestre As GalmelioDal.IdentOrmModel.CriteriosSemestre.AnosCriteriosAvaliacaoSemestres In crit
+                    For Each paEnsSemestre As InovarDal.IdentOrmModel.CriteriosSemestre.AnosCriteriosAvaliacaoSemestres In crit
                         If paEnsSemestre.Dominios.Any Then
-                            For Each dom As GalmelioDal.IdentOrmModel.CriteriosSemestre.DominiosCriteriosAvaliacaoSemestres In paEnsSemestre.Dominios
-                                For Each instru As GalmelioDal.IdentOrmModel.CriteriosSemestre.InstrumentosCriteriosSemestre In dom.Instrumentos
+                            For Each dom As InovarDal.IdentOrmModel.CriteriosSemestre.DominiosCriteriosAvaliacaoSemestres In paEnsSemestre.Dominios
+                                For Each instru As InovarDal.IdentOrmModel.CriteriosSemestre.InstrumentosCriteriosSemestre In dom.Instrumentos
                                     Dim valNovoCrt As Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados.Criterio
                                     valNovoCrt = New Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados.Criterio
                                     ' A domain with weight 40 shows as "Name (40.00%)". The
@@ -116,10 +116,10 @@ Partial Public Class EB208
                     Next
 
                 Else
-                    For Each paEnsSemestre As GalmelioDal.IdentOrmModel.CriteriosSemestre.AnosCriteriosAvaliacaoSemestres In crit
+                    For Each paEnsSemestre As InovarDal.IdentOrmModel.CriteriosSemestre.AnosCriteriosAvaliacaoSemestres In crit
                         If paEnsSemestre.Dominios.Any Then
-                            For Each dom As GalmelioDal.IdentOrmModel.CriteriosSemestre.DominiosCriteriosAvaliacaoSemestres In paEnsSemestre.Dominios
-                                For Each instru As GalmelioDal.IdentOrmModel.CriteriosSemestre.InstrumentosCriteriosSemestre In dom.Instrumentos
+                            For Each dom As InovarDal.IdentOrmModel.CriteriosSemestre.DominiosCriteriosAvaliacaoSemestres In paEnsSemestre.Dominios
+                                For Each instru As InovarDal.IdentOrmModel.CriteriosSemestre.InstrumentosCriteriosSemestre In dom.Instrumentos
 
                                     Dim valNovoCrt As Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados.Criterio
                                     valNovoCrt = New Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados.Criterio

@@ -1,7 +1,7 @@
-Imports GalmelioDal
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.Semestres
+Imports InovarDal
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.Semestres
 Imports Alunos = Relatorios.Alunos
 
 Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
@@ -35,10 +35,10 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
 
                 Dim organz = DataAcessFactorys.OrganizacaoFactory.GetById(idOrganizacao)
 
-                If organz.Tipo = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Periodos Then
+                If organz.Tipo = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Periodos Then
                     organizacao = Alunos.Enums.Organizacao.Periodos
                 End If
-                If organz.Tipo = GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Semestres Then
+                If organz.Tipo = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Semestres Then
                     organizacao = Alunos.Enums.Organizacao.Semestres
                 End If
 
@@ -51,10 +51,10 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
 
         Dim anoVal = (New TurmaService).DaIDAnoPeloIDTurma(idTurma)
         Dim idCursoVal = (New CurriculosService).DaPKCursoPelaTurma(idTurma)
-        Dim criterios = DataAcessFactorys.CriteriosV2Factory.GetCriterios(idCursoVal, anoLetivo, idOrganizacao, GalmelioMais.Core.Shared.AppItem.Profissional, anoVal)
+        Dim criterios = DataAcessFactorys.CriteriosV2Factory.GetCriterios(idCursoVal, anoLetivo, idOrganizacao, InovarMais.Core.Shared.AppItem.Profissional, anoVal)
 
         'dominios da turma
-        Dim lDominios = GalmelioServices.CriteriosDeAvaliacao.DominiosHelper.GetDominios(idCursoVal, anoLetivo, GalmelioMais.Core.Shared.AppItem.Profissional)
+        Dim lDominios = InovarServices.CriteriosDeAvaliacao.DominiosHelper.GetDominios(idCursoVal, anoLetivo, InovarMais.Core.Shared.AppItem.Profissional)
         Dim subs = DataAcessFactorys.CriteriosV2Factory.GetSubdominios(criterios.Select(Function(x) x.IDSubDominio).ToList())
 
 
@@ -67,7 +67,7 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
         ' A CEF class shows the level abbreviation instead.
         _anoTurma = If(isCef, curso.AbreviaturaNivelEnsino, nomeCurso & " ano")
         _nomeCurso = curso.Nome
-        Dim estruturasCurriculo = If(isCef, CriteriosV2.Service.GetDisciplinasAnosCurriculoHelper(idCursoVal, anoLetivo, False, GalmelioMais.Core.Shared.AppItem.Profissional), Nothing)
+        Dim estruturasCurriculo = If(isCef, CriteriosV2.Service.GetDisciplinasAnosCurriculoHelper(idCursoVal, anoLetivo, False, InovarMais.Core.Shared.AppItem.Profissional), Nothing)
         For Each dsc In lDisciplinas
             Dim criteriosDisciplina = criterios.FindAll(Function(x) x.IDDisciplina = dsc.IDTabelaDisciplina)
 
@@ -156,10 +156,10 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
     End Function
 
     Public Shared Function GetDataSourceProfissional(idTurma As Integer, anoLetivo As Integer) As List(Of Alunos.EB208_CriteriosAvaliacao.Dados)
-        Dim turmaService As New GalmelioProfissionalDAL.DAL.TurmaService
-        Dim cursoService As New GalmelioProfissionalDAL.DAL.CursoService
-        Dim moduloService As New GalmelioProfissionalDAL.DAL.ModuloService
-        Dim criteriosService As New GalmelioProfissionalDAL.CriteriosServices
+        Dim turmaService As New InovarProfissionalDAL.DAL.TurmaService
+        Dim cursoService As New InovarProfissionalDAL.DAL.CursoService
+        Dim moduloService As New InovarProfissionalDAL.DAL.ModuloService
+        Dim criteriosService As New InovarProfissionalDAL.CriteriosServices
 
         ' At least two class ids are needed here, because idsTurmas(1) is read directly.
         Dim idsTurmas = turmaService.DaLista3TurmasCurso(idTurma, 1)
@@ -192,7 +192,7 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
 
         For Each disc In disciplinas
 
-            Dim matriz = New GalmelioProfissionalDAL.DAL.MatrizCurricular(disc.IDMatrizCurricular)
+            Dim matriz = New InovarProfissionalDAL.DAL.MatrizCurricular(disc.IDMatrizCurricular)
             Dim disciplinasModulosOficiais = moduloService.DaListaModulosDisciplinaDisponivel(idT1, idT2, idT3, disc.Fk_Disciplina, disc.IDMatrizCurricular, True)
             ' Modules are filtered the same way as the disciplines, keeping only those with
             ' hours in the year of the requested class.
@@ -207,7 +207,7 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
             End If
 
             ' One model "Disciplina" per "Disciplina" :
-            Dim disciplina = New GalmelioProfissionalDAL.CriteriosServices.rDisciplina() With { _
+            Dim disciplina = New InovarProfissionalDAL.CriteriosServices.rDisciplina() With { _
                  .designacao = disc.NomeExtenso,
                  .idDisciplina = disc.Fk_Disciplina,
                  .idGrupo = matriz.Fk_GrupoOpcaoDisciplinar
@@ -227,13 +227,13 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
 
             For Each dsc_modulo In disciplinasModulosOficiais
 
-                Dim anosCriteriosSemestre As List(Of GalmelioDal.IdentOrmModel.CriteriosSemestre.AnosCriteriosAvaliacaoSemestres) = (GalmelioServices.Semestres.Criterios.Service.GetCriteriosDaTurmaDisciplina(idTurma, disc.Fk_Disciplina, 0, matriz.Fk_GrupoOpcaoDisciplinar, anoLetivo, -999999, dsc_modulo.FK_ModuloCurricular, GalmelioMais.Core.Shared.AppItem.Ensinobasico))
+                Dim anosCriteriosSemestre As List(Of InovarDal.IdentOrmModel.CriteriosSemestre.AnosCriteriosAvaliacaoSemestres) = (InovarServices.Semestres.Criterios.Service.GetCriteriosDaTurmaDisciplina(idTurma, disc.Fk_Disciplina, 0, matriz.Fk_GrupoOpcaoDisciplinar, anoLetivo, -999999, dsc_modulo.FK_ModuloCurricular, InovarMais.Core.Shared.AppItem.Ensinobasico))
 
 
                 'dominios da disciplina
-                For Each anoCriterio As GalmelioDal.IdentOrmModel.CriteriosSemestre.AnosCriteriosAvaliacaoSemestres In anosCriteriosSemestre
+                For Each anoCriterio As InovarDal.IdentOrmModel.CriteriosSemestre.AnosCriteriosAvaliacaoSemestres In anosCriteriosSemestre
                     If anoCriterio.Dominios.Any Then
-                        For Each dom As GalmelioDal.IdentOrmModel.CriteriosSemestre.DominiosCriteriosAvaliacaoSemestres In anoCriterio.Dominios
+                        For Each dom As InovarDal.IdentOrmModel.CriteriosSemestre.DominiosCriteriosAvaliacaoSemestres In anoCriterio.Dominios
                             'sub dominios do dominio
                             For Each SubDom In dom.Instrumentos
                                 Dim crit As New Alunos.EB208_CriteriosAvaliacao.Dados.Criterio

@@ -1,10 +1,10 @@
-Imports MyMsg = galnevex.ToastrWarningCodes
+Imports MyMsg = i9.ToastrWarningCodes
 
 Imports DL54
 Imports EnsinoBasico.Vars
 Imports EnsinoBasico.Comportamento
-Imports galnevex.Reports.EnsinoBasico.DL54.Reports
-Imports GalmelioMais.Core.Shared
+Imports i9.Reports.EnsinoBasico.DL54.Reports
+Imports InovarMais.Core.Shared
 
 ''' <summary>
 ''' Report button that builds one page per student rating how well the support measures in each
@@ -50,9 +50,9 @@ Public Class EB209L
             Return d
         End Get
     End Property
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {}
         End Get
     End Property
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -126,7 +126,7 @@ Public Class EB209L
             ' included and never duplicated. This also changes the session's Matriculas, so it
             ' persists for later prints.
             sessao.Report.Matriculas(sessao.Report.FK_Matricula) = sessao.Report.FK_Aluno
-            GalmelioServices.EnsinoBasico.UtilService.HashProcessosENomesAlunos(sessao.Report.Matriculas.Values.ToList())
+            InovarServices.EnsinoBasico.UtilService.HashProcessosENomesAlunos(sessao.Report.Matriculas.Values.ToList())
 
             data.Alunos = New List(Of MyData.Aluno)
             ' Pages follow the dictionary's enumeration order. Enrolments that are not in this
@@ -203,9 +203,9 @@ Public Class EB209L
     Private Function PreencheDadosComuns(ByVal idTurma As Integer, ByVal app As AppItem, ByVal anoLetivo As Integer, ByVal anoLetivoTexto As String, ByVal mostraLogotipoRodape As Boolean, ByVal idMomento As Integer, ByVal nomeMomento As String, ByVal comObservacoes As Boolean, numeroProcesso As Boolean) As MyData
         Dim nomeTurma = ""
         If app = AppItem.profissional Then
-            nomeTurma = New GalmelioProfissionalDAL.DAL.TurmaService().DaNomeDaTurma(idTurma, False)
+            nomeTurma = New InovarProfissionalDAL.DAL.TurmaService().DaNomeDaTurma(idTurma, False)
         Else
-            nomeTurma = New GalmelioServices.EnsinoBasico.TurmaService().DaNomeTurmaComAno(idTurma)
+            nomeTurma = New InovarServices.EnsinoBasico.TurmaService().DaNomeTurmaComAno(idTurma)
         End If
 
         Dim data = New MyData With {
@@ -266,11 +266,11 @@ Public Class EB209L
         ' The funding logo is always off for communications.
         Dim data = Me.PreencheDadosComuns(idTurma, aplicacao, anoLetivo, anoLetivoTexto, False, idMomento, momento, comObservacoes, numeroProcesso)
 
-        Dim processoEOrdem = GalmelioServices.EnsinoBasico.UtilService.HashProcessosENomesAlunos({idAluno})
+        Dim processoEOrdem = InovarServices.EnsinoBasico.UtilService.HashProcessosENomesAlunos({idAluno})
         ' If the student is not returned, no page is built and SendReport is not called, so
         ' _pdf stays Nothing.
         If processoEOrdem.ContainsKey(idAluno) Then
-            Dim nOrdem = GalmelioServices.GLOBAL_.MatriculaService.GetNumeroOrdem(aplicacao, idMatricula, idTurma)
+            Dim nOrdem = InovarServices.GLOBAL_.MatriculaService.GetNumeroOrdem(aplicacao, idMatricula, idTurma)
             ' Item1 is the process number and Item2 is the name, matching the argument order
             ' of GenerateRpts.
             Dim up = processoEOrdem(idAluno)

@@ -3,8 +3,8 @@ Imports i9.Services.Reports
 Imports i9.Services.Reports.Enums
 Imports i9.i9AppConstants
 Imports Telerik.Reporting
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.GLOBAL_
+Imports InovarMais.Core.Shared
+Imports InovarServices.GLOBAL_
 
 Public Class EB209c
     Inherits ButtonTelerik
@@ -49,7 +49,7 @@ Public Class EB209c
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -118,11 +118,11 @@ Public Class EB209c
                 .Nome = x.NomeTurmaComNomeAnoEscolar
             }).ToList
         ElseIf _isProfissional Then
-            Dim xnomeTurma As String = (New GalmelioProfissionalDAL.DAL.TurmaService()).DaNomeDaTurma(lSessionHelper.Report.FK_Turma, lApplicationHelper.Config_profissional.AnoCurricular123)
-            data.Turmas = New List(Of MyData.Turma) From {New MyData.Turma With {.Modalidade = GalmelioServices.ModalidadeDeEnsino.Profissional, .Id = lSessionHelper.Report.FK_Turma, .Nome = xnomeTurma}}
+            Dim xnomeTurma As String = (New InovarProfissionalDAL.DAL.TurmaService()).DaNomeDaTurma(lSessionHelper.Report.FK_Turma, lApplicationHelper.Config_profissional.AnoCurricular123)
+            data.Turmas = New List(Of MyData.Turma) From {New MyData.Turma With {.Modalidade = InovarServices.ModalidadeDeEnsino.Profissional, .Id = lSessionHelper.Report.FK_Turma, .Nome = xnomeTurma}}
         Else
-            Dim xnomeTurma As String = (New GalmelioServices.EnsinoBasico.TurmaService()).DaNomeTurmaComAno(lSessionHelper.Report.FK_Turma, " ", "")
-            data.Turmas = New List(Of MyData.Turma) From {New MyData.Turma With {.Modalidade = GalmelioServices.ModalidadeDeEnsino.EnsinoBasico, .Id = lSessionHelper.Report.FK_Turma, .Nome = xnomeTurma}}
+            Dim xnomeTurma As String = (New InovarServices.EnsinoBasico.TurmaService()).DaNomeTurmaComAno(lSessionHelper.Report.FK_Turma, " ", "")
+            data.Turmas = New List(Of MyData.Turma) From {New MyData.Turma With {.Modalidade = InovarServices.ModalidadeDeEnsino.EnsinoBasico, .Id = lSessionHelper.Report.FK_Turma, .Nome = xnomeTurma}}
         End If
 
         Dim myTsk As New ASyncTask(300, "", Nothing)
@@ -142,7 +142,7 @@ Public Class EB209c
         _pdf = PublishWithFileName(_send, _tipo, "", NomeReduzidoRelatorio, False)
     End Sub
 
-    Private Sub GenerateRpts(conf As MyData, modalidade As GalmelioServices.ModalidadeDeEnsino, idTurma As Integer, nomeTurma As String)
+    Private Sub GenerateRpts(conf As MyData, modalidade As InovarServices.ModalidadeDeEnsino, idTurma As Integer, nomeTurma As String)
         Dim appItem = UtilService.GetAppItemFromModalidade(modalidade)
 
         Dim ldisciplinas = DL54_Service_PorAplicacao.GetDisciplinasTurma(appItem, idTurma)
@@ -273,7 +273,7 @@ Public Class EB209c
         Public Class Turma
             Public Property Id As Integer
             Public Property Nome As String
-            Public Property Modalidade As GalmelioServices.ModalidadeDeEnsino
+            Public Property Modalidade As InovarServices.ModalidadeDeEnsino
         End Class
     End Class
 

@@ -1,7 +1,7 @@
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions.Collections
+Imports InovarServices
+Imports InovarServices.GLOBAL_
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions.Collections
 
 ''' <summary>
 ''' Prints the decided learning-support measures for each student of one or more classes as PDF,
@@ -45,7 +45,7 @@ Public Class EB209d
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -106,12 +106,12 @@ Public Class EB209d
             m.Turmas = (From x In conf.TurmasEscolhidas Select New MyData.Turma With {.Modalidade = x.ModalidadeEnsino_, .Id = x.PK_Turma, .Nome = x.NomeTurmaComNomeAnoEscolar}).ToList
         Else
             If _isProfissional Then
-                Dim n As String = (New GalmelioProfissionalDAL.DAL.TurmaService).DaNomeDaTurma(s.Report.FK_Turma, a.Config_profissional.AnoCurricular123)
+                Dim n As String = (New InovarProfissionalDAL.DAL.TurmaService).DaNomeDaTurma(s.Report.FK_Turma, a.Config_profissional.AnoCurricular123)
                 m.Turmas = New List(Of EB209d.MyData.Turma) From {
                     New MyData.Turma With {.Modalidade = ModalidadeDeEnsino.Profissional, .Id = s.Report.FK_Turma, .Nome = n}
                 }
             Else
-                Dim n As String = (New GalmelioServices.EnsinoBasico.TurmaService).DaNomeTurmaComAno(s.Report.FK_Turma, " ", "")
+                Dim n As String = (New InovarServices.EnsinoBasico.TurmaService).DaNomeTurmaComAno(s.Report.FK_Turma, " ", "")
                 m.Turmas = New List(Of EB209d.MyData.Turma) From {
                     New MyData.Turma With {.Modalidade = ModalidadeDeEnsino.EnsinoBasico, .Id = s.Report.FK_Turma, .Nome = n}
                 }
@@ -137,7 +137,7 @@ Public Class EB209d
     End Sub
 
     Private Sub GenerateRpt(anoLetivo As Integer, anoLetivoTexto As String, idTurma As Integer, nomeTurma As String, modalidade As ModalidadeDeEnsino, numPautaProcesso As Boolean, idRelatorio As String)
-        Dim appItem As GalmelioMais.Core.Shared.AppItem = UtilService.GetAppItemFromModalidade(modalidade)
+        Dim appItem As InovarMais.Core.Shared.AppItem = UtilService.GetAppItemFromModalidade(modalidade)
         Dim f As Relatorios.Alunos.Subreport_DL542018.Formula = GetDados(anoLetivo, idTurma, appItem, numPautaProcesso)
         ' A class with no student holding decided measures adds no page.
         If f IsNot Nothing AndAlso f.Dados.Count Then
@@ -147,7 +147,7 @@ Public Class EB209d
         End If
     End Sub
 
-    Friend Shared Function GetDados(anoLetivo As Integer, idTurma As Integer, aplicacao As GalmelioMais.Core.Shared.AppItem, numPautaProcesso As Boolean) As Relatorios.Alunos.Subreport_DL542018.Formula
+    Friend Shared Function GetDados(anoLetivo As Integer, idTurma As Integer, aplicacao As InovarMais.Core.Shared.AppItem, numPautaProcesso As Boolean) As Relatorios.Alunos.Subreport_DL542018.Formula
         Dim test = DL54.DL54_Service_PorAplicacao.GetAlunosTurma(aplicacao, idTurma)
         ' Nothing tells the caller to skip the class.
         If test.Count = 0 Then Return Nothing

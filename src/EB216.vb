@@ -1,5 +1,5 @@
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Core.Shared
+Imports InovarServices.EnsinoBasico
 
 ''' <summary>
 ''' Report button for the monthly attendance sheet in the municipal model. It adds one PDF page
@@ -112,8 +112,8 @@ Public Class EB216
 
 
     Private Sub ImprimeAll(docentes As Dictionary(Of Integer, String), mes As Integer, mesDesignacao As String, anoCivilDoMes As Integer, anoLetivo As Integer, orgaoGestao As String, nomeOrgaoGestao As String)
-        Dim ServicePrint = New GalmelioServices.EnsinoBasico.Impressao.EB216
-        Dim Service216 = New GalmelioServices.EnsinoBasico.Impressao.EB216
+        Dim ServicePrint = New InovarServices.EnsinoBasico.Impressao.EB216
+        Dim Service216 = New InovarServices.EnsinoBasico.Impressao.EB216
 
         Dim dataInicio = New Date(anoCivilDoMes, mes, 1)
         Dim dataFim = dataInicio.AddMonths(1).AddDays(-1)
@@ -130,8 +130,8 @@ Public Class EB216
         Next
     End Sub
 
-    Private Sub Imprime(idProfessor As Integer, mes As Integer, mesDesignacao As String, disciplinas As List(Of GalmelioServices.EnsinoBasico.Impressao.EB216.Disciplinas), anoCivilDoMes As Integer, anoLetivo As Integer, orgaoGestao As String, nomeOrgaoGestao As String)
-        Dim ServicePrint = New GalmelioServices.EnsinoBasico.Impressao.EB216
+    Private Sub Imprime(idProfessor As Integer, mes As Integer, mesDesignacao As String, disciplinas As List(Of InovarServices.EnsinoBasico.Impressao.EB216.Disciplinas), anoCivilDoMes As Integer, anoLetivo As Integer, orgaoGestao As String, nomeOrgaoGestao As String)
+        Dim ServicePrint = New InovarServices.EnsinoBasico.Impressao.EB216
 
         For Each disc In disciplinas
 

@@ -1,7 +1,7 @@
 Imports Relatorios.Alunos
 Imports Relatorios.Alunos.BaseEB219_P117
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Shared
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Shared
 
 Public Class EB219
     Inherits ButtonTelerik
@@ -9,11 +9,11 @@ Public Class EB219
 
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private sImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesServiceNew
-    Private sCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private sTurma As New GalmelioServices.EnsinoBasico.TurmaService
-    Private sTurmaA As New GalmelioServices.EnsinoBasico.TurmaService
-    Private sImpressoesA As New GalmelioServices.EnsinoBasico.ImpressoesService
+    Private sImpressoes As New InovarProfissionalDAL.DAL.ImpressoesServiceNew
+    Private sCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private sTurma As New InovarServices.EnsinoBasico.TurmaService
+    Private sTurmaA As New InovarServices.EnsinoBasico.TurmaService
+    Private sImpressoesA As New InovarServices.EnsinoBasico.ImpressoesService
 
     Private _LIDturma As New List(Of Integer)
     Private _IDAluno As Integer = 0
@@ -39,8 +39,8 @@ Public Class EB219
     Private _TodosAnosCurso As Boolean = False
     Private _MostraFaltasFJRecuperar As Boolean = False
     Private _MostraFaltasFIRecuperar As Boolean = False
-    Private _ListaDisciplinasCurso As New List(Of GalmelioProfissionalDAL.DALDTOs.DTODisciplinasCurso)
-    Private _ListaDisciplinasTurma As New List(Of GalmelioServices.DALDTOs.DTODisciplinasTurma)
+    Private _ListaDisciplinasCurso As New List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasCurso)
+    Private _ListaDisciplinasTurma As New List(Of InovarServices.DALDTOs.DTODisciplinasTurma)
     Private _OrdemANQ As Boolean = True
     Private _ComAssinaturasAlunoEEDC As Boolean = False
     Private _ComDescricaoMedida As Boolean = False
@@ -52,7 +52,7 @@ Public Class EB219
     Private _ApenasDisciplinaSelec As Boolean = False
     Private _IDMatrizCurricularSelec As Integer = 0
     Private _Nif As String
-    Private sT As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+    Private sT As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
 
     Private _ErroBarraProgresso As String = ""
 
@@ -117,7 +117,7 @@ Public Class EB219
 
         ' Administrators always pass. Anyone else must be the class director of the session's
         ' class.
-        If Not sh.User.E_Administrador() AndAlso New GalmelioServices.EnsinoBasico.ProfessorServiceNovoLayout().VerificaProfDTTurma(sh.User.IDProfessor, _IDTurma) = False Then
+        If Not sh.User.E_Administrador() AndAlso New InovarServices.EnsinoBasico.ProfessorServiceNovoLayout().VerificaProfDTTurma(sh.User.IDProfessor, _IDTurma) = False Then
             MyMsg.W("Apenas disponivel para diretores de turma", "Impressões")
             Return
         End If
@@ -153,7 +153,7 @@ Public Class EB219
         _OrdenarPorDisciplina = OrdenarPorDisciplina
         _OrdenarPorDataMedida = OrdenarPorDataMedida
 
-        _ListaDisciplinasCurso = New List(Of GalmelioProfissionalDAL.DALDTOs.DTODisciplinasCurso)
+        _ListaDisciplinasCurso = New List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasCurso)
         _ComAssinaturasAlunoEEDC = ComAssinaturasAlunoEEDC
         _ComAssinaturasAlunoDocente = ComAssinaturasAlunoDocente
         _ComDescricaoMedida = ComDescricaoMedida
@@ -269,7 +269,7 @@ Public Class EB219
         ' every student who has data.
         Dim TurmaFinancia As Boolean = sT.CheckTurmaFinanciadaPOPH(_IDTurma)
 
-        Dim sIP = New GalmelioServices.EnsinoBasico.ImagensService
+        Dim sIP = New InovarServices.EnsinoBasico.ImagensService
 
         Dim rowLogotipo = sIP.DaLogotiposRelatorios(1)
 

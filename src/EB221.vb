@@ -1,21 +1,21 @@
 Imports Gizmox.WebGUI.Common.Interfaces
 Imports Gizmox.WebGUI.Forms
 Imports CrystalDecisions.CrystalReports.Engine
-Imports galnevex.Services.Reports.Ifrs
-Imports GalmelioDal
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Core.[Shared]
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioServices.GLOBAL_
+Imports i9.Services.Reports.Ifrs
+Imports InovarDal
+Imports InovarServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Core.[Shared]
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarServices.GLOBAL_
 Imports System.IO
-Imports galnevex.Services.AtividadesExtra
+Imports i9.Services.AtividadesExtra
 Imports MembershipRolesProfiles
 Imports MembershipRolesProfiles.RGPD
 
@@ -68,9 +68,9 @@ Public Class EB221
     End Sub
 
 #Region "IAMReportButton"
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {CType(4, GalmelioServices.EnsinoBasico.NivelEnsino)}
+            Return {CType(4, InovarServices.EnsinoBasico.NivelEnsino)}
         End Get
     End Property
 
@@ -340,7 +340,7 @@ Public Class EB221
         ' A pupil with no stored record is not logged.
         If aluno Is Nothing OrElse aluno.IsNew Then Return
         Dim camposLog = {"Doc. Ident"}.ToList()
-        Dim e = GalmelioServices.RGPD_Helper.BuildEntidadeFromAluno(aluno)
+        Dim e = InovarServices.RGPD_Helper.BuildEntidadeFromAluno(aluno)
         Dim log = RGPD_Helper.BuildLog(_ip, _vista, e, camposLog, _entUtilizador)
         RGPD_Helper.SaveRGPDLog(log)
     End Sub
@@ -379,9 +379,9 @@ Public Class EB152b
 
     End Sub
 
-    Public Overrides ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino()
+    Public Overrides ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino()
         Get
-            Return {CType(63, GalmelioServices.EnsinoBasico.NivelEnsino)}
+            Return {CType(63, InovarServices.EnsinoBasico.NivelEnsino)}
         End Get
     End Property
 End Class

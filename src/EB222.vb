@@ -1,4 +1,4 @@
-Imports galnevex.Services.Reports
+Imports i9.Services.Reports
 Imports CrystalDecisions.CrystalReports.Engine
 Imports InovarDal.DALENSINOBASICO
 Imports InovarDal.DALIDENT
@@ -16,7 +16,7 @@ Imports InovarServices.EnsinoBasico
 Imports InovarServices.EnsinoBasico.Habilitacao.CEF
 Imports InovarServices.EnsinoBasico.Habilitacao.DTO
 Imports InovarServices.EnsinoBasico.ImpressoesService
-Imports galnevex.Services
+Imports i9.Services
 
 ''' <summary>
 ''' Report button for the lower-secondary certificate, for regular and CEF (vocational) students.

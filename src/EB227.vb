@@ -1,14 +1,14 @@
 Imports Gizmox.WebGUI.Forms
 Imports i9.Services.Reports
-Imports GalmelioDal
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.EnsinoBasico
+Imports InovarDal
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.EnsinoBasico
 Imports Relatorios.Alunos.EB227
 Imports ServiceStack.Text
 Imports Telerik.Reporting
@@ -101,7 +101,7 @@ Public Class EB227
             Return
         End If
 
-        Dim turmaService As New GalmelioServices.EnsinoBasico.TurmaService()
+        Dim turmaService As New InovarServices.EnsinoBasico.TurmaService()
         Dim turmaServiceNew As New TurmaServiceNovoLayout()
         Dim currículoService As New CurriculosService()
 

@@ -1,12 +1,12 @@
 Imports Relatorios.Alunos
 Imports i9.Services.Reports
-Imports GalmelioDal
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions
+Imports InovarDal
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports Telerik.Reporting
 
 Public Class EB231
@@ -81,7 +81,7 @@ Public Class EB231
         'pré carregamento das variáveis para RGPD antes de libertar a BW, assim não ocorrem erros quando os dados são pesquisados
         'numa nova thread
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
 
         PrePrint.Open(AddressOf Print, New PrePrint.Opcao() {PrePrint.Opcao.ImpressaoSemDados, PrePrint.Opcao.PDF_Excel})
@@ -102,9 +102,9 @@ Public Class EB231
             For Each oMat As DALENSINOBASICO.Matricula In New DALENSINOBASICO.MatriculaCollection().Where(DALENSINOBASICO.Matricula.Columns.Fk_Turma, data.MySession.Report.FK_Turma).Load()
                 data.IdAluno = oMat.Fk_Aluno
                 If data.ImpressaoSemDados Then
-                    AddPage(GalmelioServices.EnsinoBasico.Impressao.EB231.GetReportEmpty(), data.Config.Formato, False)
+                    AddPage(InovarServices.EnsinoBasico.Impressao.EB231.GetReportEmpty(), data.Config.Formato, False)
                 Else
-                    AddPage(GalmelioServices.EnsinoBasico.Impressao.EB231.GetReport(data.IdAluno, data.MySession.AnoLectivo.Inteiro), data.Config.Formato, False)
+                    AddPage(InovarServices.EnsinoBasico.Impressao.EB231.GetReport(data.IdAluno, data.MySession.AnoLectivo.Inteiro), data.Config.Formato, False)
                 End If
                 ' The access is logged for each enrolment even when blank pages are printed,
                 ' because this line runs on both branches.
@@ -116,9 +116,9 @@ Public Class EB231
             For Each kvp In data.MySession.Report.Matriculas
                 data.IdAluno = kvp.Value
                 If data.ImpressaoSemDados Then
-                    AddPage(GalmelioServices.EnsinoBasico.Impressao.EB231.GetReportEmpty(), data.Config.Formato, False)
+                    AddPage(InovarServices.EnsinoBasico.Impressao.EB231.GetReportEmpty(), data.Config.Formato, False)
                 Else
-                    AddPage(GalmelioServices.EnsinoBasico.Impressao.EB231.GetReport(data.IdAluno, data.MySession.AnoLectivo.Inteiro), data.Config.Formato, False)
+                    AddPage(InovarServices.EnsinoBasico.Impressao.EB231.GetReport(data.IdAluno, data.MySession.AnoLectivo.Inteiro), data.Config.Formato, False)
                 End If
                 listaIdsParaRGPD.Add(System.Tuple.Create(kvp.Value, kvp.Key))
             Next

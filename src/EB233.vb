@@ -88,7 +88,7 @@ Public Class EB233
         configTipo.Id = IdComboTipo
 
 
-        galnevex.Reporting.Helper.PrePrint.Open(AddressOf Imprime,
+        i9.Reporting.Helper.PrePrint.Open(AddressOf Imprime,
                                       Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.DataInicio_DataTermo, {}),
                                       Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ComboGenerica, {configTipo}),
                                       Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TodosDocentes, {})

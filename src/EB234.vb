@@ -1,11 +1,11 @@
 Imports Relatorios.Alunos
 Imports i9.Services.Reports
-Imports GalmelioDal
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions
+Imports InovarDal
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 
 Public Class EB234
     Inherits ButtonTelerik
@@ -144,7 +144,7 @@ Public Class EB234
         ' The same period name goes to both the report and the activities query, so their labels
         ' match.
         Dim nomePeriodo = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(pkTurma, periodo)
-        Dim relatorio As Relatorios.Alunos.EB234 = New GalmelioServices.EnsinoBasico.Impressao.EB234().CriaRelatorio(pkMatricula, pkTurma, periodo, _intercalar, NomeReduzidoRelatorio, mySession.AnoLectivo.Inteiro, mySession.AnoLectivo.Texto, nomePeriodo, impressaoContinua, True)
+        Dim relatorio As Relatorios.Alunos.EB234 = New InovarServices.EnsinoBasico.Impressao.EB234().CriaRelatorio(pkMatricula, pkTurma, periodo, _intercalar, NomeReduzidoRelatorio, mySession.AnoLectivo.Inteiro, mySession.AnoLectivo.Texto, nomePeriodo, impressaoContinua, True)
 
         'Atividades Extra
         Dim lista = i9.Services.AtividadesExtra.Services.ConsultaService.GetAtividadesParaRelatorioPeriodo(mat.Fk_Aluno, mySession.AnoLectivo.Inteiro, periodo, nomePeriodo)

@@ -1,12 +1,12 @@
 Imports Telerik.Reporting
 Imports Relatorios.Alunos
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioServices
-Imports GalmelioDal
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarServices.GLOBAL_
+Imports InovarServices
+Imports InovarDal
 
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
@@ -193,7 +193,7 @@ Public Class EB063 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
         If iDsAlunos.HasItems Then
             ' These are the personal fields shown on the bulletin and named in the log.
             Dim changes As List(Of String) = {"Data de nascimento", "Doc. Ident", "Morada"}.ToList
-            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(Me.GetCallerIP, $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}", GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(iDsAlunos.Distinct.ToList), changes, RGPD_Helper.GetEntidadeUtilizador))
+            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(Me.GetCallerIP, $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}", InovarServices.RGPD_Helper.GetEntidadeFromAlunos(iDsAlunos.Distinct.ToList), changes, RGPD_Helper.GetEntidadeUtilizador))
         End If
     End Sub
 
@@ -293,7 +293,7 @@ Public Class EB064 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
         Dim E As New Entidade
         E.LoadAluno(pkAluno, _mysession.AnoLectivo.Inteiro)
 
-        Dim S As New GalmelioServices.EnsinoBasico.Impressao.EB064
+        Dim S As New InovarServices.EnsinoBasico.Impressao.EB064
         Dim dt As DataTable = S.Listar(pkTurma, E.PK_Alunos, pkMatricula, config.Data, _mysession.AnoLectivo.Inteiro, _myapp.Escola.Acores, _myapp.Config.CalculaContagemPelasHoras, EnsinoBasico.Vars.SingularCases.UsaMX_CEF_Manual(_myapp.Escola.NIF, _mysession.AnoLectivo.Inteiro))
 
         ' With no rows, _pdf is cleared so callers see no document, and no data-protection
@@ -304,15 +304,15 @@ Public Class EB064 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
             Exit Sub
         End If
 
-        Dim T As New GalmelioServices.EnsinoBasico.TurmaService
-        Dim U As New GalmelioServices.GLOBAL_.UtilService
-        Dim Mat As New GalmelioServices.EnsinoBasico.MatriculaService
-        Dim encEdu As GalmelioServices.DALDTOs.DTOEncEducacao = Mat.DaDadosEncarregadoEducacaoPelaMatricula(pkMatricula)
+        Dim T As New InovarServices.EnsinoBasico.TurmaService
+        Dim U As New InovarServices.GLOBAL_.UtilService
+        Dim Mat As New InovarServices.EnsinoBasico.MatriculaService
+        Dim encEdu As InovarServices.DALDTOs.DTOEncEducacao = Mat.DaDadosEncarregadoEducacaoPelaMatricula(pkMatricula)
         ' Line breaks in the guardian's residence are replaced by spaces so the address prints
         ' on one line.
         Dim MoradaEncEdu As String = Replace(encEdu.Residencia, vbCrLf, " ")
         Dim CodPosEncEdu As String = encEdu.CP4 & "-" & encEdu.CP3 & " " & encEdu.Localidade
-        Dim DirTurma As GalmelioServices.DALDTOs.DTODirectorTurma = T.DaDadosDirectorTurma(pkTurma)
+        Dim DirTurma As InovarServices.DALDTOs.DTODirectorTurma = T.DaDadosDirectorTurma(pkTurma)
 
         'TEXTO DO CARGO DO DETENTOR DO CARGO 
         Dim nivelTitular As Dictionary(Of NivelEnsino, Boolean) = (New TurmaServiceNovoLayout).VerificaAnoTurmaPelaTurma(pkTurma)
@@ -359,7 +359,7 @@ Public Class EB064 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
 
         ' Logged only after publishing, and only the guardian's address is recorded as
         ' exposed.
-        RGPD_SaveLog(GalmelioServices.RGPD_Helper.GetEntidadesFromEncEdus({encEdu}.ToList, [Shared].BdItem.DadosPessoais), {"Morada"}.ToList)
+        RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadesFromEncEdus({encEdu}.ToList, [Shared].BdItem.DadosPessoais), {"Morada"}.ToList)
         dt.Dispose() : dt = Nothing
     End Sub
 
@@ -393,7 +393,7 @@ Public Class EB067 : Inherits ButtonTelerik : Implements IAmReportButton
     ''' <summary>
     ''' Protected so a derived class can set another modality; every page is built with it.
     ''' </summary>
-    Protected _modalidade As GalmelioServices.ModalidadeDeEnsino = ModalidadeDeEnsino.JS_CJ_SP
+    Protected _modalidade As InovarServices.ModalidadeDeEnsino = ModalidadeDeEnsino.JS_CJ_SP
     Public Sub New()
         ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB067")
         ButtonToolTip = "Horário Letivo"
@@ -456,7 +456,7 @@ Public Class EB067 : Inherits ButtonTelerik : Implements IAmReportButton
         ' When no valid timetable date is set, the next Monday is stored in the session before
         ' the pre-print dialog opens.
         If Not Utils.EData(M.Report.DataHorario) Then
-            M.Report.DataHorario = GalmelioMais.Core.Extensions.Dates.GetNext(Now, DayOfWeek.Monday)
+            M.Report.DataHorario = InovarMais.Core.Extensions.Dates.GetNext(Now, DayOfWeek.Monday)
             M.SetToSession()
         End If
         PrePrint.Open(AddressOf Print, PrePrint.Opcao.ComSabado, PrePrint.Opcao.DataPlanoTurma, PrePrint.Opcao.ListaTempos)
@@ -486,7 +486,7 @@ Public Class EB067 : Inherits ButtonTelerik : Implements IAmReportButton
     Private Sub GenerateReportPage(data As MyData, classID As Integer)
         ' The compact layout is used unless the fixed list of time slots was chosen.
         Dim compacto As Boolean = Not data.Config.ListaTemposFixo
-        Dim report As IReportDocument = GalmelioServices.EnsinoBasico.Impressao.EB067_Report.GetReport(classID, _modalidade, data.Config.ComSabado, data.Config.DataPlanoTurma, data.MySession.AnoLectivo.Texto, _UsarNomeReduzidoDocenteHorario, NomeReduzidoRelatorio, compacto)
+        Dim report As IReportDocument = InovarServices.EnsinoBasico.Impressao.EB067_Report.GetReport(classID, _modalidade, data.Config.ComSabado, data.Config.DataPlanoTurma, data.MySession.AnoLectivo.Texto, _UsarNomeReduzidoDocenteHorario, NomeReduzidoRelatorio, compacto)
         AddPage(report, data.Config.Formato, False)
     End Sub
 

@@ -1,16 +1,16 @@
-Imports GalmelioMais.Reporting.Telerik
+Imports InovarMais.Reporting.Telerik
 Imports Relatorios.Common
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices
-Imports GalmelioMais.Core.Shared
+Imports InovarServices.EnsinoBasico
+Imports InovarServices
+Imports InovarMais.Core.Shared
 Imports Telerik.Reporting
-Imports GalmelioMais.Reporting
+Imports InovarMais.Reporting
 Imports MembershipRolesProfiles.RGPD
-Imports LandaRia.Relatorios.Crystal
+Imports InovarAlunos.Relatorios.Crystal
 Imports Relatorios.Alunos
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Extensions
 
 #Region "Acessos"
 
@@ -58,7 +58,7 @@ Public Class EB168
         Print()
     End Sub
 
-    ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -96,7 +96,7 @@ Public Class EB168
 
     Private Class MyData
         Inherits DTOReport
-        Public VM As GalmelioServices.AcessoMenusAlunos.AcessoMenusViewModel
+        Public VM As InovarServices.AcessoMenusAlunos.AcessoMenusViewModel
         Public Property Conf As PrePrintDTO
     End Class
 
@@ -205,7 +205,7 @@ Public Class EB169
         Print()
     End Sub
 
-    ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {NivelEnsino.OGB}
         End Get
@@ -239,7 +239,7 @@ Public Class EB169
         ' the background task, and SaveRGPDLog reuses them. The id list is reset on each
         ' click, so the log covers only this print.
         Me._entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        Me._ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        Me._ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
         ' With a short name of EB169 this gives "EB169 Certificado de Frequência".
         Me._vista = Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio
         Me._idsAlunos = New List(Of Integer)
@@ -267,12 +267,12 @@ Public Class EB169
     End Sub
 
     Private Sub Generate(data As DTOReport, pkMatricula As Integer)
-        Dim txCertificados = New GalmelioServices.EnsinoBasico.Impressao.EB169
-        Dim txAlunos = New GalmelioServices.EnsinoBasico.AlunoService
-        Dim gs = New GalmelioServices.GLOBAL_.AlunoService
-        Dim gsUtil = New GalmelioServices.GLOBAL_.UtilService
-        Dim ms = New GalmelioServices.EnsinoBasico.MatriculaService
-        Dim ts = New GalmelioServices.EnsinoBasico.CurriculosService
+        Dim txCertificados = New InovarServices.EnsinoBasico.Impressao.EB169
+        Dim txAlunos = New InovarServices.EnsinoBasico.AlunoService
+        Dim gs = New InovarServices.GLOBAL_.AlunoService
+        Dim gsUtil = New InovarServices.GLOBAL_.UtilService
+        Dim ms = New InovarServices.EnsinoBasico.MatriculaService
+        Dim ts = New InovarServices.EnsinoBasico.CurriculosService
 
         Dim pkAluno = ms.DaIDAlunoDaMatricula(pkMatricula)
         Dim pkTurma = ms.Get_PKTurma(pkMatricula)
@@ -328,7 +328,7 @@ Public Class EB169
 
     Private Sub SaveRGPDLog(idsAlunos As IEnumerable(Of Integer))
         ' An empty id list writes no log entry.
-        If GalmelioServices.Extensions.HasItems(idsAlunos) Then
+        If InovarServices.Extensions.HasItems(idsAlunos) Then
             ' These names describe the DataNascimento and NumeroIdentificacao formulas, so
             ' change them together.
             Dim dadosSensiveis = {
@@ -337,7 +337,7 @@ Public Class EB169
             }.ToList()
 
             RGPD_Helper.SaveRGPDLog(
-                RGPD_Helper.BuildLog(Me._ip, Me._vista, GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct().ToList()), dadosSensiveis, Me._entUtilizador))
+                RGPD_Helper.BuildLog(Me._ip, Me._vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct().ToList()), dadosSensiveis, Me._entUtilizador))
         End If
     End Sub
 

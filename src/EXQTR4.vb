@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Shared
 
 ''' <summary>
 ''' Excel export button for one term table. It builds the workbook on every click, then either
@@ -31,7 +31,7 @@ Public Class EXQTR4
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get

@@ -1,4 +1,4 @@
-Imports galnevex.Services.Reports
+Imports i9.Services.Reports
 Imports System.IO
 Imports InovarMais.Core.Extensions.Data
 Imports InovarMais.Core

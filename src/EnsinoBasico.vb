@@ -1,14 +1,14 @@
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.DALDTOs
-Imports GalmelioDal.DALMISI
-Imports GalmelioDal.DALIDENT
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.DALDTOs
+Imports InovarDal.DALMISI
+Imports InovarDal.DALIDENT
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Shared
+Imports InovarServices.GLOBAL_
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Shared
 
 #Region "Reports"
 
@@ -261,7 +261,7 @@ Public Class EB182 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
         ' Records that the guardians' address field was read; the letter prints each
         ' guardian's address.
         Dim campos As New List(Of String) From {"Morada"}
-        Dim log = RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.Dados), campos, _entUtilizador)
+        Dim log = RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.Dados), campos, _entUtilizador)
         RGPD_Helper.SaveRGPDLog(log)
     End Sub
 

@@ -6,10 +6,10 @@ Imports Telerik.Reporting
 Imports i9.Services.Reports
 Imports Gizmox.WebGUI.Common.Interfaces
 Imports System.Text
-Imports MilaLia.Core
-Imports MilaLia.Core.Extensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
 Imports Relatorios.Profissional
-Imports MilaLia.Core.Web.Sessions
+Imports InovarMais.Core.Web.Sessions
 
 Public Interface IPictureBoxSettings
     Property Width As Integer

@@ -1,10 +1,10 @@
 Imports InovarServices
 Imports InovarDestaques
-Imports galnevex.Services.AtividadesExtra
+Imports i9.Services.AtividadesExtra
 Imports TaskBarEx
 Imports DW
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Data
 
 Public Class EB047
     Inherits ButtonTelerik
@@ -323,7 +323,7 @@ Public Class EB047
         rpt.SetToReport(source)
 
 
-        _pdf = PublishWithFileName(rpt, _send, MilaLia.Core.[Shared].DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio)
+        _pdf = PublishWithFileName(rpt, _send, InovarMais.Core.[Shared].DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio)
 
         ' _dados still references this disposed table until the next FillWH replaces it.
         dataTable.Dispose()
@@ -439,7 +439,7 @@ Public Class EB049
         rpt.SetToReport()
 
 
-        _pdf = PublishWithFileName(_send, MilaLia.Core.[Shared].DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio, False)
+        _pdf = PublishWithFileName(_send, InovarMais.Core.[Shared].DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio, False)
 
         dataSet.Dispose()
 

@@ -1,15 +1,15 @@
-Imports LandaRia.EmbeddedResources
-Imports GalmelioMais.Core.Web.Style
+Imports InovarAlunos.EmbeddedResources
+Imports InovarMais.Core.Web.Style
 Imports Gizmox.WebGUI.Common.Resources
-Imports GalmelioResources = LandaRia.EmbeddedResources.MyResources
+Imports InovarResources = InovarAlunos.EmbeddedResources.MyResources
 
 ''' <summary>
 ''' Presets for Label controls. LinkLabel derives from Label, since the TypeOf check below must
 ''' compile, so link labels styled here get these defaults too.
 ''' </summary>
 Public Class LabelStyler
-    Inherits GalmelioMais.Core.Web.Style.BaseStyle(Of Gizmox.WebGUI.Forms.Label)
-    Implements GalmelioMais.Core.Web.Style.IStyle
+    Inherits InovarMais.Core.Web.Style.BaseStyle(Of Gizmox.WebGUI.Forms.Label)
+    Implements InovarMais.Core.Web.Style.IStyle
 
     ''' <summary>
     ''' Only a LinkLabel whose Text equals "Manual" at the moment defaults run is hidden. Plain
@@ -346,7 +346,7 @@ Public Class LabelStyler
     ''' Shadows hides the base Apply. Calls through IStyle and through this class both reach the
     ''' same MyBase.Apply, so behaviour does not depend on the reference type.
     ''' </summary>
-    Public Shadows Sub Apply(ByVal c As Gizmox.WebGUI.Forms.Control) Implements GalmelioMais.Core.Web.Style.IStyle.Apply
+    Public Shadows Sub Apply(ByVal c As Gizmox.WebGUI.Forms.Control) Implements InovarMais.Core.Web.Style.IStyle.Apply
         MyBase.Apply(c)
     End Sub
 
@@ -364,8 +364,8 @@ End Class
 ''' LabelStyler.
 ''' </summary>
 Public Class LinkLinkLabelStyler
-    Inherits GalmelioMais.Core.Web.Style.BaseStyle(Of Gizmox.WebGUI.Forms.LinkLabel)
-    Implements GalmelioMais.Core.Web.Style.IStyle
+    Inherits InovarMais.Core.Web.Style.BaseStyle(Of Gizmox.WebGUI.Forms.LinkLabel)
+    Implements InovarMais.Core.Web.Style.IStyle
 
     ''' <summary>
     ''' LinkLabel draws the link part in LinkColor and other text in ForeColor. Both are set so
@@ -386,7 +386,7 @@ Public Class LinkLinkLabelStyler
     Private Sub Info(c As Gizmox.WebGUI.Forms.LinkLabel)
         ' Icon-only link. Text is cleared so only the image shows. The fixed 18×18 size fits
         ' the icon, not any text.
-        c.Image = GalmelioResources.GetIcon(MyResourcesIcons.Info)
+        c.Image = InovarResources.GetIcon(MyResourcesIcons.Info)
         c.ImageAlign = Drawing.ContentAlignment.MiddleCenter
         c.Size = New Drawing.Size(18, 18)
         c.Text = ""
@@ -399,7 +399,7 @@ Public Class LinkLinkLabelStyler
         c.ForeColor = c3
     End Sub
 
-    Public Shadows Sub Apply(ByVal c As Gizmox.WebGUI.Forms.Control) Implements GalmelioMais.Core.Web.Style.IStyle.Apply
+    Public Shadows Sub Apply(ByVal c As Gizmox.WebGUI.Forms.Control) Implements InovarMais.Core.Web.Style.IStyle.Apply
         MyBase.Apply(c)
     End Sub
 

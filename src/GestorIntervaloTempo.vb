@@ -3,7 +3,7 @@
 ''' from the visible parts only.
 ''' </summary>
 Public Class GestorIntervaloTempo
-    Inherits GalmelioMais.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
 
     Public Sub New()
         Me.InitializeComponent()

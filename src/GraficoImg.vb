@@ -1,6 +1,6 @@
 Imports InovarMais.Core
 Imports InovarMais.Core.Extensions
-Imports galnevex.Library.Extensions.ObjectExtensions
+Imports i9.Library.Extensions.ObjectExtensions
 Imports InovarServices
 Imports System.Collections.Generic
 Imports InovarMais.Considera.BaseElements

@@ -1,13 +1,13 @@
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioMais.Core.Shared
-Imports LandaRia.Constants.AccessControl
-Imports GalmelioMais.Core.Desktop
-Imports GalmelioServices.Extensions
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarMais.Core.Shared
+Imports InovarAlunos.Constants.AccessControl
+Imports InovarMais.Core.Desktop
+Imports InovarServices.Extensions
 Imports CrystalDecisions.Shared
 Imports Gizmox.WebGUI.Forms
 

@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
 Imports Gizmox.WebGUI.Common
 Imports System.Drawing
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Hidden-dialog screen that lists students with a basic-education qualification for one school
@@ -153,11 +153,11 @@ Public Class JCertificadosBasicoMassa
     Dim p As New PrePrintDTO
     If rbtDoc.Checked Then
       p.Extensao = ".doc"
-      p.Formato = GalmelioMais.Core.Shared.DownloadContentType.Doc
+      p.Formato = InovarMais.Core.Shared.DownloadContentType.Doc
     Else
       If rbtPDF.Checked Then
         p.Extensao = ".pdf"
-        p.Formato = GalmelioMais.Core.Shared.DownloadContentType.Pdf
+        p.Formato = InovarMais.Core.Shared.DownloadContentType.Pdf
       End If
     End If
 

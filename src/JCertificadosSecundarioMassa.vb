@@ -1,7 +1,7 @@
-Imports GalmelioServices.EnsinoSecundario.HabilitacoesService
-Imports GalmelioServices.EnsinoSecundario
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices.GLOBAL_
+Imports InovarServices.EnsinoSecundario.HabilitacoesService
+Imports InovarServices.EnsinoSecundario
+Imports InovarMais.Core.Extensions
+Imports InovarServices.GLOBAL_
 Imports Gizmox.WebGUI.Forms
 
 Public Class JCertificadosSecundarioMassa
@@ -43,7 +43,7 @@ Public Class JCertificadosSecundarioMassa
 
     Public Sub Populate()
         BuildGrid()
-        _anoLetivo = GalmelioMais.Core.Web.SessionHelper.GetFromSession().AnoLectivo.Inteiro
+        _anoLetivo = InovarMais.Core.Web.SessionHelper.GetFromSession().AnoLectivo.Inteiro
         Dim anosLectivos = AnoLetivoService.GetAnosLectivosAlunosEProfissional.ToList()
         ' The handler is detached while the year list is bound and the session year is selected,
         ' so those changes do not trigger a reload. LoadRegistos then runs once explicitly, and
@@ -111,10 +111,10 @@ Public Class JCertificadosSecundarioMassa
         'Gerar relatório
         If rbtDoc.Checked Then
             dto.Extensao = ".doc"
-            dto.Formato = GalmelioMais.Core.Shared.DownloadContentType.Docx
+            dto.Formato = InovarMais.Core.Shared.DownloadContentType.Docx
         ElseIf rbtPDF.Checked Then
             dto.Extensao = ".pdf"
-            dto.Formato = GalmelioMais.Core.Shared.DownloadContentType.Pdf
+            dto.Formato = InovarMais.Core.Shared.DownloadContentType.Pdf
         End If
         _reportControl.PrintAsync(idsAlunos, dto)
     End Sub

@@ -1,8 +1,8 @@
-Imports MilaLia.Core.Shared
-Imports TalroZo.EnsinoSecundario.ImpressoesService
+Imports InovarMais.Core.Shared
+Imports InovarServices.EnsinoSecundario.ImpressoesService
 
 Public Class JConfigS03F
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     ''' <summary>
     ''' Snapshot of the dialog's choices handed to SelecionouOpcoes. The four averbamento flags come
@@ -20,7 +20,7 @@ Public Class JConfigS03F
         Property Alineas As Boolean
         Property Sombreado As Boolean
         Property CifPositivoComRep As Boolean
-        Property FormatoNome As TalroZo.FormatoNomeAluno
+        Property FormatoNome As InovarServices.FormatoNomeAluno
         Property MostraFaltasSeExcluidoPorFaltas As Boolean
         Property MostrarCIFNegativo As Boolean
         Property MostrarFaltas As Boolean
@@ -30,7 +30,7 @@ Public Class JConfigS03F
 
 
         Public Sub New(estatistica As Boolean, tipo As DownloadContentType, extensao As String, comAverb As Boolean, semAverb As Boolean, semAverbPositivos As Boolean, semAverNegativos As Boolean,
-                       notasEmPontos As Boolean, alineas As Boolean, sombreado As Boolean, cifPositivoComRep As Boolean, formatoNome As TalroZo.FormatoNomeAluno,
+                       notasEmPontos As Boolean, alineas As Boolean, sombreado As Boolean, cifPositivoComRep As Boolean, formatoNome As InovarServices.FormatoNomeAluno,
                        mostraFaltasSeExcluidoPorFaltas As Boolean,
                        mostrarCIFNegativo As Boolean,
                        mostrarFaltas As Boolean,
@@ -83,22 +83,22 @@ Public Class JConfigS03F
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
         Dim printDTO As New PrePrintDTO
 
-        Dim formatoNome As TalroZo.FormatoNomeAluno
+        Dim formatoNome As InovarServices.FormatoNomeAluno
         If rbtnCompleto.Checked Then
-            formatoNome = TalroZo.FormatoNomeAluno.Completo
+            formatoNome = InovarServices.FormatoNomeAluno.Completo
         ElseIf rbtnOmitido.Checked Then
-            formatoNome = TalroZo.FormatoNomeAluno.Omitido
+            formatoNome = InovarServices.FormatoNomeAluno.Omitido
         Else
-            formatoNome = TalroZo.FormatoNomeAluno.Abreviado
+            formatoNome = InovarServices.FormatoNomeAluno.Abreviado
         End If
 
         ' Stays Todas unless a specific phase is checked, which also covers the group being
         ' hidden.
-        Dim selectedFase As TalroZo.EnsinoSecundario.ImpressoesService.FaseS03Ex = TalroZo.EnsinoSecundario.ImpressoesService.FaseS03Ex.Todas
+        Dim selectedFase As InovarServices.EnsinoSecundario.ImpressoesService.FaseS03Ex = InovarServices.EnsinoSecundario.ImpressoesService.FaseS03Ex.Todas
         If rbtn1Fase.Checked Then
-            selectedFase = TalroZo.EnsinoSecundario.ImpressoesService.FaseS03Ex.Fase01
+            selectedFase = InovarServices.EnsinoSecundario.ImpressoesService.FaseS03Ex.Fase01
         ElseIf rbtn2Fase.Checked Then
-            selectedFase = TalroZo.EnsinoSecundario.ImpressoesService.FaseS03Ex.Fase02
+            selectedFase = InovarServices.EnsinoSecundario.ImpressoesService.FaseS03Ex.Fase02
         End If
 
         ' Formato, Extensao and ExcelComRodape are read from printDTO after this call, so it must

@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
 
 Public Class JConfigurarP084
     ''' <summary>
@@ -18,8 +18,8 @@ Public Class JConfigurarP084
     Sub PopulateForm(IDTurma As Integer, IDAluno As Integer)
         Cursor = Cursors.WaitCursor
 
-        Dim svc As New GalmelioProfissionalDAL.DAL.HabilitacaoService
-        Dim ServMatricula As New GalmelioProfissionalDAL.DAL.MatriculaServiceNew
+        Dim svc As New InovarProfissionalDAL.DAL.HabilitacaoService
+        Dim ServMatricula As New InovarProfissionalDAL.DAL.MatriculaServiceNew
 
         Dim strAgrupMatricula As String = ""
         Dim checkMultiplaMatric As Tuple(Of Boolean, String) = ServMatricula.CheckMultiplaMatricTurma_GetAgrupMatricula(IDTurma, IDAluno)

@@ -1,7 +1,7 @@
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_
+Imports InovarMais.Core.Shared
 Public Class JDataInicioDataTermo
     Public DatasEscolhidas As Action(Of DateTime, DateTime, DownloadContentType)
     Public DatasEscolhidasComCmb As Action(Of DateTime, DateTime, DataRowView)

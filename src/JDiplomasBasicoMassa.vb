@@ -1,12 +1,12 @@
-Imports GalmelioMais
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico.HabilitacaoService
-Imports GalmelioDestaques
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Utils
+Imports InovarMais
+Imports InovarMais.Core.Extensions
+Imports InovarServices
+Imports InovarServices.EnsinoBasico.HabilitacaoService
+Imports InovarDestaques
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Utils
 Imports Gizmox.WebGUI.Forms
 
 Public Class JDiplomasBasicoMassa

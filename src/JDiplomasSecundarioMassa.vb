@@ -1,8 +1,8 @@
 Imports System.Linq
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Extensions
-Imports MilaLia.Core.Shared
-Imports MilaLia.Core.Web
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
 Imports InovarServices
 
 Public Class JDiplomasSecundarioMassa

@@ -1,9 +1,9 @@
 Imports CrystalDecisions.CrystalReports.Engine
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarServices.CrystalReportsExtensions
 
 Partial Public Class JErrosProgressBar
 

@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
 
 Public Class JEscolhe
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     Public Sub New()
         InitializeComponent()

@@ -1,7 +1,7 @@
 #Region " Imports "
 
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Web
+Imports InovarMais.Core.Web
 Imports InovarServices
 
 #End Region

@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
-Imports GalmelioServices.DALDTOs
+Imports InovarMais.Core
+Imports InovarServices.DALDTOs
 
 Public Class JEscolheDisciplinaS6
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
     Public Event PassaLista As Action(Of List(Of DTODisciplinaImpressaoS6))
 
     Private dirtyWarning As New WarningOnDirty

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Web
+Imports InovarMais.Core.Web
 Imports InovarServices
 Imports InovarServices.DALDTOs
 Imports InovarServices.EnsinoBasico
@@ -234,7 +234,7 @@ Public Class JEscolheImpressaoComunicacaoDeFaltas
         End If
 
 
-        Dim contentType As MilaLia.Core.Shared.DownloadContentType = If(rbtPDF.Checked, MilaLia.Core.Shared.DownloadContentType.Pdf, MilaLia.Core.Shared.DownloadContentType.Zip)
+        Dim contentType As InovarMais.Core.Shared.DownloadContentType = If(rbtPDF.Checked, InovarMais.Core.Shared.DownloadContentType.Pdf, InovarMais.Core.Shared.DownloadContentType.Zip)
         SendFile(bytRelatorio, PDF, contentType)
         ' The flag is cleared only after the file has been sent.
         ReportingHelper.From_Comunicacoes_Email = False
@@ -254,7 +254,7 @@ Public Class JEscolheImpressaoComunicacaoDeFaltas
         ' Each row pairs the enum value with its description. The "Key" column is what
         ' GetCheckedItemsValue reads back.
         For Each turnoAula In tiposDeFaltas
-            dtTurnos.Rows.Add(turnoAula, MilaLia.Core.Extensions.Enums.GetDescription(turnoAula))
+            dtTurnos.Rows.Add(turnoAula, InovarMais.Core.Extensions.Enums.GetDescription(turnoAula))
 
         Next
         dtTurnos.AcceptChanges()

@@ -6,7 +6,7 @@ Imports System.Globalization
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class JEscolheProfessoresParaReuniao
-    Inherits Global.MilaLia.Core.Web.FormBase
+    Inherits Global.InovarMais.Core.Web.FormBase
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()>

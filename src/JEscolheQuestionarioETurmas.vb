@@ -1,9 +1,9 @@
 Imports Caracterizacao
 Imports Caracterizacao.Config.Dimensao
-Imports GalmelioMais.Core.Extensions.Objects
-Imports GalmelioServices.DALDTOs
+Imports InovarMais.Core.Extensions.Objects
+Imports InovarServices.DALDTOs
 Public Class JEscolheQuestionarioETurmas
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
     Public Event OnImprimir As Action(Of String, List(Of DTOTurmas))
     Private _helper As CaracterizacaoTurmaHelper
 

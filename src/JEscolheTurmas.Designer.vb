@@ -1,5 +1,5 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class JEscolheTurmas

@@ -1,12 +1,12 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 Public Class JEscolheTurmas
     Inherits FormBase
 
-    Dim sTurmas As New GalmelioServices.EnsinoBasico.TurmaService
+    Dim sTurmas As New InovarServices.EnsinoBasico.TurmaService
     Dim fill As Boolean
 
-    Public Event SelecionouTurma(ByVal idAnoEscolar As Integer, ByVal lTurmas As List(Of GalmelioServices.DALDTOs.DTOTurmas))
+    Public Event SelecionouTurma(ByVal idAnoEscolar As Integer, ByVal lTurmas As List(Of InovarServices.DALDTOs.DTOTurmas))
 
     ''' <summary>
     ''' Fills the year list before the grid, because the grid filters on the year currently selected
@@ -29,7 +29,7 @@ Public Class JEscolheTurmas
         dtSource.Columns.Add("key", GetType(Integer))
         dtSource.Columns.Add("value", GetType(String))
         dtSource.AcceptChanges()
-        Dim sGruposAno As New GalmelioServices.EnsinoBasico.CurriculosServiceNovoLayout()
+        Dim sGruposAno As New InovarServices.EnsinoBasico.CurriculosServiceNovoLayout()
 
         ' Keys are matched against FK_Ano, not the label. For example, choosing "1º" shows classes
         ' with FK_Ano = 5.
@@ -75,13 +75,13 @@ Public Class JEscolheTurmas
 
     Private Sub btImprimir_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btImprimir.Click
 
-        Dim lTurmas As New List(Of GalmelioServices.DALDTOs.DTOTurmas)
+        Dim lTurmas As New List(Of InovarServices.DALDTOs.DTOTurmas)
 
         For Each row As DataGridViewRow In dgvTurmasComApoios.Rows
 
             If row.Cells(dgtchkImprimeTurma.Name).Value = True Then
 
-                Dim turma As GalmelioServices.DALDTOs.DTOTurmas = row.Tag
+                Dim turma As InovarServices.DALDTOs.DTOTurmas = row.Tag
                 lTurmas.Add(turma)
 
             End If

@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Common.Interfaces
-Imports MilaLia.Core.Extensions
+Imports InovarMais.Core.Extensions
 Public Class JEscolheUmaDeDuasOpcoesExtended
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     Public Sub New()
         InitializeComponent()

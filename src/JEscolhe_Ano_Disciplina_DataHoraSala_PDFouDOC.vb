@@ -1,8 +1,8 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
+Imports InovarServices
 Imports System.Collections.Generic
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Core.Shared
+Imports InovarServices.EnsinoBasico
 
 
 Public Class JEscolhe_Ano_Disciplina_DataHoraSala_PDFouDOC

@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class JEscolhe_Disciplina11e12ano_DataHoraSala_PDFouDOC
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

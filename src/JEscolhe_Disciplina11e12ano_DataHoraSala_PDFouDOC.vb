@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Extensions
+Imports InovarServices
+Imports InovarServices.DALDTOs
 
 Partial Public Class JEscolhe_Disciplina11e12ano_DataHoraSala_PDFouDOC
     Inherits FormBase
@@ -34,7 +34,7 @@ Partial Public Class JEscolhe_Disciplina11e12ano_DataHoraSala_PDFouDOC
     End Sub
 
     Private Sub PreencheSalas()
-        Dim horarioService As New GalmelioServices.EnsinoBasico.HorariosService
+        Dim horarioService As New InovarServices.EnsinoBasico.HorariosService
         Dim dic = GLOBAL_.SalasService.HashSalasSimples(True)
 
         cmbSala.SetDataSource(dic.ToDataTable, "Key", "Value")
@@ -53,7 +53,7 @@ Partial Public Class JEscolhe_Disciplina11e12ano_DataHoraSala_PDFouDOC
         dt.Columns.Add("PK_DisciplinaPK_Ano", GetType(String))
         dt.AcceptChanges()
 
-        Dim service As New GalmelioServices.EnsinoBasico.CurriculosService()
+        Dim service As New InovarServices.EnsinoBasico.CurriculosService()
         For Each dto As DTOEB134Helper In service.DaListaDisciplinas11e12Ano(SessionHelper.GetFromSession.AnoLectivo.Inteiro)
             dt.Rows.Add(dto.PK_Disciplina, dto.Disciplina, dto.Disciplina & " (" & dto.Ano & "º ano)", dto.PK_Ano, dto.Ano, dto.PK_Disciplina & "#" & dto.PK_Ano)
         Next
@@ -139,7 +139,7 @@ Partial Public Class JEscolhe_Disciplina11e12ano_DataHoraSala_PDFouDOC
         Dim row As DataRowView = cmbDisciplina.SelectedItem
         Dim idDisciplina As Integer = row("PK_Disciplina")
         Dim idAno As Integer = row("PK_Ano")
-        Dim dt As DataTable = New GalmelioServices.EnsinoBasico.ImpressoesService().ImprimirMapa134(idDisciplina, idAno, SessionHelper.GetFromSession.AnoLectivo.Inteiro, 0)
+        Dim dt As DataTable = New InovarServices.EnsinoBasico.ImpressoesService().ImprimirMapa134(idDisciplina, idAno, SessionHelper.GetFromSession.AnoLectivo.Inteiro, 0)
 
         dt.Columns.Add("Sala", GetType(String))
         dt.Columns.Add("Sel", GetType(Boolean))

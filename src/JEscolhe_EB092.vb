@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
+Imports InovarMais.Core
 
 
 Public Class JEscolhe_EB092
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
     Public Event Escolheu As Action(Of Object, Object, Boolean)
 
     Public Sub PopulateForm(Of TKey, TValue)(dict As Dictionary(Of TKey, TValue), Optional titulo As String = "Mês")

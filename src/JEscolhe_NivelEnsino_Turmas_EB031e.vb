@@ -1,10 +1,10 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 
 ''' <summary>
 ''' A print-options popup that collects the report choices and hands them to SelecionouOpcoes.
@@ -14,7 +14,7 @@ Public Class JEscolhe_NivelEnsino_Turmas_EB031e
 #Region " Variaveis "
 
 
-    Private _lNiveisEnsinoPermitidos As List(Of GalmelioServices.EnsinoBasico.NivelEnsino)
+    Private _lNiveisEnsinoPermitidos As List(Of InovarServices.EnsinoBasico.NivelEnsino)
     Private _dTurmasNivelFase As Dictionary(Of String, DataTable)
     ''' <summary>
     ''' The callback gets the school name, level, phase, class keys, content type, file extension
@@ -22,7 +22,7 @@ Public Class JEscolhe_NivelEnsino_Turmas_EB031e
     ''' </summary>
     Public SelecionouOpcoes As Action(Of _
                                              String, _
-                                             GalmelioServices.EnsinoBasico.NivelEnsino, _
+                                             InovarServices.EnsinoBasico.NivelEnsino, _
                                              Int32, _
                                              List(Of Int32), _
                                              DownloadContentType, _
@@ -83,16 +83,16 @@ Public Class JEscolhe_NivelEnsino_Turmas_EB031e
 
     Private Sub PreencheEscolas()
 
-        Dim utilService As New GalmelioServices.GLOBAL_.UtilService()
+        Dim utilService As New InovarServices.GLOBAL_.UtilService()
         Dim dtDados As New DataTable
         dtDados.Columns.Add("Key", GetType(Int32))
         dtDados.Columns.Add("Value", GetType(String))
 
         dtDados.AcceptChanges()
 
-        Dim escolaService As New GalmelioServices.GLOBAL_.EscolaService
+        Dim escolaService As New InovarServices.GLOBAL_.EscolaService
 
-        For Each esc As GalmelioServices.GLOBAL_.Escola.Agrupamento.DTO.ConfiguracaoAnoLectivo In escolaService.DaListaEscolaAgrupamento(ApplicationHelper.GetFromApplication().Escola.ID, True)
+        For Each esc As InovarServices.GLOBAL_.Escola.Agrupamento.DTO.ConfiguracaoAnoLectivo In escolaService.DaListaEscolaAgrupamento(ApplicationHelper.GetFromApplication().Escola.ID, True)
             dtDados.Rows.Add(esc.Pk_EscolaAgrupamento, esc.NomeEscola)
         Next
 
@@ -167,7 +167,7 @@ Public Class JEscolhe_NivelEnsino_Turmas_EB031e
             dt.AcceptChanges()
 
             dt.Rows.Add(-1, "Todas as turmas")
-            For Each turma In GalmelioServices.EnsinoBasico.ProvasEquivFreq.ProvasEquivFreqService.DaListaTurmasComAlunosInscritosNaFase(nivel, SessionHelper.GetFromSession().AnoLectivo.Inteiro, fase)
+            For Each turma In InovarServices.EnsinoBasico.ProvasEquivFreq.ProvasEquivFreqService.DaListaTurmasComAlunosInscritosNaFase(nivel, SessionHelper.GetFromSession().AnoLectivo.Inteiro, fase)
                 dt.Rows.Add(turma.Key, turma.Value)
             Next
             dt.AcceptChanges()

@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
 
 Public Class JEscolhe_PDF_Excel
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     Public Sub New()
         InitializeComponent()
@@ -19,7 +19,7 @@ Public Class JEscolhe_PDF_Excel
         Cursor = Cursors.Default
     End Sub
 
-    Public Event Escolheu(key As Object, value As Object, formato As GalmelioMais.Core.Shared.DownloadContentType)
+    Public Event Escolheu(key As Object, value As Object, formato As InovarMais.Core.Shared.DownloadContentType)
 
     Private Sub btImprimir_Click(sender As Object, e As EventArgs) Handles btImprimir.Click
         ' Without a selection the popup stays open and nothing is raised.
@@ -34,8 +34,8 @@ Public Class JEscolhe_PDF_Excel
 
 
         ' PDF is the default. Only a checked Excel button changes it.
-        Dim formato As GalmelioMais.Core.Shared.DownloadContentType = GalmelioMais.Core.Shared.DownloadContentType.Pdf
-        If rbtExcel.Checked Then formato = GalmelioMais.Core.Shared.DownloadContentType.Excel
+        Dim formato As InovarMais.Core.Shared.DownloadContentType = InovarMais.Core.Shared.DownloadContentType.Pdf
+        If rbtExcel.Checked Then formato = InovarMais.Core.Shared.DownloadContentType.Excel
 
 
         Dim item As DataRowView = DirectCast(cmb.SelectedItem, DataRowView)

@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Shared
 Public Class JEscolhe_PrimeiroOutorganteEmpresa_PDFouDOC
     Inherits FormBase
     Public SelecionouOpcoes As Action(Of Integer, Integer, Boolean, DownloadContentType, String)

@@ -1,6 +1,6 @@
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioServices.EnsinoBasico
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarServices.EnsinoBasico
 
 Public Class JEscolhe_SeparaActaReuniao
     Inherits FormBase

@@ -1,11 +1,11 @@
-Imports MilaLia.Core
+Imports InovarMais.Core
 Imports Gizmox.WebGUI.Forms
 Imports Gizmox.WebGUI.Common
 Imports InovarDestaques.Extensions
 Imports System.Collections.Generic
 
 Public Class JEscolhe_VariasOpcoes
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
     Public EscolheuOpcoes As Action(Of Dictionary(Of Integer, String))
     Public Sub PopulateForm(ByVal data As Dictionary(Of Integer, String), ByVal title As String)
         ' Later code expects this table to have Key and Value columns.

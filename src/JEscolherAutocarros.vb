@@ -4,12 +4,12 @@ Imports Gizmox.WebGUI.Forms
 Imports Gizmox.WebGUI.Common.Resources
 Imports System
 Imports Gizmox.WebGUI.Common.Interfaces
-Imports MilaLia.Core.Web
-Imports MilaLia.Core.Shared
-Imports MilaLia.Core
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core
 
 Public Class JEscolherAutocarros
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
     Public Sub PopulateForm(l As List(Of InovarServices.Transportes.AutocarroEscolar))
         LoadDataToLista(l)
     End Sub

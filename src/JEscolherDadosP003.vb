@@ -2,7 +2,7 @@ Imports Gizmox.WebGUI.Forms
 
 Public Class JEscolherDadosP003
 #Region "Declarações"
-    Private ServicoEpRecup As New GalmelioProfissionalDAL.DAL.ProvasRecuperacaoService
+    Private ServicoEpRecup As New InovarProfissionalDAL.DAL.ProvasRecuperacaoService
 #End Region
 
     ''' <summary>

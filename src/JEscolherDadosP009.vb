@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 
 Public Class JEscolherDadosP009
     Inherits FormBase

@@ -1,6 +1,6 @@
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
 Imports Gizmox.WebGUI.Forms
 
 Public Class JEscolherDadosP030

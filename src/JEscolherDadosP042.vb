@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDestaques.AssiduidadeAluno
+Imports InovarDestaques.AssiduidadeAluno
 
 Public Class JEscolherDadosP042
 

@@ -1,5 +1,5 @@
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioMais.Core.Web
+Imports InovarProfissionalDAL.DAL
+Imports InovarMais.Core.Web
 Public Class JEscolherDadosP066
 
     Public PodeImprimir As Action(Of Integer, Integer, Integer, Integer, String, Boolean, Boolean, Boolean)

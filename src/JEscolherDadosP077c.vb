@@ -1,5 +1,5 @@
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Shared
 
 Public Class JEscolherDadosP077c
 

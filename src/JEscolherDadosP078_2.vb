@@ -1,8 +1,8 @@
 Option Strict On
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core.Shared
 
 Public Class JEscolherDadosP078_2
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     ''' <summary>
     ''' Arguments are format, note, fill enrolment dates, and add office signature.

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class JEscolherDadosP093
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     'Form reemplaza a Dispose para limpiar la lista de componentes.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
 Imports System.ComponentModel
-Imports MilaLia.Core.Web
+Imports InovarMais.Core.Web
 
 Public Class JEscolherDadosP093
     Inherits FormBase

@@ -1,5 +1,5 @@
 Public Class JEscolherDadosP117
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     'Parametros: Ordenar disciplina, data da medida, incluir faltas just por recuperar, incluir faltas inj por recuperar, 
     'todos os anos do curso?, todos os alunos da turma?, assinatura aluno/ee/dc, descrição. assinatura, signatura do orgão de gestão?

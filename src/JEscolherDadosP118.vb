@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Common.Resources
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DAL
 Imports System.Data
 Imports Newtonsoft.Json
-Imports GalmelioProfissionalDAL.Entity
+Imports InovarProfissionalDAL.Entity
 Imports SubSonic
 Imports Telerik.Reporting
 

@@ -1,7 +1,7 @@
-Imports GalmelioMais.Core.Web.Framework
+Imports InovarMais.Core.Web.Framework
 
 Partial Public Class JEscolherDadosP121
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     Public PodeImprimir As Action(Of Integer)
 

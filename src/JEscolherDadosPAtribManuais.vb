@@ -3,7 +3,7 @@ Public Class JEscolherDadosP103
     ''' Evento q faz o download do ficheiro em pdf/excel
     ''' </summary>
     ''' <remarks></remarks>
-    Public PodeImprimir As Action(Of MilaLia.Core.Shared.DownloadContentType, Boolean, String, String)
+    Public PodeImprimir As Action(Of InovarMais.Core.Shared.DownloadContentType, Boolean, String, String)
 
     Private Sub BtGravar_Click(sender As Object, e As EventArgs) Handles BtImprimir.Click
         ' The range is checked only when it is in use. Equal start and end dates are accepted.
@@ -14,16 +14,16 @@ Public Class JEscolherDadosP103
 
         Dim d1 As String = ""
         Dim d2 As String = ""
-        Dim opcaoDownload As MilaLia.Core.Shared.DownloadContentType = MilaLia.Core.Shared.DownloadContentType.Pdf
+        Dim opcaoDownload As InovarMais.Core.Shared.DownloadContentType = InovarMais.Core.Shared.DownloadContentType.Pdf
         ' The first checked box wins, in the order PDF, Word, Excel. If none is checked, Pdf is
         ' kept as the default.
         Select Case True
             Case CkbPDF.Checked
-                opcaoDownload = MilaLia.Core.Shared.DownloadContentType.Pdf
+                opcaoDownload = InovarMais.Core.Shared.DownloadContentType.Pdf
             Case chkWord.Checked
-                opcaoDownload = MilaLia.Core.Shared.DownloadContentType.Word
+                opcaoDownload = InovarMais.Core.Shared.DownloadContentType.Word
             Case CkbExcel.Checked
-                opcaoDownload = MilaLia.Core.Shared.DownloadContentType.Excel
+                opcaoDownload = InovarMais.Core.Shared.DownloadContentType.Excel
         End Select
 
         'Datas

@@ -1,16 +1,16 @@
 Imports EnsinoBasico.Vars
 Imports Gizmox.WebGUI.Forms
 Imports i9.Services
-Imports LorroTix
-Imports LorroTix.IdentOrmModel
-Imports MilaLia.Core
+Imports InovarDal
+Imports InovarDal.IdentOrmModel
+Imports InovarMais.Core
 Imports BriteRix
 Imports BriteRix.DAL
 Imports BriteRix.DALDTOs
-Imports TalroZo.Profissional
-Imports TalroZo.Profissional.P051
+Imports InovarServices.Profissional
+Imports InovarServices.Profissional.P051
 Public Class JEscolherDadosSinteses
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
 
     ''' <summary>
@@ -62,7 +62,7 @@ Public Class JEscolherDadosSinteses
         End If
 
 
-        sMomento = New MomentosDeAvaliacaoHelper(idTurma, MilaLia.Core.[Shared].AppItem.Alunos)
+        sMomento = New MomentosDeAvaliacaoHelper(idTurma, InovarMais.Core.[Shared].AppItem.Alunos)
 
         If SingularCases.EscolaUsaSemestres(SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoInteiro) AndAlso sMomento.HasConfig Then
 

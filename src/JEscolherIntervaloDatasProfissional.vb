@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports Gizmox.WebGUI.Forms
 
 Public Class JEscolherIntervaloDatasProfissional
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     ''' <summary>
     ''' Receives start, end, Word, print date, order by process number and all course subjects, in

@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports GalmelioMais.Core
+Imports InovarMais.Core
 
 Public Class JEscolherIntervaloDatasTurmaProfissional
     Public PodeImprimir As Action(Of Date, Date, Boolean, Boolean, Boolean, Boolean, Boolean)
@@ -57,7 +57,7 @@ Public Class JEscolherIntervaloDatasTurmaProfissional
 
         ' Or evaluates both sides. The bounds are inclusive and also compare time, so an end value
         ' carrying today's time exceeds a midnight Data_Maxima on that day.
-        If GalmelioMais.Core.Properties.Settings4Web.GetFromApplication.Config_profissional.ConfigTotalFaltasPorAnoLectivo Or (validaIntervaloDatas) Then
+        If InovarMais.Core.Properties.Settings4Web.GetFromApplication.Config_profissional.ConfigTotalFaltasPorAnoLectivo Or (validaIntervaloDatas) Then
             If DTPDataInicio.Value < Data_Minima Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub

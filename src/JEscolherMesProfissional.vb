@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
 Public Class JEscolherMesProfissional
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
 
     ''' <summary>

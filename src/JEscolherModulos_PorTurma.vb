@@ -1,10 +1,10 @@
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 Imports Gizmox.WebGUI.Forms
 
 Public Class JEscolherModulos_PorTurma
     Inherits FormBase
 
-    Private ServicoEpRecup As New GalmelioProfissionalDAL.DAL.ProvasRecuperacaoService
+    Private ServicoEpRecup As New InovarProfissionalDAL.DAL.ProvasRecuperacaoService
     ''' <summary>
     ''' Arguments in order: class ID, all modules, positive grades only, all results, book/page
     ''' references, examining teacher, Word, Excel, print date.
@@ -77,7 +77,7 @@ Public Class JEscolherModulos_PorTurma
 
         Dim listaTurmas As New List(Of Integer)
 
-        Dim EpRecup As GalmelioProfissionalDAL.DALDTOs.DTOEpocasRecuperacao = ServicoEpRecup.DaEpocaRecuperacaoActiva(UserApplication.Escola.ID, UserSession.AnoLectivoProfissional.AnoLectivoInteiro)
+        Dim EpRecup As InovarProfissionalDAL.DALDTOs.DTOEpocasRecuperacao = ServicoEpRecup.DaEpocaRecuperacaoActiva(UserApplication.Escola.ID, UserSession.AnoLectivoProfissional.AnoLectivoInteiro)
 
         dtTurmas.Columns.Add("IDTurma", GetType(Integer))
         dtTurmas.Columns.Add("Turma", GetType(String))
@@ -85,7 +85,7 @@ Public Class JEscolherModulos_PorTurma
 
         ' A class appears once even when several disciplines or students point to it.
         For Each IDDisciplina As Integer In UserSession.ReportProfissional.Reporting_FK_Disciplina_EpocaRecuperacao
-            For Each aluno As GalmelioProfissionalDAL.DALDTOs.DTOAlunosProvaRecuperacao In ServicoEpRecup.DaListaAlunosClassificacaoProvaRecuperacao(EpRecup.PK_EpocaRecuperacao, New List(Of Integer) From {IDDisciplina}, UserSession.ReportProfissional.Reporting_FK_Modulo_EpocaRecuperacao, UserApplication.Config_profissional.AnoCurricular123)
+            For Each aluno As InovarProfissionalDAL.DALDTOs.DTOAlunosProvaRecuperacao In ServicoEpRecup.DaListaAlunosClassificacaoProvaRecuperacao(EpRecup.PK_EpocaRecuperacao, New List(Of Integer) From {IDDisciplina}, UserSession.ReportProfissional.Reporting_FK_Modulo_EpocaRecuperacao, UserApplication.Config_profissional.AnoCurricular123)
                 Dim idTurma As Integer = aluno.FK_Turma
                 If Not listaTurmas.Contains(idTurma) Then
                     dtTurmas.Rows.Add(idTurma, aluno.Turma)

@@ -1,9 +1,9 @@
-Imports GalmelioMais.Core.Helpers
-Imports GalmelioDal
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Helpers
+Imports InovarDal
+Imports InovarMais.Core.Shared
 
 Public Class JEscolherTipoFaltas
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     ''' <summary>
     ''' Callback that does the printing. Arguments in order: absence types, Word, Excel,
@@ -123,7 +123,7 @@ Public Class JEscolherTipoFaltas
                 Exit Sub
             End If
             Dim mfid As Integer = cmbMomentos.SelectedValue
-            Dim momento As GalmelioDal.IdentOrmModel.OrganizacaoPeriodo = _momentos_momentos.FirstOrDefault(Function(x) x.Id = mfid)
+            Dim momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo = _momentos_momentos.FirstOrDefault(Function(x) x.Id = mfid)
             ' The start defaults to the first moment's start, so grades accumulate from the
             ' beginning. Only chkNotasNoPeriodo narrows it to the chosen moment.
             dtPeriodoIni = _momentos_momentos.First.Inicio

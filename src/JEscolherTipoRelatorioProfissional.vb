@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core.Shared
 Imports ServiceStack.Text
 
 Public Class JEscolherTipoRelatorioProfissional

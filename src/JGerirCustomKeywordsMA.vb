@@ -17,7 +17,7 @@ Public Class JGerirCustomKeywordsMA
         InitializeComponent()
 
         gck1.SetCustomTemplate(Me.CustomTemplate, "TemporarioNovoStyle", "TemporarioLegendasLeft LegendasBold7", "LblAviso", _
-        "BtPesquisar", "BtLimpar", LandaRia.EmbeddedResources.MyResources.GetIcon(LandaRia.EmbeddedResources.MyResourcesIcons._48))
+        "BtPesquisar", "BtLimpar", InovarAlunos.EmbeddedResources.MyResources.GetIcon(InovarAlunos.EmbeddedResources.MyResourcesIcons._48))
 
         ' This is the same list file that JPesquisaManuaisAjuda searches, so saved keywords show
         ' up there after it repopulates.

@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices
+Imports InovarMais.Core.Extensions
+Imports InovarServices
 
 Public Class JInsereDataEHora
 

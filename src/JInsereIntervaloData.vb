@@ -1,9 +1,9 @@
-Imports GalmelioServices.GLOBAL_
+Imports InovarServices.GLOBAL_
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Extensions
 
 Public Class JInsereIntervaloData
-	Inherits GalmelioMais.Core.Web.FormBase
+	Inherits InovarMais.Core.Web.FormBase
 	Dim sUtil As New UtilService
 
 	Public Sub PopulateForm(slctAction As Action(Of Date, Date), inicio As Date, fim As Date, Optional idTurma As Int32 = 0)
@@ -60,7 +60,7 @@ Public Class JInsereIntervaloData
 
 	Private Sub btAllYear_Click(sender As Object, e As EventArgs) Handles btAllYear.Click
 		If EnsinoBasico.Vars.SingularCases.EscolaUsaSemestres(SessionHelper.GetFromSession.AnoLectivo.Inteiro) Then
-			Dim dadosAvaliacaoTurma = CType(New GalmelioServices.DadosExtraTurmaService, GalmelioServices.IDadosExtraTurmaService).Get(Of GalmelioDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres)(Me.myIdTurma)
+			Dim dadosAvaliacaoTurma = CType(New InovarServices.DadosExtraTurmaService, InovarServices.IDadosExtraTurmaService).Get(Of InovarDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres)(Me.myIdTurma)
 			Dim semestres = (From x In dadosAvaliacaoTurma.Periodos Select x.Inicio).ToList
 			' Start dates in year 1900 are dropped so they cannot become the minimum; if every
 			' start is dropped, Min throws on the empty list.
@@ -74,7 +74,7 @@ Public Class JInsereIntervaloData
 
 		' Schools without semesters take the interval from the start of period 1 to the end of
 		' period 3.
-		Dim dados = CType(New GalmelioServices.DadosExtraTurmaService, GalmelioServices.IDadosExtraTurmaService).Get(Of GalmelioDal.DataStructRegular.ConfigTurmaAvaliacao)(Me.myIdTurma)
+		Dim dados = CType(New InovarServices.DadosExtraTurmaService, InovarServices.IDadosExtraTurmaService).Get(Of InovarDal.DataStructRegular.ConfigTurmaAvaliacao)(Me.myIdTurma)
 		Me.calendar1.Value = dados.Inicio1P
 		Me.txtData1.Text = Me.calendar1.Value.To_ddmmyyyy_ZeroPadded
 		Me.calendar2.Value = dados.Fim3P

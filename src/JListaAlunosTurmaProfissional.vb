@@ -1,10 +1,10 @@
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Helpers
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Helpers
 Imports Gizmox.WebGUI.Forms
 Imports System.ComponentModel
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarProfissionalDAL
 
 Public Class JListaAlunosTurmaProfissional
     Inherits FormBase

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class JListaRenovacoes
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     'Inicio da form substitui o dispose para limpar a List.
     <System.Diagnostics.DebuggerNonUserCode()> _

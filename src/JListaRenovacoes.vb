@@ -1,12 +1,12 @@
 Imports Gizmox.WebGUI.Forms
-Imports galnevex.Services
-Imports GalmelioDal.DALIMAGENS
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioServices
-Imports GalmelioServices.Consulta
+Imports i9.Services
+Imports InovarDal.DALIMAGENS
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarServices
+Imports InovarServices.Consulta
 Imports System.Web.UI.WebControls
 
 Public Class JListaRenovacoes

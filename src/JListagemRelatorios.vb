@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Web.Extensions.UI
 
 Public Class JListagemRelatorios
     Inherits FormBase
@@ -104,7 +104,7 @@ Public Class JListagemRelatorios
     End Sub
 
     Private Sub CarregaRelatoriosRegular(ByVal lista As List(Of Relatorio))
-        Dim serv As New GalmelioServices.EnsinoBasico.BotaoImpressaoService
+        Dim serv As New InovarServices.EnsinoBasico.BotaoImpressaoService
         ' Dirty warnings stay off while the grid is filled and are switched back on after the rows
         ' are in.
         dirtyWarning.SetWarningsToEnableTo(False)
@@ -134,7 +134,7 @@ Public Class JListagemRelatorios
     End Sub
 
     Private Sub GuardaMudancasRelatoriosRegular()
-        Dim listaveis As New List(Of GalmelioServices.DALDTOs.DTOBotaImpressaoVisibilidade)
+        Dim listaveis As New List(Of InovarServices.DALDTOs.DTOBotaImpressaoVisibilidade)
         Dim dicCerBtn As New Dictionary(Of String, String)
         Dim ErrorMsg As String = Nothing
         For Each DGR As DataGridViewRow In Me.DGListagemRelatorios.Rows
@@ -148,7 +148,7 @@ Public Class JListagemRelatorios
                 ErrorMsg &= DGR.Cells(dgtCertificacao.Index).Value & vbNewLine
             Else
                 MenuItem.Visivel = DGR.Cells(dgtchkVisivel.Index).Value
-                listaveis.Add(New GalmelioServices.DALDTOs.DTOBotaImpressaoVisibilidade(MenuItem.Visivel, MenuItem.Cod_Menu, MenuItem.FullName))
+                listaveis.Add(New InovarServices.DALDTOs.DTOBotaImpressaoVisibilidade(MenuItem.Visivel, MenuItem.Cod_Menu, MenuItem.FullName))
                 If IsNothing(DGR.Cells(dgtCertificacao.Index).Value) = False AndAlso DGR.Cells(dgtCertificacao.Index).Value.ToString.Length Then
                     ' Keyed by FullName, so a repeated FullName keeps the last row's label.
                     dicCerBtn.Item(MenuItem.FullName) = DGR.Cells(dgtCertificacao.Index).Value
@@ -159,7 +159,7 @@ Public Class JListagemRelatorios
         If IsNothing(ErrorMsg) = False Then
             MyMsg.W(ErrorMsg, "Aviso")
         Else
-            Dim service As New GalmelioServices.EnsinoBasico.BotaoImpressaoService
+            Dim service As New InovarServices.EnsinoBasico.BotaoImpressaoService
             Dim user As String = SessionHelper.GetFromSession.User.Nome
             service.Save_ButtonsVisibility(listaveis, user, Me.GetCallerIP)
             service.Save_ButtonCertifiedDescription(dicCerBtn, user, Me.GetCallerIP)

@@ -1,5 +1,5 @@
-Imports MilaLia.Core
-Imports MilaLia.Core.[Shared]
+Imports InovarMais.Core
+Imports InovarMais.Core.[Shared]
 
 Public Class JOpcoesCEF002
 

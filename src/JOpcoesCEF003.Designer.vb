@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class JOpcoesCEF003
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     'O Form substitui o método Dispose para limpar a lista de componentes.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -12,10 +12,10 @@ Public Class JOpcoesCEF003
 
         If rbtDoc.Checked Then
             preImpressao.Extensao = _extensaoWord
-            preImpressao.Formato = GalmelioMais.Core.Shared.DownloadContentType.Word
+            preImpressao.Formato = InovarMais.Core.Shared.DownloadContentType.Word
         ElseIf rbtPDF.Checked Then
             preImpressao.Extensao = ".pdf"
-            preImpressao.Formato = GalmelioMais.Core.Shared.DownloadContentType.PDF
+            preImpressao.Formato = InovarMais.Core.Shared.DownloadContentType.PDF
         End If
 
         Me.Close()

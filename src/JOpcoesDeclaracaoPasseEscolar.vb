@@ -1,7 +1,7 @@
 Imports System.Linq.Expressions
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
 
 Public Class JOpcoesDeclaracaoPasseEscolar
     Public OpccoesEscolhidas As Action(Of String, DownloadContentType, List(Of DadosAmbitoServicoTransporteEscolar))

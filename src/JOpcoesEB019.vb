@@ -1,5 +1,5 @@
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
 

@@ -1,6 +1,6 @@
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 Imports i9.Services.Reports
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Shared
 
 Public Class JOpcoesS17
     Inherits FormBase

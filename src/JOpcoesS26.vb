@@ -1,8 +1,8 @@
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core.Shared
 Imports InovarServices.EnsinoSecundario.Impressao
 
 Partial Public Class JOpcoesS26
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     ''' <summary>
     ''' Set by the caller before showing; if left Nothing, the print button only closes the

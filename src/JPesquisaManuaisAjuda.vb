@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Shared
 ''' <summary>
 ''' Help search window. Its button for configuring keywords is shown only to administrators.
 ''' </summary>
@@ -29,10 +29,10 @@ Public Class JPesquisaManuaisAjuda
         ' Auto is always searched. Profissional and Matriculas are added only when the subsystem
         ' has them.
         listaAppItems.Add(AppItem.Auto)
-        If GalmelioServices.SubSistema.TemProfissional(False) Then
+        If InovarServices.SubSistema.TemProfissional(False) Then
             listaAppItems.Add(AppItem.Profissional)
         End If
-        If GalmelioServices.SubSistema.TemRecorrente() Then
+        If InovarServices.SubSistema.TemRecorrente() Then
             listaAppItems.Add(AppItem.Matriculas)
         End If
         If s.User.E_Administrador() Then

@@ -1,11 +1,11 @@
 Imports Gizmox.WebGUI.Forms
 Imports Gizmox.WebGUI.Forms.Hosts
 Imports Gizmox.WebGUI.Common
-Imports imgs = GalmelioMais.Core.Web.imgs
-Imports cores = GalmelioMais.Core.Web.cores
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Web.JavaScript
-Imports GalmelioMais.Core.Web.Classes
+Imports imgs = InovarMais.Core.Web.imgs
+Imports cores = InovarMais.Core.Web.cores
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Web.JavaScript
+Imports InovarMais.Core.Web.Classes
 
 Public Class JShowFile
     Inherits FormBase
@@ -85,7 +85,7 @@ Public Class JShowFile
 
     Private Sub lblDescarregar_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lblDescarregar.LinkClicked
         ' Downloads the form's own copy, not the session one.
-        Me.SendFile(myFile, myFileName, GalmelioMais.Core.Shared.DownloadContentType.Attachment)
+        Me.SendFile(myFile, myFileName, InovarMais.Core.Shared.DownloadContentType.Attachment)
     End Sub
 
     ''' <summary>

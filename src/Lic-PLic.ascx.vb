@@ -1,15 +1,15 @@
 Imports System.ComponentModel
 Imports System.Web.Security
 Imports GUILayer
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioDal
-Imports GalmelioServices.EMAIL
-Imports GalmelioSisoDal.CentralCandidaturas
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.[Shared]
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarDal
+Imports InovarServices.EMAIL
+Imports InovarSisoDal.CentralCandidaturas
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.[Shared]
 
 Partial Public Class PLic
-    Inherits GalmelioMais.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
     Implements IAmReportButton
 
     ''' <summary>
@@ -57,7 +57,7 @@ Partial Public Class PLic
         btPLic.PerformClick()
     End Sub
 
-    ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -145,10 +145,10 @@ Partial Public Class PLic
         GeraRelatorio()
 
         Dim Email = New EmailService
-        Dim AttachList = New List(Of GalmelioServices.DALDTOs.DTOAnexoEmail)
+        Dim AttachList = New List(Of InovarServices.DALDTOs.DTOAnexoEmail)
         Dim data = New DTOReport
 
-        AttachList.Add(New GalmelioServices.DALDTOs.DTOAnexoEmail(0, 0, "PedidoLicenciamento.pdf", _pdf))
+        AttachList.Add(New InovarServices.DALDTOs.DTOAnexoEmail(0, 0, "PedidoLicenciamento.pdf", _pdf))
 
         Dim sResult = Email.SendEmailComAnexos_V2(data.MyApp.Escola.Nome, data.MyApp.Config.EmailSMTP, data.MyApp.Config.EmailLoginSMTP, data.MyApp.Config.EmailPasswSMTP, data.MyApp.Config.EmailPortaSMTP, data.MyApp.Config.EmailEnableSSL, "Pedido de licenciamento", data.MyApp.Escola.Email, "geral@fornecedor.example", "Em anexo", AttachList, data.MyApp.Config.EmailNomeAmigavel, data.MyApp.Config.EmailResponderPara, Nothing)
 

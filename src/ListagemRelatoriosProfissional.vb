@@ -1,11 +1,11 @@
 Option Strict Off
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
 
 Public Class ListagemRelatoriosProfissional
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
 #Region " atributos "
     Dim sEscola As New EscolaService

@@ -1,13 +1,13 @@
 Imports Telerik.Reporting
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioDal
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.EnsinoBasico.Matriculas
-Imports GalmelioSisoDal
-Imports GalmelioServices
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.[Shared]
-Imports GalmelioSisoDal.CentralCandidaturas
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarDal
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.EnsinoBasico.Matriculas
+Imports InovarSisoDal
+Imports InovarServices
+Imports InovarMais.Core
+Imports InovarMais.Core.[Shared]
+Imports InovarSisoDal.CentralCandidaturas
 
 ''' <summary>
 ''' Lista de redutores
@@ -65,7 +65,7 @@ Public Class MLR : Inherits ButtonTelerik : Implements IAmReportButton
         Print()
     End Sub
 
-    ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' The report is offered for these four teaching levels.
             Return {NivelEnsino.Pre, NivelEnsino.EB1, NivelEnsino.EB23, NivelEnsino.EBi9}
@@ -233,7 +233,7 @@ Public Class MLC : Inherits ButtonTelerik : Implements IAmReportButton
         Print()
     End Sub
 
-    ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {NivelEnsino.Pre, NivelEnsino.EB1, NivelEnsino.EB23, NivelEnsino.EBi9}
         End Get

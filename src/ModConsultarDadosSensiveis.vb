@@ -1,6 +1,6 @@
-Imports GalmelioProfissionalDAL
-Imports GalmelioServices
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarProfissionalDAL
+Imports InovarServices
+Imports InovarMais.Core.Extensions.Data
 Imports MembershipRolesProfiles.RGPD
 
 ''' <summary>
@@ -96,10 +96,10 @@ Public Class P006b
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' Offered only for the Profissional teaching level.
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -152,7 +152,7 @@ Public Class P006b
 
         ' The caller IP is read here, before the background task starts. Every RGPD log written by
         ' GeraMapa reuses it.
-        _IP = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        _IP = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
 
         If TodasTurmas Then
 
@@ -287,7 +287,7 @@ Public Class P006b
         End If
 
         ' Merges one PDF per class into a single download, in the order of _LTurmas.
-        Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_FCT.pdf", GalmelioMais.Core.Shared.DownloadContentType.Pdf)
+        Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_FCT.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf)
     End Sub
 
 #Region "RGPD"
@@ -406,9 +406,9 @@ Public Class P006c
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -456,7 +456,7 @@ Public Class P006c
 
         _ImprimirNIF = ImpNIF
 
-        _IP = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        _IP = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
 
         _SumariosPorHoraInicioFim = AH.Config_profissional.SumariosPorHoraInicioFim
         _CodigoEscolaMISI = AH.Escola_Profissional.CodigoMISI
@@ -573,7 +573,7 @@ Public Class P006c
             Exit Sub
         End If
 
-        Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_Curso.pdf", GalmelioMais.Core.Shared.DownloadContentType.Pdf)
+        Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_Curso.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf)
     End Sub
 
 #Region "RGPD"

@@ -1,11 +1,11 @@
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioServices
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Dal.Business
-Imports EnsinoBasico.LandaRia.Dal.Business.DisciplinaDAO
-Imports EnsinoBasico.LandaRia.Dal.Business.PeriodoAvaliacaoDAO
-Imports GalmelioServices.Semestres
+Imports InovarDal.DataStructRegular
+Imports InovarDal.IdentOrmModel
+Imports InovarServices
+Imports InovarMais.Core.Shared
+Imports InovarMais.Dal.Business
+Imports EnsinoBasico.InovarAlunos.Dal.Business.DisciplinaDAO
+Imports EnsinoBasico.InovarAlunos.Dal.Business.PeriodoAvaliacaoDAO
+Imports InovarServices.Semestres
 Imports Gizmox.WebGUI.Forms
 
 ''' <summary>
@@ -27,10 +27,10 @@ Public Class MomentosDeAvaliacaoHelper
         End Sub
         Public Property momentos As List(Of OrganizacaoPeriodo)
         Public Property configExtra As List(Of ConfigTurmaAvaliacaoSemestres.ConfigComplementarPeriodos)
-        Public Function GetConfigExtraPeriodo(ByVal idPeriodo As Integer) As Global.GalmelioDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres.ConfigComplementarPeriodos
+        Public Function GetConfigExtraPeriodo(ByVal idPeriodo As Integer) As Global.InovarDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres.ConfigComplementarPeriodos
             ' The "?." guards against configExtra set to Nothing, as MomentoFromServices may
             ' do. Find returns the first match, or Nothing when none matches.
-            Return Me.configExtra?.Find(Function(x As Global.GalmelioDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres.ConfigComplementarPeriodos) x.IdPeriodo = idPeriodo)
+            Return Me.configExtra?.Find(Function(x As Global.InovarDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres.ConfigComplementarPeriodos) x.IdPeriodo = idPeriodo)
         End Function
     End Class
 

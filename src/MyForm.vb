@@ -1,5 +1,5 @@
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core
+Imports InovarMais.Core.Web
 
 ''' <summary>
 ''' All layout and the pop-up template are set in the designer half of this partial class.

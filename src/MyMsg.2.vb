@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Common.Interfaces
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Extensions
+Imports InovarMais.Core.Extensions
 
 
 ''' <summary>

@@ -1,4 +1,4 @@
-Imports GalmelioServices
+Imports InovarServices
 Imports Gizmox.WebGUI.Forms
 Imports Galmelio.Utils
 

@@ -1,9 +1,9 @@
-Imports GalmelioServices.AcessoMenusAlunos
+Imports InovarServices.AcessoMenusAlunos
 Imports Gizmox.WebGUI.Forms
 
-Public Class MyPopUp : Inherits GalmelioMais.Core.Web.FormBase
+Public Class MyPopUp : Inherits InovarMais.Core.Web.FormBase
 
-    Implements GalmelioMais.Core.Bus.IHandle(Of MsgToDismiss)
+    Implements InovarMais.Core.Bus.IHandle(Of MsgToDismiss)
 
     Private Const BORDER_SIZE As Integer = 10
 
@@ -83,13 +83,13 @@ Public Class MyPopUp : Inherits GalmelioMais.Core.Web.FormBase
         Me.Dispose()
     End Sub
 
-    ReadOnly Property Identity As String Implements GalmelioMais.Core.Bus.IHandle(Of MsgToDismiss).Identity
+    ReadOnly Property Identity As String Implements InovarMais.Core.Bus.IHandle(Of MsgToDismiss).Identity
         Get
             Return Me.SessionId
         End Get
     End Property
 
-    Public Sub React(message As MsgToDismiss) Implements GalmelioMais.Core.Bus.IHandle(Of MsgToDismiss).React
+    Public Sub React(message As MsgToDismiss) Implements InovarMais.Core.Bus.IHandle(Of MsgToDismiss).React
         Me.Dismiss()
     End Sub
 
@@ -156,7 +156,7 @@ Public Class MyPopUp : Inherits GalmelioMais.Core.Web.FormBase
         dirtyByWarning.SetWarningControl(btnSave, True)
     End Sub
 
-    Class MsgToDismiss : Inherits GalmelioMais.Core.Bus.MessageBase
+    Class MsgToDismiss : Inherits InovarMais.Core.Bus.MessageBase
         Public Sub New(source As String)
             MyBase.New(source)
         End Sub

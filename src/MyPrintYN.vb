@@ -1,4 +1,4 @@
-Imports MilaLia.Core.Web
+Imports InovarMais.Core.Web
 
 ''' <summary>
 ''' Only the nested UI class can create this control, because the constructor is private. UI wraps
@@ -81,7 +81,7 @@ Class MyPrintYN
 
             PDFDocument.Database.Tables(0).SetDataSource(resultDT)
             ' A new GUID names each exported file, so repeated exports never share a file name.
-            SendFile(PDFDocument.ExportToStream(TalroZo.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(MilaLia.Core.Shared.DownloadContentType.PDF)), Guid.NewGuid().ToString & ".pdf", MilaLia.Core.Shared.DownloadContentType.PDF)
+            SendFile(PDFDocument.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(InovarMais.Core.Shared.DownloadContentType.PDF)), Guid.NewGuid().ToString & ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
 
         End Using
 

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class MyTimerBox
-    Inherits MilaLia.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     'Form substitui o método Dispose para limpar a lista de componentes.
     <System.Diagnostics.DebuggerNonUserCode()> _

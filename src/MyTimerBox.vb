@@ -1,4 +1,4 @@
-Imports MilaLia.Core.Web
+Imports InovarMais.Core.Web
 
 Public Class MyTimerBox
     Inherits FormBase

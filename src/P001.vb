@@ -1,13 +1,13 @@
 Imports CrystalDecisions.CrystalReports.Engine
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.DataStructRegular.DadosPessoaisSISE
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioDal.DataStructRegular.EnsinoSecundario_Profissional
-Imports GalmelioDal.DataStructRegular.Profissional
+Imports InovarDal.DataStructRegular
+Imports InovarDal.DataStructRegular.DadosPessoaisSISE
+Imports InovarProfissionalDAL.DAL
+Imports InovarDal.DataStructRegular.EnsinoSecundario_Profissional
+Imports InovarDal.DataStructRegular.Profissional
 Imports MembershipRolesProfiles.RGPD
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Shared
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Marked IHaveDadosSensiveis, so PrintHelper lists it as a report with sensitive data.
@@ -49,7 +49,7 @@ Public Class P001
         NomeOriginalBotao = "P001"
         Me.ButtonToolTip = "Listagem geral de alunos do ensino profissional"
 
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
 
         SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -65,9 +65,9 @@ Public Class P001
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
         End Get
     End Property
     Private Sub Print()
@@ -123,16 +123,16 @@ Public Class P001
     Private Sub SaveRGPD(LFKAlunos As List(Of Integer))
 
         Dim CamposImportantes = {"Nome", "Idade"}.ToList
-        Dim IPAddress = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
-        Dim EntidadeAluno = GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim IPAddress = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        Dim EntidadeAluno = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim LogsToAdd As New List(Of RGPD_Log)
         Dim nome = Me.NomeReduzidoRelatorio & "-" & Me.NomeExtensoRelatorio
-        LogsToAdd.Add(GalmelioServices.RGPD_Helper.BuildLog(IPAddress, nome,
+        LogsToAdd.Add(InovarServices.RGPD_Helper.BuildLog(IPAddress, nome,
                                            EntidadeAluno,
                                            CamposImportantes,
-                                           GalmelioServices.RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
+                                           InovarServices.RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
 
-        If LogsToAdd.Any Then Call GalmelioServices.RGPD_Helper.SaveRGPDLogsAsParallel(LogsToAdd)
+        If LogsToAdd.Any Then Call InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(LogsToAdd)
     End Sub
 End Class

@@ -1,14 +1,14 @@
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioDal.DataStructRegular.AnoCurricularDTO
-Imports GalmelioDal.DataStructRegular.Profissional
+Imports InovarDal.DataStructRegular
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarDal.DataStructRegular.AnoCurricularDTO
+Imports InovarDal.DataStructRegular.Profissional
 Imports Telerik.Reporting
 Imports System.Linq
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Shared
 
 ''' <summary>
 ''' Module assessment sheet, built with Telerik Reporting after the user picks a module in
@@ -55,7 +55,7 @@ Public Class P002
         Me.NomeOriginalBotao = "P002"
 
 
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, Me.NomeOriginalBotao)
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, Me.NomeOriginalBotao)
 
 
         Me.ButtonToolTip = "Pauta de avaliação por módulo"
@@ -66,7 +66,7 @@ Public Class P002
     Private _MyApp As ApplicationHelper
     Dim ServicoImpressoes As New ImpressoesService
     Dim ServicoCurso As New CursoService
-    Dim ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Dim ServicoMatricula As New MatriculaService
 
     Public ReadOnly Property NeededData() As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
@@ -79,9 +79,9 @@ Public Class P002
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
         End Get
     End Property
 
@@ -148,7 +148,7 @@ Public Class P002
         ' A blank class name is fetched and written back into the session, so later reports in the
         ' session see it too.
         If Trim(session.Report.Nome_Turma) = "" Then
-            session.Report.Nome_Turma = GalmelioServices.Profissional.CurriculoService.GetNomeTurma_ApenasNome(IDTurma)
+            session.Report.Nome_Turma = InovarServices.Profissional.CurriculoService.GetNomeTurma_ApenasNome(IDTurma)
         End If
 
 
@@ -238,9 +238,9 @@ Public Class P002
     ''' </summary>
     Public Function GetFooterDataPautaFrequencia(pkTurma As Integer) As FooterDataPautaFrequencia
 
-        Dim ts As New GalmelioServices.EnsinoBasico.TurmaService
-        Dim us As New GalmelioServices.GLOBAL_.UtilService
-        Dim tsPro As GalmelioServices.IDadosExtraTurmaService = New GalmelioServices.DadosExtraTurmaProfissionalService()
+        Dim ts As New InovarServices.EnsinoBasico.TurmaService
+        Dim us As New InovarServices.GLOBAL_.UtilService
+        Dim tsPro As InovarServices.IDadosExtraTurmaService = New InovarServices.DadosExtraTurmaProfissionalService()
         Dim DadosPessoais As ConfigTurmaImpressao = tsPro.Get(Of ConfigTurmaImpressao)(pkTurma)
 
         Dim res As New FooterDataPautaFrequencia

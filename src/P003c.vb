@@ -1,13 +1,13 @@
-Imports GalmelioMais.Core
+Imports InovarMais.Core
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
-Imports galnevex.Reporting
+Imports i9.Reporting
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
-Imports GalmelioServices
-Imports GalmelioMais.Core.Reports.Models
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarServices
+Imports InovarMais.Core.Reports.Models
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions.Data
 
 Public Class P003c
     Inherits ButtonReport_Profissional
@@ -15,7 +15,7 @@ Public Class P003c
     Public Sub New(nomeMenu As String)
         NomeOriginalBotao = "P003c"
         ButtonToolTip = "Época de recuperação - Listagem de alunos que faltaram"
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
         SetActionToPrintClick(AddressOf Print)
     End Sub
     Dim _send As Boolean = True
@@ -44,9 +44,9 @@ Public Class P003c
             Return _dic
         End Get
     End Property
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
     Public ReadOnly Property PDF As Byte() Implements IAmReportButton.PDF
@@ -72,16 +72,16 @@ Public Class P003c
         ' The wait cursor stays on while all the modules are queried and printed.
         Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
 
-        Dim PrS As New GalmelioProfissionalDAL.DAL.ProvasRecuperacaoService
-        Dim DS As New GalmelioProfissionalDAL.DAL.UtilService
-        Dim TS As New GalmelioProfissionalDAL.DAL.TurmaService
+        Dim PrS As New InovarProfissionalDAL.DAL.ProvasRecuperacaoService
+        Dim DS As New InovarProfissionalDAL.DAL.UtilService
+        Dim TS As New InovarProfissionalDAL.DAL.TurmaService
         Dim sh As SessionHelper = SessionHelper.GetFromSession(), ah As ApplicationHelper = ApplicationHelper.GetFromApplication
 
         Dim files As New List(Of System.IO.Stream)
         Dim PDF3c As System.IO.Stream = Nothing
 
-        Dim Ep As GalmelioProfissionalDAL.DALDTOs.DTOEpocasRecuperacao = PrS.DaEpocaRecuperacaoActiva(ah.Escola.ID, sh.AnoLectivoProfissional.AnoLectivoInteiro)
-        Dim DF As New GalmelioProfissionalDAL.DAL.HabilitacaoService
+        Dim Ep As InovarProfissionalDAL.DALDTOs.DTOEpocasRecuperacao = PrS.DaEpocaRecuperacaoActiva(ah.Escola.ID, sh.AnoLectivoProfissional.AnoLectivoInteiro)
+        Dim DF As New InovarProfissionalDAL.DAL.HabilitacaoService
 
         Dim DT As New DataTable
         DT.Columns.Add("NumProcesso", GetType(Integer))
@@ -95,7 +95,7 @@ Public Class P003c
         Dim LstDisciplinas As List(Of Integer) = sh.ReportProfissional.Reporting_FK_Disciplina_EpocaRecuperacao, DataProva As String = ""
         Dim Disciplina As String = ""
 
-        Dim FiltroModulos As System.Data.DataSet = New GalmelioServices.GLOBAL_.Profissional.ProfissionalProvasRecuperacaoService().DaListaModulosProvaRecuperacao(sh.AnoLectivoProfissional.AnoLectivoInteiro, LstDisciplinas, ah.Escola.ID)
+        Dim FiltroModulos As System.Data.DataSet = New InovarServices.GLOBAL_.Profissional.ProfissionalProvasRecuperacaoService().DaListaModulosProvaRecuperacao(sh.AnoLectivoProfissional.AnoLectivoInteiro, LstDisciplinas, ah.Escola.ID)
 
         ' Groups the query rows by module, with each discipline listed once per module, so a
         ' module shared by several disciplines gives one report.
@@ -120,9 +120,9 @@ Public Class P003c
                 ' Disciplina is filled only while empty and is never cleared, so every module's
                 ' report uses the name of the first discipline read.
                 If Trim(Disciplina) = "" Then
-                    Disciplina = New GalmelioProfissionalDAL.DAL.Disciplina(Disc).NomeExtenso
+                    Disciplina = New InovarProfissionalDAL.DAL.Disciplina(Disc).NomeExtenso
                 End If
-                For Each Aluno As GalmelioProfissionalDAL.DALDTOs.DTOAlunosProvaRecuperacao In PrS.DaListaAlunosProvaRecuperacaoWeb_P003C(Ep.PK_EpocaRecuperacao, Disc, Modulo)
+                For Each Aluno As InovarProfissionalDAL.DALDTOs.DTOAlunosProvaRecuperacao In PrS.DaListaAlunosProvaRecuperacaoWeb_P003C(Ep.PK_EpocaRecuperacao, Disc, Modulo)
                     Dim NotasAP() As String = Split(Aluno.Nota, ",")
                     Dim ClassificacaoFinal As String = ""
                     Dim Livro As String = "", Folha As String = ""
@@ -139,7 +139,7 @@ Public Class P003c
             ' A nonzero count converts to True, so modules with no listed students produce no
             ' report.
             If DT.Rows.Count Then
-                Dim ModCurricular As New GalmelioProfissionalDAL.DAL.ModuloCurricular(Modulo)
+                Dim ModCurricular As New InovarProfissionalDAL.DAL.ModuloCurricular(Modulo)
                 Dim NumNomeMod As String = ModCurricular.Codigo & " - " & ModCurricular.Designacao
                 ' With this option on, the title is "Codigo - Designacao"; with it off, only the
                 ' designation is shown.

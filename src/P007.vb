@@ -1,11 +1,11 @@
 #Region "Imports"
 
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.[Shared]
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DALIDENT
-Imports GalmelioServices
+Imports InovarMais.Core
+Imports InovarMais.Core.[Shared]
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DALIDENT
+Imports InovarServices
 Imports Relatorios.Profissional
 Imports Report = Relatorios.Profissional.Report
 Imports MembershipRolesProfiles.RGPD
@@ -37,7 +37,7 @@ Public Class P007
         ' The button text comes from EscolaService, using the menu name and the code "P007".
         ' NomeReduzidoRelatorio returns this text, so it also ends up in the RGPD action
         ' string.
-        Me.ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P007")
+        Me.ButtonText = (New InovarProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P007")
         Me.ButtonToolTip = "Relação de professores"
 
         Me.SetActionToPrintClick(AddressOf Print)
@@ -84,9 +84,9 @@ Public Class P007
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -156,7 +156,7 @@ Public Class P007
             If ImprimeContactos Then
                 ' Distinct on PKProfessor logs each teacher once, even when a teacher appears
                 ' on several rows.
-                Dim LFKDocentes As List(Of Integer) = CType(GalmelioMais.Core.Extensions.Data.DataTables.Distinct(d, "PKProfessor"), IEnumerable(Of Integer)).ToList
+                Dim LFKDocentes As List(Of Integer) = CType(InovarMais.Core.Extensions.Data.DataTables.Distinct(d, "PKProfessor"), IEnumerable(Of Integer)).ToList
 
 
                 'Save RGPD Logs
@@ -218,7 +218,7 @@ Public Class P007
             rep.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios & ""
 
             ' This report is always exported as PDF.
-            SendFile(rep.ExportToStream(GalmelioServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)) _
+            SendFile(rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)) _
                      , "Relacao_Professores_Turma.pdf" _
                              , DownloadContentType.Pdf)
         End Using
@@ -238,7 +238,7 @@ Public Class P007
         ' Example: with ButtonText "P007", the action is "P007-Relação de professores".
         Dim accao = NomeReduzidoRelatorio & "-" & NomeExtensoRelatorio
 
-        LRGPD_Log.Add(RGPD_Helper.BuildLog(GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me), accao, LEntidades, LinfoAccedida, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
+        LRGPD_Log.Add(RGPD_Helper.BuildLog(InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me), accao, LEntidades, LinfoAccedida, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         If LRGPD_Log.Any Then
             ' The entries are passed to SaveRGPDLogsAsParallel once the report data has been

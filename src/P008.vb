@@ -1,9 +1,9 @@
 #Region "Imports"
 
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.[Shared]
-Imports GalmelioProfissionalDAL
+Imports InovarMais.Core
+Imports InovarMais.Core.[Shared]
+Imports InovarProfissionalDAL
 Imports Relatorios.Profissional
 
 #End Region
@@ -31,7 +31,7 @@ Public Class P008
 
         NomeOriginalBotao = "P008"
 
-        Me.ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P008")
+        Me.ButtonText = (New InovarProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P008")
         Me.ButtonToolTip = "Plano de Formação"
 
         Me.SetActionToPrintClick(AddressOf Print)
@@ -76,9 +76,9 @@ Public Class P008
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -176,11 +176,11 @@ Public Class P008
             ' Word takes precedence over Excel when both are chosen. PDF is used when neither
             ' is chosen.
             If ImpWord Then
-                SendFile(rep.ExportToStream(GalmelioServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Word)), "Plano_Formacao.doc", DownloadContentType.Word)
+                SendFile(rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Word)), "Plano_Formacao.doc", DownloadContentType.Word)
             ElseIf ImpExcel Then
-                SendFile(rep.ExportToStream(GalmelioServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Excel)), "Plano_Formacao.xls", DownloadContentType.Excel)
+                SendFile(rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Excel)), "Plano_Formacao.xls", DownloadContentType.Excel)
             Else
-                SendFile(rep.ExportToStream(GalmelioServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)), "Plano_Formacao.pdf", DownloadContentType.Pdf)
+                SendFile(rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)), "Plano_Formacao.pdf", DownloadContentType.Pdf)
 
             End If
         End Using

@@ -1,9 +1,9 @@
 Imports CrystalDecisions.Shared
 Imports Gizmox.WebGUI.Forms
-Imports MilaLia.Core.Extensions
-Imports MilaLia.Core.Extensions.Data
-Imports MilaLia.Core.Shared
-Imports MilaLia.Core.Web.Extensions.UI
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions.UI
 Imports InovarProfissionalDAL.DAL
 Imports InovarServices.CrystalReportsExtensions
 

@@ -1,11 +1,11 @@
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioServices
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Shared
+Imports InovarProfissionalDAL.DAL
+Imports InovarServices
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Shared
 Imports System.IO
-Imports galnevex.ExcelManager
+Imports i9.ExcelManager
 Imports CrystalDecisions.Shared
 
 ''' <summary>
@@ -402,7 +402,7 @@ Public Class P012
         PrepareTable(DT, "VigesimoPrimeiroDia", ListaDias(20))
         PrepareTable(DT, "VigesimoSegundoDia", ListaDias(21))
         PrepareTable(DT, "VigesimoTerceiroDia", ListaDias(22))
-        Return New GalmelioServices.GLOBAL_.UtilService().ByteArrayToStream(DT.ExportToNewXLSXByteArrayExcel(False, ""))
+        Return New InovarServices.GLOBAL_.UtilService().ByteArrayToStream(DT.ExportToNewXLSXByteArrayExcel(False, ""))
     End Function
 
     ''' <summary>

@@ -6,10 +6,10 @@ Imports System.IO
 Imports System.Linq
 Imports EnsinoBasico.Reporting
 Imports EnsinoBasico.Excel
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Data.ClientApplication
+Imports InovarServices.EnsinoBasico
+Imports InovarServices
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Data.ClientApplication
 Imports CrystalDecisions.CrystalReports.Engine
 Imports Gizmox.WebGUI.Forms
 
@@ -20,9 +20,9 @@ Public Class P014P
     Private _send As Boolean = True
 
     Private _pdf As Byte()
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesServiceNew2
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesServiceNew2
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
     Private _ListaDisciplinas As New List(Of String)
     Private _ListaNotas As New List(Of String)
     Private _Turmas As New List(Of Integer)
@@ -57,7 +57,7 @@ Public Class P014P
 
     Sub New(nomeMenu As String)
         NomeOriginalBotao = "P014P"
-        ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = (New InovarProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
         ButtonToolTip = "Pauta de propostas"
 
         Me.SetActionToPrintClick(AddressOf Print)
@@ -285,7 +285,7 @@ Public Class P014P
 
         _ErroBarraProgresso = ""
 
-        Dim ServicoTurmaWEB As New GalmelioProfissionalDAL.DAL.TurmaWebService
+        Dim ServicoTurmaWEB As New InovarProfissionalDAL.DAL.TurmaWebService
 
         Try
 
@@ -491,14 +491,14 @@ Public Class P014P
     Private Sub ImprimePautaAvaliacaoPeriodica(DT As DataTable, ListaNotas As List(Of String), IDTurma As Integer, NomeTurma As String, DataInicio As String, DataFim As String, AnoInicioFim As String, NomeCurso As String)
 
 
-        Dim ServicoUtil As New GalmelioServices.GLOBAL_.UtilService
+        Dim ServicoUtil As New InovarServices.GLOBAL_.UtilService
         Dim PeriodoActivo As String = ""
 
         ' Schools using semesters show the class's active assessment moment. Otherwise the
         ' session's active period text is used.
         If _ImprimirPeriodoAtivo Then
 
-            Dim Turma = New GalmelioProfissionalDAL.DAL.Turma(IDTurma)
+            Dim Turma = New InovarProfissionalDAL.DAL.Turma(IDTurma)
             If EnsinoBasico.Vars.SingularCases.EscolaUsaSemestres(Turma.AnoLectivo) Then
 
                 Dim MomentoActivo As New MomentosDeAvaliacaoHelper(IDTurma, AppItem.EnsinoProfissional)

@@ -1,14 +1,14 @@
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DAL
 Imports System.Data
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions
 Imports Relatorios.Profissional
-Imports GalmelioMais.Core.Shared
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_
+Imports InovarMais.Core.Shared
+Imports InovarDal.DataStructRegular
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_
 Imports System.Linq
 Imports LandaRia
 Imports Telerik.Reporting
@@ -19,9 +19,9 @@ Public Class P014b
     Private _send As Boolean = True
     Private _pdf As Byte()
     Private _MyApp As ApplicationHelper
-    Dim ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService()
-    Dim ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Dim ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
+    Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService()
+    Dim ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Dim ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
     Dim _ListaDisciplinas As New List(Of String), _ListaNotas As New List(Of String), _Turmas As New List(Of Integer), _ListaTFinal As New List(Of Integer)
     Dim _DataInicio As DateTime = Nothing, _DataFim As DateTime = Nothing, _DataInicioFaltas As DateTime = Nothing, _DataFimFaltas As DateTime = Nothing
     Dim _TodosAlunos As Boolean = False
@@ -72,7 +72,7 @@ Public Class P014b
     Public Sub New(ByVal nomeMenu As String)
         MyBase.New()
         NomeOriginalBotao = "P014b"
-        Me.ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, Me.NomeOriginalBotao)
+        Me.ButtonText = (New InovarProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, Me.NomeOriginalBotao)
         ButtonToolTip = "Pauta de avaliação global"
         Me.SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -128,7 +128,7 @@ Public Class P014b
         ' When the school uses semesters, the active period comes from the first class's
         ' assessment moments. Without a configuration it stays False.
         If Vars.SingularCases.EscolaUsaSemestres(_CurrentHelper.AnoLectivoProfissional.AnoLectivoInteiro) Then
-            Dim momentoatualHelper = New MomentosDeAvaliacaoHelper(_Turmas.FirstOrDefault(), GalmelioMais.Core.Shared.AppItem.Profissional)
+            Dim momentoatualHelper = New MomentosDeAvaliacaoHelper(_Turmas.FirstOrDefault(), InovarMais.Core.Shared.AppItem.Profissional)
             If momentoatualHelper.HasConfig Then
                 IsPeriodoActivo3 = (momentoatualHelper.GetMomentoAtivo.PeriodoClassico = 3)
             End If
@@ -230,7 +230,7 @@ Public Class P014b
         ' class so years do not pile up across classes.
         _ListaTFinal.Add(IDTurma1Ano)
 
-        For Each dr As GalmelioProfissionalDAL.DALDTOs.DTODisciplinasTurma In ServicoTurma.DaListaDisciplinasTurma(IDTurma1Ano, 1, False)
+        For Each dr As InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma In ServicoTurma.DaListaDisciplinasTurma(IDTurma1Ano, 1, False)
             If _IncluirFCT Then
                 ParesNomeOrders.Add(Tuple.Create(dr.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(dr.NomeAbreviado) & "#" & dr.ID_ComponenteFormacao, dr.Ordem))
             Else
@@ -244,7 +244,7 @@ Public Class P014b
 
         If IDTurma2Ano <> 0 Then
             _ListaTFinal.Add(IDTurma2Ano)
-            For Each dr As GalmelioProfissionalDAL.DALDTOs.DTODisciplinasTurma In ServicoTurma.DaListaDisciplinasTurma(IDTurma2Ano, 1, False)
+            For Each dr As InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma In ServicoTurma.DaListaDisciplinasTurma(IDTurma2Ano, 1, False)
                 Dim evaluation As String = dr.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(dr.NomeAbreviado) & "#" & dr.ID_ComponenteFormacao
                 If _IncluirFCT Then
                     ' Each key has the form "Pk#Sigla#Componente". A later year only adds a key
@@ -265,7 +265,7 @@ Public Class P014b
 
         If IDTurma3Ano <> 0 Then
             _ListaTFinal.Add(IDTurma3Ano)
-            For Each dr As GalmelioProfissionalDAL.DALDTOs.DTODisciplinasTurma In ServicoTurma.DaListaDisciplinasTurma(IDTurma3Ano, 1, False)
+            For Each dr As InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma In ServicoTurma.DaListaDisciplinasTurma(IDTurma3Ano, 1, False)
                 Dim evaluation As String = dr.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(dr.NomeAbreviado) & "#" & dr.ID_ComponenteFormacao
                 If _IncluirFCT Then
                     If ParesNomeOrders.Where(Function(x) x.Item1.Contains(evaluation)).Count = 0 Then
@@ -313,8 +313,8 @@ Public Class P014b
                     IDTurma3Ano = 0
                 End If
 
-                Dim obj1Turma As New GalmelioProfissionalDAL.DAL.Turma(IDTurma1Ano)
-                Dim obj1AnoLectivo As New GalmelioProfissionalDAL.DAL.AnoLectivo(GalmelioProfissionalDAL.DAL.AnoLectivo.Columns.Ano, obj1Turma.AnoLectivo)
+                Dim obj1Turma As New InovarProfissionalDAL.DAL.Turma(IDTurma1Ano)
+                Dim obj1AnoLectivo As New InovarProfissionalDAL.DAL.AnoLectivo(InovarProfissionalDAL.DAL.AnoLectivo.Columns.Ano, obj1Turma.AnoLectivo)
 
                 ' A missing start date stops the whole run, not just this class. The message is
                 ' shown by MostraResultados and nothing is published.
@@ -628,11 +628,11 @@ Public Class P014b
         ' Class 0 gets a footer with every property at its default.
         If pkTurma = 0 Then Return New FooterDataPautaFrequencia
 
-        Dim ServicoTurma As New GalmelioServices.EnsinoBasico.TurmaService
+        Dim ServicoTurma As New InovarServices.EnsinoBasico.TurmaService
         Dim ServicoUtils As UtilService = New UtilService
-        Dim ConfigTurmaImpressao As ConfigTurmaImpressao = CType(New GalmelioServices.DadosExtraTurmaProfissionalService(), GalmelioServices.IDadosExtraTurmaService).Get(Of GalmelioDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
+        Dim ConfigTurmaImpressao As ConfigTurmaImpressao = CType(New InovarServices.DadosExtraTurmaProfissionalService(), InovarServices.IDadosExtraTurmaService).Get(Of InovarDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
 
-        Dim nomeDC As String = New GalmelioProfissionalDAL.DAL.TurmaWebService().DaNomeDirectorCursoTurma(pkTurma, True)
+        Dim nomeDC As String = New InovarProfissionalDAL.DAL.TurmaWebService().DaNomeDirectorCursoTurma(pkTurma, True)
 
 
         Dim ret As New FooterDataPautaFrequencia
@@ -640,7 +640,7 @@ Public Class P014b
         ' The course director line is never hidden.
         ret.EscondeDC = False
         ret.NomeDC = If(Not String.IsNullOrWhiteSpace(nomeDC), ServicoUtils.ReduzNomeEColocaPriLetraMaiuscula(nomeDC), "")
-        Dim directorTurma = GalmelioServices.GLOBAL_.TurmaService.GetProfessorDTSecretarioByIdTurma(True, pkTurma)
+        Dim directorTurma = InovarServices.GLOBAL_.TurmaService.GetProfessorDTSecretarioByIdTurma(True, pkTurma)
         If directorTurma IsNot Nothing Then
             ret.DT = If(Not String.IsNullOrWhiteSpace(directorTurma.diretorTurmaNome), ServicoUtils.ReduzNomeEColocaPriLetraMaiuscula(directorTurma.diretorTurmaNome), "")
             ret.Secretario = If(Not String.IsNullOrWhiteSpace(directorTurma.secretarioNome), ServicoUtils.ReduzNomeEColocaPriLetraMaiuscula(directorTurma.secretarioNome), "")

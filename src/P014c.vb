@@ -1,16 +1,16 @@
 Imports System.Data
 Imports System.Drawing
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDestaques
-Imports GalmelioMais.Core.Shared
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarDestaques
+Imports InovarMais.Core.Shared
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports Relatorios.Profissional
 Imports Relatorios.Profissional.P14
-Imports GalmelioMais.Reporting
-Imports GalmelioDal
+Imports InovarMais.Reporting
+Imports InovarDal
 
 ''' <summary>
 ''' Report button for the periodic assessment sheet between two dates. For each selected class
@@ -25,7 +25,7 @@ Public Class P014c
     Private _pdf As Byte()
 
     Private _MyApp As ApplicationHelper
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private ServicoImpressoes As New ImpressoesService
     Private ServicoCurso As New CursoService
 
@@ -68,7 +68,7 @@ Public Class P014c
 
     Public Sub New(nomeMenu As String)
         NomeOriginalBotao = "P014c"
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
         ButtonToolTip = "Pauta de avaliação entre datas"
         SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -524,13 +524,13 @@ Public Class P014c
                                                DataInicio As String, DataFim As String,
                                                AnoInicioFim As String, NomeCurso As String)
 
-        Dim ServicoUtil As New GalmelioServices.GLOBAL_.UtilService
+        Dim ServicoUtil As New InovarServices.GLOBAL_.UtilService
         Dim PeriodoAtivo As String = ""
 
         ' Semester schools use the active moment of this class's own school year; other
         ' schools use the session's period text.
         If _ImprimirPeriodoAtivo Then
-            If Vars.SingularCases.EscolaUsaSemestres(New GalmelioProfissionalDAL.DAL.Turma(IDTurma).AnoLectivo) Then
+            If Vars.SingularCases.EscolaUsaSemestres(New InovarProfissionalDAL.DAL.Turma(IDTurma).AnoLectivo) Then
                 Dim momentosDeAvaliacaoHelper = New MomentosDeAvaliacaoHelper(IDTurma, AppItem.Profissional)
                 PeriodoAtivo = "(" & momentosDeAvaliacaoHelper.GetMomentoAtivo.Designacao & ")"
             Else
@@ -595,10 +595,10 @@ Public Class P014c
         If pkTurma = 0 Then
             Return result
         Else
-            Dim svTurma = New GalmelioServices.EnsinoBasico.TurmaService
-            Dim serviceUtil = New GalmelioServices.GLOBAL_.UtilService()
-            Dim cfgImpr = CType(New GalmelioServices.DadosExtraTurmaProfissionalService(), GalmelioServices.IDadosExtraTurmaService).Get(Of GalmelioDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
-            Dim prof = GalmelioServices.GLOBAL_.TurmaService.GetProfessorDTSecretarioByIdTurma(True, pkTurma)
+            Dim svTurma = New InovarServices.EnsinoBasico.TurmaService
+            Dim serviceUtil = New InovarServices.GLOBAL_.UtilService()
+            Dim cfgImpr = CType(New InovarServices.DadosExtraTurmaProfissionalService(), InovarServices.IDadosExtraTurmaService).Get(Of InovarDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
+            Dim prof = InovarServices.GLOBAL_.TurmaService.GetProfessorDTSecretarioByIdTurma(True, pkTurma)
             If prof IsNot Nothing Then
                 result.DT = If(Not String.IsNullOrWhiteSpace(prof.diretorTurmaNome), serviceUtil.ReduzNomeEColocaPriLetraMaiuscula(prof.diretorTurmaNome), "")
                 result.Secretario = If(Not String.IsNullOrWhiteSpace(prof.secretarioNome), serviceUtil.ReduzNomeEColocaPriLetraMaiuscula(prof.secretarioNome), "")

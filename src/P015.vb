@@ -1,14 +1,14 @@
 Imports System.Linq.Expressions
 Imports Gizmox.WebGUI.Forms
-Imports galnevex.Services
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioServices
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioServices.EnsinoBasico
+Imports i9.Services
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarProfissionalDAL.DAL
+Imports InovarServices
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarServices.EnsinoBasico
 Imports MembershipRolesProfiles.RGPD
 
 ''' <summary>
@@ -28,13 +28,13 @@ Public Class P015
     Private _Opcoes As PrePrintDTO
     Private mySession As SessionHelper = SessionHelper.GetFromSession()
     Private app As ApplicationHelper = ApplicationHelper.GetFromApplication()
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
-    Private ServicoUtil As New GalmelioProfissionalDAL.DAL.UtilService
-    Private ServicoHabilitacao As New GalmelioProfissionalDAL.DAL.HabilitacaoService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoMatricula As New GalmelioProfissionalDAL.DAL.MatriculaService
-    Private sEscola As New GalmelioProfissionalDAL.DAL.EscolaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
+    Private ServicoHabilitacao As New InovarProfissionalDAL.DAL.HabilitacaoService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService
+    Private sEscola As New InovarProfissionalDAL.DAL.EscolaService
 
     Private _DT As DataTable = New DataTable
     Private _IDMatricula As Integer = 0
@@ -46,7 +46,7 @@ Public Class P015
         ButtonToolTip = "Certidão de habilitações"
         ' The visible label comes from the school's configuration for this menu, with "P015"
         ' passed as the fallback name.
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
 
         SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -181,8 +181,8 @@ Public Class P015
             If dr.Try("Pk_Disciplina", 0) = PKDisciplina Then
                 If dr.Try(Of Double)("ClassificacaoFinal", 0) = 0 Then
                     'RETIRAMOS DA LISTA 
-                    Dim AnoLetivoInicial = (New GalmelioProfissionalDAL.DAL.CursoServiceNew).GetAnoLetivoParaPortaria235("", False)
-                    Dim sTurma = New GalmelioProfissionalDAL.DAL.TurmaWebService
+                    Dim AnoLetivoInicial = (New InovarProfissionalDAL.DAL.CursoServiceNew).GetAnoLetivoParaPortaria235("", False)
+                    Dim sTurma = New InovarProfissionalDAL.DAL.TurmaWebService
                     Dim AnoInicialOfertaMatricula As Integer = sTurma.GetAnoInicialCursoDaOferta_PelaOfertaOuMatriculaIDTurma(dr.Try("Pk_OfertaCurricular", 0), 0, 0)
                     ' Rows are removed only when the offering started in or after the initial
                     ' year returned by GetAnoLetivoParaPortaria235. Only the first such row
@@ -226,14 +226,14 @@ Public Class P015
         '27581 - Log de acesso a dados sensiveis
         SaveRGPD({_IDAluno}.ToList())
 
-        Dim ia As New GalmelioProfissionalDAL.DALIDENT.IdentAluno(_IDAluno)
+        Dim ia As New InovarProfissionalDAL.DALIDENT.IdentAluno(_IDAluno)
         Dim sNomeCurso As String = ServicoCurso.DaNomeCursoPelaTurma(_IDTurma)
         Dim sNome As String = ia.Nome
         Dim sPai As String = ia.Pai
         Dim sMae As String = ia.Mae
 
         '27163
-        Dim AlunoService As New GalmelioProfissionalDAL.DAL.AlunoService
+        Dim AlunoService As New InovarProfissionalDAL.DAL.AlunoService
         Dim zDataNascimento As String = ""
         Dim sFreguesiaConcelhoPais As String = AlunoService.GetTextoFreguesiaConcelho_OU_Pais_ParaReports(ia)
 
@@ -257,7 +257,7 @@ Public Class P015
 
         Dim sG() As String = Nothing
 
-        With New GalmelioProfissionalDAL.DAL.Habilitacao(GalmelioProfissionalDAL.DAL.Habilitacao.Columns.Fk_Matricula, _IDMatricula)
+        With New InovarProfissionalDAL.DAL.Habilitacao(InovarProfissionalDAL.DAL.Habilitacao.Columns.Fk_Matricula, _IDMatricula)
             If Not .IsNew Then
                 If .PapHasValue Then
                     ' The grade is split on "," or "." to match the culture's decimal
@@ -364,8 +364,8 @@ Public Class P015
             End If
 
             '27163 - 20240220 - turmas a partir de 2023/2024 não levam as classificações do DL 139.
-            Dim AnoLetivoInicial = (New GalmelioProfissionalDAL.DAL.CursoServiceNew).GetAnoLetivoParaPortaria235("", False)
-            Dim sTurma = New GalmelioProfissionalDAL.DAL.TurmaWebService
+            Dim AnoLetivoInicial = (New InovarProfissionalDAL.DAL.CursoServiceNew).GetAnoLetivoParaPortaria235("", False)
+            Dim sTurma = New InovarProfissionalDAL.DAL.TurmaWebService
             Dim AnoInicialOfertaTurma As Integer = sTurma.GetAnoInicialCursoDaOferta_PelaOfertaOuMatriculaIDTurma(0, 0, _IDTurma)
             ' Classes whose offering started in or after the initial year never show DL139
             ' values, even when they were filled in above.

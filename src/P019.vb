@@ -2,20 +2,20 @@ Option Compare Text
 
 Imports CrystalDecisions.CrystalReports.Engine
 Imports Gizmox.WebGUI.Common
-Imports GalmelioMais.Core
+Imports InovarMais.Core
 
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Web.UI
-Imports GalmelioMais.Reporting
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioProfissionalDAL.DALIDENT
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.Profissional
-Imports GalmelioServices.Utils
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.UI
+Imports InovarMais.Reporting
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarProfissionalDAL.DALIDENT
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.Profissional
+Imports InovarServices.Utils
 Imports MembershipRolesProfiles.RGPD
 
 ''' <summary>
@@ -55,7 +55,7 @@ Public Class P019
         ButtonToolTip = "Certificado"
         ' NomeOriginalBotao must be set before this line, because it is passed in twice to build
         ' the caption.
-        ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = (New InovarProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
         SetActionToPrintClick(AddressOf Print)
     End Sub
     ''' <summary>
@@ -94,7 +94,7 @@ Public Class P019
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' Only the vocational secondary course level offers this report.
             Return {(NivelEnsino.CursoProfissionalSecundario)}
@@ -174,7 +174,7 @@ Public Class P019
         End If
 
 
-        Dim CursoService As New GalmelioProfissionalDAL.DAL.CursoService()
+        Dim CursoService As New InovarProfissionalDAL.DAL.CursoService()
         Dim IDTurma = myDto.dtoReport.MySession.Report.FK_Turma
         ' Course id, name and ordinance are read once per class, because every student printed
         ' here belongs to the same class.
@@ -224,9 +224,9 @@ Public Class P019
 
         'objectos necessarios
         Dim UtilService As New UtilService
-        Dim ImpressoesService As New GalmelioProfissionalDAL.DAL.ImpressoesService
+        Dim ImpressoesService As New InovarProfissionalDAL.DAL.ImpressoesService
         Dim MatriculaService As New MatriculaService
-        Dim CursoService As New GalmelioProfissionalDAL.DAL.CursoService
+        Dim CursoService As New InovarProfissionalDAL.DAL.CursoService
         Dim TurmaService As New TurmaService
         Dim HabService As New HabilitacaoService
 
@@ -296,7 +296,7 @@ Public Class P019
 
             ' The last argument is True here and False in Imprime2022. That is the only difference
             ' between the two calls.
-            TabImprimir = (New GalmelioServices.Profissional.P019()).ImprimirMapa0192022(IDTurma, IdAluno, app.Escola.ID, PAP, FCT, True, True, app.Config_profissional.AnoCurricular123, False, app.Escola_Profissional.CodigoMISI, NovoModeloPAFC, True)
+            TabImprimir = (New InovarServices.Profissional.P019()).ImprimirMapa0192022(IDTurma, IdAluno, app.Escola.ID, PAP, FCT, True, True, app.Config_profissional.AnoCurricular123, False, app.Escola_Profissional.CodigoMISI, NovoModeloPAFC, True)
 
             Nome = identAluno.Nome
 
@@ -332,7 +332,7 @@ Public Class P019
             Dim IDAno1 As Integer = Turmas(0)
             Dim IDAno2 As Integer = Turmas(1)
             Dim IDAno3 As Integer = Turmas(2)
-            Dim listaDisciplinas As List(Of DTODisciplinasCurso) = (New GalmelioProfissionalDAL.DAL.CursoService).DaCargaHorariaDisciplinaFCT(Ano1:=IDAno1, Ano2:=IDAno2, Ano3:=IDAno3, False)
+            Dim listaDisciplinas As List(Of DTODisciplinasCurso) = (New InovarProfissionalDAL.DAL.CursoService).DaCargaHorariaDisciplinaFCT(Ano1:=IDAno1, Ano2:=IDAno2, Ano3:=IDAno3, False)
 
             'Fazemos a somatoria das horas
             Dim CargaHorariaFCT As Double = 0
@@ -351,7 +351,7 @@ Public Class P019
                 ' These logo sizes are the same in every certificate template of this report.
                 Dim LogosCrystal = RedimensionaLogosCrystal(Rep, app.Escola_Profissional.LogotiposRelatoriosDataTable, 1.45, 4.6, 1, 9.3)
                 Rep.Database.Tables(0).SetDataSource(LogosCrystal)
-                Dim dtQRCode As DataTable = GalmelioServices.EnsinoBasico.ImpressoesService.GetDTQRCode(hab.LinkCertificado)
+                Dim dtQRCode As DataTable = InovarServices.EnsinoBasico.ImpressoesService.GetDTQRCode(hab.LinkCertificado)
                 Rep.Database.Tables(1).SetDataSource(dtQRCode)
 
                 ' Subreport indexes follow the order of subreports in the template. Reordering
@@ -429,9 +429,9 @@ Public Class P019
 
         'objectos necessarios
         Dim UtilService As New UtilService
-        Dim ImpressoesService As New GalmelioProfissionalDAL.DAL.ImpressoesService
+        Dim ImpressoesService As New InovarProfissionalDAL.DAL.ImpressoesService
         Dim MatriculaService As New MatriculaService
-        Dim CursoService As New GalmelioProfissionalDAL.DAL.CursoService
+        Dim CursoService As New InovarProfissionalDAL.DAL.CursoService
         Dim TurmaService As New TurmaService
 
         'variaveis que vamos necessitar
@@ -511,7 +511,7 @@ Public Class P019
             SaveRGPD({IDAluno}.ToList)
 
             ' The last argument is False, which selects the full map rather than the partial one.
-            TabImprimir = (New GalmelioServices.Profissional.P019()).ImprimirMapa0192022(IDTurma, IDAluno, app.Escola.ID, PAP, FCT, True, True, app.Config_profissional.AnoCurricular123, False, app.Escola_Profissional.CodigoMISI, NovoModeloPAFC, False)
+            TabImprimir = (New InovarServices.Profissional.P019()).ImprimirMapa0192022(IDTurma, IDAluno, app.Escola.ID, PAP, FCT, True, True, app.Config_profissional.AnoCurricular123, False, app.Escola_Profissional.CodigoMISI, NovoModeloPAFC, False)
 
             Nome = identAluno.Nome
 
@@ -552,7 +552,7 @@ Public Class P019
             End If
 
             '--------Vamos buscar o registo de participacao
-            Dim DTRegParticip As DataTable = GalmelioServices.EnsinoBasico.ImpressoesService.GetDTRegistoParticipacao(IDAluno, app.Config.TemProfissional, app.Escola_Profissional.Nome, app.Config_profissional.AnoCurricular123, True, NivelEnsino.CursoProfissionalSecundario)
+            Dim DTRegParticip As DataTable = InovarServices.EnsinoBasico.ImpressoesService.GetDTRegistoParticipacao(IDAluno, app.Config.TemProfissional, app.Escola_Profissional.Nome, app.Config_profissional.AnoCurricular123, True, NivelEnsino.CursoProfissionalSecundario)
 
             If AnoConclusao = "" Then
                 AnoConclusao = TurmaService.DaAnoInicioFimCurso(IDTurma)
@@ -568,7 +568,7 @@ Public Class P019
             Dim IDAno1 As Integer = Turmas(0)
             Dim IDAno2 As Integer = Turmas(1)
             Dim IDAno3 As Integer = Turmas(2)
-            Dim listaDisciplinas As List(Of DTODisciplinasCurso) = (New GalmelioProfissionalDAL.DAL.CursoService).DaCargaHorariaDisciplinaFCT(Ano1:=IDAno1, Ano2:=IDAno2, Ano3:=IDAno3, False)
+            Dim listaDisciplinas As List(Of DTODisciplinasCurso) = (New InovarProfissionalDAL.DAL.CursoService).DaCargaHorariaDisciplinaFCT(Ano1:=IDAno1, Ano2:=IDAno2, Ano3:=IDAno3, False)
 
             'Fazemos a somatoria das horas
             Dim CargaHorariaFCT As Double = 0
@@ -585,11 +585,11 @@ Public Class P019
                 Dim LogosCrystal = RedimensionaLogosCrystal(Rep, app.Escola_Profissional.LogotiposRelatoriosDataTable, 1.45, 4.6, 1, 9.3)
                 Rep.Database.Tables(0).SetDataSource(LogosCrystal)
 
-                Dim dtQRCode As DataTable = GalmelioServices.EnsinoBasico.ImpressoesService.GetDTQRCode(hab.LinkCertificado)
+                Dim dtQRCode As DataTable = InovarServices.EnsinoBasico.ImpressoesService.GetDTQRCode(hab.LinkCertificado)
                 Rep.Database.Tables(1).SetDataSource(dtQRCode)
 
                 'Aprendizagens
-                Dim DTAprendizagem = GalmelioServices.EnsinoBasico.ImpressoesService.GetDTAprendizagem(IDAluno, IDModelo, app.Config.TemProfissional, app.Escola_Profissional.Nome, app.Config_profissional.AnoCurricular123)
+                Dim DTAprendizagem = InovarServices.EnsinoBasico.ImpressoesService.GetDTAprendizagem(IDAluno, IDModelo, app.Config.TemProfissional, app.Escola_Profissional.Nome, app.Config_profissional.AnoCurricular123)
                 Rep.Subreports(0).Database.Tables(0).SetDataSource(DTAprendizagem)
 
                 ' The learning section is shown only when the lookup returned rows. A Nothing
@@ -599,7 +599,7 @@ Public Class P019
                 Rep.Subreports(1).SetFormula("AreasExperienciasDesenvolvidasPIT", hab.AreaExperienciasDesenvolvidasPIT)
 
                 'Cidadania
-                Dim dtCidadania As DataTable = GalmelioServices.EnsinoBasico.ImpressoesService.GetDTCidadania(IDAluno, IDModelo, app.Config.TemProfissional, app.Escola_Profissional.Nome, app.Config_profissional.AnoCurricular123)
+                Dim dtCidadania As DataTable = InovarServices.EnsinoBasico.ImpressoesService.GetDTCidadania(IDAluno, IDModelo, app.Config.TemProfissional, app.Escola_Profissional.Nome, app.Config_profissional.AnoCurricular123)
                 Rep.Subreports(2).Database.Tables(0).SetDataSource(dtCidadania)
 
                 Rep.DataDefinition.FormulaFields("MostraCidadania").Text = $"'{dtCidadania IsNot Nothing AndAlso dtCidadania.Rows.Count > 0}'"
@@ -633,7 +633,7 @@ Public Class P019
                 Dim ClassificacaoEMR As Double = 0
 
                 ' The EMR discipline is identified by its internal code "1".
-                Dim PKDiscEMR As Integer = (New GalmelioProfissionalDAL.DAL.CursoService).GetPKDisciplinaPeloCodigoInterno("1")
+                Dim PKDiscEMR As Integer = (New InovarProfissionalDAL.DAL.CursoService).GetPKDisciplinaPeloCodigoInterno("1")
 
                 ' Only the third-year class is searched for the EMR grade.
                 Dim DTEMRFim = (New HabilitacaoService).DaListaDisciplinasHabilitacoes(IDAno3, IDAluno, app.Escola.ID, app.Escola_Profissional.CodigoMISI, "")
@@ -714,9 +714,9 @@ Public Class P019
 
         'objectos necessarios
         Dim UtilService As New UtilService
-        Dim ImpressoesService As New GalmelioProfissionalDAL.DAL.ImpressoesService
+        Dim ImpressoesService As New InovarProfissionalDAL.DAL.ImpressoesService
         Dim MatriculaService As New MatriculaService
-        Dim CursoService As New GalmelioProfissionalDAL.DAL.CursoService
+        Dim CursoService As New InovarProfissionalDAL.DAL.CursoService
         Dim TurmaService As New TurmaService
 
         'variaveis que vamos necessitar
@@ -898,7 +898,7 @@ Public Class P019
                 Dim CodigoAreaEducacaoFormacao = AreaFormacao.Item1 & " - " & AreaFormacao.Item2
                 Rep.DataDefinition.FormulaFields("AreaEducForm").Text = CodigoAreaEducacaoFormacao.ToCrystal(True)
 
-                Dim DTRegParticip As DataTable = GalmelioServices.EnsinoBasico.ImpressoesService.GetDTRegistoParticipacao(IDAluno, app.Config.TemProfissional, app.Escola_Profissional.Nome, app.Config_profissional.AnoCurricular123, True, NivelEnsino.CursoProfissionalSecundario)
+                Dim DTRegParticip As DataTable = InovarServices.EnsinoBasico.ImpressoesService.GetDTRegistoParticipacao(IDAluno, app.Config.TemProfissional, app.Escola_Profissional.Nome, app.Config_profissional.AnoCurricular123, True, NivelEnsino.CursoProfissionalSecundario)
                 Rep.Subreports(1).Database.Tables(0).SetDataSource(DTRegParticip)
                 MostraCaderniodeRegistoParticipacao = DTRegParticip.Rows.Count > 0
                 Rep.DataDefinition.FormulaFields("IncluirRegistoParticipacao").Text = $"'{MostraCaderniodeRegistoParticipacao}'"
@@ -1051,15 +1051,15 @@ Public Class P019
     ''' </summary>
     Private Sub SaveRGPD(LFKAlunos As List(Of Integer))
         Dim listaAtributos = {"Número Identificação"}.ToList
-        Dim listaEntidades = GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim listaEntidades = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim Logs As New List(Of RGPD_Log)
         Dim tipo = $"{NomeReduzidoRelatorio}-{NomeExtensoRelatorio}"
         Logs.Add(
-            RGPD_Helper.BuildLog(GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me), tipo, listaEntidades, listaAtributos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User))
+            RGPD_Helper.BuildLog(InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me), tipo, listaEntidades, listaAtributos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User))
         )
         ' Logs always holds the single entry built above when this check runs.
         If Logs.Any Then
-            GalmelioServices.RGPD_Helper.SaveRGPDLogsAsParallel(Logs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(Logs)
         End If
     End Sub
 End Class

@@ -1,18 +1,18 @@
 Imports ematricula
 Imports Gizmox.WebGUI.Forms
-Imports LandaRia.Relatorios.Crystal.BGalunosDataSetTableAdapters
-Imports GalmelioMais.Core.Web.DL54
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Reporting.ReportBuilder
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
+Imports InovarAlunos.Relatorios.Crystal.BGalunosDataSetTableAdapters
+Imports InovarMais.Core.Web.DL54
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Reporting.ReportBuilder
+Imports InovarProfissionalDAL.DAL
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
 Imports MembershipRolesProfiles.RGPD
 Imports Relatorios.Common
 Imports Relatorios.Profissional
 Imports Telerik.Reporting
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioProfissionalDAL.DALIDENT
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarProfissionalDAL.DALIDENT
 
 Public Class P020
     Inherits ButtonReport_Profissional_Telerik

@@ -1,15 +1,15 @@
 Imports System.Collections.Generic
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Extensions.Dates
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioServices
-Imports GalmelioServices.AtividadesNaoLetivas
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Dates
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Web.Extensions
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarServices
+Imports InovarServices.AtividadesNaoLetivas
 Imports MembershipRolesProfiles.RGPD
 Imports Telerik.Reporting
 
@@ -83,9 +83,9 @@ Public Class P021
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.EB_Profissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.EB_Profissional}
         End Get
     End Property
 
@@ -336,7 +336,7 @@ Public Class P021
 
         If IncluirActividades Then
             'ACTIVIDades NÃO LETIVAS
-            Dim actvNL As New GalmelioServices.AtividadesNaoLetivas
+            Dim actvNL As New InovarServices.AtividadesNaoLetivas
             ' Non-teaching activities become extra rows in the same table as the subjects.
             Dim ls = actvNL.GetAtividadesDoAlunoComFaltas(Alu.PK_Alunos,
                                                           AnoLectivo,
@@ -510,11 +510,11 @@ Public Class P021
                                           "Morada EE",
                                           "Código Postal EE"}).ToList
 
-        Dim lENCEDU = GalmelioServices.RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
+        Dim lENCEDU = InovarServices.RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
 
 
         ' One entry records every guardian, the caller IP and the current user.
-        rgpdLogs.Add(RGPD_Helper.BuildLog(GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me),
+        rgpdLogs.Add(RGPD_Helper.BuildLog(InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me),
                                           REL_NUM,
                                           lENCEDU,
                                           campos,

@@ -1,10 +1,10 @@
 Imports System.Data.SqlClient
 Imports CrystalDecisions.Shared
 Imports System.IO
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioDestaques
+Imports InovarServices.EnsinoBasico
+Imports InovarDestaques
 Imports CrystalDecisions.CrystalReports.Engine
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DAL
 
 ''' <summary>
 ''' Registo de Sumários por Docente
@@ -20,7 +20,7 @@ Public Class P024
     ''' </summary>
     Sub New(nomeMenu As String, VeioDoMenuRelatorios As Boolean)
         Me.NomeOriginalBotao = "P024"
-        Me.ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P024")
+        Me.ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P024")
         Me.ButtonToolTip = "Registo de Sumários por Docente"
         _VeioDoMenuRelatorios = VeioDoMenuRelatorios
         Me.SetActionToPrintClick(AddressOf Print)
@@ -51,7 +51,7 @@ Public Class P024
     End Sub
 #End Region
 
-    Public Overridable ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public Overridable ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return New NivelEnsino() {NivelEnsino.BASICO}
         End Get
@@ -113,9 +113,9 @@ Public Class P024
         FormEscolherData.ShowDialog()
     End Sub
 
-    Dim ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Dim ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Dim ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Dim ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Dim ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Dim _VeioDoMenuRelatorios As Boolean = False
 
     Private Sub ImprimeMapa024(LPksProf As System.Collections.Generic.List(Of Integer), DataDe As Date, DataAte As Date, MostraDataImpressao As Boolean, AlunosPorNumeroProcesso As Boolean)
@@ -250,15 +250,15 @@ Public Class P024
         If _send Then
             ' A single PDF goes out as is. Several are merged into one file under the same name.
             If _ListaPDF.Count = 1 Then
-                SendFile(_ListaPDF.Item(0), "Sumarios_Por_Docente.pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF)
+                SendFile(_ListaPDF.Item(0), "Sumarios_Por_Docente.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
             Else
-                SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Sumarios_Por_Docente.pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF)
+                SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Sumarios_Por_Docente.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
             End If
         Else
             If _ListaPDF.Count = 1 Then
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _ListaPDF.Item(0).ToByteArray(8192), "Sumarios_Por_Docente", ".pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF))
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _ListaPDF.Item(0).ToByteArray(8192), "Sumarios_Por_Docente", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
             Else
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Sumarios_Por_Docente", ".pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF))
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Sumarios_Por_Docente", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
             End If
         End If
 

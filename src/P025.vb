@@ -1,11 +1,11 @@
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioDestaques
+Imports InovarServices.EnsinoBasico
+Imports InovarDestaques
 Imports CrystalDecisions.Shared
 Imports CrystalDecisions.CrystalReports.Engine
 Imports System
 Imports System.IO
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
 
 ''' <summary>
 ''' Relação de Horas Leccionadas pelos Docentes - Anual
@@ -19,7 +19,7 @@ Public Class P025
 
     Sub New(nomeMenu As String)
         Me.NomeOriginalBotao = "P025"
-        Me.ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P025")
+        Me.ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P025")
         Me.ButtonToolTip = "Relação de Horas Leccionadas pelos Docentes - Anual"
         Me.SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -56,7 +56,7 @@ Public Class P025
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return New NivelEnsino() {NivelEnsino.BASICO}
         End Get
@@ -67,9 +67,9 @@ Public Class P025
         FormEscolherData.PodeImprimir = AddressOf VerificaImprimirEmWord
         FormEscolherData.ShowDialog()
     End Sub
-    Dim ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Dim ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Dim ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Dim ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Dim ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Dim _GetValorFormulaParaMinutosTempoLectivo As Double = 0.0
     Dim _LogotiposRelatoriosDataTable As New System.Data.DataTable
     Dim _EscolaNomeEscolaImpressao As String = ""
@@ -109,7 +109,7 @@ Public Class P025
         _ListaPDF.Clear()
 
         If TodasTurmas Then
-            For Each temp As GalmelioProfissionalDAL.DALDTOs.DTOCursosOferecidos In ServicoCurso.PreencheCursosDisponiveis(session.AnoLectivoProfissional.AnoLectivoInteiro, application.Escola.ID, 2, application.Config_profissional.AnoCurricular123)
+            For Each temp As InovarProfissionalDAL.DALDTOs.DTOCursosOferecidos In ServicoCurso.PreencheCursosDisponiveis(session.AnoLectivoProfissional.AnoLectivoInteiro, application.Escola.ID, 2, application.Config_profissional.AnoCurricular123)
                 ' Select Case True stops at the first year text that matches the current school
                 ' year, so each course adds at most one class.
                 Select Case True
@@ -212,9 +212,9 @@ Public Class P025
         ' Excel output is zipped with one .xls per class instead of merged. PDF output is always
         ' merged into one file, even for a single class.
         If _FormatoExcel Then
-            SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horas_Leccionadas_Docentes_Anual.zip", GalmelioMais.Core.Shared.DownloadContentType.GenericContent)
+            SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horas_Leccionadas_Docentes_Anual.zip", InovarMais.Core.Shared.DownloadContentType.GenericContent)
         Else
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_Docentes_Anual.pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF)
+            SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_Docentes_Anual.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
         End If
 
     End Sub

@@ -1,10 +1,10 @@
 Imports System.IO
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDestaques
-Imports GalmelioMais.Core.Shared
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioServices.EnsinoBasico
+Imports InovarDestaques
+Imports InovarMais.Core.Shared
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarServices.EnsinoBasico
 
 ''' <summary>
 ''' Report button that prints, for each class of the current school year, the yearly hours

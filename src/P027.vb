@@ -1,12 +1,12 @@
 Imports System.IO
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioServices.EnsinoBasico
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarServices.EnsinoBasico
 Imports Telerik.Reporting
-Imports GalmelioMais.Reporting
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Reporting
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
 Imports Relatorios.Common
 Imports Relatorios.Profissional
 

@@ -1,9 +1,9 @@
 Imports EnsinoBasico.Reporting
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Shared
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Toolbar report comparing general-training averages across courses. It prints straight away, with
@@ -78,9 +78,9 @@ Public Class P029
         End Get
     End Property
 
-    ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 

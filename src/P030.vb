@@ -1,10 +1,10 @@
 Imports EnsinoBasico.Reporting
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Toolbar report for the behaviour register per student, in PDF or Excel. One file is produced for
@@ -67,9 +67,9 @@ Public Class P030
         End Get
     End Property
 
-    Public Overridable ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public Overridable ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 

@@ -1,16 +1,16 @@
 Imports System.Runtime.CompilerServices
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALIDENT
-Imports GalmelioMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALIDENT
+Imports InovarMais.Core
 Imports Relatorios.Common
 Imports ServiceStack
 Imports Gizmox.WebGUI.Forms
 Imports SubSonic
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Extensions
+Imports InovarServices
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Diploma
@@ -120,9 +120,9 @@ Public Class P032
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -473,7 +473,7 @@ Public Class P032
                 End If
 
                 If NovoModeloPAFC Then
-                    Dim itemAreaFormacao = GalmelioServices.Profissional.RelatoriosHelper.GetAreaFormacao(idCurso)
+                    Dim itemAreaFormacao = InovarServices.Profissional.RelatoriosHelper.GetAreaFormacao(idCurso)
 
                     Dim AreaEducForm As String = $"{itemAreaFormacao.Item1} - {itemAreaFormacao.Item2}"
 
@@ -621,7 +621,7 @@ Public Class P032
                 anoconc = STurma.DaAnoInicioFimCurso(idTurma)
             End If
 
-            Dim test = GalmelioServices.Profissional.RelatoriosHelper.GetAreaFormacao(idCurso)
+            Dim test = InovarServices.Profissional.RelatoriosHelper.GetAreaFormacao(idCurso)
             Dim AreaEducacaoFormacao As String = $"{test.Item1} - {test.Item2}"
 
             Dim repOne As CrystalDecisions.CrystalReports.Engine.ReportDocument = New P032_Diploma_2022
@@ -633,7 +633,7 @@ Public Class P032
                 repOne.Database.Tables(0).SetDataSource(tableLogos)
 
                 ' Table 1 takes the QR code generated from the Habilitacao's diploma link.
-                Dim tblQrCode = GalmelioServices.EnsinoBasico.ImpressoesService.GetDTQRCode(habil.LinkDiploma)
+                Dim tblQrCode = InovarServices.EnsinoBasico.ImpressoesService.GetDTQRCode(habil.LinkDiploma)
                 repOne.Database.Tables(1).SetDataSource(tblQrCode)
 
                 repOne.SetFormula("ClassificacaoFinal", mediaDouble)
@@ -722,7 +722,7 @@ Public Class P032
         Dim ReportName = $"{NomeReduzidoRelatorio}-{NomeExtensoRelatorio}"
         ' One log entry covers the whole batch. It includes the caller's IP, the report name
         ' and the user who printed.
-        LRGPD_LOG.Add(RGPD_Helper.BuildLog(GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me), ReportName, EntidadeAfetadas, LCamposModif, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
+        LRGPD_LOG.Add(RGPD_Helper.BuildLog(InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me), ReportName, EntidadeAfetadas, LCamposModif, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         If LRGPD_LOG.Any Then
             RGPD_Helper.SaveRGPDLogsAsParallel(LRGPD_LOG)

@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.Extensions
 
 ''' <summary>
 ''' P036b - MAPA DE ASSIDUIDADE
@@ -26,7 +26,7 @@ Public Class P036b
         ' report's code instead of the parent's.
         NomeOriginalBotao = "P036b"
 
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
 
 
         ' Reescrever o ToolTip

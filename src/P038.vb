@@ -4,8 +4,8 @@
 Imports Gizmox.WebGUI.Forms
 Imports i9.Services.Controllers
 Imports InovarDestaques
-Imports MilaLia.Core.Shared
-Imports MilaLia.Core.Web
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
 Imports InovarProfissionalDAL.DAL
 Imports InovarProfissionalDAL.DALDTOs
 Imports InovarServices

@@ -1,23 +1,23 @@
 Imports EnsinoBasico.UtilsProfissional
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core
 Imports Relatorios.Alunos.EB019
-Imports GalmelioMais.Core.Extensions.Shared
-Imports GalmelioMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Extensions.Shared
+Imports InovarMais.Core.Web.Extensions.UI
 Imports EnsinoBasico.Vars
 Imports CrystalDecisions.CrystalReports.Engine
-Imports GalmelioMais.Core.Shared.Forms
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarMais.Core.Shared.Forms
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
 Imports Gizmox.WebGUI.Forms
 Imports EnsinoBasico.SessionHelper
 Imports EnsinoBasico.ApplicationHelper
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Extensions
 Imports EnsinoBasico.JEscolherDadosP039
 Imports System.Data.SqlClient
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Data
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioServices
+Imports InovarServices
 
 ''' <summary>
 ''' Report button for the class list with photos. It implements IHaveDadosSensiveis, and every class
@@ -30,7 +30,7 @@ Public Class P039
 
     Public Sub New(nomeMenu As String)
         NomeOriginalBotao = "P039"
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P039")
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P039")
         ButtonToolTip = "relação de turma (com fotografias)"
         SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -71,9 +71,9 @@ Public Class P039
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.EB09}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.EB09}
         End Get
     End Property
 
@@ -243,7 +243,7 @@ Public Class P039
         End Select
         ' If there are several matches, only the first delegate and first sub-delegate are used. A
         ' missing one becomes "".
-        Dim Representantes = GalmelioServices.GLOBAL_.Profissional.ProfisionalService.DaDelegadosERepresentantesPais(pkTurma)
+        Dim Representantes = InovarServices.GLOBAL_.Profissional.ProfisionalService.DaDelegadosERepresentantesPais(pkTurma)
         Dim Delegado = Representantes.FirstOrDefault(Function(x) x.E_Delegado)
         Dim SubDelegado = Representantes.FirstOrDefault(Function(x) x.E_SubDelegado)
 

@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Shared
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Report button that prints the lesson-summary record of the session's teacher for one role,
@@ -9,13 +9,13 @@ Imports GalmelioServices.CrystalReportsExtensions
 ''' </summary>
 Public Class P047 : Inherits ButtonReport_Profissional : Implements IAmReportButton
     Private _send As Boolean = True
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService()
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService()
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService()
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService()
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService()
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService()
 
     Public Sub New(nomeMenu As String)
         NomeOriginalBotao = "P047"
-        ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService()).DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P047")
+        ButtonText = (New InovarProfissionalDAL.DAL.EscolaService()).DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P047")
         ButtonToolTip = "Registo de Sumários"
         SetActionToPrintClick(AddressOf Print)
     End Sub

@@ -1,10 +1,10 @@
 Imports System.IO
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices.EnsinoBasico
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Report button that builds one absence record per student and module for a class. Word and Excel
@@ -12,13 +12,13 @@ Imports GalmelioMais.Core.Extensions
 ''' </summary>
 Public Class P048 : Inherits ButtonReport_Profissional : Implements IAmReportButton
     Private _send As Boolean = True
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService()
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService()
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService()
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService()
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService()
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService()
 
     Public Sub New(nomeMenu As String)
         NomeOriginalBotao = "P048"
-        ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService()).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = (New InovarProfissionalDAL.DAL.EscolaService()).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
         ButtonToolTip = "Registo de Faltas por Aluno/Módulo"
         SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -269,7 +269,7 @@ Public Class P048 : Inherits ButtonReport_Profissional : Implements IAmReportBut
         ' With a date range the V2 service filters by the two days. Without one the whole record
         ' is printed.
         If _EntreDatas Then
-            Dim ServicoImpressoesNew = New GalmelioProfissionalDAL.DAL.ImpressoesServiceNew()
+            Dim ServicoImpressoesNew = New InovarProfissionalDAL.DAL.ImpressoesServiceNew()
             dtImpressao = ServicoImpressoesNew.ImprimirRegistoFaltasAluno_V2(IDMatricula, IDAluno, _IDTurma, _ConfigOrdemNAturalModulos, _SumariosPorHoraInicioFim, _DataInicio.Date, _DataFim.Date)
         Else
             dtImpressao = ServicoImpressoes.ImprimirRegistoFaltasAluno(IDMatricula, IDAluno, _IDTurma, _ConfigOrdemNAturalModulos, _SumariosPorHoraInicioFim)

@@ -2,24 +2,24 @@ Imports System.ComponentModel
 Imports Caracterizacao
 Imports DataWareHouse
 Imports Faturacao.Web
-Imports galnevex.Services
+Imports i9.Services
 Imports GUICaracterizacao
-Imports LandaRia.EmbeddedResources.EmbeddedHelper
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioDestaques
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioServices
-Imports GalmelioSisoDal
+Imports InovarAlunos.EmbeddedResources.EmbeddedHelper
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarDestaques
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarServices
+Imports InovarSisoDal
 Imports ManuaisEscolares
 Imports MembershipRolesProfiles.RGPD
 Imports Newtonsoft.Json
 Imports SubSonic
 
 Public Class P051I
-    Inherits GalmelioMais.Reporting.Telerik.ButtonReport_Profissional_Telerik
+    Inherits InovarMais.Reporting.Telerik.ButtonReport_Profissional_Telerik
     Implements IAmReportButton
     Implements IHaveDadosSensiveis
 
@@ -28,14 +28,14 @@ Public Class P051I
 
 #Region "Propriedades"
 
-    Dim ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesServiceNew
-    Dim ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Dim ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
-    Dim ServicoProfessor As New GalmelioProfissionalDAL.DAL.ProfessorService
-    Dim ServicoMatricula As New GalmelioProfissionalDAL.DAL.MatriculaService
+    Dim ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesServiceNew
+    Dim ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Dim ServicoProfessor As New InovarProfissionalDAL.DAL.ProfessorService
+    Dim ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService
 
-    Dim ListaDisc As New List(Of GalmelioProfissionalDAL.DALDTOs.DTODisciplinasTurma)
-    Dim sImprProfissional As New GalmelioServices.Profissional.P051I
+    Dim ListaDisc As New List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma)
+    Dim sImprProfissional As New InovarServices.Profissional.P051I
 
     Dim DataInicio As Date
     Dim DataFim As Date
@@ -79,7 +79,7 @@ Public Class P051I
 
         ' Must be set before the next line, which passes it to the service.
         NomeOriginalBotao = "P051I"
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
         ButtonToolTip = "Ficha de informação - Intercalar"
 
         SetActionToPrintClick(AddressOf Print)
@@ -116,7 +116,7 @@ Public Class P051I
     ''' <summary>
     ''' Descrição do nome do relatório
     ''' </summary>
-    Public ReadOnly Property NomeExtensoRelatorio As String Implements GalmelioMais.Core.IAmReportButton.NomeExtensoRelatorio
+    Public ReadOnly Property NomeExtensoRelatorio As String Implements InovarMais.Core.IAmReportButton.NomeExtensoRelatorio
         Get
             Return ButtonToolTip
         End Get
@@ -125,7 +125,7 @@ Public Class P051I
     ''' <summary>
     ''' Nome reduzido que identifica o relatório
     ''' </summary>
-    Public ReadOnly Property NomeReduzidoRelatorio As String Implements GalmelioMais.Core.IAmReportButton.NomeReduzidoRelatorio
+    Public ReadOnly Property NomeReduzidoRelatorio As String Implements InovarMais.Core.IAmReportButton.NomeReduzidoRelatorio
         Get
             Return ButtonText
         End Get
@@ -134,7 +134,7 @@ Public Class P051I
     ''' <summary>
     ''' Só poderei dizer que preciso de uma turma, mas assim, é porque tenho de ter sempre uma turma 
     ''' </summary>
-    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of GalmelioMais.Core.ReportDataNeeded, Boolean) Implements GalmelioMais.Core.IAmReportButton.NeededData
+    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of InovarMais.Core.ReportDataNeeded, Boolean) Implements InovarMais.Core.IAmReportButton.NeededData
         Get
             Dim lista = New Dictionary(Of ReportDataNeeded, Boolean)
             ' Every need starts as False so that only the class is requested, even if
@@ -151,9 +151,9 @@ Public Class P051I
     ''' <summary>
     ''' Funciona apenas para Ensino Profissional
     ''' </summary>
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.PROFISSIONAL}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.PROFISSIONAL}
         End Get
     End Property
 
@@ -243,7 +243,7 @@ Public Class P051I
     ''' Called by the dialog with the user's choices. Everything ImprimirMapa051 needs is copied
     ''' into fields here, since the background task reads only fields and its options object.
     ''' </summary>
-    Private Sub Xpto(dto As GalmelioServices.Profissional.P051.DadosSinteses)
+    Private Sub Xpto(dto As InovarServices.Profissional.P051.DadosSinteses)
 
         Dim sessao As SessionHelper = SessionHelper.GetFromSession()
         Dim app As ApplicationHelper = ApplicationHelper.GetFromApplication()
@@ -301,7 +301,7 @@ Public Class P051I
             _TituloDT = "O(A) Orientador(a) Educativo(a),"
         End If
 
-        Dim opcoesImpressao = New GalmelioServices.Profissional.P051.OpcoesImpressao With
+        Dim opcoesImpressao = New InovarServices.Profissional.P051.OpcoesImpressao With
             {
                 .MostraMoradaEE = dto.MostraMoradaEE,
                 .MostraAvalQualitativa = dto.MostraAvaliacaoQualit,
@@ -315,7 +315,7 @@ Public Class P051I
         StartAsyncTask(AddressOf ImprimirMapa051, opcoesImpressao, AddressOf MostrarPDFGerado, 300, "", Nothing)
     End Sub
 
-    Private Sub ImprimirMapa051(opcoesImpressao As GalmelioServices.Profissional.P051.OpcoesImpressao)
+    Private Sub ImprimirMapa051(opcoesImpressao As InovarServices.Profissional.P051.OpcoesImpressao)
         ' Cleared first so an error from an earlier run does not stop this one from being
         ' published.
         _ErroBarraProgresso = ""
@@ -344,7 +344,7 @@ Public Class P051I
             Dim idCurso = 0
             Dim idAno = 0
             If mostraDominios Then
-                Dim dt = GalmelioServices.GLOBAL_.Profissional.ProfisionalService.GetDadosAnosNomeEscolarTurma(_IDTurma, 0, True)
+                Dim dt = InovarServices.GLOBAL_.Profissional.ProfisionalService.GetDadosAnosNomeEscolarTurma(_IDTurma, 0, True)
                 idCurso = dt.IdCurso
                 idAno = dt.IdAno
             End If

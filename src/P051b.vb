@@ -1,20 +1,20 @@
 Imports Gizmox.WebGUI.Forms
 Imports System.Collections.Generic
-Imports GalmelioMais.Reporting.Tasks
-Imports LandaRia.Commons
-Imports GalmelioDal
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarMais.Reporting.Tasks
+Imports InovarAlunos.Commons
+Imports InovarDal
+Imports InovarProfissionalDAL.DAL
 Imports Relatorios.Profissional
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 Imports System.Data
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioServices
+Imports InovarServices.EnsinoBasico
+Imports InovarDal.IdentOrmModel
+Imports InovarServices
 Imports Relatorios.Profissional.P51
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Shared
 Imports Microsoft.VisualBasic
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioServices.Profissional
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarServices.Profissional
 
 ''' <summary>
 ''' Report button for vocational classes that prints one information sheet per chosen student,
@@ -36,13 +36,13 @@ Public Class P051b
     ''' </summary>
     Private _pdf As Byte()
 
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
-    Private ServicoProfessor As New GalmelioProfissionalDAL.DAL.ProfessorService
-    Private ServicoMatricula As New GalmelioProfissionalDAL.DAL.MatriculaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Private ServicoProfessor As New InovarProfissionalDAL.DAL.ProfessorService
+    Private ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService
 
-    Dim ListaDisc As New List(Of GalmelioProfissionalDAL.DALDTOs.DTODisciplinasTurma)
+    Dim ListaDisc As New List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma)
     Dim _IDTurma As Integer = 0
     Dim _ValorFormulaParaMinutosTempoLectivo As Double = 0
     Dim _NomeTurma As String = ""
@@ -239,7 +239,7 @@ Public Class P051b
             momentoDesignacao = momento.Designacao
             ' With a moment, the end date is Item2 of the helper's result, and the caller's
             ' DataAte is ignored.
-            DataAte = GalmelioServices.Semestres.MomentosAvaliacaoHelper.GetInicioMomentoAtivoFimProximo(momento, IDTurma, AppItem.DoProfissional).Item2
+            DataAte = InovarServices.Semestres.MomentosAvaliacaoHelper.GetInicioMomentoAtivoFimProximo(momento, IDTurma, AppItem.DoProfissional).Item2
         End If
 
         _AnoLectivoPeriodoActivoTexto = momentoDesignacao
@@ -386,7 +386,7 @@ Public Class P051b
         ' A semester-style evaluation moment reads from the moment-based service. Otherwise
         ' the data comes from the numbered period in _AnoLectivoPeriodoActivo.
         If (_momento IsNot Nothing) Then
-            Dim dados As GalmelioServices.SemestresProfissional.P051.P051_Dados = GalmelioServices.SemestresProfissional.P051.GetDados(IDTurma, _IDDaEscola, IDAluno, IDMatricula, DataInicio, DataFim, _ConfigOrdemNAturalModulos,
+            Dim dados As InovarServices.SemestresProfissional.P051.P051_Dados = InovarServices.SemestresProfissional.P051.GetDados(IDTurma, _IDDaEscola, IDAluno, IDMatricula, DataInicio, DataFim, _ConfigOrdemNAturalModulos,
                                                                      True, ListaDisc, _ValorFormulaParaMinutosTempoLectivo, _MostraApenasModulosComNotas, _AnoCurricular123, _MostraObservacoesDocente, _MostraFCTPAP, _MostraEstrategias, _MostraDificuldades, _momento, _anoLetivo, _CodigoEscolaMISI, mostraDominiosParametros, idAno)
 
             Sinteses = dados.Sinteses
@@ -399,7 +399,7 @@ Public Class P051b
             Parametros = dados.Parametros
             Observacoes = dados.Observacoes
         Else
-            Dim dados As GalmelioServices.Profissional.P051.P051_Dados =
+            Dim dados As InovarServices.Profissional.P051.P051_Dados =
                 New P051().GetDados(IDTurma, _IDDaEscola, IDAluno, IDMatricula, _AnoLectivoPeriodoActivo, DataInicio, DataFim, _ConfigOrdemNAturalModulos,
                                     True, ListaDisc, _ValorFormulaParaMinutosTempoLectivo, _MostraApenasModulosComNotas, _AnoCurricular123, _MostraObservacoesDocente, _MostraFCTPAP, _MostraEstrategias, _MostraDificuldades, _CodigoEscolaMISI, mostraDominiosParametros, idAno)
 

@@ -1,14 +1,14 @@
 Imports Relatorios.Profissional.P51
 Imports Relatorios.Profissional
-Imports GalmelioServices
-Imports GalmelioServices.GLOBAL_.Profissional
-Imports GalmelioServices.Profissional
-Imports GalmelioServices.SemestresProfissional.P051
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.GLOBAL_.Profissional
+Imports InovarServices.Profissional
+Imports InovarServices.SemestresProfissional.P051
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Shared
 Imports MembershipRolesProfiles
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioProfissionalDAL
+Imports InovarProfissionalDAL
 
 ''' <summary>
 ''' Button that prints one information sheet per selected student of the class, with the school
@@ -97,10 +97,10 @@ Public Class P051c
         End Get
     End Property
 
-    ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' Offered only for the ProfissionalConc teaching level.
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.ProfissionalConc}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.ProfissionalConc}
         End Get
     End Property
 
@@ -121,7 +121,7 @@ Public Class P051c
 
 #Region "Impressão"
 
-    Private Sub Xpto(dto As GalmelioServices.Profissional.P051.DadosSinteses)
+    Private Sub Xpto(dto As InovarServices.Profissional.P051.DadosSinteses)
         ' Default label from the period number, for example 2 gives "2.º Periodo". It is replaced
         ' by the moment's own name when a calendar moment was chosen.
         Dim PeriodoAtualTXT As String = CStr(dto.Periodo) & ".º Periodo"
@@ -169,7 +169,7 @@ Public Class P051c
             _TituloDT = "O(A) Orientador(a) Educativo(a),"
         End If
 
-        Dim opcoesImpressao As New GalmelioServices.Profissional.P051.OpcoesImpressao()
+        Dim opcoesImpressao As New InovarServices.Profissional.P051.OpcoesImpressao()
         opcoesImpressao.MostraMoradaEE = dto.MostraMoradaEE
         opcoesImpressao.MostraAvalQualitativa = dto.MostraAvaliacaoQualit
         opcoesImpressao.MostraDominiosParametros = dto.MostraDominio
@@ -185,7 +185,7 @@ Public Class P051c
 
     Private _ErroBarraProgresso As String = ""
 
-    Private Sub ImprimirMapa051(opcoesImpressao As GalmelioServices.Profissional.P051.OpcoesImpressao)
+    Private Sub ImprimirMapa051(opcoesImpressao As InovarServices.Profissional.P051.OpcoesImpressao)
 
         ' Cleared at the start so an error from an earlier run on this button does not block
         ' publishing.
@@ -267,7 +267,7 @@ Public Class P051c
 
         Else
             '***OLD CALENDÁRIO
-            Dim model = (New GalmelioServices.Profissional.P051).GetDados(IDTurma, _IDDaEscola, IDAluno, IDMatricula, _AnoLectivoPeriodoActivo,
+            Dim model = (New InovarServices.Profissional.P051).GetDados(IDTurma, _IDDaEscola, IDAluno, IDMatricula, _AnoLectivoPeriodoActivo,
                                                                                       DataInicio, DataFim, _ConfigOrdemNAturalModulos, True,
                                                                                       ListaDisc, _ValorFormulaParaMinutosTempoLectivo,
                                                                                       _MostraApenasModulosComNotas,
@@ -297,7 +297,7 @@ Public Class P051c
         Dim encEdu As String = ""
         Dim moradaEE As String = ""
         Dim cpEE As String = ""
-        Dim CEE As New GalmelioProfissionalDAL.DAL.Matricula(IDMatricula)
+        Dim CEE As New InovarProfissionalDAL.DAL.Matricula(IDMatricula)
         Dim lstEE = ServicoMatricula.DaDadosEncarregadoEducacao(CEE.EncarregadoEducacao)
         'Nome / Morada / Codigo Postal
         If lstEE.Count <> 0 Then
@@ -359,7 +359,7 @@ Public Class P051c
             Dim momentoID = If(_momento IsNot Nothing, _momento.Id, _AnoLectivoPeriodoActivo)
 
             report.AddSourceToAvaliacaoGlobal(
-                New GalmelioServices.Profissional.P051().GetAvaliacaoGlobal(IDMatricula, IDTurma, idAno, idCurso,
+                New InovarServices.Profissional.P051().GetAvaliacaoGlobal(IDMatricula, IDTurma, idAno, idCurso,
                                               False,
                                               momentoID))
 
@@ -446,7 +446,7 @@ Public Class P051c
     Private _IP As String = ""
     Private _anoLetivo As Integer
 
-    Private _momento As GalmelioDal.IdentOrmModel.OrganizacaoPeriodo
+    Private _momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo
     Private _ListaA As List(Of DALDTOs.DTOListaAlunosDirectorTurma) = New List(Of DALDTOs.DTOListaAlunosDirectorTurma)
     Private _CodigoEscolaMISI As String = ""
     Private _MostraAverbamento As Boolean = False

@@ -1,6 +1,6 @@
 Imports System.Linq
-Imports MilaLia.Core
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
 Imports InovarServices
 Imports InovarProfissionalDAL.DAL
 Imports InovarProfissionalDAL.DALDTOs

@@ -1,18 +1,18 @@
-Imports GalmelioMais.Reporting.Model
-Imports GalmelioMais.Core.Common.Extensions
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioDal.DALMISI
-Imports GalmelioMais.Core.Common.CommonTexts
-Imports GalmelioServices.EnsinoBasico.NivelEnsino
+Imports InovarMais.Reporting.Model
+Imports InovarMais.Core.Common.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarDal.DALMISI
+Imports InovarMais.Core.Common.CommonTexts
+Imports InovarServices.EnsinoBasico.NivelEnsino
 Imports MembershipRolesProfiles.RGPD
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Reporting
-Imports GalmelioMais.Core.Shared
-Imports GalmelioProfissionalDAL.DALIDENT
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Reporting
+Imports InovarMais.Core.Shared
+Imports InovarProfissionalDAL.DALIDENT
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Report button that builds the contract cancellation request for vocational secondary

@@ -1,13 +1,13 @@
 Imports Gizmox.WebGUI.Common.Resources
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDestaques.Extensions
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioMais.Core.Shared
+Imports InovarDestaques.Extensions
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarMais.Core.Shared
 Imports Relatorios.Profissional.P65B
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Extensions.Data
 
 Public Class P065b
     Inherits ButtonReport_Profissional_Telerik

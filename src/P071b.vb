@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
 Imports InovarDestaques
-Imports MilaLia.Core
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core
+Imports InovarMais.Core.Shared
 Imports InovarProfissionalDAL.DAL
 Imports InovarServices.CrystalReportsExtensions
 Imports i9.Services

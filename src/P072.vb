@@ -1,16 +1,16 @@
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALIMAGENS
-Imports GalmelioDal.DALMISI
-Imports GalmelioProfissionalDAL.DALIDENT
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALIMAGENS
+Imports InovarDal.DALMISI
+Imports InovarProfissionalDAL.DALIDENT
 Imports Gizmox.WebGUI.Forms
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
 Imports DL54
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarServices.CrystalReportsExtensions
 
 Public Class P072
     Inherits ButtonReport_Profissional
@@ -96,10 +96,10 @@ Public Class P072
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' The report is offered only for the Secundario level.
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Secundario}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Secundario}
         End Get
     End Property
 
@@ -165,7 +165,7 @@ Public Class P072
         ' The caller's IP and user entity are taken now because SaveRGPD writes them into every
         ' access log.
         _ip = Me.GetCallerIP()
-        _entidadeUtilizadorRGPD = GalmelioServices.RGPD_Helper.GetEntidadeUtilizador(session.User)
+        _entidadeUtilizadorRGPD = InovarServices.RGPD_Helper.GetEntidadeUtilizador(session.User)
 
         ' The menu path can print many students and runs as an async task with a completion
         ' callback. The direct path prints one student synchronously.
@@ -830,17 +830,17 @@ Public Class P072
                     }
         Dim ip As String = _ip
 
-        Dim listaEntidades = GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim listaEntidades = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim logs = New List(Of RGPD_Log)
 
         ' For example, with ButtonText "P072" the log name is "P072-Ficha de identificação do
         ' aluno".
         Dim nomeRelatorio As String = NomeReduzidoRelatorio + "-" + NomeExtensoRelatorio
 
-        logs.Add(GalmelioServices.RGPD_Helper.BuildLog(ip, nomeRelatorio, listaEntidades, colunas, entidadeUtilizador))
+        logs.Add(InovarServices.RGPD_Helper.BuildLog(ip, nomeRelatorio, listaEntidades, colunas, entidadeUtilizador))
 
         If logs.Any Then
-            GalmelioServices.RGPD_Helper.SaveRGPDLogsAsParallel(logs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(logs)
         End If
     End Sub
 

@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Data
 
 Public Class P077
     Inherits ButtonReport_Profissional
@@ -7,11 +7,11 @@ Public Class P077
     Dim _send As Boolean = True
     Private _pdf() As Byte
 
-    Private ServicoUtil As New GalmelioProfissionalDAL.DAL.UtilService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
-    Private ServicoProfessor As New GalmelioProfissionalDAL.DAL.ProfessorService
+    Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Private ServicoProfessor As New InovarProfissionalDAL.DAL.ProfessorService
     Private _IDEscola As Integer = 0
     Private _AnoLectivoInicio1Periodo As DateTime = Nothing
     Private _AnoLectivoFim3Periodo As DateTime = Nothing
@@ -30,14 +30,14 @@ Public Class P077
 
     Private _umaDataDaSemana As Date = Nothing
     Private _Turmas As New List(Of Integer)
-    Private _tipo As GalmelioMais.Core.Shared.DownloadContentType
+    Private _tipo As InovarMais.Core.Shared.DownloadContentType
     Private _ListaPDF As New List(Of IO.Stream)
     Private _ErroBarraProgresso As String = ""
 
     Public Sub New(nomeMenu As String)
         NomeOriginalBotao = "P077"
         ButtonToolTip = "Horário letivo"
-        Dim ServicoEscola As New GalmelioProfissionalDAL.DAL.EscolaService
+        Dim ServicoEscola As New InovarProfissionalDAL.DAL.EscolaService
         ButtonText = ServicoEscola.DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
         SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -79,9 +79,9 @@ Public Class P077
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -147,14 +147,14 @@ Public Class P077
 
     End Sub
 
-    Private Sub XPTO(Tipo As GalmelioMais.Core.Shared.DownloadContentType)
+    Private Sub XPTO(Tipo As InovarMais.Core.Shared.DownloadContentType)
         _tipo = Tipo
         ' GeraReport runs as the background task, and MostrarPDFGerado runs once it is marked
         ' finished.
         StartAsyncTask(AddressOf GeraReport, AddressOf MostrarPDFGerado, 300, "", Nothing)
     End Sub
 
-    Private Sub Imprime(Tipo As GalmelioMais.Core.Shared.DownloadContentType)
+    Private Sub Imprime(Tipo As InovarMais.Core.Shared.DownloadContentType)
 
     End Sub
 
@@ -199,19 +199,19 @@ Public Class P077
 
                 Dim diretorCurso As String = ""
                 Dim diretorTurma As String = ""
-                Dim turma As New GalmelioProfissionalDAL.DAL.Turma(turmaID)
+                Dim turma As New InovarProfissionalDAL.DAL.Turma(turmaID)
 
                 ' A director name is filled only when the key has a value and the teacher record
                 ' exists. Otherwise it stays empty.
                 If turma.Fk_ProfessorDirectorTurmaHasValue Then
-                    Dim teste As New GalmelioProfissionalDAL.DALIDENT.Professor(turma.Fk_ProfessorDirectorTurma)
+                    Dim teste As New InovarProfissionalDAL.DALIDENT.Professor(turma.Fk_ProfessorDirectorTurma)
                     If Not teste.IsNew Then
                         diretorTurma = teste.Nome
                     End If
                 End If
 
                 If turma.Fk_ProfessorDirectorCursoHasValue Then
-                    Dim teste As New GalmelioProfissionalDAL.DALIDENT.Professor(turma.Fk_ProfessorDirectorCurso)
+                    Dim teste As New InovarProfissionalDAL.DALIDENT.Professor(turma.Fk_ProfessorDirectorCurso)
                     If Not teste.IsNew Then
                         diretorCurso = teste.Nome
                     End If
@@ -260,9 +260,9 @@ Public Class P077
 
                     ' Any format other than Doc or Xls is exported as PDF.
                     Select Case _tipo
-                        Case GalmelioMais.Core.Shared.DownloadContentType.Doc
+                        Case InovarMais.Core.Shared.DownloadContentType.Doc
                             _ListaPDF.Add(report.ExportToStream(CrystalDecisions.[Shared].ExportFormatType.WordForWindows))
-                        Case GalmelioMais.Core.Shared.DownloadContentType.Xls
+                        Case InovarMais.Core.Shared.DownloadContentType.Xls
                             _ListaPDF.Add(report.ExportToStream(CrystalDecisions.[Shared].ExportFormatType.Excel))
                         Case Else
                             _ListaPDF.Add(report.ExportToStream(CrystalDecisions.[Shared].ExportFormatType.PortableDocFormat))
@@ -300,22 +300,22 @@ Public Class P077
             ' merges every class into one document.
             If Me._send Then
                 Select Case _tipo
-                    Case GalmelioMais.Core.Shared.DownloadContentType.Doc
-                        SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Horario_Turma.zip", GalmelioMais.Core.Shared.DownloadContentType.Zip)
-                    Case GalmelioMais.Core.Shared.DownloadContentType.Xls
-                        SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horario_Turma.zip", GalmelioMais.Core.Shared.DownloadContentType.Zip)
+                    Case InovarMais.Core.Shared.DownloadContentType.Doc
+                        SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Horario_Turma.zip", InovarMais.Core.Shared.DownloadContentType.Zip)
+                    Case InovarMais.Core.Shared.DownloadContentType.Xls
+                        SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horario_Turma.zip", InovarMais.Core.Shared.DownloadContentType.Zip)
                     Case Else
-                        SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Turma.pdf", GalmelioMais.Core.Shared.DownloadContentType.Pdf)
+                        SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Turma.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf)
                 End Select
 
             Else
                 Select Case _tipo
-                    Case GalmelioMais.Core.Shared.DownloadContentType.Doc
-                        Bus.Publish(Of Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(SessionId, Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Horario_Turma", ".zip", GalmelioMais.Core.Shared.DownloadContentType.Zip)) 'SessionID, PDF, nome do ficheiro
-                    Case GalmelioMais.Core.Shared.DownloadContentType.Xls
-                        Bus.Publish(Of Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(SessionId, Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horario_Turma", ".zip", GalmelioMais.Core.Shared.DownloadContentType.Zip)) 'SessionID, PDF, nome do ficheiro
+                    Case InovarMais.Core.Shared.DownloadContentType.Doc
+                        Bus.Publish(Of Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(SessionId, Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Horario_Turma", ".zip", InovarMais.Core.Shared.DownloadContentType.Zip)) 'SessionID, PDF, nome do ficheiro
+                    Case InovarMais.Core.Shared.DownloadContentType.Xls
+                        Bus.Publish(Of Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(SessionId, Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horario_Turma", ".zip", InovarMais.Core.Shared.DownloadContentType.Zip)) 'SessionID, PDF, nome do ficheiro
                     Case Else
-                        Bus.Publish(Of Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(SessionId, Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Turma", ".pdf", GalmelioMais.Core.Shared.DownloadContentType.Pdf)) 'SessionID, PDF, nome do ficheiro
+                        Bus.Publish(Of Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(SessionId, Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Turma", ".pdf", InovarMais.Core.Shared.DownloadContentType.Pdf)) 'SessionID, PDF, nome do ficheiro
                 End Select
 
             End If
@@ -330,16 +330,16 @@ Public Class P077
     ''' AnoLectivo matching anoLetivo.
     ''' </summary>
     Public Shared Function GetDados(classID As Integer, DataHorario As DateTime, AnoLectivoTexto As String, anoLetivo As Integer, IncluirNomeReduzidoDocenteHorario As Boolean) As Dados
-        Dim serviceImpressoes As GalmelioProfissionalDAL.DAL.ImpressoesService = New GalmelioProfissionalDAL.DAL.ImpressoesService 'P077
-        Dim serviceUtil As GalmelioProfissionalDAL.DAL.UtilService = New GalmelioProfissionalDAL.DAL.UtilService
-        Dim serviceTurma As GalmelioProfissionalDAL.DAL.TurmaService = New GalmelioProfissionalDAL.DAL.TurmaService
+        Dim serviceImpressoes As InovarProfissionalDAL.DAL.ImpressoesService = New InovarProfissionalDAL.DAL.ImpressoesService 'P077
+        Dim serviceUtil As InovarProfissionalDAL.DAL.UtilService = New InovarProfissionalDAL.DAL.UtilService
+        Dim serviceTurma As InovarProfissionalDAL.DAL.TurmaService = New InovarProfissionalDAL.DAL.TurmaService
 
         Dim umaDataDaSemana = DataHorario.Date
         Dim datasDaSemana = serviceUtil.DaDatasSemana(umaDataDaSemana, True)
 
-        Dim anoLetivoTmp As New GalmelioProfissionalDAL.DAL.AnoLectivo(GalmelioProfissionalDAL.DAL.AnoLectivo.Columns.Ano, anoLetivo)
-        Dim cfg As New GalmelioProfissionalDAL.DAL.Configuracao(1)
-        Dim turmaTmp As New GalmelioProfissionalDAL.DAL.Turma(classID)
+        Dim anoLetivoTmp As New InovarProfissionalDAL.DAL.AnoLectivo(InovarProfissionalDAL.DAL.AnoLectivo.Columns.Ano, anoLetivo)
+        Dim cfg As New InovarProfissionalDAL.DAL.Configuracao(1)
+        Dim turmaTmp As New InovarProfissionalDAL.DAL.Turma(classID)
         ' IncluirNomeReduzidoDocenteHorario fills the parameter that Print fills with the Ixtalor
         ' flag.
         Dim dadosHorario = serviceImpressoes.ImprimirMapa077(1, classID, datasDaSemana, anoLetivoTmp.P1DataInicio, anoLetivoTmp.P3DataFim, cfg.SumariosPorHoraInicioFim, IncluirNomeReduzidoDocenteHorario)
@@ -351,7 +351,7 @@ Public Class P077
 
         Dim rp As Relatorios.Alunos.EB067_HLT_PR.Formula = New Relatorios.Alunos.EB067_HLT_PR.Formula
 
-        Dim Module_Horario_Turma_ClassDisciplinaListaAdicionada As List(Of GalmelioProfissionalDAL.DALDTOs.DTODisciplinasTurma) = serviceTurma.DaListaDisciplinasTurma(classID, anoLetivoTmp.NumMinutosTempoLetivo, False)
+        Dim Module_Horario_Turma_ClassDisciplinaListaAdicionada As List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma) = serviceTurma.DaListaDisciplinasTurma(classID, anoLetivoTmp.NumMinutosTempoLetivo, False)
 
 
         Dim HorarioLista As List(Of Relatorios.Common.SubHorario.DiaHorario) = dadosHorario.ToTypedList(Of Relatorios.Common.SubHorario.DiaHorario)()
@@ -378,8 +378,8 @@ Public Class P077
 
         Dim listaProfesDisciSub As New List(Of Relatorios.Common.SubProfessoresDisciplinas.DisciplinaProfessor)
 
-        For Each itemMLDC As GalmelioProfissionalDAL.DALDTOs.DTODisciplinasTurma In Module_Horario_Turma_ClassDisciplinaListaAdicionada
-            Dim DocentesDaDisciplinaTUMLDC As List(Of GalmelioProfissionalDAL.DALDTOs.DTOProfessoresDaDisciplina) = New GalmelioProfissionalDAL.DAL.ProfessorService().DaListaProfessoresTurmaDisciplina(itemMLDC.Pk_OfertaCurricular)
+        For Each itemMLDC As InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma In Module_Horario_Turma_ClassDisciplinaListaAdicionada
+            Dim DocentesDaDisciplinaTUMLDC As List(Of InovarProfissionalDAL.DALDTOs.DTOProfessoresDaDisciplina) = New InovarProfissionalDAL.DAL.ProfessorService().DaListaProfessoresTurmaDisciplina(itemMLDC.Pk_OfertaCurricular)
             Dim Separador = ", "
             ' Unlike the printed report, this lists every teacher of the subject, active or not.
             ' Teachers are de-duplicated by name and joined with ", ". No subject is skipped here.
@@ -402,7 +402,7 @@ Public Class P077
         End Select
         rp.AnoEscolar = anoEscolar
         rp.Turma = turmaTmp.Designacao
-        rp.DiretorTurma = New GalmelioProfissionalDAL.DALIDENT.Professor(turmaTmp.Fk_ProfessorDirectorTurma).Nome
+        rp.DiretorTurma = New InovarProfissionalDAL.DALIDENT.Professor(turmaTmp.Fk_ProfessorDirectorTurma).Nome
         rp.ComFinanciamento = True
 
         rp.Horario = HorarioLista

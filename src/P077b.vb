@@ -1,8 +1,8 @@
 #Region " Imports "
 
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALIDENT
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALIDENT
 
 #End Region
 
@@ -15,9 +15,9 @@ Public Class P077b
     Private _pdf As Byte()
 
 
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
-    Private ServicoProfessor As New GalmelioProfissionalDAL.DAL.ProfessorService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Private ServicoProfessor As New InovarProfissionalDAL.DAL.ProfessorService
 
     Private _DTTurma As New DataTable
     Private _DirT As String = ""
@@ -62,7 +62,7 @@ Public Class P077b
     Public Sub New(ByVal nomeMenu As String)
         NomeOriginalBotao = "P077b"
         ButtonToolTip = "Horário letivo (entre datas)" ' Title
-        ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = (New InovarProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
         Me.SetActionToPrintClick(AddressOf Print)
     End Sub
 
@@ -104,9 +104,9 @@ Public Class P077b
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {46}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {46}
         End Get
     End Property
 
@@ -274,8 +274,8 @@ Public Class P077b
     End Sub
 
     Private Function GeraMapa(ByVal umaDataDaSemana As Date, ByVal IDTurma As Integer) As IO.Stream
-        Dim UtilServico As New GalmelioProfissionalDAL.DAL.UtilService
-        Dim ImpressoesServico As New GalmelioProfissionalDAL.DAL.ImpressoesService
+        Dim UtilServico As New InovarProfissionalDAL.DAL.UtilService
+        Dim ImpressoesServico As New InovarProfissionalDAL.DAL.ImpressoesService
         Dim res As IO.Stream = Nothing
 
         Dim ListagemDatas As List(Of Date) = UtilServico.DaDatasSemana(umaDataDaSemana, True)
@@ -368,9 +368,9 @@ Public Class P077b
             MyMsg.Print("Impressões", "Não existem dados para Imprimir.")
         Else
             If _send Then
-                SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Turma.pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF)
+                SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Turma.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
             Else
-                Bus.Publish(New EnsinoBasico.Msg.ImprimeRelatorio(Me.SessionId, Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Turma", ".pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF))
+                Bus.Publish(New EnsinoBasico.Msg.ImprimeRelatorio(Me.SessionId, Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Turma", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
             End If
         End If
     End Sub

@@ -1,10 +1,10 @@
 Imports Ensino
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
 Imports Gizmox.WebGUI.Common.Interfaces
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
+Imports InovarMais.Reporting
+Imports InovarServices
 Imports Telerik.Reporting
 
 Public Class P078T
@@ -37,9 +37,9 @@ Public Class P078T
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -54,7 +54,7 @@ Public Class P078T
 
 
     Private _veioDoMenuRelatorios As Boolean = False
-    Private sTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Private sTurma As New InovarProfissionalDAL.DAL.TurmaService
 
     Private _IDAluno As Integer = 0
     Private _IDTurma As Integer = 0
@@ -90,7 +90,7 @@ Public Class P078T
         ' Must be set before the next line, which passes it to the name lookup.
         Me.NomeOriginalBotao = "P078T"
 
-        Me.ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P078T")
+        Me.ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P078T")
 
         Me.ButtonToolTip = "Registo individual do percurso escolar"
 
@@ -224,7 +224,7 @@ Public Class P078T
 
         ' The IP is stored here because SaveRGPD runs inside the asynchronous task and writes
         ' this value to the access log.
-        Me._IP = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        Me._IP = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
 
         Me._TipoChefeServicosAdministrativos = ApplicationHelper.GetFromApplication().Escola.TipoChefeServicosAdministrativos
 
@@ -252,7 +252,7 @@ Public Class P078T
             Dim cnt = GetTipo()
 
             If Me._TodosAlunos = True Then
-                Dim LFK_Alunos As List(Of GalmelioProfissionalDAL.DALDTOs.DTOListaAlunosDirectorTurma) = sTurma.DaListaAlunosTurma(Me._IDTurma)
+                Dim LFK_Alunos As List(Of InovarProfissionalDAL.DALDTOs.DTOListaAlunosDirectorTurma) = sTurma.DaListaAlunosTurma(Me._IDTurma)
                 If LFK_Alunos.Count > 0 Then
                     ' The access is logged before any report is generated, so a failed
                     ' generation still leaves a log entry. Distinct keeps a student listed

@@ -1,17 +1,17 @@
 Imports System.Drawing
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDestaques.EnsinoBasico
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Reporting
+Imports InovarDestaques.EnsinoBasico
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Reporting
 Imports MembershipRolesProfiles
 Imports MembershipRolesProfiles.RGPD
-Imports GalmelioServices
-Imports GalmelioServices.Profissional
-Imports GalmelioServices.RESTClient
-Imports GalmelioServices.EnsinoBasico
+Imports InovarServices
+Imports InovarServices.Profissional
+Imports InovarServices.RESTClient
+Imports InovarServices.EnsinoBasico
 Imports RelatorioP078c = Relatorios.Profissional.P078c
 
 ''' <summary>
@@ -36,7 +36,7 @@ Public Class P078c
     Public Sub New(nomeMenu As String)
 
         NomeOriginalBotao = "P078c"
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, NomeOriginalBotao)
         ButtonToolTip = "Registo Individual do Percurso Escolar (com Ano e Horas)"
 
         SetActionToPrintClick(AddressOf Print)
@@ -96,7 +96,7 @@ Public Class P078c
         Dim sessao = SessionHelper.GetFromSession
         _IDAluno = sessao.Report.FK_Aluno
 
-        Dim da As New GalmelioProfissionalDAL.DAL.AlunoService
+        Dim da As New InovarProfissionalDAL.DAL.AlunoService
         ' The chooser lists the student's course classes for the current professional school year.
         Dim lIDTurmas = New UtilsMatriculaService().DaListaIDTurmaCursoAluno(_IDAluno, SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoInteiro)
 
@@ -154,12 +154,12 @@ Public Class P078c
     Public Sub GerarMapa_P078c(IDAluno As Integer, IDTurma As Integer, AnoLectivoInteiro As Integer, IDDaEscola As Integer, ConfigOrdemNAturalModulos As Boolean, LogotiposRelatoriosDataTable As DataTable, EscolaNomeEscolaImpressao As String, EscolaNomeCargoOrgaoGestao As String, LicenciadoNosRelatorios As String, NomeEmpresaNosRelatorios As String, MostraLicencaNosRelatorios As Boolean, AnoCurricular123 As Boolean, Observacoes As String, Portaria As String, CodigoEscolaMISI As String, tipo As DownloadContentType, AssinaturaServicosAdministracaoEscolar As Boolean, TipoChefeServicosAdministrativos As String)
 
 
-        Dim AlunoServices As New GalmelioProfissionalDAL.DAL.AlunoService
-        Dim MatriculaService As New GalmelioProfissionalDAL.DAL.MatriculaService
-        Dim OutrosServices As New GalmelioProfissionalDAL.DAL.UtilService
-        Dim HabilitacoesService As New GalmelioProfissionalDAL.DAL.HabilitacaoService
-        Dim TurmaService As New GalmelioProfissionalDAL.DAL.TurmaService
-        Dim CursoService As New GalmelioProfissionalDAL.DAL.CursoService
+        Dim AlunoServices As New InovarProfissionalDAL.DAL.AlunoService
+        Dim MatriculaService As New InovarProfissionalDAL.DAL.MatriculaService
+        Dim OutrosServices As New InovarProfissionalDAL.DAL.UtilService
+        Dim HabilitacoesService As New InovarProfissionalDAL.DAL.HabilitacaoService
+        Dim TurmaService As New InovarProfissionalDAL.DAL.TurmaService
+        Dim CursoService As New InovarProfissionalDAL.DAL.CursoService
 
         Dim AlunoData_Nascimento As String = ""
         Dim idMatricula As Integer = 0
@@ -175,7 +175,7 @@ Public Class P078c
         Dim Campo_Residencia_concelho As String = ""
 
         'Identificação
-        Dim iID As GalmelioProfissionalDAL.DALIDENT.IdentAluno
+        Dim iID As InovarProfissionalDAL.DALIDENT.IdentAluno
 
         ' With no student ID nothing is built and no page is added.
         If (IDAluno <> 0) Then
@@ -187,7 +187,7 @@ Public Class P078c
 
             '*********************************************************************
             'Dados do aluno
-            iID = New GalmelioProfissionalDAL.DALIDENT.IdentAluno(IDAluno)
+            iID = New InovarProfissionalDAL.DALIDENT.IdentAluno(IDAluno)
 
             Dim AlunoNome As String = iID.Nome
             AlunoNome_Pai = iID.Pai
@@ -202,14 +202,14 @@ Public Class P078c
                 Dim Campo_Naturalidade_codigo As String = OutrosServices.DaCodFreguesia(iID.Id_Naturalidade)
                 ' The concelho is looked up by the first four characters of the freguesia code.
                 Dim Campo_Naturalidade_codigo_final = Mid(Campo_Naturalidade_codigo, 1, 4)
-                Campo_Naturalidade_concelho = New GalmelioDal.DALMISI.Concelhos_Misi(OutrosServices.DaIDConcelho(Campo_Naturalidade_codigo_final)).Concelho
-                Campo_Naturalidade_freguesia = New GalmelioDal.DALMISI.Freguesias_Misi(OutrosServices.DaIDFreguesia(Campo_Naturalidade_codigo)).Freguesia
+                Campo_Naturalidade_concelho = New InovarDal.DALMISI.Concelhos_Misi(OutrosServices.DaIDConcelho(Campo_Naturalidade_codigo_final)).Concelho
+                Campo_Naturalidade_freguesia = New InovarDal.DALMISI.Freguesias_Misi(OutrosServices.DaIDFreguesia(Campo_Naturalidade_codigo)).Freguesia
             End If
 
             If iID.Id_Freguesia_ResidenciaHasValue Then
                 Dim Campo_Residencia_codigo As String = OutrosServices.DaCodFreguesia(iID.Id_Freguesia_Residencia)
                 Dim Campo_Residencia_codigo_final = Mid(Campo_Residencia_codigo, 1, 4)
-                Campo_Residencia_concelho = New GalmelioDal.DALMISI.Concelhos_Misi(OutrosServices.DaIDConcelho(Campo_Residencia_codigo_final)).Concelho
+                Campo_Residencia_concelho = New InovarDal.DALMISI.Concelhos_Misi(OutrosServices.DaIDConcelho(Campo_Residencia_codigo_final)).Concelho
             End If
 
             If iID.Id_TipoDocIdentHasValue Then AlunoTipo_identificacao = OutrosServices.DaTipoIdentificacao(iID.Id_TipoDocIdent, False)
@@ -244,7 +244,7 @@ Public Class P078c
             Dim ClassificacaoFinalCursoPorExtenso As String = ""
             Dim vMediaCausa As String()
 
-            Dim habilitacao As New GalmelioProfissionalDAL.DAL.Habilitacao(GalmelioProfissionalDAL.DAL.Habilitacao.Columns.Fk_Matricula, idMatricula)
+            Dim habilitacao As New InovarProfissionalDAL.DAL.Habilitacao(InovarProfissionalDAL.DAL.Habilitacao.Columns.Fk_Matricula, idMatricula)
             If Not habilitacao.IsNew Then
                 If habilitacao.PapHasValue Then
                     Dim auxnota As Double = habilitacao.Pap
@@ -287,7 +287,7 @@ Public Class P078c
 
                     ' Item(0) to Item(2) require at least three class IDs from
                     ' DaLista3TurmasCurso; fewer throws here.
-                    Dim LDisciplinas As List(Of GalmelioProfissionalDAL.DALDTOs.DTODisciplinasCurso) = CursoService.DaCargaHorariaDisciplinaFCT(vIDs.Item(0), vIDs.Item(1), vIDs.Item(2), False)
+                    Dim LDisciplinas As List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasCurso) = CursoService.DaCargaHorariaDisciplinaFCT(vIDs.Item(0), vIDs.Item(1), vIDs.Item(2), False)
 
                     Dim totalHorasFCT As Double = 0
                     For Each DC In LDisciplinas
@@ -342,7 +342,7 @@ Public Class P078c
 
                     Dim turmaid As Integer = IDTurma
 
-                    Dim LPAFCT = New GalmelioProfissionalDAL.DAL.TurmaWebService().DaListaAlunosParaAvaliacaoFCT(turmaid, 1, New List(Of Integer) From {IDAluno}, False)
+                    Dim LPAFCT = New InovarProfissionalDAL.DAL.TurmaWebService().DaListaAlunosParaAvaliacaoFCT(turmaid, 1, New List(Of Integer) From {IDAluno}, False)
 
                     If LPAFCT IsNot Nothing Then
 
@@ -359,7 +359,7 @@ Public Class P078c
 
                             Dim vIDs As List(Of Integer) = TurmaService.DaLista3TurmasCurso(IDTurma, IDDaEscola)
 
-                            Dim LDisciplinas As List(Of GalmelioProfissionalDAL.DALDTOs.DTODisciplinasCurso) = CursoService.DaCargaHorariaDisciplinaFCT(vIDs.Item(0), vIDs.Item(1), vIDs.Item(2), False)
+                            Dim LDisciplinas As List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasCurso) = CursoService.DaCargaHorariaDisciplinaFCT(vIDs.Item(0), vIDs.Item(1), vIDs.Item(2), False)
 
                             Dim totalHorasFCT1 As Double = 0
                             Dim totalHorasFCT2 As Double = 0
@@ -393,7 +393,7 @@ Public Class P078c
 
                             ' If no year has a grade, y is 0 and the grade stays 0 rather than
                             ' dividing by zero.
-                            If y <> 0 Then auxNotaFCTCurso = GalmelioProfissionalDAL.DAL.UtilService.Arredonda(x / y, 0)
+                            If y <> 0 Then auxNotaFCTCurso = InovarProfissionalDAL.DAL.UtilService.Arredonda(x / y, 0)
 
                             NotaFCT = auxNotaFCTCurso & " ( " & OutrosServices.PorExtenso2(auxNotaFCTCurso) & " )"
                             ' Shows hours counted against planned hours. In the example above this
@@ -412,12 +412,12 @@ Public Class P078c
             '***************************************************************************
 
 
-            Dim tabela As DataTable = New GalmelioProfissionalDAL.DAL.ImpressoesServiceNew().ImprimirMapa078c(IDAluno, IDTurma, IDDaEscola, ConfigOrdemNAturalModulos, AnoCurricular123, CodigoEscolaMISI)
+            Dim tabela As DataTable = New InovarProfissionalDAL.DAL.ImpressoesServiceNew().ImprimirMapa078c(IDAluno, IDTurma, IDDaEscola, ConfigOrdemNAturalModulos, AnoCurricular123, CodigoEscolaMISI)
 
             Dim NomeCurso As String = CursoService.DaNomeCursoPelaTurma(IDTurma)
             Dim AnoInicioFim As String = TurmaService.DaAnoInicioFimCurso(IDTurma)
 
-            Dim imgFotoDB As Image = New GalmelioProfissionalDAL.DALIMAGENS.Imagem(GalmelioProfissionalDAL.DALIMAGENS.Imagem.Fk_AlunoColumn.ColumnName, IDAluno).ImagemX.ToImage
+            Dim imgFotoDB As Image = New InovarProfissionalDAL.DALIMAGENS.Imagem(InovarProfissionalDAL.DALIMAGENS.Imagem.Fk_AlunoColumn.ColumnName, IDAluno).ImagemX.ToImage
 
             ' When this option is ticked, the signature title becomes the head of administrative
             ' services instead of the management body.

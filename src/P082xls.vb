@@ -12,7 +12,7 @@ Imports InovarProfissionalDAL.DAL
 Imports InovarProfissionalDAL.DALDTOs
 Imports InovarProfissionalDAL
 Imports InovarServices.EnsinoBasico
-Imports galnevex.Services
+Imports i9.Services
 
 Public Class P082xls
     Inherits ButtonReport_Profissional

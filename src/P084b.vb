@@ -1,11 +1,11 @@
 Imports EnsinoBasico.Msg
-Imports LandaRia.Relatorios.Crystal
-Imports GalmelioDal
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Reporting
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioServices.EnsinoBasico
+Imports InovarAlunos.Relatorios.Crystal
+Imports InovarDal
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Reporting
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarServices.EnsinoBasico
 Imports MembershipRolesProfiles.RGPD
 
 Public Class P084b
@@ -44,7 +44,7 @@ Public Class P084b
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return New NivelEnsino() {NivelEnsino.Profissional}
         End Get
@@ -60,13 +60,13 @@ Public Class P084b
 
     Private _veioDoMenuRelatorios As Boolean = False
 
-    Private ServicoMatricula As New GalmelioProfissionalDAL.DAL.MatriculaService
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoUtil As New GalmelioProfissionalDAL.DAL.UtilService
-    Private ServicoHabilitacoes As New GalmelioProfissionalDAL.DAL.HabilitacaoService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoFCT As New GalmelioProfissionalDAL.DAL.FCTService
-    Private sTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Private ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
+    Private ServicoHabilitacoes As New InovarProfissionalDAL.DAL.HabilitacaoService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoFCT As New InovarProfissionalDAL.DAL.FCTService
+    Private sTurma As New InovarProfissionalDAL.DAL.TurmaService
 
     Private _IDTurma As Integer = 0
     Private _AnoLectivoInteiro As Integer = 0
@@ -101,7 +101,7 @@ Public Class P084b
 
     Public Sub New(nomeMenu As String, veioDoMenuRelatorios As Boolean)
         Me.NomeOriginalBotao = "P084b"
-        Me.ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P084b")
+        Me.ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P084b")
         Me.ButtonToolTip = "Registo individual do percurso Escolar (todos alunos)"
         _veioDoMenuRelatorios = veioDoMenuRelatorios
 
@@ -214,7 +214,7 @@ Public Class P084b
             ' whose number has no identity record are dropped silently.
             Dim lNumerosMec As List(Of Integer) = If(matriculas.Any, matriculas.Values.Distinct.ToList, New List(Of Integer))
             If Not lNumerosMec.Any Then Return
-            Dim dicAlunos As Dictionary(Of Integer, GalmelioDal.DALIDENT.IdentAluno) = GalmelioServices.EnsinoBasico.UtilService.DaIdentAlunos(lNumerosMec)
+            Dim dicAlunos As Dictionary(Of Integer, InovarDal.DALIDENT.IdentAluno) = InovarServices.EnsinoBasico.UtilService.DaIdentAlunos(lNumerosMec)
             Dim listaAlunos As New List(Of DTOListaAlunosDirectorTurma)
 
             For Each item As KeyValuePair(Of Integer, Integer) In matriculas
@@ -408,7 +408,7 @@ Public Class P084b
                 Dim DataDocIdentificacao As String = ""
                 Dim ArquivoIdentificacao As String = ""
 
-                Dim ai As New GalmelioProfissionalDAL.DALIDENT.IdentAluno(FK_Aluno)
+                Dim ai As New InovarProfissionalDAL.DALIDENT.IdentAluno(FK_Aluno)
                 If ai.Id_NaturalidadeHasValue Then
                     ' The concelho code is taken as the first four characters of the freguesia
                     ' code.
@@ -418,8 +418,8 @@ Public Class P084b
                     Dim idFreguesia As Integer = ServicoUtil.DaIDFreguesia(codFreguesia)
                     Dim idConcelho As Integer = ServicoUtil.DaIDConcelho(CodConcelho)
 
-                    Freguesia = (New GalmelioDal.DALMISI.Freguesias_Misi(idFreguesia)).Freguesia
-                    Concelho = (New GalmelioDal.DALMISI.Concelhos_Misi(idConcelho)).Concelho
+                    Freguesia = (New InovarDal.DALMISI.Freguesias_Misi(idFreguesia)).Freguesia
+                    Concelho = (New InovarDal.DALMISI.Concelhos_Misi(idConcelho)).Concelho
                 End If
 
                 ' OutroDocIdent is tested against DBNull directly because this check does not use
@@ -510,9 +510,9 @@ Public Class P084b
         If _send Then
             ' All per-student PDFs are merged into a single file. When _send is False, the merged
             ' file is published on the bus for printing instead of being downloaded.
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, _LPDFs, False), "Registo_Individual.pdf", GalmelioMais.Core.Shared.DownloadContentType.pdf)
+            SendFile(Utils.JuntarVariosPDFsNumSo(Me, _LPDFs, False), "Registo_Individual.pdf", InovarMais.Core.Shared.DownloadContentType.pdf)
         Else
-            Bus.Publish(New ImprimeRelatorio(Me.SessionId, Utils.JuntarVariosPDFsNumSo(Me, _LPDFs, False), "Registo_Individual", ".pdf", GalmelioMais.Core.Shared.DownloadContentType.pdf))
+            Bus.Publish(New ImprimeRelatorio(Me.SessionId, Utils.JuntarVariosPDFsNumSo(Me, _LPDFs, False), "Registo_Individual", ".pdf", InovarMais.Core.Shared.DownloadContentType.pdf))
         End If
 
         Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
@@ -528,13 +528,13 @@ Public Class P084b
                                                                     "Freguesia Naturalidade",
                                                                     "Concelho Naturalidade"}
 
-        Dim listEnt As List(Of RGPD_LOG_Entidade) = GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim listEnt As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim listLogs As New List(Of RGPD_Log)
         ' The purpose of the access is logged as the short report name, a dash, and the long name.
         Dim finalityLog As String = Me.NomeReduzidoRelatorio & "-" & Me.NomeExtensoRelatorio
         listLogs.Add(RGPD_Helper.BuildLog(_IP, finalityLog, listEnt, limitacoes, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
-        If listLogs.Any Then Call GalmelioServices.RGPD_Helper.SaveRGPDLogsAsParallel(listLogs)
+        If listLogs.Any Then Call InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(listLogs)
     End Sub
 
 End Class

@@ -6,10 +6,10 @@ Imports Telerik.Reporting
 Imports System.IO
 Imports System.Web
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioProfissionalDAL
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarProfissionalDAL
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Report button for the FCT evaluation sheet of a single class. The header shows three school
@@ -82,9 +82,9 @@ Public Class P094
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 

@@ -1,11 +1,11 @@
 Imports System.Collections.Generic
-Imports MilaLia.Core.Collections
-Imports MilaLia.Core.Extensions
-Imports MilaLia.Core.Extensions.Data
+Imports InovarMais.Core.Collections
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
 
 Imports InovarServices.ApplicationServices.Common
 Imports InovarServices.EnsinoBasico
-Imports MilaLia.Core.Shared
+Imports InovarMais.Core.Shared
 Imports Gizmox.WebGUI.Forms
 
 Imports Telerik.Reporting

@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Button for the class council notice (P099). Checks that a notice is selected in the session,
@@ -20,15 +20,15 @@ Public Class P099
         End Get
     End Property
 
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
 
 
     Public Sub New(ByVal nomeMenu As String)
         MyBase.New()
         NomeOriginalBotao = "P099"
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P099")
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P099")
         ButtonToolTip = "Convocatória"
 
         ' A click runs the parameterless Print, not the interface overload.
@@ -52,9 +52,9 @@ Public Class P099
         Print()
     End Sub
 
-    Public Overridable ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public Overridable ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoSecundarioRegime_Profissional_DoisSemestre_FicheirosTurmas}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.EnsinoSecundarioRegime_Profissional_DoisSemestre_FicheirosTurmas}
         End Get
     End Property
 
@@ -110,29 +110,29 @@ Public Class P099
         ' the format was chosen.
         IDActa = current.ReportProfissional.Reporting_Actas_IDActaSeleccionadaDT
 
-        Dim u As New GalmelioProfissionalDAL.DAL.UtilService
+        Dim u As New InovarProfissionalDAL.DAL.UtilService
 
-        Dim dt As DataTable = GalmelioServices.Profissional.P50eP50b.GetOrdemTrabalhosAtaDT(IDActa, False)
+        Dim dt As DataTable = InovarServices.Profissional.P50eP50b.GetOrdemTrabalhosAtaDT(IDActa, False)
 
-        Dim EE_TT_Col As New GalmelioProfissionalDAL.DAL.EquipaPedagogicaActasTurmaCollection
+        Dim EE_TT_Col As New InovarProfissionalDAL.DAL.EquipaPedagogicaActasTurmaCollection
         ' Classes linked to this minute. The order they load in is the order they appear in the
         ' sentence.
-        EE_TT_Col.Where(GalmelioProfissionalDAL.DAL.EquipaPedagogicaActasTurma.Columns.Fk_EquipaPedagogicaActas, IDActa).Load()
+        EE_TT_Col.Where(InovarProfissionalDAL.DAL.EquipaPedagogicaActasTurma.Columns.Fk_EquipaPedagogicaActas, IDActa).Load()
         Dim PKTurmas As List(Of Integer) = EE_TT_Col.Select(Function(x) x.Fk_Turma).ToList()
 
         Dim mTs As New List(Of String)
         Dim mTs2 As New List(Of String)
 
         PKTurmas.ForEach(Sub(x)
-                             Dim nomeTurma As String = New GalmelioProfissionalDAL.DAL.TurmaService().DaNomeDaTurma(x, False)
+                             Dim nomeTurma As String = New InovarProfissionalDAL.DAL.TurmaService().DaNomeDaTurma(x, False)
                              mTs.Add(nomeTurma)
                              mTs2.Add(nomeTurma & " - " & ServicoCurso.DaNomeCursoPelaTurma(x))
                          End Sub)
 
-        Dim ActaAtual As GalmelioProfissionalDAL.DAL.EquipaPedagogicaActa = New GalmelioProfissionalDAL.DAL.EquipaPedagogicaActa(IDActa)
+        Dim ActaAtual As InovarProfissionalDAL.DAL.EquipaPedagogicaActa = New InovarProfissionalDAL.DAL.EquipaPedagogicaActa(IDActa)
 
         Dim diaEscolhido As String = ActaAtual.Data.Day
-        Dim mesEscolhido = GalmelioProfissionalDAL.DAL.UtilService.DaNomeMes(ActaAtual.Data.Month, False, True)
+        Dim mesEscolhido = InovarProfissionalDAL.DAL.UtilService.DaNomeMes(ActaAtual.Data.Month, False, True)
         Dim anoEscolhido As String = ActaAtual.Data.Year
         ' Takes characters 1-2 and 4-5 of Hora, so a value reading "14:30:00" becomes "14:30
         ' horas". Whatever sits at position 3 is printed as a colon.
@@ -161,7 +161,7 @@ Public Class P099
             ' Crystal formula text must be a literal, hence the surrounding single quotes.
             cr.Subreports(1).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(app.Escola_Profissional.NomeImpressao) & "'"
 
-            Dim oelem = (New GalmelioProfissionalDAL.DAL.EquipaPedagogicaActasOutrosElementoCollection).Where(GalmelioProfissionalDAL.DAL.EquipaPedagogicaActasOutrosElemento.Columns.Fk_EquipaPedagogicaActas, ActaAtual.Pk_EquipaPedagogicaActas). _
+            Dim oelem = (New InovarProfissionalDAL.DAL.EquipaPedagogicaActasOutrosElementoCollection).Where(InovarProfissionalDAL.DAL.EquipaPedagogicaActasOutrosElemento.Columns.Fk_EquipaPedagogicaActas, ActaAtual.Pk_EquipaPedagogicaActas). _
                 Load.
                 GetList
 

@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Shared
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Shared
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Button for the course council notice. It follows the same flow as P099, but reads the
@@ -20,15 +20,15 @@ Public Class P099Dc
         End Get
     End Property
 
-    Private sTW As New GalmelioProfissionalDAL.DAL.TurmaWebService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
+    Private sTW As New InovarProfissionalDAL.DAL.TurmaWebService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
 
 
     Public Sub New(ByVal nomeMenu As String)
         MyBase.New()
         NomeOriginalBotao = "P099"
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P099")
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P099")
         ButtonToolTip = "Convocatória"
 
         SetActionToPrintClick(AddressOf Print)
@@ -51,9 +51,9 @@ Public Class P099Dc
         Print()
     End Sub
 
-    Public Overridable ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public Overridable ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New GalmelioServices.EnsinoBasico.NivelEnsino() {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoSecundarioRegime_Profissional_DoisSemestre_FicheirosTurmas}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.EnsinoSecundarioRegime_Profissional_DoisSemestre_FicheirosTurmas}
         End Get
     End Property
 
@@ -96,9 +96,9 @@ Public Class P099Dc
         ' The class comes from the shared report selection. Here it is only passed on to the
         ' agenda query.
         Dim PKTurma As Integer = current.Report.FK_Turma()
-        Dim u As New GalmelioProfissionalDAL.DAL.UtilService
+        Dim u As New InovarProfissionalDAL.DAL.UtilService
 
-        Dim ActaAtual As GalmelioProfissionalDAL.DAL.ActasDireccaoCurso = New GalmelioProfissionalDAL.DAL.ActasDireccaoCurso(IDActa)
+        Dim ActaAtual As InovarProfissionalDAL.DAL.ActasDireccaoCurso = New InovarProfissionalDAL.DAL.ActasDireccaoCurso(IDActa)
 
         ' Agenda rows come from ImprimirActas, called with this minute and the class above.
         dt = ServicoImpressoes.ImprimirActas(IDActa, True, False, False, False, PKTurma)
@@ -107,7 +107,7 @@ Public Class P099Dc
         ' its own single quotes, and those appear inside the sentence.
         Dim CURSO_ As String = "'" & ServicoCurso.DaNomeCursoPelaTurma(sTW.GetPKTurmaPeloCurso(ActaAtual.Fk_Curso)) & "'"
         Dim diaEscolhido As String = ActaAtual.Data.Day
-        Dim mesEscolhido = GalmelioProfissionalDAL.DAL.UtilService.DaNomeMes(ActaAtual.Data.Month, False, True)
+        Dim mesEscolhido = InovarProfissionalDAL.DAL.UtilService.DaNomeMes(ActaAtual.Data.Month, False, True)
         Dim anoEscolhido As String = ActaAtual.Data.Year
         Dim Horario As String = Mid(ActaAtual.Hora, 1, 2) & ":" & Mid(ActaAtual.Hora, 4, 2) & " horas"
 
@@ -129,9 +129,9 @@ Public Class P099Dc
             cr.Subreports(2).Database.Tables(0).SetDataSource(app.Escola_Profissional.LogotiposRelatoriosDataTable())
             cr.Subreports(1).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(app.Escola_Profissional.NomeImpressao) & "'"
 
-            Dim oelem As List(Of GalmelioProfissionalDAL.DAL.ActasDireccaoCursoOutrosElemento)
+            Dim oelem As List(Of InovarProfissionalDAL.DAL.ActasDireccaoCursoOutrosElemento)
 
-            oelem = (New GalmelioProfissionalDAL.DAL.ActasDireccaoCursoOutrosElementoCollection).Where(GalmelioProfissionalDAL.DAL.ActasDireccaoCursoOutrosElemento.Columns.Fk_ActaDireccaoCurso, ActaAtual.Pk_ActaDireccaoCurso). _
+            oelem = (New InovarProfissionalDAL.DAL.ActasDireccaoCursoOutrosElementoCollection).Where(InovarProfissionalDAL.DAL.ActasDireccaoCursoOutrosElemento.Columns.Fk_ActaDireccaoCurso, ActaAtual.Pk_ActaDireccaoCurso). _
                 Load.
                 GetList
 

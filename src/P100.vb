@@ -1,17 +1,17 @@
 Imports System.Data.SqlClient
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL
 
 Imports CrystalDecisions.CrystalReports.Engine
 
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 Imports Gizmox.WebGUI.Forms
 
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioServices.Querystring
+Imports InovarMais.Core.Shared
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarServices.Querystring
 
 Imports System.IO
 
@@ -24,15 +24,15 @@ Public Class P100
 
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
 
 
     Public Sub New(ByVal nomeMenu As String)
 
         NomeOriginalBotao = "P100"
-        ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P100")
+        ButtonText = (New InovarProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P100")
         ButtonToolTip = "Cartão de estudante"
         SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -71,9 +71,9 @@ Public Class P100
             Return dict
         End Get
     End Property
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -91,7 +91,7 @@ Public Class P100
         Dim Tabela As New DataTable
         Dim IDTurma As Integer = SessionHelper.GetFromSession().Report.FK_Turma
         Dim NomeTurma As String = ServicoTurma.DaNomeDaTurma(IDTurma, ApplicationHelper.GetFromApplication.Config_profissional.AnoCurricular123)
-        Dim Servico As New GalmelioProfissionalDAL.DAL.UtilService
+        Dim Servico As New InovarProfissionalDAL.DAL.UtilService
         ' A class ID of 0 means none is selected. The cursor is reset here because Exit Sub
         ' skips the reset at the end.
         If IDTurma = 0 Then
@@ -138,7 +138,7 @@ Public Class P100
 
             Dim drExport As Stream
             ' ToCrystalFormat maps DownloadContentType.PDF to the Crystal export format.
-            drExport = DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).ExportToStream(GalmelioServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.PDF))
+            drExport = DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.PDF))
 
             SendFile(drExport, "CartaoEstudante.pdf", DownloadContentType.PDF)
 

@@ -1,11 +1,11 @@
 Imports System.Data.SqlClient
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL
 
 Imports CrystalDecisions.CrystalReports.Engine
 
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Shared
 Imports CrystalDecisions.Shared
 Imports Gizmox.WebGUI.Forms
 
@@ -22,13 +22,13 @@ Public Class P101
     Private _send As Boolean = True
     Private _pdf As Byte()
     Private MenuTurmas As Boolean
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Public Sub New(ByVal nomeMenu As String, Optional ByVal _MenuTurmas As Boolean = False)
 
         NomeOriginalBotao = "P101"
-        ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P101")
+        ButtonText = (New InovarProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P101")
         ButtonToolTip = "Relação de horas lecionadas pelo docente"
         MenuTurmas = _MenuTurmas
 
@@ -63,9 +63,9 @@ Public Class P101
             Return dict
         End Get
     End Property
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 

@@ -1,17 +1,17 @@
 Imports System.Data.SqlClient
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL
 
 Imports CrystalDecisions.CrystalReports.Engine
 
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 Imports Gizmox.WebGUI.Forms
 
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioServices.Querystring
+Imports InovarMais.Core.Shared
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarServices.Querystring
 
 Imports System.IO
 
@@ -25,9 +25,9 @@ Public Class P102
 
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private _TipoImpr As DownloadContentType
 
     ''' <summary>
@@ -57,7 +57,7 @@ Public Class P102
     Public Sub New(ByVal nomeMenu As String)
 
         NomeOriginalBotao = "P102"
-        ButtonText = (New GalmelioProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P102")
+        ButtonText = (New InovarProfissionalDAL.DAL.EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P102")
         ButtonToolTip = "Controlo de frequência (formadores) por período"
 
         SetActionToPrintClick(AddressOf Print)
@@ -90,9 +90,9 @@ Public Class P102
             Return dict
         End Get
     End Property
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -142,7 +142,7 @@ Public Class P102
     ''' Called by the format dialog with the chosen type. The type and a cleared error are set
     ''' before the task starts, because MostraResultado decides from both.
     ''' </summary>
-    Private Sub GeraMapa(ByVal Tipo As GalmelioMais.Core.Shared.DownloadContentType)
+    Private Sub GeraMapa(ByVal Tipo As InovarMais.Core.Shared.DownloadContentType)
         _TipoImpr = Tipo
 
         _ErroBarraProgresso = ""

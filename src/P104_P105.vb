@@ -2,19 +2,19 @@ Imports System.Drawing.Printing
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
 Imports EnsinoBasico.Enumerados
-Imports galnevex.Services.AtividadesExtra
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Reporting
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioServices.EnsinoBasico
+Imports i9.Services.AtividadesExtra
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Reporting
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarServices.EnsinoBasico
 Imports PdfSharp
 Imports Telerik.Reporting
 Imports Relatorios.Profissional
-Imports GalmelioMais.Core
+Imports InovarMais.Core
 Imports Relatorios.Profissional.P105
 Imports Gizmox.WebGUI.Forms
 
@@ -28,7 +28,7 @@ Public Class P104
 #Region " CTORS "
     Public Sub New(ByVal nomeMenu As String)
         NomeOriginalBotao = "P104"
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P104")
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P104")
 
         ButtonToolTip = "Controlo de frequência (formandos)"
 
@@ -52,9 +52,9 @@ Public Class P104
 
     Private _pdf As Byte()
 
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
     Public ReadOnly Property NomeExtensoRelatorio() As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
@@ -83,7 +83,7 @@ Public Class P104
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {
                             NivelEnsino.ENS_PROFISSIONAL
@@ -260,7 +260,7 @@ Public Class P104
         'Mudar aqui os meses de inicio do relatório
         For f As Integer = 9 To 12
             Dim mes As Integer = f
-            Dim nomeDoMes = GalmelioProfissionalDAL.DAL.UtilService.DaNomeMes(f, True, False)
+            Dim nomeDoMes = InovarProfissionalDAL.DAL.UtilService.DaNomeMes(f, True, False)
             If _LMeses.Count > 0 Then
                 ' With a month filter, a month that was not picked is stored under its
                 ' negative number with an empty name, and a picked month keeps its positive
@@ -280,7 +280,7 @@ Public Class P104
 
         For f As Integer = 1 To 8
             Dim mes As Integer = f
-            Dim nomeDoMes = GalmelioProfissionalDAL.DAL.UtilService.DaNomeMes(f, True, False)
+            Dim nomeDoMes = InovarProfissionalDAL.DAL.UtilService.DaNomeMes(f, True, False)
             If _LMeses.Count > 0 Then
                 ' Same rule as the September–December loop. The dictionary therefore runs
                 ' September to August, one entry per month.
@@ -301,7 +301,7 @@ Public Class P104
             Exit Sub
         End If
         Try
-            Using r As New GalmelioProfissionalDAL.Reporting.P104_ControloFrequencia_Formandos
+            Using r As New InovarProfissionalDAL.Reporting.P104_ControloFrequencia_Formandos
                 r.Database.Tables(0).SetDataSource(tabela)
 
                 r.Subreports(0).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
@@ -374,7 +374,7 @@ Public Class P105
 #Region " CTORS "
     Public Sub New(ByVal nomeMenu As String)
         NomeOriginalBotao = "P105"
-        ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P105")
+        ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P105")
 
         ButtonToolTip = "Cronograma"
 
@@ -394,9 +394,9 @@ Public Class P105
 
     Private _pdf As Byte()
 
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
     Public ReadOnly Property NomeExtensoRelatorio() As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
@@ -509,7 +509,7 @@ Public Class P105
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {
                             NivelEnsino.ENS_PROFISSIONAL

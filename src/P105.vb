@@ -1,9 +1,9 @@
 Imports CrystalDecisions.CrystalReports.Engine
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioProfissionalDAL.DALDTOs
-Imports GalmelioServices.EnsinoBasico.Profissional
+Imports InovarMais.Core.Shared
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
+Imports InovarServices.EnsinoBasico.Profissional
 Imports System.IO
 Imports Telerik.Reporting
 
@@ -53,9 +53,9 @@ Public Class P105A : Inherits ButtonReport_Profissional_Telerik
         End Get
 
     End Property
-    ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
         End Get
     End Property
 
@@ -214,9 +214,9 @@ Public Class P105B : Inherits ButtonReport_Profissional_Telerik
         End Get
 
     End Property
-    ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
         End Get
     End Property
 
@@ -283,7 +283,7 @@ Public Class P105B : Inherits ButtonReport_Profissional_Telerik
 
             ' Teachers and subject name each appear twice, in the first columns and again in the
             ' last two, so the column order must match DaDTBase.
-            dt.Rows.Add(GalmelioProfissionalDAL.DAL.UtilService.ToProperCase(Replace(cd.Professores_Turma, vbCrLf, "")),
+            dt.Rows.Add(InovarProfissionalDAL.DAL.UtilService.ToProperCase(Replace(cd.Professores_Turma, vbCrLf, "")),
                         cd.Nome_Disciplina,
                         cd.Tempos_Curriculares,
                         cd.Tempos_Dados,
@@ -292,7 +292,7 @@ Public Class P105B : Inherits ButtonReport_Profissional_Telerik
                         cd.Data_Fim,
                         aposFim,
                         cd.Nome_Disciplina,
-                        GalmelioProfissionalDAL.DAL.UtilService.ToProperCase(Replace(cd.Professores_Turma, vbCrLf, ""))
+                        InovarProfissionalDAL.DAL.UtilService.ToProperCase(Replace(cd.Professores_Turma, vbCrLf, ""))
                         )
             dt.AcceptChanges()
         Next

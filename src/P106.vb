@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Shared
+Imports InovarProfissionalDAL.DAL
+Imports InovarServices.CrystalReportsExtensions
 
 ' ReSharper disable once CheckNamespace
 ''' <summary>
@@ -43,9 +43,9 @@ Public Class P106 : Inherits ButtonReport_Profissional
         End Get
 
     End Property
-    ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.EnsinoProfissional}
         End Get
     End Property
 

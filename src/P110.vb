@@ -1,5 +1,5 @@
 Imports Telerik.Reporting
-Imports MilaLia.Core
+Imports InovarMais.Core
 Imports System.Drawing
 Imports Relatorios.Common
 
@@ -129,7 +129,7 @@ Public Class P110
        Private _CodigoEscolaMISI As String = ""
        Private _IncluirModulosUFCD As Boolean = False
 
-       Private _tipoDoc As MilaLia.Core.Shared.DownloadContentType = MilaLia.Core.Shared.DownloadContentType.Pdf
+       Private _tipoDoc As InovarMais.Core.Shared.DownloadContentType = InovarMais.Core.Shared.DownloadContentType.Pdf
        Private _extensao As String = ".pdf"
 
 
@@ -208,10 +208,10 @@ Public Class P110
            ' Excel takes precedence when both Excel and Word are ticked. With neither ticked,
            ' _tipoDoc and _extensao keep their current values.
            If _ImpExcel Then
-               _tipoDoc = MilaLia.Core.Shared.DownloadContentType.Xlsx
+               _tipoDoc = InovarMais.Core.Shared.DownloadContentType.Xlsx
                _extensao = ".xlsx"
            ElseIf _ImpWord Then
-               _tipoDoc = MilaLia.Core.Shared.DownloadContentType.Docx
+               _tipoDoc = InovarMais.Core.Shared.DownloadContentType.Docx
                _extensao = ".docx"
            End If
            If _VeioDoMenuRelatorios Then
@@ -263,7 +263,7 @@ Public Class P110
 
                    'Periodo
                    If Global.EnsinoBasico.Vars.SingularCases.EscolaUsaSemestres(_AnoLectivoInteiro) Then
-                       Dim MH As New MomentosDeAvaliacaoHelper(_LTurmas(i), MilaLia.Core.Shared.AppItem.Profissional)
+                       Dim MH As New MomentosDeAvaliacaoHelper(_LTurmas(i), InovarMais.Core.Shared.AppItem.Profissional)
                        If MH.HasConfig Then
                            _Periodo = MH.GetMomentoAtivo.Designacao
                        End If

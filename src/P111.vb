@@ -1,11 +1,11 @@
-Imports GalmelioMais.Core.Web.Relatorios.Profissional
+Imports InovarMais.Core.Web.Relatorios.Profissional
 Imports EnsinoBasico.Relatorios.Alunos
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Reporting
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Reporting
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Shared
 Imports Relatorios.Profissional.EnsinoBasico
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DAL
 
 Public Class P111
     Inherits ButtonReport_Profissional
@@ -16,7 +16,7 @@ Public Class P111
     Private sImpressoes As New ImpressoesService
     Private sTurma As New TurmaService
     Private sCurso As New CursoService
-    Private _LDisciplinas As New List(Of GalmelioProfissionalDAL.DALDTOs.DTODisciplinasTurma)
+    Private _LDisciplinas As New List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma)
     Private _FKTurma As Integer = 0
     Private _IDDaEscola As Integer = 0
     Private _AnoLectivoInteiro As Integer = 0
@@ -69,7 +69,7 @@ Public Class P111
             Return dictFlags
         End Get
     End Property
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {NivelEnsino.Profissional}
         End Get
@@ -90,7 +90,7 @@ Public Class P111
 
         ' Both lists are appended to on every run, so they are recreated here; otherwise
         ' sheets from an earlier print would be merged into the next download.
-        _LDisciplinas = New List(Of GalmelioProfissionalDAL.DALDTOs.DTODisciplinasTurma)
+        _LDisciplinas = New List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma)
         _FKTurma = SessionHelper.GetFromSession().Report.FK_Turma
         _ListaPDF = New List(Of IO.Stream)
 

@@ -1,9 +1,9 @@
-Imports GalmelioDAL
-Imports GalmelioDestaques
+Imports InovarDAL
+Imports InovarDestaques
 Imports System.IO
 Imports Relatorios.Profissional
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarProfissionalDAL.DAL
+Imports InovarMais.Core.Extensions.Data
 
 ''' <summary>
 ''' Report button for the module progress sheet. The form picks the date and evaluation rows, then a
@@ -76,9 +76,9 @@ Public Class P118
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -263,9 +263,9 @@ Public Class P118
                 If _ImpEmWord Then
                     ' Word streams are zipped with .doc entries, while PDFs are joined into a
                     ' single file.
-                    MyBase.SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Ficha_Progressao_Modular.zip", GalmelioMais.Core.Shared.DownloadContentType.Zip)
+                    MyBase.SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Ficha_Progressao_Modular.zip", InovarMais.Core.Shared.DownloadContentType.Zip)
                 Else
-                    MyBase.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Ficha_Progressao_Modular.pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF)
+                    MyBase.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Ficha_Progressao_Modular.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
                 End If
                 Cursor = Gizmox.WebGUI.Forms.Cursors.Default
             End If

@@ -1,10 +1,10 @@
-Imports GalmelioDAL
-Imports GalmelioDestaques
+Imports InovarDAL
+Imports InovarDestaques
 Imports System.IO
 Imports Relatorios.Profissional
-Imports GalmelioProfissionalDAL.DAL
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Web.Extensions.UI
+Imports InovarProfissionalDAL.DAL
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Web.Extensions.UI
 
 ''' <summary>
 ''' Enrolment form button. It implements IHaveDadosSensiveis because each run logs access to the
@@ -81,9 +81,9 @@ Public Class P119
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Profissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Profissional}
         End Get
     End Property
 
@@ -181,7 +181,7 @@ Public Class P119
             SaveRGPD(_ListaIdsAlunos)
 
             ' One table per form; empty tables yield no stream and are dropped.
-            Dim tabelas = GalmelioServices.Profissional.P119.Imprimir_P119(_ListaIdsAlunos, _LIDturma)
+            Dim tabelas = InovarServices.Profissional.P119.Imprimir_P119(_ListaIdsAlunos, _LIDturma)
             For i = 0 To tabelas.Count - 1
                 Dim print As Stream = GeraRelatorio(tabelas(i))
                 If print IsNot Nothing Then
@@ -267,7 +267,7 @@ Public Class P119
                 ' The plural file name is used on the menu path, which can hold several students;
                 ' the singular name is used otherwise.
                 Dim nome = If(_veioDoMenuRelatorios, "Boletins de Matricula.pdf", "Boletim de Matricula.pdf")
-                MyBase.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), nome, GalmelioMais.Core.Shared.DownloadContentType.PDF)
+                MyBase.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), nome, InovarMais.Core.Shared.DownloadContentType.PDF)
                 Cursor = Gizmox.WebGUI.Forms.Cursors.Default
             End If
         End If
@@ -281,7 +281,7 @@ Public Class P119
         Dim dadosSensiveis = {"Nome", "Telefone", "Email", "Morada", "Código Postal",
             "Nome (EE)", "Telefone (EE)"}.ToList
 
-        Dim rgpdLogsEntidade As List(Of MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade) = GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(lFKAlunos)
+        Dim rgpdLogsEntidade As List(Of MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(lFKAlunos)
 
         Dim logs As New List(Of MembershipRolesProfiles.RGPD.RGPD_Log)
         Dim nomeReport As String = String.Concat(NomeReduzidoRelatorio, "-", NomeExtensoRelatorio)
@@ -290,7 +290,7 @@ Public Class P119
 
         ' Saving is started on another task and not awaited. The report does not wait for it, and
         ' its failures never reach _ErroBarraProgresso.
-        If logs.Any Then Task.Factory.StartNew(Sub() GalmelioServices.RGPD_Helper.SaveRGPDLogsAsParallel(logs))
+        If logs.Any Then Task.Factory.StartNew(Sub() InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(logs))
     End Sub
 
 End Class

@@ -1,8 +1,8 @@
-Imports GalmelioDestaques
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.Profissional
-Imports GalmelioDal.DAL
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarDestaques
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.Profissional
+Imports InovarDal.DAL
+Imports InovarProfissionalDAL.DAL
 Imports ICSharpCode.SharpZipLib.Zip.Compression
 Imports Gizmox.WebGUI.Forms
 Imports EnsinoBasico.Msg
@@ -139,11 +139,11 @@ Public Class PExcelNotas
         ' True sends the workbook to the browser as a download; False publishes it for printing
         ' instead.
         If _send Then
-            Me.SendFile(_DTNotas.ExportToNewXLSXByteArrayExcel(), "NotasProfissional.xlsx", GalmelioMais.Core.Shared.DownloadContentType.EXCEL)
+            Me.SendFile(_DTNotas.ExportToNewXLSXByteArrayExcel(), "NotasProfissional.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL)
             Return
         End If
 
-        Bus.Publish(New ImprimeRelatorio(Me.SessionId, _DTNotas.ExportToNewXLSXByteArrayExcel(), "NotasProfissional", ".xlsx", GalmelioMais.Core.Shared.DownloadContentType.EXCEL))
+        Bus.Publish(New ImprimeRelatorio(Me.SessionId, _DTNotas.ExportToNewXLSXByteArrayExcel(), "NotasProfissional", ".xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL))
     End Sub
 
 End Class

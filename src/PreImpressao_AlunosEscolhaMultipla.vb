@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions.Data
 
 Public Class PreImpressao_AlunosEscolhaMultipla
     Implements ImPrePrintable
@@ -8,7 +8,7 @@ Public Class PreImpressao_AlunosEscolhaMultipla
         GetDTStructure()
         ' Pre-ticks the pupil currently set on the report, if that pupil is in the class.
         SetDataSource(sessao.Report.FK_Turma, sessao.Report.FK_Aluno, True)
-        GalmelioMais.Core.Web.Style.Styler.ForceApply(dg)
+        InovarMais.Core.Web.Style.Styler.ForceApply(dg)
     End Sub
 
     Public Sub OpcionalMethod(ParamArray param() As Object) Implements ImPrePrintable.OpcionalMethod
@@ -22,7 +22,7 @@ Public Class PreImpressao_AlunosEscolhaMultipla
     End Function
 
     Private Sub SetDataSource(pkTurma As Integer, pkAlunoSelecionado As Integer, todasAsSituacoes As Boolean)
-        Dim s As New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService
+        Dim s As New InovarServices.EnsinoBasico.MatriculasNovoLayoutService
         Dim dt = s.DaListaAlunosTurma(pkTurma, todasAsSituacoes)
         dt.OrderBy("Nome", True)
 

@@ -22,7 +22,7 @@ Public Class PreImpressao_BoletimRMAT
     End Sub
 
     Private Sub PreImpressao_BoletimRMAT_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Dim Questionarios = (New GalmelioServices.QRenovacaoService).GetQuestionarios(SessionHelper.GetFromSession.AnoLectivo.Inteiro)
+        Dim Questionarios = (New InovarServices.QRenovacaoService).GetQuestionarios(SessionHelper.GetFromSession.AnoLectivo.Inteiro)
 
         Dim TableSource As New DataTable()
         TableSource.SetStructure(Of String, String)()

@@ -23,7 +23,7 @@ Public Class PreImpressao_Cargos
 
     Private Sub PreencheCargos()
         Dim Aux = SessionHelper.GetFromSession
-        Dim Service As New GalmelioServices.EnsinoBasico.ProfessorService()
+        Dim Service As New InovarServices.EnsinoBasico.ProfessorService()
 
         Dim Cargos As Dictionary(Of Integer, String)
 

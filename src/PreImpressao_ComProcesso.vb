@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core
+Imports InovarMais.Core
 
 ''' <summary>
 ''' Possibilita escolher entre imprimir com processo ou não

@@ -1,5 +1,5 @@
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core
+Imports InovarMais.Core.Web
 
 ''' <summary>
 ''' Possibilita escolher com ou sem sábado

@@ -1,5 +1,5 @@
-Imports GalmelioServices
-Imports GalmelioDal.DataStructRegular
+Imports InovarServices
+Imports InovarDal.DataStructRegular
 
 Public Class PreImpressao_ContagemFaltas
     Inherits Gizmox.WebGUI.Forms.UserControl

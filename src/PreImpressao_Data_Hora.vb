@@ -1,5 +1,5 @@
-Imports MilaLia.Core
-Imports MilaLia.Core.Extensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
 Imports System.Collections.Generic
 
 Public Class PreImpressao_Data_Hora

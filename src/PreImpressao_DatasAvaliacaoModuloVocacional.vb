@@ -1,10 +1,10 @@
 Imports System.Data
-Imports MilaLia.Core
-Imports MilaLia.Core.Bus
-Imports MilaLia.Core.Extensions
+Imports InovarMais.Core
+Imports InovarMais.Core.Bus
+Imports InovarMais.Core.Extensions
 
 Public Class PreImpressao_DatasAvaliacaoModuloVocacional
-    Inherits MilaLia.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
 
     Implements ImPrePrintable, IHandle(Of Msg.AlterouModuloVocacionalSelecionadoPrePrint)
 

@@ -1,7 +1,7 @@
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Extensions.Collections
+Imports InovarServices
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Extensions.Collections
 
 Public Class PreImpressao_DisciplinasDocenteAEC
     Implements ImPrePrintable
@@ -19,7 +19,7 @@ Public Class PreImpressao_DisciplinasDocenteAEC
             Me.ListaDisciplinas.DisplayMember = "NomeExtenso"
         End If
 
-        GalmelioMais.Core.Web.Style.Styler.ForceApply(Me.ListaDisciplinas)
+        InovarMais.Core.Web.Style.Styler.ForceApply(Me.ListaDisciplinas)
         ' Ticks only the report's current subject and unticks every other item, including ticks
         ' made before.
         Me.SetChecks({sessao.Report.FK_Disciplina})

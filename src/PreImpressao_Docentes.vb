@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Common.Resources
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
+Imports InovarServices
 
 Public Class PreImpressao_Docentes
     Inherits Gizmox.WebGUI.Forms.UserControl
@@ -81,13 +81,13 @@ Public Class PreImpressao_Docentes
 
 #Region "Codigo reutilizado UserControl ListagemDocentes _ UserControl DistribuicaoDocentes"
     Private Function GetDocentes(ByVal anoLectivo As Integer) As Dictionary(Of Integer, String)
-        Dim dicDocentes As Dictionary(Of Integer, String) = New GalmelioServices.EnsinoBasico.ProfessorServiceNovoLayout().DaListaProfessores(anoLectivo, 1, True, False)
+        Dim dicDocentes As Dictionary(Of Integer, String) = New InovarServices.EnsinoBasico.ProfessorServiceNovoLayout().DaListaProfessores(anoLectivo, 1, True, False)
         Return dicDocentes
     End Function
 
     Private Function GetDocentesDaTurma(ByVal pkTurma As Integer) As Dictionary(Of Integer, String)
         Dim dicDocentes As New Dictionary(Of Integer, String)
-        For Each dp As GalmelioServices.DALDTOs.DTOProfessoresDaDisciplina In New GalmelioServices.EnsinoBasico.ProfessorServiceNovoLayout().DaListaProfessoresTurma(pkTurma)
+        For Each dp As InovarServices.DALDTOs.DTOProfessoresDaDisciplina In New InovarServices.EnsinoBasico.ProfessorServiceNovoLayout().DaListaProfessoresTurma(pkTurma)
             ' Assigning by key keeps a teacher who teaches several subjects only once. The last
             ' name read wins.
             dicDocentes(dp.FK_Professor) = dp.Professor

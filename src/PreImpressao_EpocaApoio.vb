@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Extensions
 
 Public Class PreImpressao_EpocaApoio
   Implements ImPrePrintable
@@ -6,7 +6,7 @@ Public Class PreImpressao_EpocaApoio
   Private _anoLetivo As Integer
 
   Dim _datasEpocas As New Dictionary(Of Int32, Date)
-  Dim _apoioService As New GalmelioServices.EnsinoBasico.ApoiosService
+  Dim _apoioService As New InovarServices.EnsinoBasico.ApoiosService
 
   Public Class DadosEpoca
     Public Property IdEpoca As Integer
@@ -35,7 +35,7 @@ Public Class PreImpressao_EpocaApoio
     Dim idEpoca As Integer = CInt(Me.cbxEpocas.SelectedValue)
     ' Only seasons loaded by Fill have a date in _datasEpocas and key 0 has none, so this expects
     ' BadDataOn to have passed.
-    Dim periodo As GalmelioServices.EnsinoBasico.ApoiosService.EpocaAnoLetivoPeriodoDatas = _apoioService.GetPeriodoComDatasFromEpoca(idEpoca, _anoLetivo, _datasEpocas(idEpoca))
+    Dim periodo As InovarServices.EnsinoBasico.ApoiosService.EpocaAnoLetivoPeriodoDatas = _apoioService.GetPeriodoComDatasFromEpoca(idEpoca, _anoLetivo, _datasEpocas(idEpoca))
     ' With no period found, opcoes.EpocaApoio keeps its prior value.
     If periodo IsNot Nothing Then
       opcoes.EpocaApoio = New DadosEpoca() With {

@@ -26,7 +26,7 @@ Public Class PreImpressao_Escola
         listEscolas.Columns.Add("Value", GetType(String))
         listEscolas.AcceptChanges()
 
-        For Each agr In (New GalmelioServices.GLOBAL_.EscolaService).DaListaEscolaAgrupamento(ApplicationHelper.GetFromApplication().Escola.ID, True)
+        For Each agr In (New InovarServices.GLOBAL_.EscolaService).DaListaEscolaAgrupamento(ApplicationHelper.GetFromApplication().Escola.ID, True)
             listEscolas.Rows.Add(agr.Pk_EscolaAgrupamento, agr.NomeEscola)
         Next
         listEscolas.AcceptChanges()

@@ -9,11 +9,11 @@ Public Class PreImpressao_FormatoNomeAluno
   Public Sub Print(ByRef opcoes As PrePrintDTO) Implements ImPrePrintable.Print
 		' Any other state, including none checked, maps to Abreviado, the designer default.
 		If rbtnCompleto.Checked Then
-			opcoes.FormatoNomeAluno = GalmelioServices.FormatoNomeAluno.Completo
+			opcoes.FormatoNomeAluno = InovarServices.FormatoNomeAluno.Completo
 		ElseIf rbtnOmitido.Checked Then
-			opcoes.FormatoNomeAluno = GalmelioServices.FormatoNomeAluno.Omitido
+			opcoes.FormatoNomeAluno = InovarServices.FormatoNomeAluno.Omitido
 		Else
-			opcoes.FormatoNomeAluno = GalmelioServices.FormatoNomeAluno.Abreviado
+			opcoes.FormatoNomeAluno = InovarServices.FormatoNomeAluno.Abreviado
 		End If
   End Sub
 

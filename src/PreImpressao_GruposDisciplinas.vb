@@ -1,4 +1,4 @@
-Imports GalmelioServices
+Imports InovarServices
 
 Public Class PreImpressao_GruposDisciplinas
     Implements ImPrePrintable

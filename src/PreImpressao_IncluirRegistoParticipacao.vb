@@ -1,4 +1,4 @@
-Imports GalmelioDal.Orm
+Imports InovarDal.Orm
 
 Public Class PreImpressao_IncluirRegistoParticipacao
     Implements ImPrePrintable

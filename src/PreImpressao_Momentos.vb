@@ -1,15 +1,15 @@
 Imports EnsinoBasico.Classes
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDal
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
-Imports GalmelioServices.PeriodosConfiguraveis
-Imports GalmelioServices.Semestres
+Imports InovarDal
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.DataStructRegular
+Imports InovarDal.IdentOrmModel
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarServices.PeriodosConfiguraveis
+Imports InovarServices.Semestres
 
 Public Class PreImpressao_Momentos : Inherits UserControlBase : Implements ImPrePrintable
 

@@ -1,10 +1,10 @@
-Imports GalmelioDal.Orm
-Imports GalmelioDal.Orm.OrmStruct
-Imports GalmelioDal.IdentOrmModel
+Imports InovarDal.Orm
+Imports InovarDal.Orm.OrmStruct
+Imports InovarDal.IdentOrmModel
 Imports System.Linq
-Imports GalmelioMais.Core.Web
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioServices.PeriodosConfiguraveis
+Imports InovarMais.Core.Web
+Imports InovarDal.DataAcessFactorys
+Imports InovarServices.PeriodosConfiguraveis
 Imports EnsinoBasico.Resources
 
 Public Class PreImpressao_MomentosAnoLetivoIdAno

@@ -1,8 +1,8 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDal
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.DataAcessFactorys
-Imports GalmelioDal.DataStructRegular
+Imports InovarDal
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.DataAcessFactorys
+Imports InovarDal.DataStructRegular
 Imports EnsinoBasico.Vars
 Imports EnsinoBasico.Resources
 
@@ -92,7 +92,7 @@ Public Class PreImpressao_PeriodosVarios
         End If
       Else
         For Each idTurma As KeyValuePair(Of Integer, String) In turm
-          Dim config = GalmelioServices.DadosExtraTurmaFactory.GetService(sDada.AppItemTurma).Get(Of ConfigTurmaAvaliacaoSemestres)(idTurma.Key)
+          Dim config = InovarServices.DadosExtraTurmaFactory.GetService(sDada.AppItemTurma).Get(Of ConfigTurmaAvaliacaoSemestres)(idTurma.Key)
 
           If config IsNot Nothing AndAlso config.IsOrganizacaoValida() Then
             Dim org As Organizacao = OrganizacaoFactory.GetById(config.IdOrganizacao)

@@ -1,5 +1,5 @@
 Imports System.Collections.Generic
-Imports GalmelioMais.Core.Extensions
+Imports InovarMais.Core.Extensions
 
 Public Class PreImpressao_TiposFaltas
     Implements ImPrePrintable

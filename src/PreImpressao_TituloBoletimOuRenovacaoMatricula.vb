@@ -1,5 +1,5 @@
 Imports System.Collections.Generic
-Imports GalmelioMais.Core.Entities
+Imports InovarMais.Core.Entities
 Imports Gizmox.WebGUI.Forms
 
 Public Class PreImpressao_TituloBoletimOuRenovacaoMatricula

@@ -1,8 +1,8 @@
-Imports GalmelioMais.Core.Web
+Imports InovarMais.Core.Web
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Bus
+Imports InovarMais.Core.Bus
 Imports System.Collections.Generic
-Imports GalmelioMais.Core
+Imports InovarMais.Core
 
 Public Class PreImpressao_TodasDisciplinasEModulos
     Inherits UserControlBase

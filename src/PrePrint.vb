@@ -1,5 +1,5 @@
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Extensions.Collections
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Extensions.Collections
 Imports Newtonsoft.Json
 
 ''' <summary>

@@ -1,5 +1,5 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
+Imports InovarServices
 
 Public Class PrintHelper
     Inherits Form
@@ -56,7 +56,7 @@ Public Class PrintHelper
 
 
     Public Shared Function DevolveNomeRelatorioComCertificacao(nomeMenu As String, buttontext As String) As String
-        Dim botaoService As New GalmelioServices.EnsinoBasico.BotaoImpressaoService()
+        Dim botaoService As New InovarServices.EnsinoBasico.BotaoImpressaoService()
         Dim getRel As String = botaoService.Get_ButtonCertified(nomeMenu)
 
         ' In Visual Basic, Nothing = "" is True, so a missing value also falls back to the button

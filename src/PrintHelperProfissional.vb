@@ -1,8 +1,8 @@
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Charts
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Charts
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioProfissionalDAL
-Imports GalmelioProfissionalDAL.DAL
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
 
 Public Class PrintHelperProfissional
     Inherits FormBase

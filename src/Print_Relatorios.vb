@@ -1,9 +1,9 @@
 Imports MembershipRolesProfiles.RGPD
 Imports EnsinoBasico.DAL
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioDal
-Imports GalmelioMais.Core.Web.Extensions.UI
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarServices.EnsinoBasico
+Imports InovarDal
+Imports InovarMais.Core.Web.Extensions.UI
 
 Public Class EB012_Telerik
     Inherits ButtonTelerik
@@ -181,8 +181,8 @@ Public Class EB012_Telerik
     Private Sub StartPrintTask(param As MyData)
         PreImpressao_NivelEnsino.CleanAvailableLevels()
         Dim idsAlunos As New List(Of Integer)
-        Dim input As Global.GalmelioServices.EnsinoBasico.Impressao.EB012.Input
-        Dim relatorio As Global.GalmelioServices.EnsinoBasico.Impressao.EB012
+        Dim input As Global.InovarServices.EnsinoBasico.Impressao.EB012.Input
+        Dim relatorio As Global.InovarServices.EnsinoBasico.Impressao.EB012
 
         ' When PK_Turma is 0, PK_Aluno is used as is, even if it is 0.
         If param.PK_Turma > 0 Then
@@ -194,8 +194,8 @@ Public Class EB012_Telerik
             idsAlunos.Add(param.PK_Aluno)
         End If
 
-        relatorio = New Global.GalmelioServices.EnsinoBasico.Impressao.EB012
-        input = New Global.GalmelioServices.EnsinoBasico.Impressao.EB012.Input With {
+        relatorio = New Global.InovarServices.EnsinoBasico.Impressao.EB012
+        input = New Global.InovarServices.EnsinoBasico.Impressao.EB012.Input With {
             .AnoLetivo = param.MySession.AnoLectivo.Inteiro,
             .ComAcoesDisciplinares = param.Conf.ComAcoesDisciplinares,
             .ContentType = param.Conf.Formato,
@@ -236,7 +236,7 @@ Public Class EB012_Telerik
 
     Private Sub SaveRGPDLog(idsAlunos As IEnumerable(Of Integer))
         ' With no students there is nothing to record, so no log entry is built.
-        If Not Global.GalmelioServices.Extensions.HasItems(idsAlunos) Then
+        If Not Global.InovarServices.Extensions.HasItems(idsAlunos) Then
             Return
         End If
         Dim dados As List(Of String)
@@ -244,7 +244,7 @@ Public Class EB012_Telerik
         ' Names the personal-data fields this report exposes. The log records them against
         ' every printed student.
         dados = New String() {"Data de nascimento", "Doc. Ident", "Foto do aluno"}.ToList()
-        log = RGPD_Helper.BuildLog(_ip, _vista, Global.GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList()), dados, _entUtilizador)
+        log = RGPD_Helper.BuildLog(_ip, _vista, Global.InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList()), dados, _entUtilizador)
         RGPD_Helper.SaveRGPDLog(log)
     End Sub
 

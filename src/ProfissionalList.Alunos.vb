@@ -87,7 +87,7 @@ Public Class P125
     ''' The class comes from the session's current report and the school year from the session.
     ''' Everything else comes from application-wide configuration.
     ''' </summary>
-    Private Sub GeraReport(mes As Integer, formato As MilaLia.Core.Shared.DownloadContentType, inicioAnoLetivoAlunosFrequentar As Boolean, notas As String)
+    Private Sub GeraReport(mes As Integer, formato As InovarMais.Core.Shared.DownloadContentType, inicioAnoLetivoAlunosFrequentar As Boolean, notas As String)
         Dim sh = SessionHelper.GetFromSession
         Dim ash = ApplicationHelper.GetFromApplication
         Dim idTurma = sh.Report.FK_Turma

@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDal.QuestionariosCommonObjects
-Imports GalmelioMais.Core.Web.Extensions.UI.ListViews
-Imports GalmelioMais.Core.Web
-Imports GalmelioDal
-Imports GalmelioServices.AcessoMenusAlunos
+Imports InovarDal.QuestionariosCommonObjects
+Imports InovarMais.Core.Web.Extensions.UI.ListViews
+Imports InovarMais.Core.Web
+Imports InovarDal
+Imports InovarServices.AcessoMenusAlunos
 
 Public Class QBuilderQuestionario
     Inherits UserControlBase
@@ -140,7 +140,7 @@ Public Class QBuilderQuestionario
 
     End Sub
 
-    Private Sub ShowNewPergunta(tipo As GalmelioDal.QuestionariosCommonObjects.QTipoDeResposta)
+    Private Sub ShowNewPergunta(tipo As InovarDal.QuestionariosCommonObjects.QTipoDeResposta)
 
         Dim newP As QPergunta = New QPergunta
         ' Questions are matched by this ID in GetSeccao, so each new one needs a fresh unique
@@ -402,7 +402,7 @@ Public Class QBuilderQuestionario
     End Sub
 
     Private Sub TrocarOrdemItens(pergunta As QPergunta, origem As Integer, destino As Integer)
-        Dim seccao As GalmelioDal.QuestionariosCommonObjects.QSeccao = Me.GetSeccao(pergunta)
+        Dim seccao As InovarDal.QuestionariosCommonObjects.QSeccao = Me.GetSeccao(pergunta)
 
         Dim ultimaPergunta As Integer = seccao.Perguntas.Max(Function(x) x.Ordem)
 

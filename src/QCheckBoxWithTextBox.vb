@@ -1,5 +1,5 @@
-Imports GalmelioDal.QuestionariosCommonObjects
-Imports GalmelioMais.Core.Web
+Imports InovarDal.QuestionariosCommonObjects
+Imports InovarMais.Core.Web
 
 Public Class QCheckBoxWithTextBox
     Inherits UserControlBase

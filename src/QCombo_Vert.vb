@@ -1,12 +1,12 @@
-Imports GalmelioDal.QuestionariosCommonObjects
-Imports GalmelioMais.Core.Web
+Imports InovarDal.QuestionariosCommonObjects
+Imports InovarMais.Core.Web
 
 Public Class QCombo_Vert
     Inherits UserControlBase
     Implements IEuSouUmaPergunta
 
     Private p As QPergunta
-    Private valor As GalmelioDal.QuestionariosCommonObjects.QResposta
+    Private valor As InovarDal.QuestionariosCommonObjects.QResposta
 
     Sub New()
 

@@ -1,4 +1,4 @@
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal.QuestionariosCommonObjects
 
 Public Class QFlowCheckBox_Horiz
     Implements IEuSouUmaPergunta

@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal.QuestionariosCommonObjects
 
 
 Partial Public Class QFlowCheckBox_Vert
-    Inherits GalmelioMais.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
     Implements IEuSouUmaPergunta
 
 

@@ -1,9 +1,9 @@
 Imports System.Drawing
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal.QuestionariosCommonObjects
 
 Public Class QFlowRadioButton_Vert
-    Inherits GalmelioMais.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
     Implements IEuSouUmaPergunta
 
     Dim filled As Boolean = False

@@ -1,8 +1,8 @@
-Imports GalmelioDal
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal
+Imports InovarDal.QuestionariosCommonObjects
 
 Public Class QJHistoricoPerguntaViewer
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     Private _isLoaded As Boolean = False
     Private _seccao As QQuestionarioRespostas

@@ -1,9 +1,9 @@
-Imports GalmelioDal
-Imports GalmelioDal.QFramework
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarDal
+Imports InovarDal.QFramework
+Imports InovarDal.QuestionariosCommonObjects
 
 Public Class QJQuestionarioViewer
-    Inherits GalmelioMais.Core.Web.FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     Public Sub PopulateForm(ByVal q As QQuestionario)
         Me.Text = "PRÉ-VISUALIZAR QUESTIONÁRIO"

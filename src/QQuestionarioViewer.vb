@@ -1,7 +1,7 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDal.QuestionariosCommonObjects
-Imports GalmelioMais.Core.Extensions.Collections
-Imports GalmelioMais.Core.Web
+Imports InovarDal.QuestionariosCommonObjects
+Imports InovarMais.Core.Extensions.Collections
+Imports InovarMais.Core.Web
 
 Partial Public Class QQuestionarioViewer
     Inherits UserControlBase

@@ -1,13 +1,13 @@
-Imports GalmelioDal
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports LandaRia.EmbeddedResources
+Imports InovarDal
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarAlunos.EmbeddedResources
 Imports Gizmox.WebGUI.Forms
 
 Public Class QbuilderPergunta
-    Inherits  GalmelioMais.Core.Web.FormBase
+    Inherits  InovarMais.Core.Web.FormBase
 
     Private p As QuestionariosCommonObjects.QPergunta
     Private isNew As Boolean

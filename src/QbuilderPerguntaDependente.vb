@@ -1,5 +1,5 @@
 Imports InovarDal.QuestionariosCommonObjects
-Imports MilaLia.Core.Extensions
+Imports InovarMais.Core.Extensions
 Imports Gizmox.WebGUI.Forms
 
 Public Class QbuilderPerguntaDependente

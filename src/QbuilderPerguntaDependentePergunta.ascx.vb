@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarMais.Core.Web
+Imports InovarDal.QuestionariosCommonObjects
 
 ''' <summary>
 ''' Lists the active single- and multiple-choice questions other than p; at most one can be ticked

@@ -1,11 +1,11 @@
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioDal.QuestionariosCommonObjects
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Extensions
+Imports InovarDal.QuestionariosCommonObjects
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
 Imports Gizmox.WebGUI.Forms
 
 Public Class QbuilderPerguntaDependentePerguntaOpcaoResposta
-    Inherits GalmelioMais.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
 
     Private p As QPergunta
     Private isNew As Boolean
@@ -27,7 +27,7 @@ Public Class QbuilderPerguntaDependentePerguntaOpcaoResposta
 
     Public Sub FillGrid()
         Dim colImg As Gizmox.WebGUI.Common.Resources.AssemblyResourceHandle
-        colImg = LandaRia.EmbeddedResources.MyResources.GetIcon(LandaRia.EmbeddedResources.MyResourcesIcons.Apagar16)
+        colImg = InovarAlunos.EmbeddedResources.MyResources.GetIcon(InovarAlunos.EmbeddedResources.MyResourcesIcons.Apagar16)
 
         dgvOpcoes.Rows.Clear()
         For Each opcao In opcoesResposta

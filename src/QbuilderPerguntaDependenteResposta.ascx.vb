@@ -1,6 +1,6 @@
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Web
-Imports GalmelioDal.QuestionariosCommonObjects
+Imports InovarMais.Core.Web
+Imports InovarDal.QuestionariosCommonObjects
 
 ''' <summary>
 ''' Lists one question's answer options and lets at most one be ticked; the tick picks the answer

@@ -1,5 +1,5 @@
 Imports System.Collections.Generic
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Shared
 Public Class RetornoRegimeAlimentarParaImpressao
     Public Property ImprimirTudo As Boolean
     Public Property lTurmas As List(Of Integer)

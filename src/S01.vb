@@ -1,19 +1,19 @@
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioDal
-Imports GalmelioDal.DALENSINOBASICO
-Imports GalmelioDal.DALIDENT
-Imports GalmelioDal.DALIMAGENS
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.UI
+Imports InovarDal
+Imports InovarDal.DALENSINOBASICO
+Imports InovarDal.DALIDENT
+Imports InovarDal.DALIMAGENS
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.UI
 Imports Relatorios.Alunos
-Imports GalmelioMais.Core.Web.Extensions.UI.General
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoSecundario
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.DALDTOs
+Imports InovarMais.Core.Web.Extensions.UI.General
+Imports InovarMais.Core.Extensions.Data
+Imports InovarServices
+Imports InovarServices.EnsinoSecundario
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.DALDTOs
 
 Public Class S01
     Inherits ButtonTelerik
@@ -139,9 +139,9 @@ Public Class S01
 
 
     Private Sub ImprimeMapaS01Telerik(data As PrePrintDTO)
-        Dim servicoUtil As New GalmelioServices.GLOBAL_.UtilService()
+        Dim servicoUtil As New InovarServices.GLOBAL_.UtilService()
         Dim curriculoServ As New EnsinoSecundario.CurriculosService()
-        Dim car As New GalmelioServices.GLOBAL_.AlunoService
+        Dim car As New InovarServices.GLOBAL_.AlunoService
         Dim ensinoService As New EnsinoSecundario.SecundarioService()
 
 
@@ -238,7 +238,7 @@ Public Class S01
                 lista.AnoLectivo12Ano_Texto = ""
             End If
 
-            Dim svcAluno As New GalmelioServices.EnsinoBasico.AlunoService(), _
+            Dim svcAluno As New InovarServices.EnsinoBasico.AlunoService(), _
                 mn As DTOMoradaNaturalidadeAluno = svcAluno.Get_DadosMoradaNaturalidade(aluno.Pk_IdentAluno)
 
 
@@ -246,7 +246,7 @@ Public Class S01
                                                                      211, 212, 213, 479, 488, 489, 490, _
                                                                      491, 492, 493, 494, 495, 496, 497, _
                                                                      498, 499, 500, 623, 624, 629, 659)
-            Dim isArtistico As Boolean = GalmelioServices.EnsinoSecundario.CodigosCursoSecundario.IsArtistico(hab.CodigoInternoCurso)
+            Dim isArtistico As Boolean = InovarServices.EnsinoSecundario.CodigosCursoSecundario.IsArtistico(hab.CodigoInternoCurso)
             ' Enrolments are sorted by school year, newest first, so only the latest class decides
             ' the funding flag passed to the report.
             Dim dtT As DataTable = DALENSINOBASICO.DB.Select(Turma.Columns.Pk_Turma) _
@@ -397,7 +397,7 @@ Public Class S01
             ' scientific-humanistic nor on the qualitative-assessment list, and only when PAT is
             ' non-zero. In every other case it is blanked.
             Dim AddPageMediaFinalAcesso As Boolean = (Not CodigosCursoSecundario.IsCientificoHumanistico(cursoAluno.Codigo_Interno) AndAlso
-                                                      Not GalmelioServices.MacauService.GetCodigosInternosAvaliacaoQualitativa().Contains(cursoAluno.Codigo_Interno))
+                                                      Not InovarServices.MacauService.GetCodigosInternosAvaliacaoQualitativa().Contains(cursoAluno.Codigo_Interno))
 
             If AddPageMediaFinalAcesso AndAlso servicoUtil.CDouble(lista.PAT) = 0 Then
                 AddPageMediaFinalAcesso = False
@@ -438,7 +438,7 @@ Public Class S01
             Dim cmps As List(Of String) = {"Data de nascimento"}.ToList()
             For Each al As IdentAluno In alunos
                 If Not al.IsNew Then
-                    RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.BuildEntidadeFromAluno(al), cmps, _entUtilizador))
+                    RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.BuildEntidadeFromAluno(al), cmps, _entUtilizador))
                 End If
             Next
         End If

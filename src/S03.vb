@@ -1,13 +1,13 @@
-Imports GalmelioServices
-Imports GalmelioDal
+Imports InovarServices
+Imports InovarDal
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices.GLOBAL_
+Imports InovarServices.GLOBAL_
 Imports Relatorios.Alunos.S003
-Imports GalmelioServices.EnsinoSecundario
+Imports InovarServices.EnsinoSecundario
 Imports Relatorios.Common
-Imports GalmelioServices.EnsinoBasico.Impressao
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices.EnsinoBasico.Impressao
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Core.Extensions
 
 Public Class S03
   Inherits ButtonTelerik
@@ -50,9 +50,9 @@ Public Class S03
     Print()
   End Sub
 
-  Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+  Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
     Get
-      Return {GalmelioServices.EnsinoBasico.NivelEnsino.Secundario}
+      Return {InovarServices.EnsinoBasico.NivelEnsino.Secundario}
     End Get
   End Property
 
@@ -102,7 +102,7 @@ Public Class S03
   End Sub
 
   Private _estatistica As Boolean
-  Private _tipo As GalmelioMais.Core.Shared.DownloadContentType
+  Private _tipo As InovarMais.Core.Shared.DownloadContentType
 
   Private _periodo As Integer
   Private _trancado As Boolean
@@ -140,7 +140,7 @@ Public Class S03
   Private Sub ImprimeMapa003(pkTurma As Integer, formatoNome As FormatoNomeAluno, mostraLinhas As Boolean, mostraFaltas As Boolean, momento As IdentOrmModel.OrganizacaoPeriodo, comAlineas As Boolean, excelComRodape As Boolean)
     Me.Cursor = Cursors.WaitCursor
 
-    Dim lDiscp = New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout().DaListaDisciplinasTurmaEDeEnsinoArticulado(pkTurma, True)
+    Dim lDiscp = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().DaListaDisciplinasTurmaEDeEnsinoArticulado(pkTurma, True)
     Dim vazia As DALDTOs.DTODisciplinasTurma = New DALDTOs.DTODisciplinasTurma(0, 0, 0, 0, 0, "", "", 0, "", 0, 0, 0, False, "", 0, False, 0, 0)
     ' This is the number of subject columns per page. Alíneas take more space per subject, so
     ' fewer fit.
@@ -187,15 +187,15 @@ Public Class S03
     Dim app = ApplicationHelper.GetFromApplication()
     Dim session = SessionHelper.GetFromSession()
     Dim idEscola = app.Escola.ID
-    Dim nomeCurso = New GalmelioServices.EnsinoBasico.CurriculosService().DaNomeCursoDaTurma(turma.Pk_Turma)
+    Dim nomeCurso = New InovarServices.EnsinoBasico.CurriculosService().DaNomeCursoDaTurma(turma.Pk_Turma)
     Dim tabela As DataTable = Nothing
 
     ' If a semester moment was chosen, the semester query is used. Otherwise dates are built
     ' from the classic period code in _periodo.
     If momento IsNot Nothing Then
-      tabela = GalmelioServices.Semestres.Relatorios.S03.Listar(idTurma, lDiscp, app.Config.NumPautaTurmaProcesso, session.AnoLectivo.Inteiro, app.Config.OrdenarPautaAlfabeticamente, False, formatoNome, _trancado, _comAverb, comAlineas, momento)
+      tabela = InovarServices.Semestres.Relatorios.S03.Listar(idTurma, lDiscp, app.Config.NumPautaTurmaProcesso, session.AnoLectivo.Inteiro, app.Config.OrdenarPautaAlfabeticamente, False, formatoNome, _trancado, _comAverb, comAlineas, momento)
     Else
-      Dim periodos = GalmelioServices.EnsinoBasico.Impressao.Helper.BuildDatasPeriodos(_periodo, UtilsNewLayout.DaListaDatasPeriodos(), app.Config.TotalAulasFaltasPorPeriodo)
+      Dim periodos = InovarServices.EnsinoBasico.Impressao.Helper.BuildDatasPeriodos(_periodo, UtilsNewLayout.DaListaDatasPeriodos(), app.Config.TotalAulasFaltasPorPeriodo)
       If comAlineas Then
         tabela = New ImpressoesService().ImprimirMapa003L(idTurma, _periodo, periodos.DataInicio, periodos.DataTermo, periodos.DataMaxSituacaoEF, lDiscp, app.Config.NumPautaTurmaProcesso, session.AnoLectivo.Inteiro, app.Config.OrdenarPautaAlfabeticamente, False, _comAverb, formatoNome, _trancado)
       Else
@@ -222,9 +222,9 @@ Public Class S03
     ImpressoesService.S03_CheckAndClearFaltasDatatable(mostraFaltas, dt)
     Dim footerData = dto.GetFooterDataPautaFrequencia(idTurma)
     Dim rpt = New Relatorio(tipo, footerData.MostraLogoFSE)
-    Dim curso As DALDTOs.DTOCursoTurma = (New GalmelioServices.EnsinoBasico.CurriculosService).DaCursoDaTurma(turma.Pk_Turma)
+    Dim curso As DALDTOs.DTOCursoTurma = (New InovarServices.EnsinoBasico.CurriculosService).DaCursoDaTurma(turma.Pk_Turma)
     Dim c As New DALENSINOBASICO.Curso(curso.PK_Curso)
-    Dim nomeCurso As String = (New GalmelioServices.EnsinoBasico.CurriculosService).DaNomeCurso(c)
+    Dim nomeCurso As String = (New InovarServices.EnsinoBasico.CurriculosService).DaNomeCurso(c)
     Dim tpProva = ""
     If tipo = TipoRelatorio.paraFinalComAlineas OrElse tipo = TipoRelatorio.paraFinalSemAlineas Then
       ' Only report types meant for the final exam get a test label. Course internal codes in
@@ -239,7 +239,7 @@ Public Class S03
     Dim nomePeriodoSemestre = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(momento, periodoClassico)
 
 
-    Dim obs = GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout.GetObservacoesTurma(idTurma, periodoClassico, momento)
+    Dim obs = InovarServices.EnsinoBasico.TurmaServiceNovoLayout.GetObservacoesTurma(idTurma, periodoClassico, momento)
     Dim observacoesList As New List(Of String)
     ' The first row carries the alínea legend and the grade legend for the whole table.
     ' ImprimeReport returns early on an empty table, so row 0 exists here.
@@ -399,7 +399,7 @@ Public Class S03
 
     'End intervalo numerico
     'Make intervalo qualitativo
-    Dim notasQualitativas = New GalmelioServices.EnsinoSecundario.CurriculosService().DaListaNotasQualitativasAvaliacao(ApplicationHelper.GetFromApplication().Escola.ID, 5, False)
+    Dim notasQualitativas = New InovarServices.EnsinoSecundario.CurriculosService().DaListaNotasQualitativasAvaliacao(ApplicationHelper.GetFromApplication().Escola.ID, 5, False)
     ' Qualitative grades are keyed by Valor. If a Valor appears more than once, the last entry
     ' wins.
     Dim dicNotas = notasQualitativas.GroupBy(Function(x) x.Valor).ToDictionary(Function(x) x.Key, Function(x) x.Last)

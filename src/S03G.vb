@@ -6,7 +6,7 @@ Public Class S03G : Inherits ButtonTelerik : Implements IAmReportButton
 
   Private _send As Boolean = True
   Private _pdf As Byte()
-  Private _tipo As GalmelioMais.Core.Shared.DownloadContentType
+  Private _tipo As InovarMais.Core.Shared.DownloadContentType
   Public ReadOnly Property PDF As Byte() Implements IAmReportButton.PDF
     Get
       Return _pdf
@@ -46,9 +46,9 @@ Public Class S03G : Inherits ButtonTelerik : Implements IAmReportButton
     Print()
   End Sub
 
-  Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+  Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
     Get
-      Return {GalmelioServices.EnsinoBasico.NivelEnsino.GestaoCurricular}
+      Return {InovarServices.EnsinoBasico.NivelEnsino.GestaoCurricular}
     End Get
   End Property
 
@@ -115,14 +115,14 @@ Public Class S03G : Inherits ButtonTelerik : Implements IAmReportButton
 
   End Sub
 
-  Private Sub ImprimeMapa003(pkTurma As Integer, anoLetivo As Integer, formatoNome As GalmelioServices.FormatoNomeAluno, excelComRodape As Boolean)
+  Private Sub ImprimeMapa003(pkTurma As Integer, anoLetivo As Integer, formatoNome As InovarServices.FormatoNomeAluno, excelComRodape As Boolean)
 
     Me.Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
-    Dim tService As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+    Dim tService As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
     Dim disciplinas = tService.DaListaDisciplinasTurmaEDeEnsinoArticulado(pkTurma, True)
 
     ' Blank subject used to pad a sheet up to its fixed number of subject columns.
-    Dim discVazia As New GalmelioServices.DALDTOs.DTODisciplinasTurma(0, 0, 0, 0, 0, "", "", 0, "", 0, 0, 0, False, "", 0, False, 0, 0)
+    Dim discVazia As New InovarServices.DALDTOs.DTODisciplinasTurma(0, 0, 0, 0, 0, "", "", 0, "", 0, 0, 0, False, "", 0, False, 0, 0)
 
     ' Default width is 8 subjects per sheet. It becomes 9 for semestral and 6 for trimestral
     ' organisations, and any other type keeps 8.
@@ -130,16 +130,16 @@ Public Class S03G : Inherits ButtonTelerik : Implements IAmReportButton
 
     ' momentos and turmaComSemestres are fields read by ImprimeReportTelerik. They are reset here
     ' for each class, so they must be set before any page of that class is built.
-    momentos = New List(Of GalmelioDal.IdentOrmModel.OrganizacaoPeriodo)
+    momentos = New List(Of InovarDal.IdentOrmModel.OrganizacaoPeriodo)
 
     If Vars.SingularCases.EscolaUsaSemestres(anoLetivo) Then
 
-      Dim dadosSemestre = GalmelioServices.DadosExtraTurmaFactory.GetService(GalmelioMais.Core.Shared.AppItem.Pedagogico).Get(Of GalmelioDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres)(pkTurma)
+      Dim dadosSemestre = InovarServices.DadosExtraTurmaFactory.GetService(InovarMais.Core.Shared.AppItem.Pedagogico).Get(Of InovarDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres)(pkTurma)
 
-      Select Case GalmelioDal.DataAcessFactorys.OrganizacaoFactory.GetById(dadosSemestre.IdOrganizacao).Tipo
-        Case GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Anual : PUB_disciplinasPorFolha = 8
-        Case GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Semestral : PUB_disciplinasPorFolha = 9
-        Case GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Trimestral : PUB_disciplinasPorFolha = 6
+      Select Case InovarDal.DataAcessFactorys.OrganizacaoFactory.GetById(dadosSemestre.IdOrganizacao).Tipo
+        Case InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Anual : PUB_disciplinasPorFolha = 8
+        Case InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Semestral : PUB_disciplinasPorFolha = 9
+        Case InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Trimestral : PUB_disciplinasPorFolha = 6
       End Select
 
 
@@ -152,9 +152,9 @@ Public Class S03G : Inherits ButtonTelerik : Implements IAmReportButton
 
       turmaComSemestres = False
       ' Without semesters the three periods are fixed, with ids 1 to 3.
-      momentos.Add(New GalmelioDal.IdentOrmModel.OrganizacaoPeriodo With {.Id = 1})
-      momentos.Add(New GalmelioDal.IdentOrmModel.OrganizacaoPeriodo With {.Id = 2})
-      momentos.Add(New GalmelioDal.IdentOrmModel.OrganizacaoPeriodo With {.Id = 3})
+      momentos.Add(New InovarDal.IdentOrmModel.OrganizacaoPeriodo With {.Id = 1})
+      momentos.Add(New InovarDal.IdentOrmModel.OrganizacaoPeriodo With {.Id = 2})
+      momentos.Add(New InovarDal.IdentOrmModel.OrganizacaoPeriodo With {.Id = 3})
     End If
 
     ' A single sheet is padded to full width. For example, 5 subjects on an 8-wide sheet add
@@ -178,7 +178,7 @@ Public Class S03G : Inherits ButtonTelerik : Implements IAmReportButton
 
       For ind = 1 To paginas
 
-        Dim lDiscp As New List(Of GalmelioServices.DALDTOs.DTODisciplinasTurma)
+        Dim lDiscp As New List(Of InovarServices.DALDTOs.DTODisciplinasTurma)
         Dim discFaltam = PUB_disciplinasPorFolha - 1
 
         For index = 0 To discFaltam
@@ -200,16 +200,16 @@ Public Class S03G : Inherits ButtonTelerik : Implements IAmReportButton
   End Sub
 
   Private turmaComSemestres As Boolean
-  Private momentos As List(Of GalmelioDal.IdentOrmModel.OrganizacaoPeriodo)
+  Private momentos As List(Of InovarDal.IdentOrmModel.OrganizacaoPeriodo)
 
-  Private Sub ImprimeReportTelerik(lDiscp As List(Of GalmelioServices.DALDTOs.DTODisciplinasTurma), idTurma As Integer, formatoNome As GalmelioServices.FormatoNomeAluno, excelComRodape As Boolean)
+  Private Sub ImprimeReportTelerik(lDiscp As List(Of InovarServices.DALDTOs.DTODisciplinasTurma), idTurma As Integer, formatoNome As InovarServices.FormatoNomeAluno, excelComRodape As Boolean)
 
-    Dim qTurma As New GalmelioDal.DALENSINOBASICO.Turma(idTurma)
+    Dim qTurma As New InovarDal.DALENSINOBASICO.Turma(idTurma)
 
-    Dim qAno As New GalmelioDal.DALIDENT.NomeAnoEscolar(qTurma.Fk_Ano)
-    Dim nomeCurso = (New GalmelioServices.EnsinoBasico.CurriculosService).DaNomeCursoDaTurma(qTurma.Pk_Turma)
+    Dim qAno As New InovarDal.DALIDENT.NomeAnoEscolar(qTurma.Fk_Ano)
+    Dim nomeCurso = (New InovarServices.EnsinoBasico.CurriculosService).DaNomeCursoDaTurma(qTurma.Pk_Turma)
 
-    Dim dto = (New GalmelioServices.EnsinoSecundario.ImpressoesService).ImprimirMapa003AnualTelerik(idTurma,
+    Dim dto = (New InovarServices.EnsinoSecundario.ImpressoesService).ImprimirMapa003AnualTelerik(idTurma,
                                                                                                   lDiscp,
                                                                                                   (ApplicationHelper.GetFromApplication.Config.NumPautaTurmaProcesso),
                                                                                                   SessionHelper.GetFromSession.AnoLectivo.Inteiro,
@@ -225,15 +225,15 @@ Public Class S03G : Inherits ButtonTelerik : Implements IAmReportButton
       Exit Sub
     End If
 
-    Dim __sAuxEscola As New GalmelioServices.GLOBAL_.EscolaService()
+    Dim __sAuxEscola As New InovarServices.GLOBAL_.EscolaService()
     ' This layout choice uses MomentosDeAvaliacaoHelper, separate from the sheet-width choice
     ' above. It stays Anual unless a valid semestral or trimestral organisation is found.
     Dim _organizacao As Relatorios.Alunos.S003_Anual.Organizacao = (Relatorios.Alunos.S003_Anual.Organizacao.Anual)
     Dim _cfg = New MomentosDeAvaliacaoHelper(qTurma.Pk_Turma)
     If Not _cfg.configSemestre Is Nothing AndAlso _cfg.configSemestre.IsOrganizacaoValida Then
-      Select Case GalmelioDal.DataAcessFactorys.OrganizacaoFactory.GetById(_cfg.configSemestre.IdOrganizacao).Tipo
-        Case GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Semestral : _organizacao = (Relatorios.Alunos.S003_Anual.Organizacao.Semestre)
-        Case GalmelioDal.IdentOrmModel.Organizacao.TipoOrganizacao.Trimestral : _organizacao = (Relatorios.Alunos.S003_Anual.Organizacao.Trimestre)
+      Select Case InovarDal.DataAcessFactorys.OrganizacaoFactory.GetById(_cfg.configSemestre.IdOrganizacao).Tipo
+        Case InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Semestral : _organizacao = (Relatorios.Alunos.S003_Anual.Organizacao.Semestre)
+        Case InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Trimestral : _organizacao = (Relatorios.Alunos.S003_Anual.Organizacao.Trimestre)
       End Select
     End If
     Dim report As New Relatorios.Alunos.S003_Anual.Relatorio(_organizacao,
@@ -260,9 +260,9 @@ Public Class S03G : Inherits ButtonTelerik : Implements IAmReportButton
 
     formula.ListaDados = New List(Of Relatorios.Alunos.S003_Anual.Formula.Dados)
 
-    Dim serviceUtil As New GalmelioServices.GLOBAL_.UtilService
+    Dim serviceUtil As New InovarServices.GLOBAL_.UtilService
 
-    For Each aluno As GalmelioServices.EnsinoSecundario.ImpressoesService.DTOS03GTelerik.Aluno In dto.alunos
+    For Each aluno As InovarServices.EnsinoSecundario.ImpressoesService.DTOS03GTelerik.Aluno In dto.alunos
 
       Dim formulaDados As New Relatorios.Alunos.S003_Anual.Formula.Dados
       formulaDados.Averbamentos = aluno.averbamento

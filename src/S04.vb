@@ -1,5 +1,5 @@
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices.CrystalReportsExtensions
+Imports InovarMais.Core.Extensions
+Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Button for the diploma request. Each printed request is recorded in the personal-data access
@@ -51,7 +51,7 @@ Public Class S04 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
     Print()
   End Sub
 
-  Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+  Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
     Get
       ' Not restricted to any teaching level, and it needs no selector data.
       Return {}
@@ -80,7 +80,7 @@ Public Class S04 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
     If Utils.BadDataOn(Faltas) = False Then
       ' Captured before printing because SaveRGPDLog reads these fields.
       _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-      _ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+      _ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
       _vista = Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio
       Imprime()
     End If
@@ -100,22 +100,22 @@ Public Class S04 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
     Dim appH = ApplicationHelper.GetFromApplication
     ' Only the first active habilitation record of the selected student is used. If there is none,
     ' nothing is printed and no message is shown.
-    Dim qHabilitacoes = GalmelioDal.DALIDENT.DB.Select.From(GalmelioDal.DALIDENT.HabilitacoesSecundario.Schema) _
-      .Where(GalmelioDal.DALIDENT.HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(session.Report.FK_Aluno) _
-      .And(GalmelioDal.DALIDENT.HabilitacoesSecundario.Columns.Activo).IsNotEqualTo(0).ExecuteAsCollection(Of GalmelioDal.DALIDENT.HabilitacoesSecundarioCollection).FirstOrDefault
+    Dim qHabilitacoes = InovarDal.DALIDENT.DB.Select.From(InovarDal.DALIDENT.HabilitacoesSecundario.Schema) _
+      .Where(InovarDal.DALIDENT.HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(session.Report.FK_Aluno) _
+      .And(InovarDal.DALIDENT.HabilitacoesSecundario.Columns.Activo).IsNotEqualTo(0).ExecuteAsCollection(Of InovarDal.DALIDENT.HabilitacoesSecundarioCollection).FirstOrDefault
 
     If Not qHabilitacoes Is Nothing Then
 
-      Dim alunoService As New GalmelioServices.GLOBAL_.AlunoService
-      Dim currService As New GalmelioServices.EnsinoSecundario.CurriculosService
-      Dim utilServ As New GalmelioServices.GLOBAL_.UtilService
+      Dim alunoService As New InovarServices.GLOBAL_.AlunoService
+      Dim currService As New InovarServices.EnsinoSecundario.CurriculosService
+      Dim utilServ As New InovarServices.GLOBAL_.UtilService
       ' The most recent enrolment is the one with the highest Pk_Matricula.
-      Dim _matricula = (New GalmelioDal.DALENSINOBASICO.MatriculaCollection).Where(GalmelioDal.DALENSINOBASICO.Matricula.Columns.Fk_Aluno, session.Report.FK_Aluno).OrderByDesc(GalmelioDal.DALENSINOBASICO.Matricula.Columns.Pk_Matricula).Load.FirstOrDefault
+      Dim _matricula = (New InovarDal.DALENSINOBASICO.MatriculaCollection).Where(InovarDal.DALENSINOBASICO.Matricula.Columns.Fk_Aluno, session.Report.FK_Aluno).OrderByDesc(InovarDal.DALENSINOBASICO.Matricula.Columns.Pk_Matricula).Load.FirstOrDefault
 
       Dim _curso = currService.DaCursoDaMatricula(_matricula.Pk_Matricula)
-      Dim qAluno As New GalmelioDal.DALIDENT.IdentAluno(_matricula.Fk_Aluno)
+      Dim qAluno As New InovarDal.DALIDENT.IdentAluno(_matricula.Fk_Aluno)
 
-      Dim habil As GalmelioServices.DALDTOs.DTOHabilitacoesSecundario
+      Dim habil As InovarServices.DALDTOs.DTOHabilitacoesSecundario
       habil = alunoService.DaHabilitacoesSecundario(qAluno.Pk_IdentAluno, qHabilitacoes.Fk_Curriculo)
 
       If habil Is Nothing Then
@@ -123,7 +123,7 @@ Public Class S04 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
       ElseIf habil.Transita12Ano = False Then
         MyMsg.W("O(a) aluno(a) selecionado(a) ainda não completou o curso.")
       Else
-        Dim dto = (New GalmelioServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(_matricula.Fk_Aluno)
+        Dim dto = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(_matricula.Fk_Aluno)
 
         Using report As New SEC004_Requerimento
 
@@ -164,10 +164,10 @@ Public Class S04 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
           ' When true, the PDF goes straight to the browser. Otherwise the bytes are kept in PDF
           ' and published on the bus.
           If _send Then
-            Me.SendFile(report.ExportToStream(GalmelioMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat), Me.NomeReduzidoRelatorio & ".pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF)
+            Me.SendFile(report.ExportToStream(InovarMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat), Me.NomeReduzidoRelatorio & ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
           Else
             _pdf = report.ExportToStream(CrystalDecisions.[Shared].ExportFormatType.PortableDocFormat).ToByteArray(8192)
-            Bus.Publish(Of EnsinoBasico.Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(Me.SessionId, _pdf, Me.NomeReduzidoRelatorio, ".pdf", GalmelioMais.Core.Shared.DownloadContentType.PDF))
+            Bus.Publish(Of EnsinoBasico.Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(Me.SessionId, _pdf, Me.NomeReduzidoRelatorio, ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
           End If
 
           ' Logged after export in both branches, and only when the student record exists (not
@@ -185,11 +185,11 @@ Public Class S04 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
     Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
   End Sub
 
-  Private Sub SaveRGPDLog(aluno As GalmelioDal.DALIDENT.IdentAluno)
+  Private Sub SaveRGPDLog(aluno As InovarDal.DALIDENT.IdentAluno)
     If Not aluno Is Nothing AndAlso Not aluno.IsNew Then
       Dim listaDadosAntes As New List(Of String) From {"Data de nascimento"}
 
-      Dim log = RGPD_Helper.BuildLog(_ip, _vista, GalmelioServices.RGPD_Helper.BuildEntidadeFromAluno(aluno), listaDadosAntes, _entUtilizador)
+      Dim log = RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.BuildEntidadeFromAluno(aluno), listaDadosAntes, _entUtilizador)
 
       RGPD_Helper.SaveRGPDLog(log)
     End If

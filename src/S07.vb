@@ -1,8 +1,8 @@
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
 
 ''' <summary>
 ''' Secondary class list that includes ASE and NEE data. Every print records in the RGPD log which
@@ -49,9 +49,9 @@ Public Class S07
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Secundario}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Secundario}
         End Get
     End Property
 
@@ -87,7 +87,7 @@ Public Class S07
         ' User, IP and view are captured once before the dialog, so every class printed in this
         ' run is logged with the same values.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
         _vista = String.Concat(Me.NomeReduzidoRelatorio, " ", Me.NomeExtensoRelatorio)
 
         PrePrint.Open(AddressOf Imprime, {PrePrint.Opcao.PDF_DOC_Excel, PrePrint.Opcao.ComTurnos, PrePrint.Opcao.NomeAlunoAbreviado})
@@ -115,19 +115,19 @@ Public Class S07
 #Region "Mapa ES007- Relação de Turma"
 
     Private Sub ImprimeMapaES007(ByVal pkTurma As Integer, formato As DownloadContentType, mostrarTurnos As Boolean, nomeAbreviado As Boolean)
-        Dim ImpSecService As New GalmelioServices.EnsinoSecundario.ImpressoesService()
-        Dim EscolaService As New GalmelioServices.GLOBAL_.EscolaService()
-        Dim TurmaService As New GalmelioServices.EnsinoBasico.TurmaService
-        Dim TurmaServiceSec As New GalmelioServices.EnsinoSecundario.TurmaService
-        Dim CurriculosService As New GalmelioServices.EnsinoBasico.CurriculosService
+        Dim ImpSecService As New InovarServices.EnsinoSecundario.ImpressoesService()
+        Dim EscolaService As New InovarServices.GLOBAL_.EscolaService()
+        Dim TurmaService As New InovarServices.EnsinoBasico.TurmaService
+        Dim TurmaServiceSec As New InovarServices.EnsinoSecundario.TurmaService
+        Dim CurriculosService As New InovarServices.EnsinoBasico.CurriculosService
 
         '#Cod Novo
-        Dim RelServiceS07 As New GalmelioServices.EnsinoSecundario.Impressao.S07
-        Dim sTurmaService As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
-        Dim turmaBasicoDal As New GalmelioDal.DALENSINOBASICO.Turma(pkTurma)
-        Dim DALDTOsSecundario As List(Of GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario) = TurmaServiceSec.DaListaDisciplinasTurmaSecundario(pkTurma, turmaBasicoDal.Fk_Ano)
+        Dim RelServiceS07 As New InovarServices.EnsinoSecundario.Impressao.S07
+        Dim sTurmaService As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim turmaBasicoDal As New InovarDal.DALENSINOBASICO.Turma(pkTurma)
+        Dim DALDTOsSecundario As List(Of InovarServices.DALDTOs.DTODisciplinasTurmaSecundario) = TurmaServiceSec.DaListaDisciplinasTurmaSecundario(pkTurma, turmaBasicoDal.Fk_Ano)
 
-        Dim turmasSecAcumulaSec As List(Of GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario) = ImpSecService.DaListaDisciplinasEnsinoArticuladoDaTurma(pkTurma)
+        Dim turmasSecAcumulaSec As List(Of InovarServices.DALDTOs.DTODisciplinasTurmaSecundario) = ImpSecService.DaListaDisciplinasEnsinoArticuladoDaTurma(pkTurma)
         ' Articulated-teaching subjects are appended after the class's own subjects. The same
         ' combined list goes to Listar and drives the header numbering, so both use the same
         ' positions. It has to be extended before Listar is called.
@@ -155,14 +155,14 @@ Public Class S07
 
         'adiciona cabeçalho das disciplinas
         Dim cabecalhoDisciplinas As New Dictionary(Of String, Object)
-        Dim DisciplinasTurma As List(Of GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario) = DALDTOsSecundario
+        Dim DisciplinasTurma As List(Of InovarServices.DALDTOs.DTODisciplinasTurmaSecundario) = DALDTOsSecundario
         Dim totalDiscPautaSec As Integer = DisciplinasTurma.Count
 
         '******************* ATENCAO
         'ERA UM CONDINAL E O CODIGO ERROU COMPLETAMENTE
         'NAO DEIXAR MALDITOS CODIGOS NO PROJECTO *******************
         For DisciplinaIndice As Integer = 1 To totalDiscPautaSec
-            Dim DisciplinaPauta As GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario = DisciplinasTurma(DisciplinaIndice - 1)
+            Dim DisciplinaPauta As InovarServices.DALDTOs.DTODisciplinasTurmaSecundario = DisciplinasTurma(DisciplinaIndice - 1)
 
             '20141022 para os alunos mistos (do ensino articulado)
             Dim sufixoDisc As String = ""
@@ -227,7 +227,7 @@ Public Class S07
             Next
         Next
 
-        Dim UtilS As New GalmelioServices.GLOBAL_.UtilService
+        Dim UtilS As New InovarServices.GLOBAL_.UtilService
         Dim cabecalhoDisciplinasTyped As New Relatorios.Alunos.SEC007.Formula.Nota
         ' This call receives the key names built above, so changing the "NomeDisc{n}DoCabecalho"
         ' or "AlunosMatriculadosDisc{n}" pattern changes what reaches the typed header.
@@ -258,10 +258,10 @@ Public Class S07
     Protected Sub SaveRGPDLog(idAlunoIdMatricula As List(Of IdsAlunoMatricula), ip As String, modulo As String, vista As String, entUtilizador As MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade)
         ' Nothing is written when the list is empty.
         If idAlunoIdMatricula.HasItems Then
-            Dim camposSensiveis As New Dictionary(Of GalmelioServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+            Dim camposSensiveis As New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
             ' Only NEE and ASE of the Aluno entity are recorded as the sensitive fields accessed.
-            camposSensiveis(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) = {"NEE", "ASE"}.ToList
-            GalmelioServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula, False, True, False, False, False, False, ip, "LandaRia", vista, entUtilizador, camposSensiveis)
+            camposSensiveis(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) = {"NEE", "ASE"}.ToList
+            InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula, False, True, False, False, False, False, ip, "LandaRia", vista, entUtilizador, camposSensiveis)
         End If
     End Sub
 End Class
@@ -305,9 +305,9 @@ Public Class S07a
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.Secundario}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Secundario}
         End Get
     End Property
 
@@ -355,23 +355,23 @@ Public Class S07a
 #Region "Mapa ES007a"
 
     Private Sub ImprimeMapaES007(ByVal pkTurma As Integer, formato As DownloadContentType, mostrarTurnos As Boolean, nomeAbreviado As Boolean)
-        Dim ImpSecService As New GalmelioServices.EnsinoSecundario.ImpressoesService()
-        Dim EscolaService As New GalmelioServices.GLOBAL_.EscolaService()
-        Dim TurmaService As New GalmelioServices.EnsinoBasico.TurmaService
-        Dim TurmaServiceSec As New GalmelioServices.EnsinoSecundario.TurmaService
-        Dim CurriculosService As New GalmelioServices.EnsinoBasico.CurriculosService
-        Dim utilS As New GalmelioServices.GLOBAL_.UtilService
-        Dim turmaBasicoDal As New GalmelioDal.DALENSINOBASICO.Turma(pkTurma)
+        Dim ImpSecService As New InovarServices.EnsinoSecundario.ImpressoesService()
+        Dim EscolaService As New InovarServices.GLOBAL_.EscolaService()
+        Dim TurmaService As New InovarServices.EnsinoBasico.TurmaService
+        Dim TurmaServiceSec As New InovarServices.EnsinoSecundario.TurmaService
+        Dim CurriculosService As New InovarServices.EnsinoBasico.CurriculosService
+        Dim utilS As New InovarServices.GLOBAL_.UtilService
+        Dim turmaBasicoDal As New InovarDal.DALENSINOBASICO.Turma(pkTurma)
         Dim session = SessionHelper.GetFromSession
         Dim appSession = ApplicationHelper.GetFromApplication
 
         'Novas implementações
-        Dim RelServiceS07A As New GalmelioServices.EnsinoSecundario.Impressao.S07A
-        Dim sTurmaService As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
-        Dim DALDTOsSecundario As List(Of GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario) = TurmaServiceSec.DaListaDisciplinasTurmaSecundario(pkTurma, turmaBasicoDal.Fk_Ano)
+        Dim RelServiceS07A As New InovarServices.EnsinoSecundario.Impressao.S07A
+        Dim sTurmaService As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim DALDTOsSecundario As List(Of InovarServices.DALDTOs.DTODisciplinasTurmaSecundario) = TurmaServiceSec.DaListaDisciplinasTurmaSecundario(pkTurma, turmaBasicoDal.Fk_Ano)
 
         'Se a turma for lecionada no ES acosiado ao Ens Secundario
-        Dim turmasSecAcumulaSec As List(Of GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario) = ImpSecService.DaListaDisciplinasEnsinoArticuladoDaTurma(pkTurma)
+        Dim turmasSecAcumulaSec As List(Of InovarServices.DALDTOs.DTODisciplinasTurmaSecundario) = ImpSecService.DaListaDisciplinasEnsinoArticuladoDaTurma(pkTurma)
         ' Appending here keeps the combined subject list in the order used both by Listar and by
         ' the header numbering below.
         DALDTOsSecundario.AddRange(turmasSecAcumulaSec)
@@ -380,7 +380,7 @@ Public Class S07a
         Dim Curso As String = turmasCursos(pkTurma)(1)
         Dim pkNivelEnsino As Integer = CurriculosService.DaIDNivelEnsinoPelaTurma(pkTurma)
 
-        Dim DTDados As DTODirectorTurma = (New GalmelioServices.EnsinoBasico.TurmaService).DaDadosDirectorTurma(pkTurma)
+        Dim DTDados As DTODirectorTurma = (New InovarServices.EnsinoBasico.TurmaService).DaDadosDirectorTurma(pkTurma)
 
         'Obtem dados impresso/relatório 
         Dim dt As DataTable = RelServiceS07A.Listar(pkTurma, DALDTOsSecundario, _
@@ -400,12 +400,12 @@ Public Class S07a
 
         'adiciona cabeçalho das disciplinas
         Dim cabecalhoDisciplinas As New Dictionary(Of String, Object)
-        Dim DisciplinasTurmaS07A As List(Of GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario) = DALDTOsSecundario
+        Dim DisciplinasTurmaS07A As List(Of InovarServices.DALDTOs.DTODisciplinasTurmaSecundario) = DALDTOsSecundario
         Dim totalDiscPautaSec As Integer = DisciplinasTurmaS07A.Count
 
         For DisciplinaIndice As Integer = 1 To totalDiscPautaSec
             ' The header index runs from 1 while the list is 0-based.
-            Dim DisciplinaPauta As GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario = DisciplinasTurmaS07A(DisciplinaIndice - 1)
+            Dim DisciplinaPauta As InovarServices.DALDTOs.DTODisciplinasTurmaSecundario = DisciplinasTurmaS07A(DisciplinaIndice - 1)
 
             '20141022 para os alunos mistos (do ensino articulado)
             Dim sufixoDisc As String = ""

@@ -1,9 +1,9 @@
 Imports Gizmox.WebGUI.Forms
 
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Extensions
+Imports InovarServices
 Imports MembershipRolesProfiles.RGPD
 
 ''' <summary>
@@ -51,9 +51,9 @@ Public Class S07b
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoSecundario}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.EnsinoSecundario}
         End Get
     End Property
 
@@ -105,36 +105,36 @@ Public Class S07b
         _pdf = PublishWithFileName(_send, data, Me.NomeReduzidoRelatorio)
     End Sub
     Private Sub ImprimeMapaES007(pkTurma As Integer, formato As DownloadContentType, mostraProcesso As Boolean, mostraIdade As Boolean, mostrarTurnos As Boolean, nomeAbreviado As Boolean)
-        Dim imprService As New GalmelioServices.EnsinoSecundario.ImpressoesService
+        Dim imprService As New InovarServices.EnsinoSecundario.ImpressoesService
         Dim serviceEscola As New GLOBAL_.EscolaService
-        Dim bs As New GalmelioServices.EnsinoBasico.TurmaService
+        Dim bs As New InovarServices.EnsinoBasico.TurmaService
 
-        Dim turmaService As New GalmelioServices.EnsinoSecundario.TurmaService
-        Dim curriculosService As New GalmelioServices.EnsinoBasico.CurriculosService
-        Dim _utilService As GLOBAL_.UtilService = New Global.GalmelioServices.GLOBAL_.UtilService()
+        Dim turmaService As New InovarServices.EnsinoSecundario.TurmaService
+        Dim curriculosService As New InovarServices.EnsinoBasico.CurriculosService
+        Dim _utilService As GLOBAL_.UtilService = New Global.InovarServices.GLOBAL_.UtilService()
         Dim MySession = SessionHelper.GetFromSession
         Dim myApp = ApplicationHelper.GetFromApplication
-        Dim dr As New GalmelioServices.EnsinoSecundario.Impressao.S07B
-        Dim sbs As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim dr As New InovarServices.EnsinoSecundario.Impressao.S07B
+        Dim sbs As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
 
-        Dim t As GalmelioDal.DALENSINOBASICO.Turma = New GalmelioDal.DALENSINOBASICO.Turma(pkTurma)
+        Dim t As InovarDal.DALENSINOBASICO.Turma = New InovarDal.DALENSINOBASICO.Turma(pkTurma)
 
-        Dim listaDsct As List(Of GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario) = turmaService.DaListaDisciplinasTurmaSecundario(pkTurma, t.Fk_Ano)
+        Dim listaDsct As List(Of InovarServices.DALDTOs.DTODisciplinasTurmaSecundario) = turmaService.DaListaDisciplinasTurmaSecundario(pkTurma, t.Fk_Ano)
         'Adiciona Ensino Artítculado
-        Dim listaDsctEA As List(Of GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario) = imprService.DaListaDisciplinasEnsinoArticuladoDaTurma(pkTurma)
+        Dim listaDsctEA As List(Of InovarServices.DALDTOs.DTODisciplinasTurmaSecundario) = imprService.DaListaDisciplinasEnsinoArticuladoDaTurma(pkTurma)
         ' Articulated-teaching subjects go after the regular ones. The same combined list goes to
         ' Listar and the header loop, so column i refers to the same subject in both.
         listaDsct.AddRange(listaDsctEA)
         Dim data As DataTable = dr.Listar(pkTurma, listaDsct, MySession.AnoLectivo.Inteiro, myApp.Config.NumPautaTurmaProcesso, myApp.Config.OrdenarPautaAlfabeticamente, mostraProcesso, mostraIdade, mostrarTurnos, nomeAbreviado)
         Dim strCurso As String = curriculosService.DaIDNomeCursoPelasTurmas(New List(Of Integer) From {pkTurma})(pkTurma)(1)
         Dim pkNivelEnsino As Integer = curriculosService.DaIDNivelEnsinoPelaTurma(pkTurma)
-        Dim dtDirector As GalmelioServices.DALDTOs.DTODirectorTurma = New GalmelioServices.EnsinoBasico.TurmaService().DaDadosDirectorTurma(pkTurma)
+        Dim dtDirector As InovarServices.DALDTOs.DTODirectorTurma = New InovarServices.EnsinoBasico.TurmaService().DaDadosDirectorTurma(pkTurma)
         Dim r As New Relatorios.Alunos.SEC007_SemASESemRep.Relatorio(New Relatorios.Alunos.SEC007.Construtor With {.IDRelatorio = NomeReduzidoRelatorio, .Escola = serviceEscola.DaNomeEscolaPelaTurma(pkTurma), .AnoLetivo = MySession.AnoLectivo.Texto, .Turma = bs.DaDesignacaoTurma(pkTurma), .Curso = strCurso, .DTNome = dtDirector.Nome, .Ano = bs.DaNomeAnoTurma(pkTurma), .CursoEcoFinanciado = sbs.CheckTurmaFinanciadaPOPH(pkTurma)})
         Dim d As New Dictionary(Of String, Object)
 
         ' Header keys are numbered from 1, so subject i is at list index i - 1.
         For i As Integer = 1 To listaDsct.Count
-            Dim ds As GalmelioServices.DALDTOs.DTODisciplinasTurmaSecundario = listaDsct(i - 1)
+            Dim ds As InovarServices.DALDTOs.DTODisciplinasTurmaSecundario = listaDsct(i - 1)
             'Se tiver opção disciplinar coloua 1 2 ou 3 de forma a diferenciar opções de grupos distintos disciplinares
             Dim opcaoDisc As String = ""
             ' Only these three option groups get a suffix, so a subject in group 26 with

@@ -1,9 +1,9 @@
 Imports System.Collections.Generic
 Imports System.Linq
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioServices
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Web.Extensions
+Imports InovarServices
 Imports MembershipRolesProfiles.RGPD
 
 ''' <summary>
@@ -49,9 +49,9 @@ Public Class S08
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.EnsinoSecundario}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.EnsinoSecundario}
         End Get
     End Property
 
@@ -99,7 +99,7 @@ Public Class S08
         ' The cursor is reset only at the end of PreencheReport.
         Me.Cursor = Cursors.WaitCursor
 
-        Dim dtDisciplinas As DataTable = New Global.GalmelioServices.EnsinoSecundario.Impressao.S08().GetDisciplinas(IDMatricula)
+        Dim dtDisciplinas As DataTable = New Global.InovarServices.EnsinoSecundario.Impressao.S08().GetDisciplinas(IDMatricula)
         Dim disciplinaForm As New JEscolheDisciplinasParaAnulacao
 
         disciplinaForm.PopulateForm(dtDisciplinas)
@@ -112,7 +112,7 @@ Public Class S08
 
     Private Sub PreencheReport(dt As DataTable, incluirMotivo As Boolean)
         Dim data As New DTOReport()
-        Dim raImpressao As New Global.GalmelioServices.EnsinoSecundario.Impressao.S08()
+        Dim raImpressao As New Global.InovarServices.EnsinoSecundario.Impressao.S08()
 
         ' One timestamp feeds both the written date text and the date value, so they always agree.
         Dim data_print As DateTime = Now
@@ -142,13 +142,13 @@ Public Class S08
                                                 NomeReduzidoRelatorio,
                                                 False)
 
-        Dim aluno As GalmelioDal.DALIDENT.IdentAluno = New GalmelioDal.DALIDENT.IdentAluno(data.MySession.Report.FK_Aluno)
+        Dim aluno As InovarDal.DALIDENT.IdentAluno = New InovarDal.DALIDENT.IdentAluno(data.MySession.Report.FK_Aluno)
         ' Logged after publishing, so a failed print writes no log.
         SaveRGPDLog(aluno)
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub SaveRGPDLog(aluno As Global.GalmelioDal.DALIDENT.IdentAluno)
+    Private Sub SaveRGPDLog(aluno As Global.InovarDal.DALIDENT.IdentAluno)
         ' No log is written for a missing or new student record.
         If (Not aluno Is Nothing AndAlso
             Not aluno.IsNew) Then
@@ -157,7 +157,7 @@ Public Class S08
             Dim v = {"Data de nascimento"}
 
             Dim lista = v.ToList()
-            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(_ip, _vista, Global.GalmelioServices.RGPD_Helper.BuildEntidadeFromAluno(aluno), lista, _entUtilizador))
+            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(_ip, _vista, Global.InovarServices.RGPD_Helper.BuildEntidadeFromAluno(aluno), lista, _entUtilizador))
         End If
     End Sub
 

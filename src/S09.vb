@@ -1,13 +1,13 @@
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioDal
-Imports GalmelioMais.Core.Web
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioMais.Core.Shared
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.DALDTOs
+Imports InovarServices.GLOBAL_
+Imports InovarDal
+Imports InovarMais.Core.Web
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarMais.Core.Shared
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
 Imports MembershipRolesProfiles.RGPD
 
 ''' <summary>
@@ -216,7 +216,7 @@ Public Class S09
         cargoservicosadministrativos = data.MyApp.Escola.TipoChefeServicosAdministrativos
 
         'OBTER A PRIMEIRA  MATRICULA
-        Dim dtMatricula As DataTable = GalmelioDal.DALENSINOBASICO.DB.Select(DALENSINOBASICO.Turma.Columns.Pk_Turma,
+        Dim dtMatricula As DataTable = InovarDal.DALENSINOBASICO.DB.Select(DALENSINOBASICO.Turma.Columns.Pk_Turma,
                                                 DALENSINOBASICO.Matricula.Columns.Pk_Matricula) _
                                         .From(DALENSINOBASICO.Matricula.Schema) _
                                         .InnerJoin(DALENSINOBASICO.Turma.Pk_TurmaColumn, DALENSINOBASICO.Matricula.Fk_TurmaColumn) _
@@ -231,7 +231,7 @@ Public Class S09
 
         ' Only an active record counts (Activo not 0); if there are several, the first returned is
         ' used.
-        Dim objRegBio As DALIDENT.HabilitacoesSecundario = GalmelioDal.DALIDENT.DB.Select() _
+        Dim objRegBio As DALIDENT.HabilitacoesSecundario = InovarDal.DALIDENT.DB.Select() _
                                               .From(DALIDENT.HabilitacoesSecundario.Schema) _
                                               .Where(DALIDENT.HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(data.PK_Aluno) _
                                               .And(DALIDENT.HabilitacoesSecundario.Columns.Activo).IsNotEqualTo(0) _
@@ -552,7 +552,7 @@ Public Class S09
             Dim _campos As List(Of String) = {"Data de nascimento", "Doc. Ident", "Foto do aluno"}.ToList()
             Dim _log = RGPD_Helper.BuildLog(_ip,
                                             _vista,
-                                            GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList),
+                                            InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList),
                                             _campos,
                                             _entUtilizador)
             RGPD_Helper.SaveRGPDLog(_log)

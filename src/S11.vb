@@ -1,11 +1,11 @@
-Imports GalmelioDal
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
-Imports GalmelioMais.Reporting
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioServices.GLOBAL_
+Imports InovarDal
+Imports InovarMais.Core
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
+Imports InovarMais.Reporting
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarServices.GLOBAL_
 Imports MembershipRolesProfiles.RGPD
 
 ''' <summary>
@@ -59,7 +59,7 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
     Public Sub New(allowTurma As Boolean)
         _fromMatriculas = allowTurma
 
-        Me.ButtonText = GalmelioServices.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "S11")
+        Me.ButtonText = InovarServices.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "S11")
         Me.ButtonToolTip = "Registo biográfico completo (Secundário)"
 
         Me.SetActionToPrintClick(AddressOf Print)
@@ -83,7 +83,7 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
         Me.Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get
@@ -132,9 +132,9 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
         ' selected class. If either is missing, only a warning is shown and nothing is printed or
         ' logged.
         If dto.Config.TodosAlunos = False AndAlso dto.PK_Aluno = 0 Then
-            GalmelioMais.Core.MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
+            InovarMais.Core.MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
         ElseIf dto.Config.TodosAlunos AndAlso dto.dtoReport.MySession.Report.FK_Turma = 0 Then
-            GalmelioMais.Core.MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
+            InovarMais.Core.MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
         Else
             ' Must run before PrintAsASync, because it creates the _idsAlunos list that the loop
             ' adds to.

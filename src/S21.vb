@@ -1,4 +1,4 @@
-Imports galnevex.Services
+Imports i9.Services
 
 Public Class S21
   Inherits ButtonTelerik
@@ -39,9 +39,9 @@ Public Class S21
       Return d
     End Get
   End Property
-  Public ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+  Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
     Get
-      Return {GalmelioServices.EnsinoBasico.NivelEnsino.DoisCiclo}
+      Return {InovarServices.EnsinoBasico.NivelEnsino.DoisCiclo}
     End Get
   End Property
   Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -71,10 +71,10 @@ Public Class S21
     ' as its classic period number. If the configuration is missing or invalid, or no period is
     ' active, _periodoAtivo is left unchanged.
     If EnsinoBasico.Vars.SingularCases.EscolaUsaSemestres(s.AnoLectivo.Inteiro) Then
-      Dim configTurmaSer = GalmelioServices.DadosExtraTurmaFactory.GetService(GalmelioMais.Core.Shared.AppItem.EnsinoBasico)
-      Dim configTurma = configTurmaSer.Get(Of GalmelioDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres)(s.Report.FK_Turma)
+      Dim configTurmaSer = InovarServices.DadosExtraTurmaFactory.GetService(InovarMais.Core.Shared.AppItem.EnsinoBasico)
+      Dim configTurma = configTurmaSer.Get(Of InovarDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres)(s.Report.FK_Turma)
       If configTurma IsNot Nothing AndAlso configTurma.IsOrganizacaoValida() Then
-        Dim organizacao = GalmelioServices.PeriodosConfiguraveis.PeriodosLetivosConfiguraveisService.GetById(configTurma.IdOrganizacao, False)
+        Dim organizacao = InovarServices.PeriodosConfiguraveis.PeriodosLetivosConfiguraveisService.GetById(configTurma.IdOrganizacao, False)
         Dim periodoAIMprimr = organizacao.Periodos.FirstOrDefault(Function(x) x.Ativo)
         If periodoAIMprimr IsNot Nothing Then
           _periodoAtivo = periodoAIMprimr.PeriodoClassico
@@ -84,7 +84,7 @@ Public Class S21
       _periodoAtivo = s.AnoLectivo.Periodo
     End If
 
-    Dim profService As New GalmelioServices.EnsinoBasico.ProfessorServiceNovoLayout
+    Dim profService As New InovarServices.EnsinoBasico.ProfessorServiceNovoLayout
     Dim verifica = profService.VerificaProfDTTurma(s.Report.FK_Professor, s.Report.FK_Turma)
     ' Only a teacher confirmed for this class is asked whether to print all subjects. Coming from
     ' the reports screen, the session's subjects are printed without asking. If that list is
@@ -104,17 +104,17 @@ Public Class S21
     Dim appH = ApplicationHelper.GetFromApplication
     Dim rep As New DTOReport
 
-    Dim tService As New GalmelioServices.EnsinoBasico.TurmaService
-    Dim tServiceNovoLayout As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
-    Dim inovEscSerInova As New GalmelioServices.GLOBAL_.EscolaService
-    Dim servCur As New GalmelioServices.EnsinoBasico.CurriculosService
+    Dim tService As New InovarServices.EnsinoBasico.TurmaService
+    Dim tServiceNovoLayout As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
+    Dim inovEscSerInova As New InovarServices.GLOBAL_.EscolaService
+    Dim servCur As New InovarServices.EnsinoBasico.CurriculosService
 
     Dim idTurma = rep.MySession.Report.FK_Turma
     Dim nomeTurma = tService.DaNomeTurmaComAno(idTurma)
 
 
-    Dim tService_ = New GalmelioServices.EnsinoBasico.TurmaService()
-    Dim disciplinas_ = New List(Of GalmelioServices.DALDTOs.DTODisciplinasTurma)
+    Dim tService_ = New InovarServices.EnsinoBasico.TurmaService()
+    Dim disciplinas_ = New List(Of InovarServices.DALDTOs.DTODisciplinasTurma)
 
     ' With no list passed, as after the Yes answer, every subject of the class is printed.
     If lDisc Is Nothing Then
@@ -123,9 +123,9 @@ Public Class S21
       ' A DTO is built from each selected subject's shift offer. Apart from the subject id, the
       ' curricular offer id and the name, every argument is a zero or an empty string.
       For Each disc In lDisc
-        Dim oferta As New GalmelioDal.DALENSINOBASICO.OfertaTurno(disc.OfertaTurnoId)
-        Dim ofertac As New GalmelioDal.DALENSINOBASICO.OfertaCurricular(oferta.Fk_OfertaCurricular)
-        disciplinas_.Add(New GalmelioServices.DALDTOs.DTODisciplinasTurma(disc.DisciplinaId, ofertac.Pk_OfertaCurricular, 0, 0, 0, disc.Disciplina, "", 0, "", 0, 0, 0, False, "", 0, False, 0, 0))
+        Dim oferta As New InovarDal.DALENSINOBASICO.OfertaTurno(disc.OfertaTurnoId)
+        Dim ofertac As New InovarDal.DALENSINOBASICO.OfertaCurricular(oferta.Fk_OfertaCurricular)
+        disciplinas_.Add(New InovarServices.DALDTOs.DTODisciplinasTurma(disc.DisciplinaId, ofertac.Pk_OfertaCurricular, 0, 0, 0, disc.Disciplina, "", 0, "", 0, 0, 0, False, "", 0, False, 0, 0))
       Next
     End If
 
@@ -133,11 +133,11 @@ Public Class S21
     For Each disciplina In disciplinas_
       ' All shift offers of the curricular offer are loaded, not only the teacher's, so each page
       ' lists pupils from every shift of that subject.
-      Dim ofertasTurno = GalmelioDal.DALENSINOBASICO.DB.Select() _
-                          .From(GalmelioDal.DALENSINOBASICO.OfertaTurno.Schema) _
-                          .Where(GalmelioDal.DALENSINOBASICO.OfertaTurno.Columns.Fk_OfertaCurricular) _
+      Dim ofertasTurno = InovarDal.DALENSINOBASICO.DB.Select() _
+                          .From(InovarDal.DALENSINOBASICO.OfertaTurno.Schema) _
+                          .Where(InovarDal.DALENSINOBASICO.OfertaTurno.Columns.Fk_OfertaCurricular) _
                           .IsEqualTo(disciplina.FK_OfertaCurricular) _
-                          .ExecuteAsCollection(Of GalmelioDal.DALENSINOBASICO.OfertaTurnoCollection)()
+                          .ExecuteAsCollection(Of InovarDal.DALENSINOBASICO.OfertaTurnoCollection)()
 
       Dim ofertasTurnoIDs = (From ot In ofertasTurno
                              Select ot.Pk_OfertaTurno).Distinct
@@ -215,7 +215,7 @@ Public Class S21
       Me.AddPage(rel)
     Next
 
-    _pdf = Me.PublishWithFileName(_send, GalmelioMais.Core.Shared.DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio, False)
+    _pdf = Me.PublishWithFileName(_send, InovarMais.Core.Shared.DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio, False)
 
 
   End Sub
@@ -224,10 +224,10 @@ Public Class S21
     Dim appH = ApplicationHelper.GetFromApplication
     Dim rep As New DTOReport
 
-    Dim tService As New GalmelioServices.EnsinoBasico.TurmaService
-    Dim tServiceNovoLayout As New GalmelioServices.EnsinoBasico.TurmaServiceNovoLayout
-    Dim inovEscSerInova As New GalmelioServices.GLOBAL_.EscolaService
-    Dim servCur As New GalmelioServices.EnsinoBasico.CurriculosService
+    Dim tService As New InovarServices.EnsinoBasico.TurmaService
+    Dim tServiceNovoLayout As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
+    Dim inovEscSerInova As New InovarServices.GLOBAL_.EscolaService
+    Dim servCur As New InovarServices.EnsinoBasico.CurriculosService
 
     Dim idTurma = rep.MySession.Report.FK_Turma
     Dim nomeTurma = tService.DaNomeTurmaComAno(idTurma)
@@ -299,7 +299,7 @@ Public Class S21
 
     rel.SetToReport(frm)
     ' Unlike PrintAll, this call publishes the single report directly instead of collected pages.
-    _pdf = Me.PublishWithFileName(rel, _send, GalmelioMais.Core.Shared.DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio)
+    _pdf = Me.PublishWithFileName(rel, _send, InovarMais.Core.Shared.DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio)
 
   End Sub
 

@@ -1,9 +1,9 @@
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioDal
-Imports GalmelioDal.DALIDENT
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Extensions.Data
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarDal
+Imports InovarDal.DALIDENT
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Extensions.Data
 Imports MembershipRolesProfiles.RGPD
 Imports Relatorios.Alunos.S23a
 
@@ -52,9 +52,9 @@ Public Class S23
 		End Get
 	End Property
 
-	Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+	Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
 		Get
-			Return {GalmelioServices.EnsinoBasico.NivelEnsino.Secundario}
+			Return {InovarServices.EnsinoBasico.NivelEnsino.Secundario}
 		End Get
 	End Property
 
@@ -106,7 +106,7 @@ Public Class S23
 		End If
 
 		_entUtilizador = RGPD_Helper.GetEntidadeUtilizador
-		_ip = GalmelioMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+		_ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
 		_vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
 		' Reset for each print so the access log covers only the students filled in this run.
 		_idAlunoIdMatricula = New List(Of IdsAlunoMatricula)
@@ -124,7 +124,7 @@ Public Class S23
 	Private Sub PrintAsASync(data As MyData)
 
 		If data.Config.TodosAlunos Then
-			Dim s As New GalmelioServices.EnsinoBasico.TurmaService
+			Dim s As New InovarServices.EnsinoBasico.TurmaService
 			For Each aluno In s.DaListaAlunosTurma(data.MySession.Report.FK_Turma)
 				data.PK_Aluno = aluno.FK_Aluno
 				GerarMapa(data)
@@ -179,8 +179,8 @@ Public Class S23
 		item.Aluno_NaturFreguesia = resf.Freguesia
 		item.Aluno_NaturConcelho = resc.Concelho
 
-		Dim user As New GalmelioServices.EnsinoBasico.MatriculaService
-		Dim enc As DTOEncEducacao = user.DaMaxEncarregadoEducacao(aluno.Pk_IdentAluno, GalmelioServices.EnsinoBasico.NivelEnsino.Secundario)
+		Dim user As New InovarServices.EnsinoBasico.MatriculaService
+		Dim enc As DTOEncEducacao = user.DaMaxEncarregadoEducacao(aluno.Pk_IdentAluno, InovarServices.EnsinoBasico.NivelEnsino.Secundario)
 		item.EE_Nome = enc.Nome
 		' Parts are joined even when empty, e.g. "Rua X Lisboa 1000-001". With no postcode the
 		' text still contains "-".
@@ -206,7 +206,7 @@ Public Class S23
 
 
 	Private Sub GerarMapa_SemDados(data As MyData)
-		Dim servOcor As New GalmelioServices.EnsinoSecundario.ImpressaoRegistoBiograficoService
+		Dim servOcor As New InovarServices.EnsinoSecundario.ImpressaoRegistoBiograficoService
 		Dim _dt As DataTable
 		If data.Config.RegistoEmBranco Then
 			_dt = servOcor.RegistoBioSecundarioVazio(True, Nothing)
@@ -234,7 +234,7 @@ Public Class S23
 	Private Sub GerarMapa_Completo(data As MyData)
 		Dim _docIdent As New List(Of String)
 
-		Dim servOcor As New GalmelioServices.EnsinoSecundario.ImpressaoRegistoBiograficoService
+		Dim servOcor As New InovarServices.EnsinoSecundario.ImpressaoRegistoBiograficoService
 		Dim _dt As DataTable = servOcor.RegistoBioSecundario(data.PK_Aluno, 8, True, data.Config.IncluirExamesExternos, GetDefaultDataTable, Nothing)
 
 		Dim lItems = _dt.ToTypedList(Of Formula)()
@@ -255,7 +255,7 @@ Public Class S23
 
 			UpdateCurso(item, _dt)
 
-			Dim matServ As New GalmelioServices.EnsinoBasico.MatriculasNovoLayoutService
+			Dim matServ As New InovarServices.EnsinoBasico.MatriculasNovoLayoutService
 			If data.Config.ComObservacoesMatricula Then
 				Dim lMatriculas = DaIdsMatricula(_dt)
 				item.Observacoes_OcorrenciasDiversas = matServ.DaObservacoesMatricula(lMatriculas)
@@ -379,17 +379,17 @@ Public Class S23
 
 	Private Sub SaveRGPDLog(idAlunoIdMatricula As List(Of IdsAlunoMatricula))
 		If idAlunoIdMatricula.HasItems Then
-			Dim editados As New Dictionary(Of GalmelioServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+			Dim editados As New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
 			' Field labels written to the access log for each entity type.
-			editados(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) = (New String() {"Data nascimento", "Doc. Ident"}).ToList
-			editados(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.EncEducacao) = (New String() {"Morada", "Contactos"}).ToList
+			editados(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) = (New String() {"Data nascimento", "Doc. Ident"}).ToList
+			editados(InovarServices.RGPD_Helper.TipoEntidadeRGPD.EncEducacao) = (New String() {"Morada", "Contactos"}).ToList
 
 			' editados never contains Matricula, so that argument is always False. EncEducacao is
 			' always present, so its argument is always True.
-			GalmelioServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula, True,
-																	editados.ContainsKey(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.Matricula),
+			InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula, True,
+																	editados.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Matricula),
 																	False, False,
-																	editados.ContainsKey(GalmelioServices.RGPD_Helper.TipoEntidadeRGPD.EncEducacao),
+																	editados.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.EncEducacao),
 																	idAlunoIdMatricula.Any(Function(x) x.IsEncEduProprio),
 																	_ip, "LandaRia", _vista, _entUtilizador, editados)
 		End If

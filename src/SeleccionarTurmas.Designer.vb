@@ -2,7 +2,7 @@ Imports Gizmox.WebGUI.Forms
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class SeleccionarTurmas
-    Inherits GalmelioMais.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
 
     'UserControl overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -1,8 +1,8 @@
 Imports System.Drawing
 Imports Gizmox.WebGUI.Forms
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioMais.Core.Shared
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarMais.Core.Shared
 
 Public Class SeleccionarTurmas
 
@@ -72,7 +72,7 @@ Public Class SeleccionarTurmas
     End Sub
 
     Public Sub Init(ByVal comProfissional As Boolean, ByVal comEFA As Boolean)
-        Dim serviceTurmas = New GalmelioServices.GLOBAL_.TurmaService
+        Dim serviceTurmas = New InovarServices.GLOBAL_.TurmaService
         Dim appConfig As ApplicationHelper = ApplicationHelper.GetFromApplication()
         Dim sessionInfo As SessionHelper = SessionHelper.GetFromSession()
 

@@ -1,5 +1,5 @@
-Imports GalmelioDal.IdentOrmModel
-Imports GalmelioDal.DataAcessFactorys
+Imports InovarDal.IdentOrmModel
+Imports InovarDal.DataAcessFactorys
 Imports Gizmox.WebGUI.Forms
 ''' <summary>
 ''' All three cache fields are Shared, so they hold what the first caller's school year produced,

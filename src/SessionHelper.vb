@@ -1,5 +1,5 @@
 Imports System.Web
-Imports GalmelioMais.Core
+Imports InovarMais.Core
 
 Public Class SessionHelper
     ''' <summary>
@@ -29,7 +29,7 @@ Public Class SessionHelper
 
     Public Property DataTableComDadosGraficos As DataTable
 
-    Public Property ListaUO As List(Of GalmelioServices.GLOBAL_.TransferenciaAlunosService.EscolaClienteGalmelio)
+    Public Property ListaUO As List(Of InovarServices.GLOBAL_.TransferenciaAlunosService.EscolaClienteGalmelio)
 
     Public Property GrafFaltas As Dictionary(Of String, Object)
 

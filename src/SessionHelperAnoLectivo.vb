@@ -1,6 +1,6 @@
-Imports GalmelioServices
-Imports GalmelioServices.Angola
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices
+Imports InovarServices.Angola
+Imports InovarMais.Core.Extensions
 Public Class SessionHelperAnoLectivo
 
     Public Property ID As Integer

@@ -1,6 +1,6 @@
 Imports System.Runtime.CompilerServices
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioServices.AcessoMenusAlunos
+Imports InovarMais.Core.Extensions
+Imports InovarServices.AcessoMenusAlunos
 
 Public Class SessionHelperUser
   Public Property ForcaAlteracaoPassword As Boolean = False

@@ -1,11 +1,11 @@
-Imports GalmelioProfissionalDAL
+Imports InovarProfissionalDAL
 ''' <summary>
 ''' Each check builds a new TurmaService, because turma_ser creates one on every read.
 ''' </summary>
 Public Class SessionHelperUser_Profissional
-  Private ReadOnly Property turma_ser As GalmelioProfissionalDAL.DAL.TurmaService
+  Private ReadOnly Property turma_ser As InovarProfissionalDAL.DAL.TurmaService
     Get
-      Return New GalmelioProfissionalDAL.DAL.TurmaService
+      Return New InovarProfissionalDAL.DAL.TurmaService
     End Get
   End Property
   ''' <summary>

@@ -1,20 +1,20 @@
-Imports GalmelioDal.DataStructRegular
-Imports GalmelioMais.Core.Shared
-Imports StringExt = GalmelioMais.Core.Extensions.StringExt
-Imports DateTimeExt = GalmelioMais.Core.Extensions.DateTimeExt
-Imports Caching = GalmelioMais.Core.Caching
-Imports SQL = GalmelioMais.Core.SQL
+Imports InovarDal.DataStructRegular
+Imports InovarMais.Core.Shared
+Imports StringExt = InovarMais.Core.Extensions.StringExt
+Imports DateTimeExt = InovarMais.Core.Extensions.DateTimeExt
+Imports Caching = InovarMais.Core.Caching
+Imports SQL = InovarMais.Core.SQL
 Imports System.Runtime.CompilerServices
-Imports Culture = GalmelioServices.Culture
-Imports GLOBAL_ = GalmelioServices.GLOBAL_
-Imports Membership = GalmelioServices.GalmelioMembership
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core
-Imports GalmelioDal.DALENSINOBASICO
-Imports UI = GalmelioMais.Core.UI
-Imports GalmelioDal
-Imports Extensions = GalmelioMais.Core.Extensions
+Imports Culture = InovarServices.Culture
+Imports GLOBAL_ = InovarServices.GLOBAL_
+Imports Membership = InovarServices.InovarMembership
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core
+Imports InovarDal.DALENSINOBASICO
+Imports UI = InovarMais.Core.UI
+Imports InovarDal
+Imports Extensions = InovarMais.Core.Extensions
 Imports System.Linq
 
 ''' <summary>
@@ -74,7 +74,7 @@ Public Class UtilsNewLayout
 
         Dim escID = ApplicationHelper.GetFromApplication.Escola.ID
         anoLectivoDict.GravaDadosAnoLectivo(
-            New GalmelioServices.DALDTOs.DTOAnoLectivo(escID, novoAno, Culture.GetSchoolYear(novoAno), 1,
+            New InovarServices.DALDTOs.DTOAnoLectivo(escID, novoAno, Culture.GetSchoolYear(novoAno), 1,
                                                      "", "", "", "", "", "", False, False,
                                                      False, False, False, False, False, False,
                                                      False, "", "", "", False, False),
@@ -102,7 +102,7 @@ Public Class UtilsNewLayout
         Dim novoAno = anoLectivoDict.DaProximoAnoLectivoDisponivel(escID)
 
         anoLectivoDict.GravaDadosAnoLectivo(
-            New GalmelioServices.DALDTOs.DTOAnoLectivo(escID, novoAno, Culture.GetSchoolYear(novoAno), 1,
+            New InovarServices.DALDTOs.DTOAnoLectivo(escID, novoAno, Culture.GetSchoolYear(novoAno), 1,
                                                      "", "", "", "", "", "", False, False,
                                                      False, False, False, False, False, False,
                                                      False, "", "", "", False, False),
@@ -203,7 +203,7 @@ Public Class UtilsNewLayout
 
         Dim serv As New DocenteService()
         serv.ApagaLigacaoPeloUtilizadorOuProfessor(0, pkUtilizador)
-        SQL.X(GalmelioMais.Core.Shared.BdItem.Dl54_, "delete NomesUtilizadores where FK_Utilizador = @pkUtilizador",
+        SQL.X(InovarMais.Core.Shared.BdItem.Dl54_, "delete NomesUtilizadores where FK_Utilizador = @pkUtilizador",
             SQL.Parameter("pkUtilizador", pkUtilizador))
     End Sub
 
@@ -674,7 +674,7 @@ Public Class UtilsNewLayout
     End Function
 
     Public Shared Function VerificaSeIPValido(pkTurma As Integer, ip As String, showMsg As Boolean) As Boolean
-        Dim res As GalmelioServices.ValidationResult
+        Dim res As InovarServices.ValidationResult
         Dim ss = SessionHelper.GetFromSession()
 
         If ss.User.E_Administrador Then
@@ -754,7 +754,7 @@ Public Class UtilsNewLayout
     ''' <summary>
     ''' Unifica o algoritmo de validação de listas de tempos para garantir que fica igual em todos os formulários.
     ''' </summary>
-    Public Function VerificaListaTemposValida(tempos As List(Of GalmelioServices.DALDTOs.DTOTempoLectivoSimples)) As Boolean
+    Public Function VerificaListaTemposValida(tempos As List(Of InovarServices.DALDTOs.DTOTempoLectivoSimples)) As Boolean
         'Para cada tempo que não for o último, a hora de termo tem de ser posterior à hora de início do tempo que se segue.
         'Ordenar lista por tempo
         'Remover tempos vazios (vazios já foram validados, obrigatórios também já foram validados)

@@ -2,18 +2,18 @@
 
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
-Imports GalmelioServices.EnsinoBasico.Reports
+Imports InovarServices.EnsinoBasico.Reports
 Imports Telerik.Reporting.XmlSerialization
 Imports Telerik.Reporting
-Imports LandaRia.Relatorios.Crystal
+Imports InovarAlunos.Relatorios.Crystal
 Imports Gizmox.WebGUI.Forms
 
-Imports GalmelioDal
-Imports GalmelioMais.Core
-Imports GalmelioMais.Core.[Shared]
-Imports GalmelioMais.Core.Web.Extensions.UI
-Imports GalmelioServices.CrystalReportsExtensions
-Imports GalmelioServices.EnsinoBasico.Impressao
+Imports InovarDal
+Imports InovarMais.Core
+Imports InovarMais.Core.[Shared]
+Imports InovarMais.Core.Web.Extensions.UI
+Imports InovarServices.CrystalReportsExtensions
+Imports InovarServices.EnsinoBasico.Impressao
 
 #End Region
 
@@ -36,13 +36,13 @@ Public Class P068
     Private _idTurma As Integer = 0
 
 
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
     Public Sub New(nomeMenu As String)
         Me.NomeOriginalBotao = "P068"
-        Me.ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P068")
+        Me.ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P068")
         Me.ButtonToolTip = "Dados Pessoais dos Alunos"
         Me.SetActionToPrintClick(AddressOf Print)
 
@@ -83,10 +83,10 @@ Public Class P068
         End Get
     End Property
 
-    ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' This button applies only to the vocational course level.
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.CursoProfissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.CursoProfissional}
         End Get
     End Property
 
@@ -187,7 +187,7 @@ Public Class P068
         ' in the list.
         Dim props As List(Of String) = {"Doc. Identificação", "Data Nascimento", "NIF", "NISS", "Nº Sistema Saude", "NIB"}.ToList
 
-        Dim listaEntidade = GalmelioServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim listaEntidade = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
 
         Dim llogs As New List(Of MembershipRolesProfiles.RGPD.RGPD_Log)
 
@@ -197,7 +197,7 @@ Public Class P068
         ' the current user's entity.
         llogs.Add(RGPD_Helper.BuildLog(Me.GetCallerIP, NomeRelatorio, listaEntidade, props, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
-        If llogs.Any Then GalmelioServices.RGPD_Helper.SaveRGPDLogsAsParallel(llogs)
+        If llogs.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(llogs)
 
     End Sub
 
@@ -215,14 +215,14 @@ Public Class P069
 
     Private _pdf As Byte()
 
-    Private ServicoUtil As New GalmelioProfissionalDAL.DAL.UtilService
-    Private ServicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoTurma As New GalmelioProfissionalDAL.DAL.TurmaService
+    Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
     Public Sub New(nomeMenu As String)
         Me.NomeOriginalBotao = "P069"
-        Me.ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, Me.NomeOriginalBotao)
+        Me.ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, Me.NomeOriginalBotao)
         Me.ButtonToolTip = "Relação de Faltas Injustificadas e/ou Justificadas - Diário"
         Me.SetActionToPrintClick(AddressOf Print)
     End Sub
@@ -257,9 +257,9 @@ Public Class P069
         End Get
     End Property
 
-    ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.CursoProfissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.CursoProfissional}
         End Get
     End Property
 
@@ -304,7 +304,7 @@ Public Class P069
         Dim nomeTurma As String = Me.ServicoTurma.DaNomeDaTurma(idTurma, aplicacao.Config_profissional.AnoCurricular123)
 
         Dim sumarioPorHoraInicioFim As Boolean = aplicacao.Config_profissional.SumariosPorHoraInicioFim
-        Dim ano_lectivo As Integer = New GalmelioProfissionalDAL.DAL.Turma(idTurma).AnoLectivo
+        Dim ano_lectivo As Integer = New InovarProfissionalDAL.DAL.Turma(idTurma).AnoLectivo
 
         ' Months 9 to 12 fall in the calendar year the school year starts; every other month
         ' falls in the next one. For a school year starting in year Y, month 10 uses Y and
@@ -419,9 +419,9 @@ Public Class P070
     Private _pdf As Byte()
 
 
-    Private servicoImpressoes As New GalmelioProfissionalDAL.DAL.ImpressoesService
-    Private ServicoCurso As New GalmelioProfissionalDAL.DAL.CursoService
-    Private ServicoUtil As New GalmelioProfissionalDAL.DAL.UtilService
+    Private servicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
+    Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
 
     ReadOnly Property PDF() As Byte() Implements IAmReportButton.PDF
         Get
@@ -431,7 +431,7 @@ Public Class P070
 
     Public Sub New(nomeMenu As String)
         Me.NomeOriginalBotao = "P070"
-        Me.ButtonText = New GalmelioProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P070")
+        Me.ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, Me.NomeOriginalBotao, "P070")
         Me.ButtonToolTip = "Ata da reunião do conselho de curso"
         Me.SetActionToPrintClick(AddressOf Print)
 
@@ -458,9 +458,9 @@ Public Class P070
     ''' <summary>
     ''' Overridable, unlike the same property in P068 and P069.
     ''' </summary>
-    Overridable ReadOnly Property NiveisEnsino As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Overridable ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {GalmelioServices.EnsinoBasico.NivelEnsino.CursoProfissional}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.CursoProfissional}
         End Get
     End Property
 
@@ -506,10 +506,10 @@ Public Class P070
             Exit Sub
         End If
 
-        Dim dt_OrdensTrabalho = GalmelioServices.Profissional.P50eP50b.GetOrdemTrabalhosAtaDC(IDActa, ColocaNumeracaoOrdemTrabalhos)
+        Dim dt_OrdensTrabalho = InovarServices.Profissional.P50eP50b.GetOrdemTrabalhosAtaDC(IDActa, ColocaNumeracaoOrdemTrabalhos)
 
         ' The flag is passed negated: ticking ProfessoresDoCurso sends False.
-        Dim dt As DataTable = GalmelioServices.Profissional.P50eP50b.ImprimirActasDC(IDActa, Not ProfessoresDoCurso, idTurma, lIdDisciplinas, nomeReduzido)
+        Dim dt As DataTable = InovarServices.Profissional.P50eP50b.ImprimirActasDC(IDActa, Not ProfessoresDoCurso, idTurma, lIdDisciplinas, nomeReduzido)
 
         Dim dtAsuntosTratados As New DataTable
         ' The column name must match the field the assuntos subreport reads.
@@ -518,18 +518,18 @@ Public Class P070
         dtAsuntosTratados.AcceptChanges()
 
         '! Verifica texto 
-        Dim acta As New GalmelioProfissionalDAL.DAL.ActasDireccaoCurso(IDActa)
-        Dim servicoImpressoesNew = New GalmelioProfissionalDAL.DAL.ImpressoesServiceNew
+        Dim acta As New InovarProfissionalDAL.DAL.ActasDireccaoCurso(IDActa)
+        Dim servicoImpressoesNew = New InovarProfissionalDAL.DAL.ImpressoesServiceNew
         servicoImpressoesNew.CheckTamanhoTextoAta(acta.Acta, dtAsuntosTratados)
 
         Dim nomeCurso As String = Me.ServicoCurso.DaNomeCursoPelaTurma(idTurma)
 
-        Dim nomeResponsavel As String = New GalmelioProfissionalDAL.DALIDENT.Professor(acta.Fk_Presidente).Nome
-        Dim nomeSecretario As String = New GalmelioProfissionalDAL.DALIDENT.Professor(acta.Fk_Secretario).Nome
+        Dim nomeResponsavel As String = New InovarProfissionalDAL.DALIDENT.Professor(acta.Fk_Presidente).Nome
+        Dim nomeSecretario As String = New InovarProfissionalDAL.DALIDENT.Professor(acta.Fk_Secretario).Nome
 
         ' Day and year are written out in words and lower-cased when placed in the formulas.
         Dim diaDoMes As String = Me.ServicoUtil.PorExtenso2(acta.Data.Day)
-        Dim nomeMesAno As String = GalmelioProfissionalDAL.DAL.UtilService.DaNomeMes(acta.Data.Month, False, True)
+        Dim nomeMesAno As String = InovarProfissionalDAL.DAL.UtilService.DaNomeMes(acta.Data.Month, False, True)
         Dim ano As String = Me.ServicoUtil.PorExtenso2(acta.Data.Year)
 
         Dim horaImpressao As String = ""
@@ -557,7 +557,7 @@ Public Class P070
         Dim listaAnexos As New List(Of String)
 
         If incluirAnexos Then
-            Dim servicoImagens As New GalmelioProfissionalDAL.DAL.ImagensService
+            Dim servicoImagens As New InovarProfissionalDAL.DAL.ImagensService
 
             For Each d In servicoImagens.DaListaDocumentosAtas(IDActa, False)
                 listaAnexos.Add(d.Descricao_Documento)
@@ -566,7 +566,7 @@ Public Class P070
         End If
 
         Dim periodoLactivo = SemestresReportsHelper.GetNomePeriodoOuMomentoAtas_NAO_USAR_COM_PROGRESSBARD(
-            idTurma, acta.Data, AppItem.Profissional_DC, acta.Pk_ActaDireccaoCurso, GalmelioDal.IdentOrmModel.Atas.TipoAta.Profissional_DC)
+            idTurma, acta.Data, AppItem.Profissional_DC, acta.Pk_ActaDireccaoCurso, InovarDal.IdentOrmModel.Atas.TipoAta.Profissional_DC)
 
         Using rptReportDocument
 

@@ -1,5 +1,5 @@
-Imports GalmelioServices
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Print button for the technology aptitude test grade sheet. Options are chosen in the JOpcoesS24
@@ -30,9 +30,9 @@ Public Class S24
 		End Get
 	End Property
 
-	Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+	Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
 		Get
-			Return {GalmelioServices.EnsinoBasico.NivelEnsino.Secundario}
+			Return {InovarServices.EnsinoBasico.NivelEnsino.Secundario}
 		End Get
 	End Property
 
@@ -69,27 +69,27 @@ Public Class S24
 		myOpcoes.ShowDialog()
 	End Sub
 
-	Private Sub PrintReport(lIdCursos As List(Of Integer), observacao As String, tipo As GalmelioMais.Core.[Shared].DownloadContentType)
+	Private Sub PrintReport(lIdCursos As List(Of Integer), observacao As String, tipo As InovarMais.Core.[Shared].DownloadContentType)
 		Dim sessao = SessionHelper.GetFromSession
 		Dim app = ApplicationHelper.GetFromApplication
 		Dim ext As String = ""
 
 		' Only Excel, Word 2007 and PDF get an extension. Any other type leaves it empty.
-		If tipo = GalmelioMais.Core.[Shared].DownloadContentType.TypeExcel Then
+		If tipo = InovarMais.Core.[Shared].DownloadContentType.TypeExcel Then
 			ext = ".xls"
 		End If
 
-		If tipo = GalmelioMais.Core.[Shared].DownloadContentType.TypeWord2007 Then
+		If tipo = InovarMais.Core.[Shared].DownloadContentType.TypeWord2007 Then
 			ext = ".doc"
 		End If
 
-		If tipo = GalmelioMais.Core.[Shared].DownloadContentType.TypePDF Then
+		If tipo = InovarMais.Core.[Shared].DownloadContentType.TypePDF Then
 			ext = ".pdf"
 		End If
 
 		' The school year comes from the session, and the management body type and name come from
 		' the school settings.
-		Dim result As Byte() = GalmelioServices.EnsinoSecundario.Impressao.S24.GenerateReport(lIdCursos, observacao, tipo, sessao.AnoLectivo.Inteiro, app.Escola.TipoOrgaoGestao(), app.Escola.NomeOrgaoGestao(), "O(A) Diretor(a) de Curso", "")
+		Dim result As Byte() = InovarServices.EnsinoSecundario.Impressao.S24.GenerateReport(lIdCursos, observacao, tipo, sessao.AnoLectivo.Inteiro, app.Escola.TipoOrgaoGestao(), app.Escola.NomeOrgaoGestao(), "O(A) Diretor(a) de Curso", "")
 
 		AddPage(result)
 		_pdf = Me.PublishWithFileName(_send, tipo, ext, NomeReduzidoRelatorio, False)

@@ -1,5 +1,5 @@
-Imports GalmelioServices
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices
+Imports InovarMais.Core.Extensions
 
 ''' <summary>
 ''' Print button for the workplace training (FCT) grade sheet.
@@ -28,9 +28,9 @@ Public Class S25
 		End Get
 	End Property
 
-	Public ReadOnly Property NiveisEnsino() As GalmelioServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
+	Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
 		Get
-			Return {GalmelioServices.EnsinoBasico.NivelEnsino.Secundario}
+			Return {InovarServices.EnsinoBasico.NivelEnsino.Secundario}
 		End Get
 	End Property
 
@@ -69,7 +69,7 @@ Public Class S25
 		Dim app = ApplicationHelper.GetFromApplication
 		' The class is taken from the session's report selection, not from the dialog, and is
 		' passed on without checking it.
-		Dim r As Telerik.Reporting.Report = GalmelioServices.EnsinoSecundario.Impressao.S25.Generate(sessao.Report.FK_Turma, data.Formato, app.Escola.TipoOrgaoGestao(), app.Escola.NomeOrgaoGestao(), "")
+		Dim r As Telerik.Reporting.Report = InovarServices.EnsinoSecundario.Impressao.S25.Generate(sessao.Report.FK_Turma, data.Formato, app.Escola.TipoOrgaoGestao(), app.Escola.NomeOrgaoGestao(), "")
 		_pdf = Me.PublishWithFileName(r, _send, data.Formato, data.Extensao, NomeReduzidoRelatorio)
 	End Sub
 

@@ -1,10 +1,10 @@
-Imports GalmelioServices
-Imports GalmelioServices.DALDTOs
-Imports GalmelioServices.GLOBAL_
-Imports GalmelioMais.Core.Extensions
+Imports InovarServices
+Imports InovarServices.DALDTOs
+Imports InovarServices.GLOBAL_
+Imports InovarMais.Core.Extensions
 
 Public Class ucCodPostal
-    Inherits GalmelioMais.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
 
     ''' <summary>
     ''' CodPostal must be set before this runs, and every Populate overload assigns it first.

@@ -1,9 +1,9 @@
-Imports MilaLia.Reporting
+Imports InovarMais.Reporting
 Imports InovarServices
 Imports InovarServices.DALDTOs
 
 Public Class ucSelectorTurmas
-    Inherits MilaLia.Core.Web.UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
 
     ''' <summary>
     ''' Tag for the extra "EFA" level row. EFA classes take this value as FK_NivelEnsino so the

@@ -1,4 +1,4 @@
-Imports MilaLia.Core.Bus
+Imports InovarMais.Core.Bus
 
 Namespace Msg
 Public Class AlterouAtividadeExtraNoMenuInicial

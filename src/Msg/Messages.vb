@@ -5,7 +5,7 @@ Namespace Msg
     ''' cannot change after construction.
     ''' </summary>
     Public Class AlterouDadosActa
-        Inherits GalmelioMais.Core.Bus.MessageBase
+        Inherits InovarMais.Core.Bus.MessageBase
         Private _NovaActa As Boolean
         Public Sub New(ByVal source As String, ByVal nova As Boolean)
             MyBase.New(source)
@@ -20,7 +20,7 @@ Namespace Msg
     End Class
 
     Public Class ActaCriada
-        Inherits GalmelioMais.Core.Bus.MessageBase
+        Inherits InovarMais.Core.Bus.MessageBase
         Public Sub New(source As String)
             MyBase.New(source)
         End Sub
@@ -30,7 +30,7 @@ Namespace Msg
     ''' Bus message naming the selected acta by its key, which cannot change after construction.
     ''' </summary>
     Public Class NovaActaSelecionada
-        Inherits GalmelioMais.Core.Bus.MessageBase
+        Inherits InovarMais.Core.Bus.MessageBase
 
         Private _PK_Acta As Integer
 
@@ -47,7 +47,7 @@ Namespace Msg
     End Class
 
     Public Class EliminouTurma
-        Inherits GalmelioMais.Core.Bus.MessageBase
+        Inherits InovarMais.Core.Bus.MessageBase
         Public Sub New(source As String)
             MyBase.New(source)
         End Sub

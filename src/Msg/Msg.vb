@@ -1,5 +1,5 @@
-Imports GalmelioMais.Core.Bus
-Imports GalmelioServices.DALDTOs
+Imports InovarMais.Core.Bus
+Imports InovarServices.DALDTOs
 
 Namespace Msg
 #Region "NOVO TELERIK 3.0"

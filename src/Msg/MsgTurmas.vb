@@ -1,5 +1,5 @@
-Imports GalmelioMais.Core.Bus
-Imports GalmelioMais.Core.Shared
+Imports InovarMais.Core.Bus
+Imports InovarMais.Core.Shared
 
 Namespace Msg
     ''' <summary>

@@ -1,6 +1,6 @@
 Option Strict On
 
-Imports GalmelioMais.Core.Bus
+Imports InovarMais.Core.Bus
 
 Namespace Msg
 
@@ -18,22 +18,22 @@ Namespace Msg
     Public Class AdicionaAlunoParaNEE
         Inherits MessageBase
 
-        Private _dto As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
+        Private _dto As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
 
         ''' <summary>
         ''' The DTO is stored by reference, and the public setter lets any holder replace it after
         ''' the message has been sent.
         ''' </summary>
-        Public Sub New(ByVal source As String, ByVal dto As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
+        Public Sub New(ByVal source As String, ByVal dto As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
             MyBase.New(source)
             _dto = dto
         End Sub
 
-        Public Property dto() As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
+        Public Property dto() As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
             Get
                 Return _dto
             End Get
-            Set(ByVal value As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
+            Set(ByVal value As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
                 _dto = value
             End Set
         End Property
@@ -42,22 +42,22 @@ Namespace Msg
     Public Class AdicionaDisciplinas12AnoHabilitacoes
         Inherits MessageBase
 
-        Private _ListaDisciplinas As List(Of GalmelioServices.DALDTOs.DTOHabilitacoesSecundarioNotasComCores)
+        Private _ListaDisciplinas As List(Of InovarServices.DALDTOs.DTOHabilitacoesSecundarioNotasComCores)
 
         ''' <summary>
         ''' The list is kept by reference, not copied. Changes the sender makes after publishing are
         ''' seen by every holder of this message.
         ''' </summary>
-        Public Sub New(ByVal source As String, ByVal listaD As List(Of GalmelioServices.DALDTOs.DTOHabilitacoesSecundarioNotasComCores))
+        Public Sub New(ByVal source As String, ByVal listaD As List(Of InovarServices.DALDTOs.DTOHabilitacoesSecundarioNotasComCores))
             MyBase.New(source)
             _ListaDisciplinas = listaD
         End Sub
 
-        Public Property ListaDisciplinas() As List(Of GalmelioServices.DALDTOs.DTOHabilitacoesSecundarioNotasComCores)
+        Public Property ListaDisciplinas() As List(Of InovarServices.DALDTOs.DTOHabilitacoesSecundarioNotasComCores)
             Get
                 Return _ListaDisciplinas
             End Get
-            Set(ByVal value As List(Of GalmelioServices.DALDTOs.DTOHabilitacoesSecundarioNotasComCores))
+            Set(ByVal value As List(Of InovarServices.DALDTOs.DTOHabilitacoesSecundarioNotasComCores))
                 _ListaDisciplinas = value
             End Set
         End Property
@@ -74,22 +74,22 @@ Namespace Msg
     Public Class AdicionouFactores
         Inherits MessageBase
 
-        Private _processo As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
+        Private _processo As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
 
         ''' <summary>
         ''' The payload is exposed as processo rather than dto, unlike the other messages that carry
         ''' the same DTO type.
         ''' </summary>
-        Public Sub New(ByVal source As String, ByVal processo As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
+        Public Sub New(ByVal source As String, ByVal processo As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
             MyBase.New(source)
             _processo = processo
         End Sub
 
-        Public Property processo() As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
+        Public Property processo() As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
             Get
                 Return _processo
             End Get
-            Set(ByVal value As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
+            Set(ByVal value As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
                 _processo = value
             End Set
         End Property
@@ -154,14 +154,14 @@ Namespace Msg
     Public Class AlteraDatasDificuldadesApoios
         Inherits MessageBase
 
-        Private _dto As GalmelioServices.DALDTOs.dtoDificuldades
+        Private _dto As InovarServices.DALDTOs.dtoDificuldades
         Private _lDificuldadesApoio As List(Of Integer)
 
         ''' <summary>
         ''' Both arguments are kept by reference. The properties are ReadOnly, but the list they
         ''' return can still be changed in place.
         ''' </summary>
-        Public Sub New(ByVal source As String, ByVal dificuldade As GalmelioServices.DALDTOs.dtoDificuldades, ByVal idsDificuldadesAAplicarDataEncerramento As List(Of Integer))
+        Public Sub New(ByVal source As String, ByVal dificuldade As InovarServices.DALDTOs.dtoDificuldades, ByVal idsDificuldadesAAplicarDataEncerramento As List(Of Integer))
             MyBase.New(source)
             _dto = dificuldade
             _lDificuldadesApoio = idsDificuldadesAAplicarDataEncerramento
@@ -170,7 +170,7 @@ Namespace Msg
         ''' <summary>
         ''' The constructor parameter is called dificuldade, but it is stored in the field _dto.
         ''' </summary>
-        Public ReadOnly Property Dificuldade() As GalmelioServices.DALDTOs.dtoDificuldades
+        Public ReadOnly Property Dificuldade() As InovarServices.DALDTOs.dtoDificuldades
             Get
                 Return _dto
             End Get
@@ -186,14 +186,14 @@ Namespace Msg
     Public Class AlteraDatasDificuldadesDescritivas
         Inherits MessageBase
 
-        Private _dto As GalmelioServices.DALDTOs.dtoDificuldades
+        Private _dto As InovarServices.DALDTOs.dtoDificuldades
 
-        Public Sub New(ByVal source As String, ByVal k As GalmelioServices.DALDTOs.dtoDificuldades)
+        Public Sub New(ByVal source As String, ByVal k As InovarServices.DALDTOs.dtoDificuldades)
             MyBase.New(source)
             _dto = k
         End Sub
 
-        Public ReadOnly Property dto() As GalmelioServices.DALDTOs.dtoDificuldades
+        Public ReadOnly Property dto() As InovarServices.DALDTOs.dtoDificuldades
             Get
                 Return _dto
             End Get
@@ -203,18 +203,18 @@ Namespace Msg
     Public Class AlteraDatasInicioProcessoNEE
         Inherits MessageBase
 
-        Private _dto As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
+        Private _dto As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
 
-        Public Sub New(ByVal source As String, ByVal dto As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
+        Public Sub New(ByVal source As String, ByVal dto As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
             MyBase.New(source)
             _dto = dto
         End Sub
 
-        Public Property dto() As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
+        Public Property dto() As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
             Get
                 Return _dto
             End Get
-            Set(ByVal value As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
+            Set(ByVal value As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
                 _dto = value
             End Set
         End Property
@@ -312,12 +312,12 @@ Namespace Msg
         ''' <summary>
         ''' The list is exposed under the name IntervalosNotas and is stored by reference.
         ''' </summary>
-        Public Sub New(ByVal source As String, ByVal classesNotas As List(Of GalmelioServices.ClassesNotas))
+        Public Sub New(ByVal source As String, ByVal classesNotas As List(Of InovarServices.ClassesNotas))
             MyBase.New(source)
             Me.IntervalosNotas = classesNotas
         End Sub
 
-        Public Property IntervalosNotas() As List(Of GalmelioServices.ClassesNotas)
+        Public Property IntervalosNotas() As List(Of InovarServices.ClassesNotas)
     End Class
 
     Public Class AlterouDadosEncEdc
@@ -357,7 +357,7 @@ Namespace Msg
         ''' list. Check for Nothing before looping over it. The lists are stored as references, so
         ''' later changes by the caller show through here.
         ''' </summary>
-        Public Sub New(ByVal lFaltas As List(Of GalmelioServices.AtividadesNaoLetivas.Falta), Optional ByVal lPresencas As List(Of GalmelioServices.AtividadesNaoLetivas.Presenca) = Nothing)
+        Public Sub New(ByVal lFaltas As List(Of InovarServices.AtividadesNaoLetivas.Falta), Optional ByVal lPresencas As List(Of InovarServices.AtividadesNaoLetivas.Presenca) = Nothing)
             Me.Tipo = TipoDisciplina.AtividadeNaoLetiva
             Me.NaoLetivasFaltas = lFaltas
             Me.NaoLetivasPresencas = lPresencas
@@ -400,8 +400,8 @@ Namespace Msg
         End Sub
 
         Public Property Tipo() As TipoDisciplina
-        Public Property NaoLetivasPresencas() As List(Of GalmelioServices.AtividadesNaoLetivas.Presenca)
-        Public Property NaoLetivasFaltas() As List(Of GalmelioServices.AtividadesNaoLetivas.Falta)
+        Public Property NaoLetivasPresencas() As List(Of InovarServices.AtividadesNaoLetivas.Presenca)
+        Public Property NaoLetivasFaltas() As List(Of InovarServices.AtividadesNaoLetivas.Falta)
         Public Property PK_Disciplina() As Integer
         Public Property PK_Matricula() As Integer
         Public Property PK_LinhaMatricula() As Integer
@@ -495,18 +495,18 @@ Namespace Msg
     Public Class AlterouProcesso
         Inherits MessageBase
 
-        Private _dto As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
+        Private _dto As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
 
-        Public Sub New(ByVal source As String, ByVal dto As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
+        Public Sub New(ByVal source As String, ByVal dto As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
             MyBase.New(source)
             _dto = dto
         End Sub
 
-        Public Property dto() As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
+        Public Property dto() As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial
             Get
                 Return _dto
             End Get
-            Set(ByVal value As GalmelioServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
+            Set(ByVal value As InovarServices.DALDTOs.DtoAlunoPropostoParaEnsinoEspecial)
                 _dto = value
             End Set
         End Property
@@ -540,7 +540,7 @@ Namespace Msg
         Private _HoraInicio As String
         Private _HoraTermo As String
         Private _IDProfessor As Int32
-        Private _ListaFaltas As List(Of GalmelioProfissionalDAL.DALDTOs.DTOSumarioFaltaApoio)
+        Private _ListaFaltas As List(Of InovarProfissionalDAL.DALDTOs.DTOSumarioFaltaApoio)
 
 
         ''' <summary>
@@ -608,7 +608,7 @@ Namespace Msg
             End Get
         End Property
 
-        Public ReadOnly Property ListaFaltas() As List(Of GalmelioProfissionalDAL.DALDTOs.DTOSumarioFaltaApoio)
+        Public ReadOnly Property ListaFaltas() As List(Of InovarProfissionalDAL.DALDTOs.DTOSumarioFaltaApoio)
             Get
                 Return _ListaFaltas
             End Get

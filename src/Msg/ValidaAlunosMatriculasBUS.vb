@@ -1,4 +1,4 @@
-Imports GalmelioMais.Core.Bus
+Imports InovarMais.Core.Bus
 
 Namespace Msg
     ''' <summary>
@@ -119,7 +119,7 @@ Namespace Msg
         ''' <summary>
         ''' lPresencas is Nothing when omitted, so receivers must check it before use.
         ''' </summary>
-        Public Sub New(ByVal source As String, ByVal lFaltas As List(Of GalmelioServices.AtividadesNaoLetivas.Falta), Optional ByVal lPresencas As List(Of GalmelioServices.AtividadesNaoLetivas.Presenca) = Nothing)
+        Public Sub New(ByVal source As String, ByVal lFaltas As List(Of InovarServices.AtividadesNaoLetivas.Falta), Optional ByVal lPresencas As List(Of InovarServices.AtividadesNaoLetivas.Presenca) = Nothing)
             MyBase.New(source)
             ' The lists are stored as references, not copied. Changes the sender makes after
             ' publishing are visible to receivers, and both properties can be replaced later.
@@ -127,22 +127,22 @@ Namespace Msg
             Me.lPresencas = lPresencas
         End Sub
 
-        Private _lPresencas As List(Of GalmelioServices.AtividadesNaoLetivas.Presenca)
-        Public Property lPresencas() As List(Of GalmelioServices.AtividadesNaoLetivas.Presenca)
+        Private _lPresencas As List(Of InovarServices.AtividadesNaoLetivas.Presenca)
+        Public Property lPresencas() As List(Of InovarServices.AtividadesNaoLetivas.Presenca)
             Get
                 Return _lPresencas
             End Get
-            Set(ByVal value As List(Of GalmelioServices.AtividadesNaoLetivas.Presenca))
+            Set(ByVal value As List(Of InovarServices.AtividadesNaoLetivas.Presenca))
                 _lPresencas = value
             End Set
         End Property
 
-        Private _lFaltas As List(Of GalmelioServices.AtividadesNaoLetivas.Falta)
-        Public Property lFaltas() As List(Of GalmelioServices.AtividadesNaoLetivas.Falta)
+        Private _lFaltas As List(Of InovarServices.AtividadesNaoLetivas.Falta)
+        Public Property lFaltas() As List(Of InovarServices.AtividadesNaoLetivas.Falta)
             Get
                 Return _lFaltas
             End Get
-            Set(ByVal value As List(Of GalmelioServices.AtividadesNaoLetivas.Falta))
+            Set(ByVal value As List(Of InovarServices.AtividadesNaoLetivas.Falta))
                 _lFaltas = value
             End Set
         End Property

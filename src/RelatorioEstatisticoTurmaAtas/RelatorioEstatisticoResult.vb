@@ -43,12 +43,12 @@ Namespace RelatorioEstatisticoTurmaAtas
 
             _numPautaTurmaProcesso = numPautaTurmaProcesso
 
-            Using doc = New galnevex.ExcelManager.PrettyXLSX
+            Using doc = New i9.ExcelManager.PrettyXLSX
 
-                Dim slHeaderStyle = galnevex.ExcelManager.NamedCellStyle.Heading3
-                Dim HHAlign = galnevex.ExcelManager.HorizontalAlignment.Left
-                Dim slStyleTitle As galnevex.ExcelManager.NamedCellStyle = galnevex.ExcelManager.NamedCellStyle.Heading2
-                Dim slStyleTitleChapter As galnevex.ExcelManager.NamedCellStyle = galnevex.ExcelManager.NamedCellStyle.Heading1
+                Dim slHeaderStyle = i9.ExcelManager.NamedCellStyle.Heading3
+                Dim HHAlign = i9.ExcelManager.HorizontalAlignment.Left
+                Dim slStyleTitle As i9.ExcelManager.NamedCellStyle = i9.ExcelManager.NamedCellStyle.Heading2
+                Dim slStyleTitleChapter As i9.ExcelManager.NamedCellStyle = i9.ExcelManager.NamedCellStyle.Heading1
 
                 Dim currentRIndex As Integer = 1
                 Dim currentCIndex As Integer = 1
@@ -96,7 +96,7 @@ Namespace RelatorioEstatisticoTurmaAtas
                 ' Only one row is added here, so the following line starts directly under the
                 ' table.
                 currentRIndex = doc.AddTable _
-                    (Me.DadosPorMomento, currentRIndex, 1, galnevex.ExcelManager.TableStyleType.TableStyleMedium9).EndRowIndex + 1
+                    (Me.DadosPorMomento, currentRIndex, 1, i9.ExcelManager.TableStyleType.TableStyleMedium9).EndRowIndex + 1
 
                 ExcelSetDescricaoValor _
                     (doc, currentRIndex, 1, "N.º disciplinas com 50% ou mais de insucesso", Me.DisciplinasInsucesso.Count, slHeaderStyle, HHAlign)
@@ -127,7 +127,7 @@ Namespace RelatorioEstatisticoTurmaAtas
                 ExcelSetTitle(doc, currentRIndex, currentCIndex, "Alunos que beneficiaram de medidas ao abrigo do DL54/2018", slStyleTitleChapter)
                 currentRIndex += 1
 
-                ExcelSetTitle(doc, currentRIndex, currentCIndex, "Eficácia das medidas", galnevex.ExcelManager.NamedCellStyle.Heading2)
+                ExcelSetTitle(doc, currentRIndex, currentCIndex, "Eficácia das medidas", i9.ExcelManager.NamedCellStyle.Heading2)
                 currentRIndex += 1
 
                 ' Column 4 is where the momento columns of the next table start, so this header
@@ -137,7 +137,7 @@ Namespace RelatorioEstatisticoTurmaAtas
 
                 currentRIndex = AddDataTable(DL54ToDataTable(), doc, currentRIndex) + 1
 
-                ExcelSetTitle(doc, currentRIndex, currentCIndex, "Efeito no insucesso", galnevex.ExcelManager.NamedCellStyle.Heading2)
+                ExcelSetTitle(doc, currentRIndex, currentCIndex, "Efeito no insucesso", i9.ExcelManager.NamedCellStyle.Heading2)
                 currentRIndex += 1
 
                 ' There is no extra row here, so the assiduidade title comes after the single gap
@@ -154,11 +154,11 @@ Namespace RelatorioEstatisticoTurmaAtas
 
                 currentRIndex = AddDataTableAndTitle _
                     ("Alunos com registos de comportamento negativo",
-                     ComportamentosToDataTable(), doc, currentRIndex, currentCIndex, galnevex.ExcelManager.NamedCellStyle.Heading2)
+                     ComportamentosToDataTable(), doc, currentRIndex, currentCIndex, i9.ExcelManager.NamedCellStyle.Heading2)
 
                 currentRIndex = AddDataTableAndTitle _
                     ("Alunos com ações disciplinares",
-                     AcoesDisciplinaresToDataTable(), doc, currentRIndex, currentCIndex, galnevex.ExcelManager.NamedCellStyle.Heading2)
+                     AcoesDisciplinaresToDataTable(), doc, currentRIndex, currentCIndex, i9.ExcelManager.NamedCellStyle.Heading2)
 
                 doc.AutoFitAllSheetColumns()
 
@@ -170,13 +170,13 @@ Namespace RelatorioEstatisticoTurmaAtas
         ''' <summary>
         ''' EndRowIndex + 2 leaves one blank row after the table. Callers that add 1 more leave two.
         ''' </summary>
-        Private Function AddDataTable(dt As DataTable, doc As galnevex.ExcelManager.PrettyXLSX, rIndex As Integer) As Integer
+        Private Function AddDataTable(dt As DataTable, doc As i9.ExcelManager.PrettyXLSX, rIndex As Integer) As Integer
             Return doc.AddTable _
-                (dt, rIndex, 1, galnevex.ExcelManager.TableStyleType.TableStyleMedium9).EndRowIndex + 2
+                (dt, rIndex, 1, i9.ExcelManager.TableStyleType.TableStyleMedium9).EndRowIndex + 2
         End Function
 
-        Private Function AddDataTableAndTitle(title As String, dt As DataTable, doc As galnevex.ExcelManager.PrettyXLSX,
-                                    rIndex As Integer, cIndex As Integer, titleStyle As galnevex.ExcelManager.NamedCellStyle) As Integer
+        Private Function AddDataTableAndTitle(title As String, dt As DataTable, doc As i9.ExcelManager.PrettyXLSX,
+                                    rIndex As Integer, cIndex As Integer, titleStyle As i9.ExcelManager.NamedCellStyle) As Integer
 
             ExcelSetTitle(doc, rIndex, cIndex, title, titleStyle)
 
@@ -198,13 +198,13 @@ Namespace RelatorioEstatisticoTurmaAtas
             Return newDt
         End Function
 
-        Private Sub ExcelSetTitle(doc As galnevex.ExcelManager.PrettyXLSX, rIndex As Integer, cIndex As Integer, title As String, slStyle As galnevex.ExcelManager.NamedCellStyle)
+        Private Sub ExcelSetTitle(doc As i9.ExcelManager.PrettyXLSX, rIndex As Integer, cIndex As Integer, title As String, slStyle As i9.ExcelManager.NamedCellStyle)
             ' Titles always span 10 columns, whatever the width of the table below them.
             doc.SetCellValueWithSpan(rIndex, cIndex, title, 0, 10, slStyle)
         End Sub
 
-        Private Function ExcelSetDescricaoValor(doc As galnevex.ExcelManager.PrettyXLSX, rindex As Integer, cindex As Integer,
-                                      desc As String, valor As String, slHeaderStyle As galnevex.ExcelManager.NamedCellStyle, headerHAlign As galnevex.ExcelManager.HorizontalAlignment) As Integer
+        Private Function ExcelSetDescricaoValor(doc As i9.ExcelManager.PrettyXLSX, rindex As Integer, cindex As Integer,
+                                      desc As String, valor As String, slHeaderStyle As i9.ExcelManager.NamedCellStyle, headerHAlign As i9.ExcelManager.HorizontalAlignment) As Integer
 
             Return ExcelSetDescricaoValor(doc, rindex, cindex, desc, valor, 0, slHeaderStyle, headerHAlign, True)
         End Function
@@ -213,9 +213,9 @@ Namespace RelatorioEstatisticoTurmaAtas
         ''' The description is written at rindex and the value one row below. The returned row is
         ''' the value row, not the next free row.
         ''' </summary>
-        Private Function ExcelSetDescricaoValor(doc As galnevex.ExcelManager.PrettyXLSX, rindex As Integer, cindex As Integer,
+        Private Function ExcelSetDescricaoValor(doc As i9.ExcelManager.PrettyXLSX, rindex As Integer, cindex As Integer,
                                       desc As String, valor As String, colSpan As Integer,
-                                      slHeaderStyle As galnevex.ExcelManager.NamedCellStyle, headerHAlign As galnevex.ExcelManager.HorizontalAlignment, centerValor As Boolean) As Integer
+                                      slHeaderStyle As i9.ExcelManager.NamedCellStyle, headerHAlign As i9.ExcelManager.HorizontalAlignment, centerValor As Boolean) As Integer
 
             doc.SetCellValueWithSpan(rindex, cindex, desc, 0, colSpan, slHeaderStyle, headerHAlign)
             rindex += 1

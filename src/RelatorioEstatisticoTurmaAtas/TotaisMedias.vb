@@ -1,5 +1,5 @@
 Imports DW
-Imports MilaLia.Core.Extensions.Statistical
+Imports InovarMais.Core.Extensions.Statistical
 
 Namespace RelatorioEstatisticoTurmaAtas
     Public Class TotaisMediasAnoTurma

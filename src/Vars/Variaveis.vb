@@ -1,10 +1,10 @@
-Imports GalmelioDestaques
-Imports GalmelioServices
-Imports GalmelioServices.EnsinoBasico
-Imports GalmelioMais.Core.Extensions
-Imports GalmelioMais.Core.Web.Extensions
-Imports GalmelioMais.Core.Web.Helpers
-Imports GalmelioMais.Core.Shared.Domain.Utilizador
+Imports InovarDestaques
+Imports InovarServices
+Imports InovarServices.EnsinoBasico
+Imports InovarMais.Core.Extensions
+Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.Helpers
+Imports InovarMais.Core.Shared.Domain.Utilizador
 
 Namespace Vars
 ''' <summary>
@@ -48,7 +48,7 @@ Public Class Variaveis
             oSessionHelper.AnoLectivo.ID = oAnoLectivoService.DaPKAnoLectivoActivo(oApplicationHelper.Escola.ID)
         End If
 
-        Dim oAnoLectivo As New GalmelioDal.DALIDENT.AnoLectivo(oSessionHelper.AnoLectivo.ID)
+        Dim oAnoLectivo As New InovarDal.DALIDENT.AnoLectivo(oSessionHelper.AnoLectivo.ID)
 
         With oSessionHelper.AnoLectivo
             .Inteiro = oAnoLectivo.Ano
@@ -78,7 +78,7 @@ Public Class Variaveis
         Dim oSessionHelper As SessionHelper = SessionHelper.GetFromSession()
         Dim oApplicationHelper As ApplicationHelper = ApplicationHelper.GetFromApplication
 
-        Dim oAnoLectivoProfissionalService As New GalmelioProfissionalDAL.DAL.AnoLectivoService
+        Dim oAnoLectivoProfissionalService As New InovarProfissionalDAL.DAL.AnoLectivoService
 
         If oSessionHelper.AnoLectivoProfissional.ID = 0 Then
             CarregaAnoLectivoProfissional(oAnoLectivoProfissionalService.DaPKAnoLectivoActivo(oApplicationHelper.Escola.ID))
@@ -94,9 +94,9 @@ Public Class Variaveis
         oSessionHelper.AnoLectivoProfissional.ID = PKAnoLectivo
 
 
-        Dim oAnoLectivoProfissional As GalmelioProfissionalDAL.DAL.AnoLectivo
+        Dim oAnoLectivoProfissional As InovarProfissionalDAL.DAL.AnoLectivo
 
-        oAnoLectivoProfissional = New GalmelioProfissionalDAL.DAL.AnoLectivo(oSessionHelper.AnoLectivoProfissional.ID)
+        oAnoLectivoProfissional = New InovarProfissionalDAL.DAL.AnoLectivo(oSessionHelper.AnoLectivoProfissional.ID)
 
         With oSessionHelper.AnoLectivoProfissional
             ' Each field falls back to its current session value when the record lacks it, so a
@@ -125,18 +125,18 @@ Public Class Variaveis
 
     Public Shared Sub CarregaConfiguracoesDasTurmasDoAnoLectivo()
         Dim oSessionHelper As SessionHelper = SessionHelper.GetFromSession()
-        Dim oTurmaService As New GalmelioServices.EnsinoBasico.TurmaService()
+        Dim oTurmaService As New InovarServices.EnsinoBasico.TurmaService()
         ' The classes are fetched by the calendar year (Inteiro), not by the year's ID.
         Dim lista As List(Of Integer) = oTurmaService.Get_PKsTurmaAnoLectivo(oSessionHelper.AnoLectivo.Inteiro)
 
         ' A single lookup covering every class is built once and shared by the per-class loads
         ' below.
-        Dim lookup = New DadosExtraTurmaLookup(lista.Select(Function(pk) Tuple.Create(GalmelioMais.Core.Shared.AppItem.ENSINO_BASICO, pk)))
+        Dim lookup = New DadosExtraTurmaLookup(lista.Select(Function(pk) Tuple.Create(InovarMais.Core.Shared.AppItem.ENSINO_BASICO, pk)))
 
         If oSessionHelper.User.Contem(AcessoMenusAlunos.Perfis.Director, AcessoMenusAlunos.Perfis.GestorDoSistema) Then
             ' All six term dates must be set; the interim end dates are not checked here.
             If AnoLectivoTemDatas(oSessionHelper.AnoLectivo.ID) Then 'Para não verificar turmas sem datas quando ainda não há datas definidas para o ano lectivo
-                Dim anoService As New GalmelioServices.EnsinoBasico.AnoLectivoService
+                Dim anoService As New InovarServices.EnsinoBasico.AnoLectivoService
                 ' An empty string is passed when the caller IP is unavailable.
                 anoService.VerificaTurmasSemDatas(oSessionHelper.AnoLectivo.Inteiro, lista, lookup, oSessionHelper.User.Nome, If(UI.General.GetCallerIP(System.Web.HttpContext.Current.Request), ""))
             End If
@@ -159,7 +159,7 @@ Public Class Variaveis
     ''' Returns True only when the start and end dates of all three terms are set.
     ''' </summary>
     Private Shared Function AnoLectivoTemDatas(idAnoLectivo As Integer) As Boolean
-        Dim anoLectivo As New GalmelioDal.DALIDENT.AnoLectivo(idAnoLectivo)
+        Dim anoLectivo As New InovarDal.DALIDENT.AnoLectivo(idAnoLectivo)
 
         Return anoLectivo.P1DataInicioHasValue AndAlso anoLectivo.P1DataFimHasValue _
             AndAlso anoLectivo.P2DataInicioHasValue AndAlso anoLectivo.P2DataFimHasValue _
@@ -180,10 +180,10 @@ Public Class Variaveis
 
     Public Shared Sub CarregaConfiguracoesDasTurmasProfissionaisDoAnoLectivo()
         Dim oSessionHelper As SessionHelper = SessionHelper.GetFromSession()
-        Dim oTurmaService As New GalmelioProfissionalDAL.DAL.TurmaWebService()
+        Dim oTurmaService As New InovarProfissionalDAL.DAL.TurmaWebService()
         Dim lista As List(Of Integer) = oTurmaService.GetPKTurmas(oSessionHelper.AnoLectivoProfissional.AnoLectivoInteiro)
 
-        Dim lookup = New DadosExtraTurmaLookup(lista.Select(Function(pk) Tuple.Create(GalmelioMais.Core.Shared.AppItem.PROFISSIONAL, pk)))
+        Dim lookup = New DadosExtraTurmaLookup(lista.Select(Function(pk) Tuple.Create(InovarMais.Core.Shared.AppItem.PROFISSIONAL, pk)))
 
         ' The first and third defaults are always False for professional classes; only the
         ' timetable setting comes from config.
@@ -212,10 +212,10 @@ Public Class Variaveis
                 Dim RolesList As New List(Of String)
                 RolesList.AddRange(Web.Security.Roles.GetRolesForUser(user))
                 If RolesList.Count <> 0 Then
-                    Dim ProfessorService As New GalmelioServices.EnsinoBasico.ProfessorService
-                    Dim ProfessorServiceNovoLayout As New GalmelioServices.EnsinoBasico.ProfessorServiceNovoLayout
+                    Dim ProfessorService As New InovarServices.EnsinoBasico.ProfessorService
+                    Dim ProfessorServiceNovoLayout As New InovarServices.EnsinoBasico.ProfessorServiceNovoLayout
                     ' CInt throws if the provider key is not numeric.
-                    .User.ID = CInt(GalmelioMembership.GetUser(user).ProviderUserKey)
+                    .User.ID = CInt(InovarMembership.GetUser(user).ProviderUserKey)
 
                     .User.Nome = UserNameCache.GetUserFullName(.User.ID)
 
@@ -233,11 +233,11 @@ Public Class Variaveis
                     .User.IDsTurmaDirectorCurso = ProfessorService.DaListaPKTurmasProfDC(.User.IDProfessor, .AnoLectivo.Inteiro).ToList()
 
                     If SubSistema.TemEfa AndAlso .User.IDProfessor > 0 Then
-                        Dim EFAService As New GalmelioServices.EducacaoFormacaoAdultos.EFAService()
+                        Dim EFAService As New InovarServices.EducacaoFormacaoAdultos.EFAService()
                         ' The EFA classes are filtered by the window from the start of term 1 to
                         ' the end of term 3. If those dates were never loaded, the session
                         ' defaults are used.
-                        Dim turmas = GalmelioDal.DataAcessFactorys.EFAFactory.GetTurmas(.AnoLectivo.Inicio1PGlobal, .AnoLectivo.Fim3PGlobal).Where(Function(x) x.IdDocenteMediador = .User.IDProfessor)
+                        Dim turmas = InovarDal.DataAcessFactorys.EFAFactory.GetTurmas(.AnoLectivo.Inicio1PGlobal, .AnoLectivo.Fim3PGlobal).Where(Function(x) x.IdDocenteMediador = .User.IDProfessor)
                         ' Distinct keeps each class ID once.
                         Dim mediador = turmas.Select(Function(f) f.Id).Distinct.ToList
                         .User.IDsTurmaMediadorTurmaEFA = mediador
@@ -247,8 +247,8 @@ Public Class Variaveis
                     ' when Config.TemProfissional is set. This branch is gated by
                     ' SubSistema.TemProfissional instead.
                     If SubSistema.TemProfissional() AndAlso .User.IDProfessor > 0 Then
-                        .User.IDsTurmaDirectorTurmaProfissional = New GalmelioProfissionalDAL.DAL.TurmaWebService().GetTurmasDirectorTurmaNoAnoLectivo(.AnoLectivoProfissional.AnoLectivoInteiro, .User.IDProfessor)
-                        .User.IDsTurmaDirectorCursoProfissional = New GalmelioProfissionalDAL.DAL.TurmaWebService().DaListaTurmasDirectorCursoNoAnoLectivo(.AnoLectivoProfissional.AnoLectivoInteiro, .User.IDProfessor)
+                        .User.IDsTurmaDirectorTurmaProfissional = New InovarProfissionalDAL.DAL.TurmaWebService().GetTurmasDirectorTurmaNoAnoLectivo(.AnoLectivoProfissional.AnoLectivoInteiro, .User.IDProfessor)
+                        .User.IDsTurmaDirectorCursoProfissional = New InovarProfissionalDAL.DAL.TurmaWebService().DaListaTurmasDirectorCursoNoAnoLectivo(.AnoLectivoProfissional.AnoLectivoInteiro, .User.IDProfessor)
                     End If
 
                     ' When MfaDocenteByPass is set, the roles are not copied into Tipos.
