@@ -103,7 +103,7 @@ Public Class AO_15F
         ' Printing needs either a single class or at least one class in the multi-class
         ' selection.
         If mySession.Report.FK_Turma = 0 AndAlso mySession.Report.Turmas.Count = 0 Then
-            Global.i9.Web.Report.MyMsg.W(Global.i9.Web.Report.MyMsg.MyWarnings.NaoSelecionouATurma)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Exit Sub
         End If
 

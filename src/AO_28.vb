@@ -90,7 +90,7 @@ Public Class AO_28
         End Get
     End Property
 
-    Private options As Global.InovarServices.DALDTOs.PrePrintDTO
+    Private options As PrePrintDTO
     Public Sub SetPreConfigs(options As PrePrintDTO)
         Me.options = options
     End Sub
@@ -109,7 +109,7 @@ Public Class AO_28
             _showWarning = False
 
             If options Is Nothing Then
-                SetPreConfigs(New Global.InovarServices.DALDTOs.PrePrintDTO With {.MostraDominio = False, .MostraNotaDoDominio = False, .TodasDisciplinasDaTurma = False})
+                SetPreConfigs(New PrePrintDTO With {.MostraDominio = False, .MostraNotaDoDominio = False, .TodasDisciplinasDaTurma = False})
             End If
 
             Imprime(options)

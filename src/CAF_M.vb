@@ -19,37 +19,37 @@ Public Class CAF_M
         Me.SetActionToPrintClick(AddressOf Print)
     End Sub
 
-    Public ReadOnly Property PDF As Byte() Implements InovarMais.Core.Web.IAmReportButton.PDF
+    Public ReadOnly Property PDF As Byte() Implements IAmReportButton.PDF
         Get
             Return _pdf
         End Get
     End Property
 
-    Public ReadOnly Property NomeExtensoRelatorio As String Implements InovarMais.Core.Web.IAmReportButton.NomeExtensoRelatorio
+    Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
             Return Me.ButtonToolTip
         End Get
     End Property
-    Public ReadOnly Property NomeReduzidoRelatorio As String Implements InovarMais.Core.Web.IAmReportButton.NomeReduzidoRelatorio
+    Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
 
             Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, Me.ButtonText)
         End Get
     End Property
 
-    Public Sub Print(send As Boolean) Implements InovarMais.Core.Web.IAmReportButton.Print
+    Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
     End Sub
 
-    Public Shadows ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements InovarMais.Core.Web.IAmReportButton.NiveisEnsino
+    Public Shadows ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' An empty array ties this report to no teaching level.
             Return New NivelEnsino() {}
         End Get
     End Property
 
-    Public Shadows ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of InovarMais.Core.Shared.ReportDataNeeded, Boolean) Implements InovarMais.Core.Web.IAmReportButton.NeededData
+    Public Shadows ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim needed = New Dictionary(Of ReportDataNeeded, Boolean)()
             Dim item As Object

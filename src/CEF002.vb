@@ -60,7 +60,7 @@ Public Class CEF002
     ''' The send flag is stored on the instance and stays in effect for later clicks. When it is
     ''' False, the file is published on the bus for this session instead of being downloaded.
     ''' </summary>
-    Public Sub Print(ByVal send As Boolean) Implements InovarMais.Reporting.IAmReportButton.Print
+    Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Me.Print()
     End Sub

@@ -33,29 +33,29 @@ Public Class EB058e
         Me.ButtonToolTip = "Relação de Turma com EMR e PLNM"
         Me.SetActionToPrintClick(AddressOf Print)
     End Sub
-    Public ReadOnly Property NomeExtensoRelatorio() As String Implements Relatorios.Common.IAmReportButton.NomeExtensoRelatorio
+    Public ReadOnly Property NomeExtensoRelatorio() As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
             Return Me.ButtonToolTip
         End Get
     End Property
-    Public ReadOnly Property NomeReduzidoRelatorio() As String Implements Relatorios.Common.IAmReportButton.NomeReduzidoRelatorio
+    Public ReadOnly Property NomeReduzidoRelatorio() As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
             Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
         End Get
     End Property
-    Public Sub Print(ByVal send As Boolean) Implements Relatorios.Common.IAmReportButton.Print
+    Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
     End Sub
     'Sobreescrever se for necessário filtrar os niveis de ensino a que se aplica
     '{-----------------------------------------------------------------------------------}
-    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements Relatorios.Common.IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {InovarServices.EnsinoBasico.NivelEnsino._1_Ciclo, InovarServices.EnsinoBasico.NivelEnsino._2_Ciclo, InovarServices.EnsinoBasico.NivelEnsino._3_Ciclo, InovarServices.EnsinoBasico.NivelEnsino._CEF, InovarServices.EnsinoBasico.NivelEnsino._Pre_Escolar_HC1a, InovarServices.EnsinoBasico.NivelEnsino._Pre_Escolar_HC3a, InovarServices.EnsinoBasico.NivelEnsino._UNECA}
         End Get
     End Property
 
-    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of Relatorios.Common.ReportDataNeeded, Boolean) Implements Relatorios.Common.IAmReportButton.NeededData
+    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of Relatorios.Common.ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim myReturn As New Generic.Dictionary(Of ReportDataNeeded, Boolean)
             ' All flags start False so that only the ones switched on below are requested.
@@ -243,17 +243,17 @@ Public Class EB067_Aluno
         _chamadoNoMenuAluno = chamadoNoMenuAluno
         Me.SetActionToPrintClick(AddressOf Print)
     End Sub
-    Public ReadOnly Property NomeExtensoRelatorio() As String Implements Relatorios.Common.IAmReportButton.NomeExtensoRelatorio
+    Public ReadOnly Property NomeExtensoRelatorio() As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
             Return Me.ButtonToolTip
         End Get
     End Property
-    Public ReadOnly Property NomeReduzidoRelatorio() As String Implements Relatorios.Common.IAmReportButton.NomeReduzidoRelatorio
+    Public ReadOnly Property NomeReduzidoRelatorio() As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
             Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
         End Get
     End Property
-    Public Sub Print(ByVal send As Boolean) Implements Relatorios.Common.IAmReportButton.Print
+    Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
     End Sub
@@ -269,7 +269,7 @@ Public Class EB067_Aluno
             Return {}
         End Get
     End Property
-    Public ReadOnly Property NeededData() As System.Collections.Generic.Dictionary(Of Relatorios.Common.ReportDataNeeded, Boolean) Implements Relatorios.Common.IAmReportButton.NeededData
+    Public ReadOnly Property NeededData() As System.Collections.Generic.Dictionary(Of Relatorios.Common.ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim myReturn As New Generic.Dictionary(Of ReportDataNeeded, Boolean)
             For Each ndn As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))

@@ -25,7 +25,7 @@ Imports System.Web
 ''' access when addresses are printed.
 ''' </summary>
 Public Class EB060
-    Inherits InovarAlunos.Commons.ButtonTelerik
+    Inherits ButtonTelerik
     Implements IAmReportButton
     Implements IHaveDadosSensiveis
     Implements IAmReportComunicacoes

@@ -18,7 +18,7 @@ Imports InovarMais.Core.Shared
 ''' data-protection access when the guardian's address is printed.
 ''' </summary>
 Public Class EB060PDA
-    Inherits InovarMais.Core.Web.ButtonTelerik
+    Inherits ButtonTelerik
     Implements IAmReportButton
     Implements IHaveDadosSensiveis
     Implements IAmReportComunicacoes
@@ -26,7 +26,7 @@ Public Class EB060PDA
 #Region "CONSTRUTOR"
 
     Sub New()
-        ButtonText = InovarMais.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB060PDA")
+        ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB060PDA")
         ButtonToolTip = "Registo de avaliação (Pré e 1º Ciclo) com faltas, classificação e PDAs"
         Me.SetActionToPrintClick(New Action(AddressOf Print))
     End Sub
@@ -41,7 +41,7 @@ Public Class EB060PDA
     End Property
     Public ReadOnly Property NomeReduzidoRelatorio() As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
-            Return InovarMais.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
+            Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
         End Get
     End Property
 

@@ -20,7 +20,7 @@ Public Class EB061
     Implements IAmReportComunicacoes
 
 
-    Dim _mysession As InovarMais.Core.SessionHelper
+    Dim _mysession As SessionHelper
     Private _dtoR As DTOReport
     ''' <summary>
     ''' Starts as True. Print(send) and PrintComunicacoes overwrite it before publishing, and
@@ -108,7 +108,7 @@ Public Class EB061
 
     Private Sub Print()
 
-        Dim _mysession As InovarMais.Core.SessionHelper = SessionHelper.GetFromSession
+        Dim _mysession As SessionHelper = SessionHelper.GetFromSession
 
 
         ' Stops before opening the dialog, because every later lookup is keyed on the selected
@@ -149,7 +149,7 @@ Public Class EB061
 
     Private Sub Imprime(options As PrePrintDTO)
 
-        Dim _mysession As InovarMais.Core.SessionHelper = InovarMais.Core.SessionHelper.GetFromSession
+        Dim _mysession As SessionHelper = SessionHelper.GetFromSession
 
         Dim appHelper As ApplicationHelper = ApplicationHelper.GetFromApplication
 

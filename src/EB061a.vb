@@ -17,7 +17,7 @@ Public Class EB061a
     Implements IHaveDadosSensiveis
     Implements IAmReportComunicacoes
 
-    Dim _mysession As InovarMais.Core.SessionHelper
+    Dim _mysession As SessionHelper
     Dim _dtoR As DTOReport
     Dim _send As Boolean = True
     Dim _pdf As Byte()
@@ -90,7 +90,7 @@ Public Class EB061a
 
         Dim baddata As New Dictionary(Of String, Boolean)
 
-        _mysession = InovarMais.Core.SessionHelper.GetFromSession
+        _mysession = SessionHelper.GetFromSession
         ' Both class and enrolment must be set. BadDataOn stops the run when either is 0.
         baddata(MyMsg.MyWarnings.NaoSelecionouATurma.GetDescription) = _mysession.Report.FK_Turma = 0
         baddata(MyMsg.MyWarnings.NaoSelecionouOAluno.GetDescription) = _mysession.Report.FK_Matricula = 0

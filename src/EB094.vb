@@ -15,7 +15,7 @@ Imports InovarDal.DALIDENT
 ''' </summary>
 Public Class EB094
     Inherits ButtonTelerik
-    Implements Relatorios.IAmReportButton
+    Implements IAmReportButton
     Implements IHaveDadosSensiveis
 
     ''' <summary>

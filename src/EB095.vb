@@ -15,7 +15,7 @@ Imports Relatorios.ENUM
 ''' </summary>
 Public Class EB095
     Inherits ButtonTelerik
-    Implements Relatorios.IAmReportButton
+    Implements IAmReportButton
     Implements IHaveDadosSensiveis
 
 

@@ -7,7 +7,7 @@ Imports InovarServices.EnsinoBasico.Impressao.EB113
 ''' or several classes.
 ''' </summary>
 Public Class EB113P
-    Inherits InovarMais.Core.Web.ButtonTelerik
+    Inherits ButtonTelerik
     Implements IAmReportButton
 
     ''' <summary>
@@ -27,7 +27,7 @@ Public Class EB113P
 #Region "CONSTRUTOR"
 
     Public Sub New()
-        Me.ButtonText = InovarMais.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB113P")
+        Me.ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB113P")
         Me.ButtonToolTip = "Registo de comportamentos dos alunos por turma (Profissional)"
         Me.SetActionToPrintClick(New Action(AddressOf Print))
     End Sub
@@ -49,7 +49,7 @@ Public Class EB113P
     End Property
     Public ReadOnly Property NomeReduzidoRelatorio() As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
-            Return InovarMais.Core.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
+            Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
         End Get
     End Property
 

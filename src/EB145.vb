@@ -86,7 +86,7 @@ Public Class EB145
                       Tuple.Create(PrePrint.Opcao.Docente, New Object() {PreImpressao_Docentes.TipoCarregamento.Todos}))
     End Sub
 
-    Private Sub Print(data As InovarMais.Core.Shared.PrePrintDTO)
+    Private Sub Print(data As PrePrintDTO)
         Dim real As New DTOReport
         Dim service As New ImpressoesService
         ' Produces "De dd/mm/yyyy até dd/mm/yyyy" with zero-padded days and months.

@@ -19,7 +19,7 @@ Imports Newtonsoft.Json
 Imports SubSonic
 
 Public Class P051I
-    Inherits InovarMais.Reporting.Telerik.ButtonReport_Profissional_Telerik
+    Inherits ButtonReport_Profissional_Telerik
     Implements IAmReportButton
     Implements IHaveDadosSensiveis
 
@@ -116,7 +116,7 @@ Public Class P051I
     ''' <summary>
     ''' Descrição do nome do relatório
     ''' </summary>
-    Public ReadOnly Property NomeExtensoRelatorio As String Implements InovarMais.Core.IAmReportButton.NomeExtensoRelatorio
+    Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
             Return ButtonToolTip
         End Get
@@ -125,7 +125,7 @@ Public Class P051I
     ''' <summary>
     ''' Nome reduzido que identifica o relatório
     ''' </summary>
-    Public ReadOnly Property NomeReduzidoRelatorio As String Implements InovarMais.Core.IAmReportButton.NomeReduzidoRelatorio
+    Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
             Return ButtonText
         End Get
@@ -134,7 +134,7 @@ Public Class P051I
     ''' <summary>
     ''' Só poderei dizer que preciso de uma turma, mas assim, é porque tenho de ter sempre uma turma 
     ''' </summary>
-    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of InovarMais.Core.ReportDataNeeded, Boolean) Implements InovarMais.Core.IAmReportButton.NeededData
+    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim lista = New Dictionary(Of ReportDataNeeded, Boolean)
             ' Every need starts as False so that only the class is requested, even if

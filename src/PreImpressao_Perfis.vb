@@ -33,7 +33,7 @@ Public Class PreImpressao_Perfis
         Return rv
     End Function
 
-    Public Sub Print(ByRef opcoes As InovarDal.PrePrintDTO) Implements ImPrePrintable.Print
+    Public Sub Print(ByRef opcoes As PrePrintDTO) Implements ImPrePrintable.Print
         opcoes.PerfisAImprimir = ListaPerfis
     End Sub
 

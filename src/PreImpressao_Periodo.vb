@@ -27,7 +27,7 @@ Public Class PreImpressao_Periodo
         Return rv
     End Function
 
-    Public Sub Print(ByRef opcoes As InovarDal.PrePrintDTO) Implements ImPrePrintable.Print
+    Public Sub Print(ByRef opcoes As PrePrintDTO) Implements ImPrePrintable.Print
         ' If no button is checked, opcoes.Periodo is left unchanged; BadDataOn reports that case
         ' first.
         Select Case True

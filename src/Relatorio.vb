@@ -86,7 +86,7 @@ Public Class Relatorio
 
     Private m_Codigo As String
     Private mNome As String
-    Private mPrinter As InovarMais.Core.Web.IAmReportButton
+    Private mPrinter As IAmReportButton
     Private mVisivel As Boolean
     Private mcod_Menu As Int32
     Private mFullName As String
@@ -98,7 +98,7 @@ Public Class Relatorio
 
     Public Sub New(ByVal Codigo As String,
                    ByVal Nome As String,
-                   ByVal printer As InovarMais.Core.Web.IAmReportButton,
+                   ByVal printer As IAmReportButton,
                    ByVal visivel As Boolean,
                    ByVal codMenu As Int32,
                    ByVal fullname As String,
