@@ -1,0 +1,76 @@
+' Record class of the table Sae (generated from the table's columns that the program uses).
+Imports SubSonic
+
+Namespace InovarDal.DALIDENT
+    <Serializable>
+    Public Partial Class Sae
+        Inherits ActiveRecord(Of Sae)
+
+        Private Shared _schema As TableSchema.Table
+
+        Public Sub New()
+            MarkNew()
+        End Sub
+
+        Public Sub New(keyID As Object)
+            LoadByKey(keyID)
+        End Sub
+
+        Public Sub New(columnName As String, columnValue As Object)
+            LoadByParam(columnName, columnValue)
+        End Sub
+
+        Public Shared ReadOnly Property Schema As TableSchema.Table
+            Get
+                If _schema Is Nothing Then
+                    Dim t As New TableSchema.Table("Sae", "Identificacao")
+                    t.AddColumn("Pk_Sae", DbType.Int32, True, True)
+                    t.AddColumn("Descricao", DbType.String)
+                    _schema = t
+                End If
+                Return _schema
+            End Get
+        End Property
+
+        Public Overrides Function GetSchema() As TableSchema.Table
+            Return Schema
+        End Function
+
+        Public Property Pk_Sae As Integer
+            Get
+                Return GetColumnValue(Of Integer)(Columns.Pk_Sae)
+            End Get
+            Set(value As Integer)
+                SetColumnValue(Columns.Pk_Sae, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property Pk_SaeColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Pk_Sae")
+            End Get
+        End Property
+
+        Public Property Descricao As String
+            Get
+                Return GetColumnValue(Of String)(Columns.Descricao)
+            End Get
+            Set(value As String)
+                SetColumnValue(Columns.Descricao, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property DescricaoColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Descricao")
+            End Get
+        End Property
+
+        Public NotInheritable Class Columns
+            Public Const Pk_Sae As String = "Pk_Sae"
+            Public Const Descricao As String = "Descricao"
+        End Class
+
+    End Class
+
+End Namespace

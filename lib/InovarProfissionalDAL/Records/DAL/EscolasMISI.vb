@@ -1,0 +1,76 @@
+' Record class of the table EscolasMISI (generated from the table's columns that the program uses).
+Imports SubSonic
+
+Namespace InovarProfissionalDAL.DAL
+    <Serializable>
+    Public Partial Class EscolasMISI
+        Inherits ActiveRecord(Of EscolasMISI)
+
+        Private Shared _schema As TableSchema.Table
+
+        Public Sub New()
+            MarkNew()
+        End Sub
+
+        Public Sub New(keyID As Object)
+            LoadByKey(keyID)
+        End Sub
+
+        Public Sub New(columnName As String, columnValue As Object)
+            LoadByParam(columnName, columnValue)
+        End Sub
+
+        Public Shared ReadOnly Property Schema As TableSchema.Table
+            Get
+                If _schema Is Nothing Then
+                    Dim t As New TableSchema.Table("EscolasMISI", "Profissional")
+                    t.AddColumn("Pk_EscolasMISI", DbType.Int32, True, True)
+                    t.AddColumn("Nome", DbType.String)
+                    _schema = t
+                End If
+                Return _schema
+            End Get
+        End Property
+
+        Public Overrides Function GetSchema() As TableSchema.Table
+            Return Schema
+        End Function
+
+        Public Property Pk_EscolasMISI As Integer
+            Get
+                Return GetColumnValue(Of Integer)(Columns.Pk_EscolasMISI)
+            End Get
+            Set(value As Integer)
+                SetColumnValue(Columns.Pk_EscolasMISI, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property Pk_EscolasMISIColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Pk_EscolasMISI")
+            End Get
+        End Property
+
+        Public Property Nome As String
+            Get
+                Return GetColumnValue(Of String)(Columns.Nome)
+            End Get
+            Set(value As String)
+                SetColumnValue(Columns.Nome, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property NomeColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Nome")
+            End Get
+        End Property
+
+        Public NotInheritable Class Columns
+            Public Const Pk_EscolasMISI As String = "Pk_EscolasMISI"
+            Public Const Nome As String = "Nome"
+        End Class
+
+    End Class
+
+End Namespace

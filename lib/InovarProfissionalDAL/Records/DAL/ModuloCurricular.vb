@@ -1,0 +1,93 @@
+' Record class of the table ModuloCurricular (generated from the table's columns that the program uses).
+Imports SubSonic
+
+Namespace InovarProfissionalDAL.DAL
+    <Serializable>
+    Public Partial Class ModuloCurricular
+        Inherits ActiveRecord(Of ModuloCurricular)
+
+        Private Shared _schema As TableSchema.Table
+
+        Public Sub New()
+            MarkNew()
+        End Sub
+
+        Public Sub New(keyID As Object)
+            LoadByKey(keyID)
+        End Sub
+
+        Public Sub New(columnName As String, columnValue As Object)
+            LoadByParam(columnName, columnValue)
+        End Sub
+
+        Public Shared ReadOnly Property Schema As TableSchema.Table
+            Get
+                If _schema Is Nothing Then
+                    Dim t As New TableSchema.Table("ModuloCurricular", "Profissional")
+                    t.AddColumn("Pk_ModuloCurricular", DbType.Int32, True, True)
+                    t.AddColumn("Codigo", DbType.String)
+                    t.AddColumn("Designacao", DbType.String)
+                    _schema = t
+                End If
+                Return _schema
+            End Get
+        End Property
+
+        Public Overrides Function GetSchema() As TableSchema.Table
+            Return Schema
+        End Function
+
+        Public Property Pk_ModuloCurricular As Integer
+            Get
+                Return GetColumnValue(Of Integer)(Columns.Pk_ModuloCurricular)
+            End Get
+            Set(value As Integer)
+                SetColumnValue(Columns.Pk_ModuloCurricular, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property Pk_ModuloCurricularColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Pk_ModuloCurricular")
+            End Get
+        End Property
+
+        Public Property Codigo As String
+            Get
+                Return GetColumnValue(Of String)(Columns.Codigo)
+            End Get
+            Set(value As String)
+                SetColumnValue(Columns.Codigo, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property CodigoColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Codigo")
+            End Get
+        End Property
+
+        Public Property Designacao As String
+            Get
+                Return GetColumnValue(Of String)(Columns.Designacao)
+            End Get
+            Set(value As String)
+                SetColumnValue(Columns.Designacao, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property DesignacaoColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Designacao")
+            End Get
+        End Property
+
+        Public NotInheritable Class Columns
+            Public Const Pk_ModuloCurricular As String = "Pk_ModuloCurricular"
+            Public Const Codigo As String = "Codigo"
+            Public Const Designacao As String = "Designacao"
+        End Class
+
+    End Class
+
+End Namespace
