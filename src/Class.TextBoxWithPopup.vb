@@ -102,7 +102,7 @@ Public Class TextBoxWithPopup
 
         Dim FormWidth As Integer = 550
 
-        Dim TitleWidth As Integer = System.Windows.Forms.TextRenderer.MeasureText(Title, Control.DefaultFont).Width
+        Dim TitleWidth As Integer = System.Windows.Forms.TextRenderer.MeasureText(Title, System.Windows.Forms.Control.DefaultFont).Width
 
         Dim TitleTmp As String = Title
 
