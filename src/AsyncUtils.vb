@@ -31,7 +31,7 @@ Public Class ASyncTask
     End Sub
 
     Public Overrides Sub ShowMessage(ByVal msg As String)
-        InovarMais.Core.Web.UtilsNewLayout.ShowStackTracePopUp(msg)
+        UtilsNewLayout.ShowStackTracePopUp(msg)
     End Sub
 
 End Class

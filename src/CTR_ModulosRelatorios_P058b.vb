@@ -101,7 +101,7 @@ Public Class P058b
             Return
         End If
 
-        Dim appHelper = InovarAlunos.Relatorios.ApplicationHelper.GetFromApplication()
+        Dim appHelper = ApplicationHelper.GetFromApplication()
 
         ' Using disposes the Crystal report after the file is sent, so sending must stay inside
         ' this block.
@@ -209,7 +209,7 @@ Public Class P058c
 
     Private Sub FazReport(data As PrePrintDTO)
         Dim dtNenhumAluno As New DataTable
-        Dim appHelper = InovarAlunos.Relatorios.ApplicationHelper.GetFromApplication()
+        Dim appHelper = ApplicationHelper.GetFromApplication()
         Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
 
         dtNenhumAluno.Columns.Add("Clausula", GetType(String))

@@ -13,7 +13,7 @@ Imports InovarServices.EnsinoBasico
 Imports InovarAlunos.Relatorios.Crystal
 Imports InovarMais.Reporting
 Imports InovarMais.Reporting.Shared
-Imports InovarMais.Reporting.Utils
+Imports EnsinoBasico.Utils
 Imports System
 
 ''' <summary>

@@ -100,13 +100,13 @@ Public Class EB113P
     End Sub
 
     Private Sub Print()
-        Dim _mysession = InovarMais.Core.Web.SessionHelper.GetFromSession
+        Dim _mysession = SessionHelper.GetFromSession
 
         ' Stops when neither a current class nor a class list has been chosen.
         If _mysession.Report.FK_Turma = 0 AndAlso
             _mysession.Report.Turmas.Count = 0 Then
 
-            InovarMais.Core.MyMsg.W(InovarMais.Core.MyMsg.MyWarnings.NaoSelecionouATurma)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Return
         End If
 

@@ -151,7 +151,7 @@ Public Class EB202
                 })
 
         ' The OpcaoDeNotas option is offered only to the school whose NIF equals this value.
-        If InovarMais.Core.Shared.ApplicationHelper.GetFromApplication().Escola.NIF = "500828628" Then
+        If ApplicationHelper.GetFromApplication().Escola.NIF = "500828628" Then
             lOpcoesImprimir.Add(Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.OpcaoDeNotas, {}))
 
         End If

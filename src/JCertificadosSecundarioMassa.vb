@@ -43,7 +43,7 @@ Public Class JCertificadosSecundarioMassa
 
     Public Sub Populate()
         BuildGrid()
-        _anoLetivo = InovarMais.Core.Web.SessionHelper.GetFromSession().AnoLectivo.Inteiro
+        _anoLetivo = SessionHelper.GetFromSession().AnoLectivo.Inteiro
         Dim anosLectivos = AnoLetivoService.GetAnosLectivosAlunosEProfissional.ToList()
         ' The handler is detached while the year list is bound and the session year is selected,
         ' so those changes do not trigger a reload. LoadRegistos then runs once explicitly, and

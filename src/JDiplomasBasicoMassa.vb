@@ -6,7 +6,7 @@ Imports InovarDestaques
 Imports InovarMais.Core
 Imports InovarMais.Core.Shared
 Imports InovarMais.Core.Web
-Imports InovarMais.Core.Utils
+Imports EnsinoBasico.Utils
 Imports Gizmox.WebGUI.Forms
 
 Public Class JDiplomasBasicoMassa

@@ -28,7 +28,7 @@ Public Class JEscolhe_Periodo_TodosAlunos_PDFouDOC
     Private Sub JEscolhe_Periodo_Estatistica_PDFouDOC_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' With Word disabled the format group is locked, and the PDF default set below stays in
         ' effect.
-        Me.gbFormato.Enabled = InovarMais.Core.ApplicationHelper.GetFromApplication.Config.PermiteImpressaoWord
+        Me.gbFormato.Enabled = ApplicationHelper.GetFromApplication.Config.PermiteImpressaoWord
         ' A session term outside 1–3 leaves no term selected; the print click then falls back to
         ' the session term.
         Select Case SessionHelper.GetFromSession.AnoLectivo.Periodo

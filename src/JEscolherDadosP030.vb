@@ -14,7 +14,7 @@ Public Class JEscolherDadosP030
 
     Private sTurma As New TurmaWebService
 
-    Private _ListaAlunos As New List(Of DTOAlunoTurma_LandaRia)
+    Private _ListaAlunos As New List(Of DTOAlunoTurma_InovarAlunos)
     Private _DataInicial As String = ""
     Private _MostraAlunos As Boolean = True
 
@@ -89,7 +89,7 @@ Public Class JEscolherDadosP030
                 ' included.
                 If _row.Cells(Me.dgtImprimir.Name).Value Then
                     ' The Tag is always set by FillDG to the row's DTO.
-                    Dim dto As DTOAlunoTurma_LandaRia = CType(_row.Tag, DTOAlunoTurma_LandaRia)
+                    Dim dto As DTOAlunoTurma_InovarAlunos = CType(_row.Tag, DTOAlunoTurma_InovarAlunos)
                     ListaAlunos.Add(dto._IDMatricula)
                 End If
             Next
@@ -145,13 +145,13 @@ Public Class JEscolherDadosP030
         Me.DTPDataFim.Value = Date.Now
         _MostraAlunos = MostraAlunos
         If _MostraAlunos Then
-            _ListaAlunos = sTurma.GetListaAlunosTurma_LandaRia(FKTurma)
+            _ListaAlunos = sTurma.GetListaAlunosTurma_InovarAlunos(FKTurma)
 
             ' When this setting is on, students are sorted by name; otherwise by _NumOrdem.
             If ApplicationHelper.GetFromApplication().Config_profissional.NumPautaTurmaProcesso Then
-                _ListaAlunos = (From x As DTOAlunoTurma_LandaRia In _ListaAlunos Order By x._NomeAluno).ToList
+                _ListaAlunos = (From x As DTOAlunoTurma_InovarAlunos In _ListaAlunos Order By x._NomeAluno).ToList
             Else
-                _ListaAlunos = (From x As DTOAlunoTurma_LandaRia In _ListaAlunos Order By x._NumOrdem).ToList
+                _ListaAlunos = (From x As DTOAlunoTurma_InovarAlunos In _ListaAlunos Order By x._NumOrdem).ToList
             End If
             FillDG()
         Else
@@ -168,7 +168,7 @@ Public Class JEscolherDadosP030
         Me.Cursor = Cursors.WaitCursor
         Me.DGAlunos.Clear()
 
-        For Each _Aluno As DTOAlunoTurma_LandaRia In _ListaAlunos
+        For Each _Aluno As DTOAlunoTurma_InovarAlunos In _ListaAlunos
             Dim _NomeCopleto As String = _Aluno._NomeAluno
             If _Aluno._SituacaoMatricula <> "" Then
                 _NomeCopleto = _NomeCopleto & " - " & _Aluno._SituacaoMatricula & " (" & _Aluno._DataSituacaoMatricula & ")"

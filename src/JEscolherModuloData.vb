@@ -358,7 +358,7 @@ Public Class JEscolherModuloData
 
         Dim qAcumuladasEmAulas As Integer = ApplicationHelper.GetFromApplication().Config_profissional.GetValorFormulaParaMinutosTempoLectivo(SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoInteiro)
 
-        Dim disciplinas As List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma) = New TurmaService().DaListaDisciplinasTurmaComAnosAnteriores(_idTurma, CDbl(qAcumuladasEmAulas))
+        Dim disciplinas As List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma) = New InovarProfissionalDAL.DAL.TurmaService().DaListaDisciplinasTurmaComAnosAnteriores(_idTurma, CDbl(qAcumuladasEmAulas))
 
         For Each dr As InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma In disciplinas
             ' The third value fills IdComp, read back when a discipline is chosen.

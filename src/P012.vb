@@ -20,10 +20,10 @@ Public Class P012
 
     Private _send As Boolean = True
     Private _pdf() As Byte
-    Dim ServicoImpressoes As New ImpressoesService
-    Dim ServicoUtil As New UtilService
+    Dim ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Dim ServicoUtil As New InovarServices.GLOBAL_.UtilService
     Dim ServicoCurso As New CursoService
-    Dim ServicoTurma As New TurmaService
+    Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private sFCT As New FCTService
     Private _IDMes As Integer = 0
     Private _NomeMes As String = ""

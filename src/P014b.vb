@@ -565,7 +565,7 @@ Public Class P014b
     End Sub
 
     Private Sub ImprimePautaAvaliacaoPeriodica(ByVal DT As DataTable, ByVal ListaNotas As List(Of String), ByVal IDTurma As Integer, ByVal NomeTurma As String, AnoInicioFim As String, NomeCurso As String)
-        Dim ServicoUtils As New UtilService
+        Dim ServicoUtils As New InovarServices.GLOBAL_.UtilService
 
         Dim footerData As FooterDataPautaFrequencia = GetFooterDataPautaFrequencia(IDTurma)
 
@@ -629,7 +629,7 @@ Public Class P014b
         If pkTurma = 0 Then Return New FooterDataPautaFrequencia
 
         Dim ServicoTurma As New InovarServices.EnsinoBasico.TurmaService
-        Dim ServicoUtils As UtilService = New UtilService
+        Dim ServicoUtils As InovarServices.GLOBAL_.UtilService = New InovarServices.GLOBAL_.UtilService
         Dim ConfigTurmaImpressao As ConfigTurmaImpressao = CType(New InovarServices.DadosExtraTurmaProfissionalService(), InovarServices.IDadosExtraTurmaService).Get(Of InovarDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
 
         Dim nomeDC As String = New InovarProfissionalDAL.DAL.TurmaWebService().DaNomeDirectorCursoTurma(pkTurma, True)

@@ -26,7 +26,7 @@ Public Class P014c
 
     Private _MyApp As ApplicationHelper
     Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
-    Private ServicoImpressoes As New ImpressoesService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
     Private ServicoCurso As New CursoService
 
     Private _ListaDisciplinas As New List(Of String)

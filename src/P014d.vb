@@ -489,7 +489,7 @@ Public Class P014d
                                                NomeTurma As String, DataInicio As String, DataFim As String,
                                                AnoInicioFim As String, NomeCurso As String)
 
-        Dim U As New UtilService
+        Dim U As New InovarServices.GLOBAL_.UtilService
         Dim _footerDataPautaFrequencia As FooterDataPautaFrequencia = GetFooterDataPautaFrequencia(IDTurma)
 
 
@@ -546,7 +546,7 @@ Public Class P014d
         If pkTurma = 0 Then Return R1
 
         Dim Ser As New InovarServices.EnsinoBasico.TurmaService
-        Dim U As New UtilService
+        Dim U As New InovarServices.GLOBAL_.UtilService
 
         Dim config = CType(New DadosExtraTurmaProfissionalService, InovarServices.IDadosExtraTurmaService).Get(Of InovarDal.DataStructRegular.ConfigTurmaImpressao)(pkTurma)
         Dim S1 = InovarServices.GLOBAL_.TurmaService.GetProfessorDTSecretarioByIdTurma(True, pkTurma)

@@ -508,7 +508,7 @@ Public Class P014e
     Private _ErroBarraProgresso As String = ""
 
     Private Sub ImprimePautaAssiduidadePeriodica(ByVal DT As DataTable, ByVal ListaNotas As List(Of String), ByVal IDTurma As Integer, ByVal NomeTurma As String, ByVal Titulo As String)
-        Dim uService As New UtilService
+        Dim uService As New InovarServices.GLOBAL_.UtilService
         Dim AnoIF As String = ServicoTurma.DaAnoInicioFimCurso(IDTurma)
         Dim NomeCurso = ServicoCurso.DaNomeCursoPelaTurma(IDTurma)
 

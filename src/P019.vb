@@ -223,11 +223,11 @@ Public Class P019
         Dim PrePrintCFG = myDto.dtoReport.PrePrintConfis
 
         'objectos necessarios
-        Dim UtilService As New UtilService
+        Dim UtilService As New InovarProfissionalDAL.DAL.UtilService
         Dim ImpressoesService As New InovarProfissionalDAL.DAL.ImpressoesService
-        Dim MatriculaService As New MatriculaService
+        Dim MatriculaService As New InovarProfissionalDAL.DAL.MatriculaService
         Dim CursoService As New InovarProfissionalDAL.DAL.CursoService
-        Dim TurmaService As New TurmaService
+        Dim TurmaService As New InovarProfissionalDAL.DAL.TurmaService
         Dim HabService As New HabilitacaoService
 
         'variaveis que vamos necessitar
@@ -325,7 +325,7 @@ Public Class P019
 
             '------------- CARGA Horaria FCT-------------------------------
             'Vamos buscar as disciplinas para fazer a somatoria das Cargas Horarias
-            Dim Turmas = (New TurmaService).DaLista3TurmasCurso(IDTurma, app.Escola.ID)
+            Dim Turmas = (New InovarProfissionalDAL.DAL.TurmaService).DaLista3TurmasCurso(IDTurma, app.Escola.ID)
 
             ' Indexes 0 to 2 are the course's first-, second- and third-year classes. The list
             ' needs at least three entries, or this throws.
@@ -428,11 +428,11 @@ Public Class P019
         Dim PrePrintCFG = myDto.dtoReport.PrePrintConfis
 
         'objectos necessarios
-        Dim UtilService As New UtilService
+        Dim UtilService As New InovarProfissionalDAL.DAL.UtilService
         Dim ImpressoesService As New InovarProfissionalDAL.DAL.ImpressoesService
-        Dim MatriculaService As New MatriculaService
+        Dim MatriculaService As New InovarProfissionalDAL.DAL.MatriculaService
         Dim CursoService As New InovarProfissionalDAL.DAL.CursoService
-        Dim TurmaService As New TurmaService
+        Dim TurmaService As New InovarProfissionalDAL.DAL.TurmaService
 
         'variaveis que vamos necessitar
         Dim Nome As String = ""
@@ -563,7 +563,7 @@ Public Class P019
 
             '------------- CARGA Horaria FCT-------------------------------
             'Vamos buscar as disciplinas para fazer a somatoria das Cargas Horarias
-            Dim Turmas = (New TurmaService).DaLista3TurmasCurso(IDTurma, app.Escola.ID)
+            Dim Turmas = (New InovarProfissionalDAL.DAL.TurmaService).DaLista3TurmasCurso(IDTurma, app.Escola.ID)
 
             Dim IDAno1 As Integer = Turmas(0)
             Dim IDAno2 As Integer = Turmas(1)
@@ -713,11 +713,11 @@ Public Class P019
         Dim PrePrintCFG = myDto.dtoReport.PrePrintConfis
 
         'objectos necessarios
-        Dim UtilService As New UtilService
+        Dim UtilService As New InovarProfissionalDAL.DAL.UtilService
         Dim ImpressoesService As New InovarProfissionalDAL.DAL.ImpressoesService
-        Dim MatriculaService As New MatriculaService
+        Dim MatriculaService As New InovarProfissionalDAL.DAL.MatriculaService
         Dim CursoService As New InovarProfissionalDAL.DAL.CursoService
-        Dim TurmaService As New TurmaService
+        Dim TurmaService As New InovarProfissionalDAL.DAL.TurmaService
 
         'variaveis que vamos necessitar
         Dim Nome As String = ""
@@ -956,7 +956,7 @@ Public Class P019
 
         ' Only disciplines of the OPF training component contribute module grade dates.
         For Each dto As DTODisciplinasHabilitacoes In (New HabilitacaoService).DaListaDisciplinasHabilitacoes(idTurma, idAluno, escolaId, codigoMISI, "").Where(Function(x) x._FKComponenteFormacao = ComponenteFormacao.OPF)
-            Dim mods As List(Of DTOMatriculaDeAlunoEmModulo) = (New MatriculaService).DaModulosMatriculaDisciplinaDosAnosTurmas(dto.PK_LinhaMatricula, dto.Pk_OfertaCurricular, idAluno, dto.Pk_Disciplina, True, anoCurricular123)
+            Dim mods As List(Of DTOMatriculaDeAlunoEmModulo) = (New InovarProfissionalDAL.DAL.MatriculaService).DaModulosMatriculaDisciplinaDosAnosTurmas(dto.PK_LinhaMatricula, dto.Pk_OfertaCurricular, idAluno, dto.Pk_Disciplina, True, anoCurricular123)
             For Each mod_ In mods
                 Dim date1 As Date
                 If Date.TryParse(mod_.DataNota, date1) Then

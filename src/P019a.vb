@@ -1,5 +1,5 @@
 Imports InovarServices.EnsinoBasico
-Imports InovarAlunos.UtilsProfissional
+Imports EnsinoBasico.UtilsProfissional
 Imports InovarPortalAlunos.MembershipRolesProfiles
 Imports MembershipRolesProfiles.RGPD
 Imports InovarAlunos
@@ -36,9 +36,9 @@ Public Class P019a
     Private ServicoImpressoes As New ImpressoesServiceNew
     Private ServicoHabilitacoes As New HabilitacaoService
 
-    Private ServicoUtil As New UtilService
+    Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
     Private ServicoCurso As New CursoService
-    Private ServicoMatricula As New MatriculaService
+    Private ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService
 
 #End Region
 
@@ -208,7 +208,7 @@ Public Class P019a
 
             ' Built from the server's current date with an unpadded day, such as "<concelho>, 5 de
             ' <month> de <year>".
-            Dim DataAssinatura As String = ConcelhoEscola + ", " + CStr(DateTime.Now.Day) + " de " + UtilService.DaNomeMes(DateTime.Now.Month, False, True) + " de " + CStr(DateTime.Now.Year)
+            Dim DataAssinatura As String = ConcelhoEscola + ", " + CStr(DateTime.Now.Day) + " de " + InovarProfissionalDAL.DAL.UtilService.DaNomeMes(DateTime.Now.Month, False, True) + " de " + CStr(DateTime.Now.Year)
             Dim NomeCurso As String = ServicoCurso.DaNomeCursoPelaTurma(_IDTurma)
 
             ' Disposed on leaving the block, so AddPage must finish its use of the report before
@@ -221,7 +221,7 @@ Public Class P019a
                 Report.Subreports(0).Database.Tables(0).SetDataSource(LogotiposRelatorios)
                 Report.Subreports(1).Database.Tables(0).SetDataSource(LogotiposRelatorios)
 
-                Dim strConcelhoFreguesiaPais As String = New AlunoService().GetTextoFreguesiaConcelho_OU_Pais_ParaReports(dadosAluno_ident)
+                Dim strConcelhoFreguesiaPais As String = New InovarProfissionalDAL.DAL.AlunoService().GetTextoFreguesiaConcelho_OU_Pais_ParaReports(dadosAluno_ident)
                 ' Dados do doc. Identificacao
                 Dim TipoDocIdentificacao As String = ""
                 Dim NumeroDocIdentificacao As String = ""

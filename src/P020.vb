@@ -28,11 +28,11 @@ Public Class P020
     Private _pdf As Byte()
 
     'Serviços
-    Private ServicoAluno As New AlunoService
-    Private ServicoUtil As New UtilService
+    Private ServicoAluno As New InovarProfissionalDAL.DAL.AlunoService
+    Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
     Private ServicoCurso As New CursoService
-    Private ServicoMatricula As New MatriculaService
-    Private sTurma As New TurmaService
+    Private ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService
+    Private sTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private _IDAluno As Integer = 0
     Private _IDTurma As Integer = 0
     Private _Opcoes As PrePrintDTO

@@ -201,7 +201,7 @@ Public Class P022
       End If
     End If
 
-    Dim dadosMoradaNaturalidade As DTOMoradaNaturalidadeAluno = New AlunoService().Get_DadosMoradaNaturalidade(_IDAluno)
+    Dim dadosMoradaNaturalidade As DTOMoradaNaturalidadeAluno = New InovarProfissionalDAL.DAL.AlunoService().Get_DadosMoradaNaturalidade(_IDAluno)
 
     Nif = ident.NFiscal.ToString
     DataNascimento = If(ident.NascimentoHasValue, ident.Nascimento.To_ddmmyyyy_ZeroPadded, "")

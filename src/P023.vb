@@ -30,9 +30,9 @@ Public Class P023
     Private _pdf As Byte()
 
 
-    Private ServicoImpressoes As New ImpressoesService
-    Private ServicoUtil As New UtilService
-    Private ServicoTurma As New TurmaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private sCurso As New CursoService
 
     Private ImprimirEmWord As Boolean = False

@@ -19,8 +19,8 @@ Public Class P026
     Private _pdf As Byte()
 
     Private ServicoCurso As New CursoService
-    Private ServicoImpressoes As New ImpressoesService
-    Private ServicoTurma As New TurmaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
     ''' <summary>
     ''' Passed unchanged to ImprimirMapa026 for every class, so all classes use the same

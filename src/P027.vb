@@ -23,8 +23,8 @@ Public Class P027
     Private _pdf As Byte()
 
     Private ServicoCurso As New CursoService
-    Private ServicoImpressoes As New ImpressoesService
-    Private ServicoTurma As New TurmaService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
     ''' <summary>
     ''' Together with _VeioDoMenuRelatorios, this chooses which dialog callback runs and where

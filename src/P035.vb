@@ -225,9 +225,9 @@ Public Class P035
 
         Dim ServicoCurso As New CursoService
         Dim mapa As Stream = Nothing
-        Dim ServicoImpressoes As New ImpressoesService
-        Dim ServicoAluno As New AlunoService
-        Dim ServicoTurma As New TurmaService
+        Dim ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+        Dim ServicoAluno As New InovarProfissionalDAL.DAL.AlunoService
+        Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
         Dim DT As New DataTable
         Dim IDTurma As Integer

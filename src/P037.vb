@@ -88,9 +88,9 @@ Public Class P037
     Private _tipo As DownloadContentType
     Private _extensao = "" ' ".docx" ou ".xlsx"
 
-    Private ServicoImpressoes As New ImpressoesService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
     Private ServicoCurso As New CursoService
-    Private ServicoTurma As New TurmaService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
     Private Sub [Print]()
         Dim sess = SessionHelper.GetFromSession()

@@ -31,11 +31,11 @@ Public Class P038
 
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private ServicoImpressoes As New ImpressoesService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
 
 #Region " BEGIN Construtor - Gerado por Programador, não usar Importador para alterar! "
     Private ServicoCurso As New CursoService
-    Private ServicoTurma As New TurmaService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
 
     Sub New(ByVal nomeMenu As String)

@@ -24,8 +24,8 @@ Public Class P040
 	Private _send As Boolean = True
 	Private _pdf As Byte()
 
-	Private ServicoImpressoes As New ImpressoesService
-	Private ServicoMatricula As New MatriculaService
+	Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+	Private ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService
 
 	Private _FormulaMinutos As Double = 0.0
 	Private _LogotiposRelatoriosDataTable As New DataTable
@@ -131,7 +131,7 @@ Public Class P040
 		_ListaPDF.Clear()
 
 		If TodasAsDisciplinas = True Then
-			Dim fTurmaService As New TurmaService
+			Dim fTurmaService As New InovarProfissionalDAL.DAL.TurmaService
 			_LDisciplinas = fTurmaService.DaListaDisciplinasTurma(_IDTurma, 0, False)
 		Else
 			Dim IDDisciplina As Integer = sessao.ReportProfissional.Reporting_FK_Disciplina_ParaFaltas

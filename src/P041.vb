@@ -19,9 +19,9 @@ Public Class P041
 	Private _send As Boolean = True
 	Private _pdf As Byte()
 
-	Private ServicoImpressoes As New ImpressoesService
+	Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
 	Private ServicoCurso As New CursoService
-	Private ServicoTurma As New TurmaService
+	Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
 
 	Public Sub New(nomeMenu As String)

@@ -242,7 +242,7 @@ Public Class P049
     ''' </summary>
     Private Function GetFooterDataPautaFrequencia(pkTurma As Integer) As FooterDataPautaFrequencia
         Dim servTurma As New InovarServices.EnsinoBasico.TurmaService
-        Dim servUtil As New UtilService
+        Dim servUtil As New InovarProfissionalDAL.DAL.UtilService
 
         Dim configuration = CType(New DadosExtraTurmaProfissionalService(), IDadosExtraTurmaService).Get(Of ConfigTurmaImpressao)(pkTurma)
 

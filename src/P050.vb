@@ -26,9 +26,9 @@ Public Class P050
 
     Dim _send As Boolean = True
     Public ReadOnly Property PDF As Byte() Implements IAmReportButton.PDF
-    Dim servicoImpressoes As New ImpressoesService
+    Dim servicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
     Dim ServicoCurso As New CursoService
-    Dim ServicoUtil As New UtilService
+    Dim ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
 
     Sub New(ByVal nomeMenu As String)
 
@@ -141,7 +141,7 @@ Public Class P050
         ' Both lists are filled in the same order, one entry per class; course lines read as
         ' "<class> - <course>".
         turmasIds.ForEach(Sub(x)
-                              Dim nome As String = New TurmaService().DaNomeDaTurma(x, False)
+                              Dim nome As String = New InovarProfissionalDAL.DAL.TurmaService().DaNomeDaTurma(x, False)
                               lstTurmas.Add(nome)
                               lstCursos.Add(nome & " - " & ServicoCurso.DaNomeCursoPelaTurma(x))
 
@@ -150,7 +150,7 @@ Public Class P050
         Dim lDocSumario As New List(Of String)
         ' Without attachments the list stays empty, and the joined Anexos text is empty.
         If incluirAnexos Then
-            Dim ServicoImagens As New ImagensService
+            Dim ServicoImagens As New InovarProfissionalDAL.DAL.ImagensService
             For Each docSum As InovarProfissionalDAL.DALDTOs.DTODocumentosSumario In ServicoImagens.DaListaDocumentosAtas(idActa, True)
                 lDocSumario.Add(docSum.Descricao_Documento)
             Next
@@ -219,10 +219,10 @@ Public Class P050
         Dim idTurma As Integer = dados.PkTurma
         Dim turmasActasList As EquipaPedagogicaActasTurmaCollection = New EquipaPedagogicaActasTurmaCollection().Where(EquipaPedagogicaActasTurma.Columns.Fk_Turma, idTurma).Load()
 
-        Dim ServicoImpressoes As New ImpressoesService
+        Dim ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
         Dim ServicoCurso As New CursoService
-        Dim ServicoUtil As New UtilService
-        Dim ServicoTurma As New TurmaService
+        Dim ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
+        Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
 
         Dim turma As String = ServicoTurma.DaNomeDaTurma(idTurma, False)
         Dim curso = ServicoCurso.DaNomeCursoPelaTurma(idTurma)
@@ -251,7 +251,7 @@ Public Class P050
             Dim nomeSecretario As String = New Professor(eqp.Fk_Secretario).Nome
 
             Dim diaEscrito As String = ServicoUtil.PorExtenso2(eqp.Data.Day)
-            Dim mesEscrito As String = UtilService.DaNomeMes(eqp.Data.Month, False, True)
+            Dim mesEscrito As String = InovarProfissionalDAL.DAL.UtilService.DaNomeMes(eqp.Data.Month, False, True)
             Dim anoEscrito As String = ServicoUtil.PorExtenso2(eqp.Data.Year)
             Dim horaEscrita As String = Helper.GetHoraEMinutosPorExtenso(eqp.Hora)
             ' A null, DBNull or blank room name leaves the room out; otherwise the hour text gets
@@ -325,11 +325,11 @@ Public Class P050
             textoo &= "a Equipa Pedagógica, presidida por {4} e secretariada"
         End If
         textoo &= " por {5}, com a seguinte ordem de trabalhos:"
-        Dim servicoUtil As New UtilService
+        Dim servicoUtil As New InovarProfissionalDAL.DAL.UtilService
 
         ' Day and year are written out in words and lowercased so they read mid-sentence.
         Dim textoDia As String = LCase(servicoUtil.PorExtenso2(ata.Data.Day))
-        Dim textoMes As String = UtilService.DaNomeMes(ata.Data.Month, False, True)
+        Dim textoMes As String = InovarProfissionalDAL.DAL.UtilService.DaNomeMes(ata.Data.Month, False, True)
         Dim textoAno As String = LCase(servicoUtil.PorExtenso2(ata.Data.Year))
         Dim textoHora As String = Helper.GetHoraEMinutosPorExtenso(ata.Hora)
         If ata.NomeSala IsNot DBNull.Value AndAlso Not String.IsNullOrWhiteSpace(ata.NomeSala) Then

@@ -110,7 +110,7 @@ Public Class P057
         Me._ListaPDFS.Clear()
         _LEmp.Clear()
         Dim Session As SessionHelper = SessionHelper.GetFromSession()
-        Dim App As ApplicationHelper = InovarMais.Core.ApplicationHelper.GetFromApplication
+        Dim App As ApplicationHelper = ApplicationHelper.GetFromApplication
         'Logotipo-----------------------
         Me._LogotiposRelatoriosDataTable = App.Escola_Profissional.LogotiposRelatoriosDataTable
         'Logotipo-----------------------

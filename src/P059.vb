@@ -107,7 +107,7 @@ Public Class P059
 
     Private Sub Imprime()
         Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
-        Dim appHelper = InovarAlunos.Relatorios.ApplicationHelper.GetFromApplication()
+        Dim appHelper = ApplicationHelper.GetFromApplication()
 
         Dim EncEduc As String = ""
         Dim designacao As String = ""

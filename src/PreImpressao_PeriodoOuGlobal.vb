@@ -16,7 +16,7 @@ Public Class PreImpressao_PeriodoOuGlobal
     ''' <summary>
     ''' An empty list means a choice was made; otherwise the list holds one message per problem.
     ''' </summary>
-    Public Function BadDataOn() As System.Collections.Generic.List(Of String) Implements InovarMais.Reporting.Common.ImPrePrintable.BadDataOn
+    Public Function BadDataOn() As System.Collections.Generic.List(Of String) Implements ImPrePrintable.BadDataOn
         Dim li As New List(Of String)
         If Not (rbt1Periodo.Checked OrElse rbt2Periodo.Checked OrElse rbt3Periodo.Checked OrElse rbtGlobal.Checked) Then
             li.Add(String.Concat("Tem que selecionar um ", Resources.Lang.Periodo.ToLower, "."))
@@ -24,7 +24,7 @@ Public Class PreImpressao_PeriodoOuGlobal
         Return li
     End Function
 
-    Public Sub Print(ByRef opcoes As PrePrintDTO) Implements InovarMais.Reporting.Common.ImPrePrintable.Print
+    Public Sub Print(ByRef opcoes As PrePrintDTO) Implements ImPrePrintable.Print
 
         ' Set first so that a Global choice, which matches no case below, keeps the session's
         ' current term as Periodo alongside PeriodoGlobal.
@@ -56,6 +56,6 @@ Public Class PreImpressao_PeriodoOuGlobal
         End Select
     End Sub
 
-    Public Sub OpcionalMethod(ByVal param() As Object) Implements InovarMais.Reporting.Common.ImPrePrintable.OpcionalMethod
+    Public Sub OpcionalMethod(ByVal param() As Object) Implements ImPrePrintable.OpcionalMethod
     End Sub
 End Class

@@ -132,9 +132,9 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
         ' selected class. If either is missing, only a warning is shown and nothing is printed or
         ' logged.
         If dto.Config.TodosAlunos = False AndAlso dto.PK_Aluno = 0 Then
-            InovarMais.Core.MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
         ElseIf dto.Config.TodosAlunos AndAlso dto.dtoReport.MySession.Report.FK_Turma = 0 Then
-            InovarMais.Core.MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
         Else
             ' Must run before PrintAsASync, because it creates the _idsAlunos list that the loop
             ' adds to.

@@ -87,9 +87,21 @@ Namespace InovarDal.DataStructRegular
 
     <Serializable>
     Public Class ConfigTurmaComportamento
-        Public Enum GrauComportamento
-            NaoAvaliado = 0
-        End Enum
+        ''' <summary>The behaviour grades that the class uses.</summary>
+        Public Property Graus As New List(Of GrauComportamento)
+
+        <Serializable>
+        Public Class GrauComportamento
+            Public Property Grau As Integer
+            Public Property Descricao As String
+            Public Property Ativo As Boolean
+        End Class
+    End Class
+
+    ''' <summary>The class plan (configured in ConfiguradorPlanoTurma rows) that the class follows.</summary>
+    <Serializable>
+    Public Class ConfigTurmaPlano
+        Public Property IdPlano As Integer
     End Class
 
 End Namespace

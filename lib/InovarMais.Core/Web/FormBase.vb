@@ -1,0 +1,59 @@
+Imports System.ComponentModel
+Imports System.IO
+Imports InovarMais.Core.Bus
+Imports InovarMais.Core.Shared
+
+Namespace InovarMais.Core.Web
+
+    ''' <summary>
+    ''' Base of the program's windows: a form of the forms framework that knows its session, the
+    ''' message bus and how to hand a finished file to the host.
+    ''' </summary>
+    Public Class FormBase
+        Inherits Gizmox.WebGUI.Forms.Form
+        Implements IIdentityible
+
+        ''' <summary>The message bus of the program.</summary>
+        Protected ReadOnly Property Bus As MessageBus
+            Get
+                Return MessageBus.Instance
+            End Get
+        End Property
+
+        ''' <summary>The id of the user session the window belongs to.</summary>
+        Public ReadOnly Property SessionId As String
+            Get
+                Return Sessions.CurrentSessionId()
+            End Get
+        End Property
+
+        ''' <summary>As a handler of bus messages, it receives those of its own session.</summary>
+        Public ReadOnly Property Identity As String Implements IIdentityible.Identity
+            Get
+                Return SessionId
+            End Get
+        End Property
+
+        ''' <summary>True while the window is being built by a designer rather than run.</summary>
+        Public ReadOnly Property IsInDesignMode As Boolean
+            Get
+                Return DesignMode OrElse LicenseManager.UsageMode = LicenseUsageMode.Designtime
+            End Get
+        End Property
+
+        Public Sub SendFile(ByVal content As Byte(), ByVal fileName As String, Optional ByVal tipo As DownloadContentType = DownloadContentType.PDF)
+            Downloads.SaveDownload(content, fileName, tipo)
+        End Sub
+
+        Public Sub SendFile(ByVal content As Stream, ByVal fileName As String, Optional ByVal tipo As DownloadContentType = DownloadContentType.PDF)
+            Downloads.SaveDownload(content, fileName, tipo)
+        End Sub
+
+        Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+            If Not IsInDesignMode Then Style.Styler.Apply(Me)
+            MyBase.OnLoad(e)
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,40 @@
+' Layout family Relatorios.Alunos.A01D: the report view and the data types its callers fill.
+
+Namespace Relatorios.Alunos.A01D
+
+    Public Class Construtor
+    End Class
+
+    Public Class Formula
+
+        Public Property Ano As String
+        Public Property AnoLetivo As String
+        Public Property IDRelatorio As String
+        Public Property NomeEscola As Object
+        Public Property NotasAluno As System.Collections.Generic.List(Of Global.Relatorios.Alunos.A01D.Formula.Notas)
+        Public Property Periodo As String
+        Public Property TemMAisde9Disciplinas As Boolean
+        Public Property Turma As String
+
+        Public Class Notas
+
+            Public Property NomeAluno As Object
+            Public Property NumeroMatricula As Object
+            Public Property NumeroProcesso As Object
+        End Class
+    End Class
+
+    Public Class RelatorioA01D
+        Inherits Telerik.Reporting.Report
+
+        Public Sub New()
+            Name = "A01D"
+            DocumentName = "A01D"
+        End Sub
+
+        Public Sub SetToReport(formula2 As Global.Relatorios.Alunos.A01D.Formula)
+            Global.Relatorios.Conteudo.Recebe(Me, "formula2", formula2)
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,61 @@
+' Layout Relatorios.Alunos.AN11_2021: the report view and the data types its callers fill.
+
+Namespace Relatorios.Alunos
+
+    Public Class AN11_2021
+        Inherits Telerik.Reporting.Report
+
+        Public Sub New()
+            Name = "AN11_2021"
+            DocumentName = "AN11_2021"
+        End Sub
+
+        Public Sub New(nomeReduzidoRelatorio As String, texto As String, valor3 As Object, valor4 As Object, valor5 As String, valor6 As Object, legenda As String, tituloSecretario As String, secretario As String, dT As String, tituloDocente As String, nomeOrgaoGestao As String, orgaoGestao As String, escondeData As Boolean, escondeDiretor As Boolean, escondeDT As Boolean, escondeSecretario As Boolean, valor18 As String, valor19 As String, strObs As Object, valor21 As String, colMedia As String)
+            Me.New()
+            Global.Relatorios.Conteudo.Recebe(Me, "nomeReduzidoRelatorio", nomeReduzidoRelatorio)
+            Global.Relatorios.Conteudo.Recebe(Me, "texto", texto)
+            Global.Relatorios.Conteudo.Recebe(Me, "valor3", valor3)
+            Global.Relatorios.Conteudo.Recebe(Me, "valor4", valor4)
+            Global.Relatorios.Conteudo.Recebe(Me, "valor5", valor5)
+            Global.Relatorios.Conteudo.Recebe(Me, "valor6", valor6)
+            Global.Relatorios.Conteudo.Recebe(Me, "legenda", legenda)
+            Global.Relatorios.Conteudo.Recebe(Me, "tituloSecretario", tituloSecretario)
+            Global.Relatorios.Conteudo.Recebe(Me, "secretario", secretario)
+            Global.Relatorios.Conteudo.Recebe(Me, "dT", dT)
+            Global.Relatorios.Conteudo.Recebe(Me, "tituloDocente", tituloDocente)
+            Global.Relatorios.Conteudo.Recebe(Me, "nomeOrgaoGestao", nomeOrgaoGestao)
+            Global.Relatorios.Conteudo.Recebe(Me, "orgaoGestao", orgaoGestao)
+            Global.Relatorios.Conteudo.Recebe(Me, "escondeData", escondeData)
+            Global.Relatorios.Conteudo.Recebe(Me, "escondeDiretor", escondeDiretor)
+            Global.Relatorios.Conteudo.Recebe(Me, "escondeDT", escondeDT)
+            Global.Relatorios.Conteudo.Recebe(Me, "escondeSecretario", escondeSecretario)
+            Global.Relatorios.Conteudo.Recebe(Me, "valor18", valor18)
+            Global.Relatorios.Conteudo.Recebe(Me, "valor19", valor19)
+            Global.Relatorios.Conteudo.Recebe(Me, "strObs", strObs)
+            Global.Relatorios.Conteudo.Recebe(Me, "valor21", valor21)
+            Global.Relatorios.Conteudo.Recebe(Me, "colMedia", colMedia)
+        End Sub
+
+        Public Sub AddRows(notas As System.Collections.Generic.List(Of Global.Relatorios.Alunos.AN11_2021.Formula.Nota))
+            Global.Relatorios.Conteudo.AcrescentaDados(Me, "notas", notas)
+        End Sub
+
+        Public Sub SetCabecalhoDaTabela(notaEmpty As Global.Relatorios.Alunos.AN11_2021.Formula.Nota)
+            Global.Relatorios.Conteudo.Recebe(Me, "notaEmpty", notaEmpty)
+        End Sub
+
+        Public Sub SetToReport()
+        End Sub
+
+        Public Class Formula
+
+            Public Class Nota
+
+                Public Property Averbamentos As String
+                Public Property Nome As Object
+                Public Property Num_Matricula As Object
+            End Class
+        End Class
+    End Class
+
+End Namespace

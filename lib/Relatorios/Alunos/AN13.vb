@@ -1,0 +1,41 @@
+' Layout Relatorios.Alunos.AN13: the report view and the data types its callers fill.
+
+Namespace Relatorios.Alunos
+
+    Public Class AN13
+        Inherits Telerik.Reporting.Report
+
+        Public Sub New()
+            Name = "AN13"
+            DocumentName = "AN13"
+        End Sub
+
+        Public Sub New(valor1 As String, valor2 As String)
+            Me.New()
+            Global.Relatorios.Conteudo.Recebe(Me, "valor1", valor1)
+            Global.Relatorios.Conteudo.Recebe(Me, "valor2", valor2)
+        End Sub
+
+        Public Sub SetToReport(dadosMapa As Global.Relatorios.Alunos.AN13.Formula)
+            Global.Relatorios.Conteudo.Recebe(Me, "dadosMapa", dadosMapa)
+        End Sub
+
+        Public Class Formula
+
+            Public Property Ano As Object
+            Public Property AnoLetivo As String
+            Public Property Disciplina As Object
+            Public Property Escola As String
+            Public Property Notas As System.Collections.Generic.List(Of Global.Relatorios.Alunos.AN13.Formula.Nota) = New System.Collections.Generic.List(Of Global.Relatorios.Alunos.AN13.Formula.Nota)
+            Public Property Periodo As String
+            Public Property Turma As Object
+
+            Public Class Nota
+
+                Public Property Nome As Object
+                Public Property Numero As Object
+            End Class
+        End Class
+    End Class
+
+End Namespace

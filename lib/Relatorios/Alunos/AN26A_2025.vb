@@ -1,0 +1,99 @@
+' Layout family Relatorios.Alunos.AN26A_2025: the report view and the data types its callers fill.
+
+Namespace Relatorios.Alunos.AN26A_2025
+
+    Public Class Formula
+
+        Public Property AnoCurricular1 As String
+        Public Property AnoCurricular2 As String
+        Public Property AnoCurricular3 As String
+        Public Property AnoCurricular4 As String
+        Public Property AnoLectivo1 As String
+        Public Property AnoLectivo2 As String
+        Public Property AnoLectivo3 As String
+        Public Property AnoLectivo4 As String
+        Public Property Avaliacoes As System.Collections.Generic.List(Of Global.Relatorios.Alunos.AN26A_2025.Formula.Avaliacao)
+        Public Property Comuna As Object
+        Public Property DME As String
+        Public Property DataEmissao As String
+        Public Property DataNascimento As String
+        Public Property FotografiaAluno As Object
+        Public Property IDRelatorio As String
+        Public Property Legenda As String
+        Public Property LocalEmissao As String
+        Public Property Morada As String
+        Public Property Municipio As String
+        Public Property Naturalidade As String
+        Public Property NomeAluno As String
+        Public Property NomeEscola As String
+        Public Property NomeMae As String
+        Public Property NomePai As String
+        Public Property NumDocID As String
+        Public Property NumProcesso As Integer
+        Public Property NumeroTurma1 As String
+        Public Property NumeroTurma2 As String
+        Public Property NumeroTurma3 As String
+        Public Property NumeroTurma4 As String
+        Public Property Provincia As String
+        Public Property ProvinciaEscola As String
+        Public Property ProvinciaMorada As String
+        Public Property Situacao1 As String
+        Public Property Situacao2 As String
+        Public Property Situacao3 As String
+        Public Property Situacao4 As String
+        Public Property Telefones As String
+        Public Property TipoDocID As String
+        Public Property Turma1 As String
+        Public Property Turma2 As String
+        Public Property Turma3 As String
+        Public Property Turma4 As String
+
+        Public Class Avaliacao
+
+            Public Property Disciplina As String
+            Public Property EXA1 As String
+            Public Property EXA1Negativa As Boolean
+            Public Property EXA2 As String
+            Public Property EXA2Negativa As Boolean
+            Public Property EXA3 As String
+            Public Property EXA3Negativa As Boolean
+            Public Property EXA4 As String
+            Public Property EXA4Negativa As Boolean
+            Public Property MF1 As String
+            Public Property MF1Negativa As Boolean
+            Public Property MF2 As String
+            Public Property MF2Negativa As Boolean
+            Public Property MF3 As String
+            Public Property MF3Negativa As Boolean
+            Public Property MF4 As String
+            Public Property MF4Negativa As Boolean
+            Public Property MFD1 As String
+            Public Property MFD1Negativa As Boolean
+            Public Property MFD2 As String
+            Public Property MFD2Negativa As Boolean
+            Public Property MFD3 As String
+            Public Property MFD3Negativa As Boolean
+            Public Property MFD4 As String
+            Public Property MFD4Negativa As Boolean
+        End Class
+    End Class
+
+    Public Class Relatorio
+        Inherits Telerik.Reporting.Report
+
+        Public Sub New()
+            Name = "AN26A_2025"
+            DocumentName = "AN26A_2025"
+        End Sub
+
+        Public Sub New(tipoMFrelatorio As String)
+            Me.New()
+            Global.Relatorios.Conteudo.Recebe(Me, "tipoMFrelatorio", tipoMFrelatorio)
+        End Sub
+
+        Public Sub SetToReport(dataSource As Global.Relatorios.Alunos.AN26A_2025.Formula)
+            Global.Relatorios.Conteudo.Recebe(Me, "dataSource", dataSource)
+        End Sub
+    End Class
+
+End Namespace

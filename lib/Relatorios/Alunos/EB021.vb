@@ -1,0 +1,91 @@
+' Layout family Relatorios.Alunos.EB021: the report view and the data types its callers fill.
+
+Namespace Relatorios.Alunos.EB021
+
+    Public Class Construtor
+
+        Public Property AnoLetivo As String
+        Public Property AnosTurmasNumOrdens As System.Collections.Generic.List(Of String)
+        Public Property ArquivoBI As String
+        Public Property Cedula As Object
+        Public Property CodPostalEE As String
+        Public Property CodigoPostal As String
+        Public Property ContatoEE As String
+        Public Property ContatoMae As String
+        Public Property ContatoPai As String
+        Public Property DataNascimento As Date
+        Public Property EmailAluno As String
+        Public Property EmailEE As String
+        Public Property EmissaoBI As String
+        Public Property EscalaeSubsidio As String
+        Public Property Escola As Object
+        Public Property FormacaoAcademicaEE As String
+        Public Property FormacaoAcademicaMae As String
+        Public Property FormacaoAcademicaPai As String
+        Public Property IDRelatorio As String
+        Public Property LEI As String
+        Public Property LEII As String
+        Public Property MoradaAluno As String
+        Public Property MoradaEE As String
+        Public Property NBeneficiario As Object
+        Public Property NFiscal As Object
+        Public Property NISS As Object
+        Public Property Nacionalidade As String
+        Public Property NacionalidadeEE As String
+        Public Property NacionalidadeMae As String
+        Public Property NacionalidadePai As String
+        Public Property Naturalidade As String
+        Public Property NaturalidadeEE As String
+        Public Property NaturalidadeMae As String
+        Public Property NaturalidadePai As String
+        Public Property NecessidadesEducEspeciais As String
+        Public Property NomeAluno As String
+        Public Property NomeEE As String
+        Public Property NomeMae As String
+        Public Property NomePai As String
+        Public Property NumBI As String
+        Public Property NumElemAgregadoFamiliar As Object
+        Public Property NumProcesso As Integer
+        Public Property ParentescoEE As String
+        Public Property Passaporte As Object
+        Public Property ProfissaoEE As String
+        Public Property ProfissaoMae As String
+        Public Property ProfissaoPai As String
+        Public Property SSaude As String
+        Public Property Sexo As String
+        Public Property SituacaoEmpregoEE As String
+        Public Property SituacaoEmpregoMae As String
+        Public Property SituacaoEmpregoPai As String
+        Public Property TelfAluno As String
+        Public Property TelmAluno As String
+        Public Property TemComputadorCasa As String
+        Public Property TemInternetCasa As String
+        Public Property TipoDocIdent As String
+        Public Property ValidadeBI As String
+        Public Property ValidadeVacina As Object
+    End Class
+
+    Public Class Formula
+
+        Public Property FotoAluno As Object
+    End Class
+
+    Public Class Relatorio
+        Inherits Telerik.Reporting.Report
+
+        Public Sub New()
+            Name = "EB021"
+            DocumentName = "EB021"
+        End Sub
+
+        Public Sub New(constroi As Global.Relatorios.Alunos.EB021.Construtor)
+            Me.New()
+            Global.Relatorios.Conteudo.Recebe(Me, "constroi", constroi)
+        End Sub
+
+        Public Sub SetToReport(fml As Global.Relatorios.Alunos.EB021.Formula)
+            Global.Relatorios.Conteudo.Recebe(Me, "fml", fml)
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,36 @@
+' Layout Relatorios.Alunos.EB062: the report view and the data types its callers fill.
+
+Namespace Relatorios.Alunos
+
+    Public Class EB062
+        Inherits Telerik.Reporting.Report
+
+        Public Sub New()
+            Name = "EB062"
+            DocumentName = "EB062"
+        End Sub
+
+        Public Sub New(construtor As Global.Relatorios.Alunos.EB062.Construtor)
+            Me.New()
+            Global.Relatorios.Conteudo.Recebe(Me, "construtor", construtor)
+        End Sub
+
+        Public Sub AddSource(dadosReport As System.Collections.Generic.List(Of Global.Relatorios.Alunos.EB062.Formula))
+            Global.Relatorios.Conteudo.AcrescentaDados(Me, "dadosReport", dadosReport)
+        End Sub
+
+        Public Class Construtor
+
+            Public Property AnoLetivo As String
+            Public Property ContactoEE As String
+            Public Property ContactoEE2 As String
+            Public Property RepresentanteEncarregadoEducacao As String
+            Public Property RepresentanteEncarregadoEducacao2 As String
+            Public Property Turma As String
+        End Class
+
+        Public Class Formula
+        End Class
+    End Class
+
+End Namespace

@@ -1,0 +1,45 @@
+' Layout family Relatorios.Alunos.EB092: the report view and the data types its callers fill.
+
+Namespace Relatorios.Alunos.EB092
+
+    Public Class Cabecalho
+    End Class
+
+    Public Class Construtor
+
+        Public Property AnoLetivo As String
+        Public Property IDRelatorio As String
+        Public Property ImagemRodape As Object
+        Public Property MesXaMesY As Object
+        Public Property Turma As String
+    End Class
+
+    Public Class Formula
+    End Class
+
+    Public Class Relatorio
+        Inherits Telerik.Reporting.Report
+
+        Public Sub New()
+            Name = "EB092"
+            DocumentName = "EB092"
+        End Sub
+
+        Public Sub New(construtor As Global.Relatorios.Alunos.EB092.Construtor)
+            Me.New()
+            Global.Relatorios.Conteudo.Recebe(Me, "construtor", construtor)
+        End Sub
+
+        Public Sub AddSource(formulas As Object)
+            Global.Relatorios.Conteudo.AcrescentaDados(Me, "formulas", formulas)
+        End Sub
+
+        Public Sub SetToReport()
+        End Sub
+
+        Public Sub setCabecalhoDaTabela(cabecalho As Global.Relatorios.Alunos.EB092.Cabecalho)
+            Global.Relatorios.Conteudo.Recebe(Me, "cabecalho", cabecalho)
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,40 @@
+' Layout Relatorios.Alunos.EB176_ComPresidenteSecretarioEscola: the report view and the data types its callers fill.
+
+Namespace Relatorios.Alunos
+
+    Public Class EB176_ComPresidenteSecretarioEscola
+        Inherits Telerik.Reporting.Report
+
+        Public Sub New()
+            Name = "EB176_ComPresidenteSecretarioEscola"
+            DocumentName = "EB176_ComPresidenteSecretarioEscola"
+        End Sub
+
+        Public Sub New(r As Global.Relatorios.Alunos.EB176_ComPresidenteSecretarioEscola.Construtor)
+            Me.New()
+            Global.Relatorios.Conteudo.Recebe(Me, "r", r)
+        End Sub
+
+        Public Sub AddSource(formulas As System.Collections.Generic.List(Of Global.Relatorios.Alunos.EB176_ComPresidenteSecretarioEscola.Formula))
+            Global.Relatorios.Conteudo.AcrescentaDados(Me, "formulas", formulas)
+        End Sub
+
+        Public Class Construtor
+
+            Public Property IDRelatorio As String
+        End Class
+
+        Public Class Formula
+
+            Public Property Ano As String
+            Public Property Dia As String
+            Public Property Escola As String
+            Public Property Hora As String
+            Public Property Presidente As String
+            Public Property Sala As String
+            Public Property Secretario As String
+            Public Property Turma As String
+        End Class
+    End Class
+
+End Namespace

@@ -1,0 +1,18 @@
+' Layout InovarAlunos.Relatorios.Crystal.CEF003E_CertificadoEscolar: the report view and the data types its callers fill.
+
+Namespace InovarAlunos.Relatorios.Crystal
+
+    Public Class CEF003E_CertificadoEscolar
+        Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+        Public Sub New()
+            Name = "CEF003E_CertificadoEscolar"
+            Subreports.Add(New CrystalDecisions.CrystalReports.Engine.ReportDocument() With {.Name = "Subreport1"})
+            Subreports.Add(New CrystalDecisions.CrystalReports.Engine.ReportDocument() With {.Name = "Subreport2"})
+            Subreports.Add(New CrystalDecisions.CrystalReports.Engine.ReportDocument() With {.Name = "Subreport3"})
+            Subreports.Add(New CrystalDecisions.CrystalReports.Engine.ReportDocument() With {.Name = "Header"})
+            Subreports.Add(New CrystalDecisions.CrystalReports.Engine.ReportDocument() With {.Name = "Footer"})
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,13 @@
+' Layout InovarAlunos.Relatorios.Crystal.P013_Registo_Individual: the report view and the data types its callers fill.
+
+Namespace InovarAlunos.Relatorios.Crystal
+
+    Public Class P013_Registo_Individual
+        Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+        Public Sub New()
+            Name = "P013_Registo_Individual"
+        End Sub
+    End Class
+
+End Namespace

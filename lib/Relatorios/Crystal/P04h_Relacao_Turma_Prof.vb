@@ -1,0 +1,13 @@
+' Layout InovarAlunos.Relatorios.Crystal.P04h_Relacao_Turma_Prof: the report view and the data types its callers fill.
+
+Namespace InovarAlunos.Relatorios.Crystal
+
+    Public Class P04h_Relacao_Turma_Prof
+        Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+        Public Sub New()
+            Name = "P04h_Relacao_Turma_Prof"
+        End Sub
+    End Class
+
+End Namespace

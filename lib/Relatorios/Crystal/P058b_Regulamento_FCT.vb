@@ -1,0 +1,15 @@
+' Layout InovarAlunos.Relatorios.Crystal.P058b_Regulamento_FCT: the report view and the data types its callers fill.
+
+Namespace InovarAlunos.Relatorios.Crystal
+
+    Public Class P058b_Regulamento_FCT
+        Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+        Public Sub New()
+            Name = "P058b_Regulamento_FCT"
+            Subreports.Add(New CrystalDecisions.CrystalReports.Engine.ReportDocument() With {.Name = "Subreport1"})
+            Subreports.Add(New CrystalDecisions.CrystalReports.Engine.ReportDocument() With {.Name = "Subreport2"})
+        End Sub
+    End Class
+
+End Namespace

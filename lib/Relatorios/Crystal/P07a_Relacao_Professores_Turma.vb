@@ -1,0 +1,13 @@
+' Layout InovarAlunos.Relatorios.Crystal.P07a_Relacao_Professores_Turma: the report view and the data types its callers fill.
+
+Namespace InovarAlunos.Relatorios.Crystal
+
+    Public Class P07a_Relacao_Professores_Turma
+        Inherits CrystalDecisions.CrystalReports.Engine.ReportClass
+
+        Public Sub New()
+            Name = "P07a_Relacao_Professores_Turma"
+        End Sub
+    End Class
+
+End Namespace
