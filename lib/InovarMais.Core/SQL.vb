@@ -93,8 +93,8 @@ Namespace InovarMais.Core
 
         ''' <summary>
         ''' The program's SQL is written for SQL Server; rewrites the SQL Server forms that it uses into
-        ''' PostgreSQL before it runs: ODBC escapes ({ fn UCASE(x) } gives upper(x)) and DELETE
-        ''' without FROM. Quoted literals are left untouched.
+        ''' PostgreSQL before it runs: ODBC escapes ({ fn UCASE(x) } gives upper(x)), CAST(x AS BIT)
+        ''' (a boolean) and DELETE without FROM. Quoted literals are left untouched.
         ''' </summary>
         Friend Shared Function Dialect(sql As String) As String
             If String.IsNullOrEmpty(sql) Then Return sql
@@ -127,6 +127,7 @@ Namespace InovarMais.Core
         End Function
 
         Private Shared ReadOnly OdbcEscape As New Text.RegularExpressions.Regex("\{\s*fn\s+(\w+)\s*(\((?>[^()]+|\((?<d>)|\)(?<-d>))*(?(d)(?!))\))\s*\}", Text.RegularExpressions.RegexOptions.IgnoreCase)
+        Private Shared ReadOnly CastAsBit As New Text.RegularExpressions.Regex("\bAS\s+BIT\s*\)", Text.RegularExpressions.RegexOptions.IgnoreCase)
         Private Shared ReadOnly DeleteWithoutFrom As New Text.RegularExpressions.Regex("(^|;)(\s*)DELETE\s+(?!FROM\b)", Text.RegularExpressions.RegexOptions.IgnoreCase)
 
         Private Shared Function DialectCode(code As String, atStart As Boolean) As String
@@ -135,6 +136,7 @@ Namespace InovarMais.Core
                                                 Dim name = If(fn = "UCASE", "upper", If(fn = "LCASE", "lower", m.Groups(1).Value))
                                                 Return name & m.Groups(2).Value
                                             End Function)
+            code = CastAsBit.Replace(code, "AS boolean)")
             Return DeleteWithoutFrom.Replace(code, Function(m) If(m.Groups(1).Value = "" AndAlso Not atStart, m.Value, m.Groups(1).Value & m.Groups(2).Value & "DELETE FROM "))
         End Function
 

@@ -23,4 +23,17 @@ Namespace InovarDal.DataAcessFactorys
 
     End Class
 
+    ''' <summary>The courses of the EFA classes.</summary>
+    Public NotInheritable Class EFACursoFactory
+
+        Private Sub New()
+        End Sub
+
+        ''' <summary>True when the class belongs to a CET course (technological specialisation).</summary>
+        Public Shared Function TurmaIsCET(idTurma As Integer) As Boolean
+            Return DalSql.S(DalSql.Profissional, "SELECT EXISTS (SELECT 1 FROM efa_turma t JOIN efa_curso c ON c.id = t.idcurso WHERE t.id = @turma AND c.iscet)", "turma", idTurma) = True
+        End Function
+
+    End Class
+
 End Namespace

@@ -251,6 +251,15 @@ Namespace InovarDal.IdentOrmModel
         Public Property IdDocenteMediador As Integer
     End Class
 
+    ''' <summary>A consent that a guardian (encarregado de educação) gave.</summary>
+    <Serializable>
+    Public Class Consentimento
+        Public Property Id As Integer
+        Public Property IdEncarregadoEducacao As Integer
+        Public Property Tipo As Integer
+        Public Property CodigoConsentimento As String
+    End Class
+
     ''' <summary>An evaluation criterion (version 2): a sub-domain of a domain with its weights.</summary>
     <Serializable>
     Public Class CriteriosAvalV2

@@ -18,6 +18,22 @@ Namespace Relatorios.Alunos.A01D
 
         Public Class Notas
 
+            Public Property Disciplina1 As Object
+            Public Property Disciplina2 As Object
+            Public Property Disciplina3 As Object
+            Public Property Disciplina4 As Object
+            Public Property Disciplina5 As Object
+            Public Property Disciplina6 As Object
+            Public Property Disciplina7 As Object
+            Public Property Disciplina8 As Object
+            Public Property Disciplina9 As Object
+            Public Property Disciplina10 As Object
+            Public Property Disciplina11 As Object
+            Public Property Disciplina12 As Object
+            Public Property Disciplina13 As Object
+            Public Property Disciplina14 As Object
+            Public Property Disciplina15 As Object
+            Public Property Disciplina16 As Object
             Public Property NomeAluno As Object
             Public Property NumeroMatricula As Object
             Public Property NumeroProcesso As Object

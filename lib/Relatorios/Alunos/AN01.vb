@@ -16,15 +16,15 @@ Namespace Relatorios.Alunos.AN01
         Public Class Dados
 
             Public Property CAP As Object
-            Public Property III_Trimestre_CPP As Object
-            Public Property III_Trimestre_CT As Object
-            Public Property III_Trimestre_MAC As Object
-            Public Property II_Trimestre_CPP As Object
-            Public Property II_Trimestre_CT As Object
-            Public Property II_Trimestre_MAC As Object
             Public Property I_Trimestre_CPP As Object
             Public Property I_Trimestre_CT As Object
             Public Property I_Trimestre_MAC As Object
+            Public Property II_Trimestre_CPP As Object
+            Public Property II_Trimestre_CT As Object
+            Public Property II_Trimestre_MAC As Object
+            Public Property III_Trimestre_CPP As Object
+            Public Property III_Trimestre_CT As Object
+            Public Property III_Trimestre_MAC As Object
             Public Property NomeAluno As Object
             Public Property Numero As Object
         End Class

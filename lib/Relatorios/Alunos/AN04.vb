@@ -20,9 +20,9 @@ Namespace Relatorios.Alunos.AN04
         Public Property NomeEscola As String
         Public Property NomeMae As String
         Public Property NomePai As String
+        Public Property Numero_BI As String
         Public Property NumeroFolhaLivroTermos As Object
         Public Property NumeroProcessoIndividual As Object
-        Public Property Numero_BI As String
         Public Property Provincia As String
         Public Property Regime As String
         Public Property SubDiretorPedagogico As String

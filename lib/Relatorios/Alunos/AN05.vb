@@ -22,9 +22,9 @@ Namespace Relatorios.Alunos.AN05
         Public Property NomeAluno As String
         Public Property NomeMae As String
         Public Property NomePai As String
-        Public Property NumFolhaLivroTermos As Object
         Public Property NumeroBI As String
         Public Property NumeroProcessoIndividual As Object
+        Public Property NumFolhaLivroTermos As Object
         Public Property Provincia As String
         Public Property Regime As String
         Public Property Subdiretor As String

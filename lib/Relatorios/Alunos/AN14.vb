@@ -44,9 +44,9 @@ Namespace Relatorios.Alunos
             Public Property LocalidadeEE As String
             Public Property MedidasApoio As Object
             Public Property MoradaEE As String
-            Public Property NProcesso As Integer
             Public Property Nivel As String
             Public Property NomeAluno As Object
+            Public Property NProcesso As Integer
             Public Property Periodo As Object
             Public Property TituloDocente As Object
             Public Property Transita As String

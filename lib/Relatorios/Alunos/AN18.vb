@@ -19,8 +19,8 @@ Namespace Relatorios.Alunos.AN18
         Public Property NomeEscola As String
         Public Property NomeMae As String
         Public Property NomePai As String
-        Public Property NumProcesso As Integer
         Public Property Numero As Integer
+        Public Property NumProcesso As Integer
         Public Property Obs As String
         Public Property PrintaASE As Boolean
         Public Property Secundario As Boolean

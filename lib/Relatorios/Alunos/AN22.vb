@@ -29,9 +29,6 @@ Namespace Relatorios.Alunos.AN22
         Public Property LEII As String
         Public Property MoradaAluno As String
         Public Property MoradaEE As String
-        Public Property NBeneficiario As String
-        Public Property NFiscal As String
-        Public Property NISS As String
         Public Property Nacionalidade As String
         Public Property NacionalidadeEE As String
         Public Property NacionalidadeMae As String
@@ -40,7 +37,10 @@ Namespace Relatorios.Alunos.AN22
         Public Property NaturalidadeEE As String
         Public Property NaturalidadeMae As String
         Public Property NaturalidadePai As String
+        Public Property NBeneficiario As String
         Public Property NecessidadesEducEspeciais As String
+        Public Property NFiscal As String
+        Public Property NISS As String
         Public Property NomeAluno As String
         Public Property NomeEE As String
         Public Property NomeMae As String
@@ -55,11 +55,11 @@ Namespace Relatorios.Alunos.AN22
         Public Property ProfissaoPai As String
         Public Property ProvinciaMoradaAluno As String
         Public Property ProvinciaMoradaEE As String
-        Public Property SSaude As String
         Public Property Sexo As String
         Public Property SituacaoEmpregoEE As String
         Public Property SituacaoEmpregoMae As String
         Public Property SituacaoEmpregoPai As String
+        Public Property SSaude As String
         Public Property TelfAluno As String
         Public Property TelmAluno As String
         Public Property TemComputadorCasa As String

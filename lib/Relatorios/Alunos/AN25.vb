@@ -19,15 +19,15 @@ Namespace Relatorios.Alunos.AN25
         Public Property IDRelatorio As String
         Public Property Legenda As String
         Public Property Local As String
-        Public Property MEdiaExtenso As String
         Public Property Media As String
+        Public Property MEdiaExtenso As String
         Public Property Municipio As String
-        Public Property NUMEROTERMO As String
         Public Property NomeAluno As String
         Public Property NomeEscola As Object
         Public Property NomeMae As String
         Public Property NomePai As String
         Public Property Numero As String
+        Public Property NUMEROTERMO As String
         Public Property Observacoes As String
         Public Property Provincia As String
         Public Property ProvinciaEscola As String

@@ -14,9 +14,9 @@ Namespace Relatorios.Alunos.AN26A
         Public Property AnoLectivo4 As Object
         Public Property Avaliacoes As System.Collections.Generic.List(Of Global.Relatorios.Alunos.AN26A.Formula.Avaliacao)
         Public Property Comuna As Object
-        Public Property DME As String
         Public Property DataEmissao As String
         Public Property DataNascimento As String
+        Public Property DME As String
         Public Property FotografiaAluno As Object
         Public Property IDRelatorio As String
         Public Property Legenda As String
@@ -29,11 +29,11 @@ Namespace Relatorios.Alunos.AN26A
         Public Property NomeMae As String
         Public Property NomePai As String
         Public Property NumDocID As String
-        Public Property NumProcesso As Integer
         Public Property NumeroTurma1 As Object
         Public Property NumeroTurma2 As Object
         Public Property NumeroTurma3 As Object
         Public Property NumeroTurma4 As Object
+        Public Property NumProcesso As Integer
         Public Property Provincia As String
         Public Property ProvinciaEscola As String
         Public Property ProvinciaMorada As String

@@ -14,9 +14,9 @@ Namespace Relatorios.Alunos.AN26A_2025
         Public Property AnoLectivo4 As String
         Public Property Avaliacoes As System.Collections.Generic.List(Of Global.Relatorios.Alunos.AN26A_2025.Formula.Avaliacao)
         Public Property Comuna As Object
-        Public Property DME As String
         Public Property DataEmissao As String
         Public Property DataNascimento As String
+        Public Property DME As String
         Public Property FotografiaAluno As Object
         Public Property IDRelatorio As String
         Public Property Legenda As String
@@ -29,11 +29,11 @@ Namespace Relatorios.Alunos.AN26A_2025
         Public Property NomeMae As String
         Public Property NomePai As String
         Public Property NumDocID As String
-        Public Property NumProcesso As Integer
         Public Property NumeroTurma1 As String
         Public Property NumeroTurma2 As String
         Public Property NumeroTurma3 As String
         Public Property NumeroTurma4 As String
+        Public Property NumProcesso As Integer
         Public Property Provincia As String
         Public Property ProvinciaEscola As String
         Public Property ProvinciaMorada As String

@@ -12,9 +12,9 @@ Namespace Relatorios.Alunos.AN26_2021
         Public Property AnoLectivo3 As Object
         Public Property Avaliacoes As System.Collections.Generic.List(Of Global.Relatorios.Alunos.AN26_2021.Formula.Avaliacao)
         Public Property Comuna As Object
-        Public Property DME As String
         Public Property DataEmissao As String
         Public Property DataNascimento As String
+        Public Property DME As String
         Public Property FotografiaAluno As Object
         Public Property IDRelatorio As String
         Public Property Legenda As String
@@ -27,10 +27,10 @@ Namespace Relatorios.Alunos.AN26_2021
         Public Property NomeMae As String
         Public Property NomePai As String
         Public Property NumDocID As String
-        Public Property NumProcesso As Integer
         Public Property NumeroTurma1 As Object
         Public Property NumeroTurma2 As Object
         Public Property NumeroTurma3 As Object
+        Public Property NumProcesso As Integer
         Public Property Provincia As String
         Public Property ProvinciaEscola As String
         Public Property ProvinciaMorada As String

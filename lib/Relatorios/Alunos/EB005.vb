@@ -15,15 +15,15 @@ Namespace Relatorios.Alunos.EB005
         Public Property Estrangeiro As Object
         Public Property Freguesia As Object
         Public Property IDRelatorio As String
-        Public Property NISS As String
         Public Property Naturalidade As Object
+        Public Property NISS As String
         Public Property NomeAluno As String
         Public Property NomeChefeSA As String
         Public Property NomeEscola As String
         Public Property NomeMae As String
         Public Property NomePai As String
-        Public Property NumProcesso As String
         Public Property Numero As String
+        Public Property NumProcesso As String
         Public Property Obs As String
         Public Property PrintaASE As Boolean
         Public Property Secundario As Boolean

@@ -6,10 +6,10 @@ Namespace Relatorios.Alunos.EB008
 
         Public Property ArquivoIdentificacao As String
         Public Property CC As String
+        Public Property CodigoPostal As String
         Public Property CodPostalEE As String
         Public Property CodPostalMae As String
         Public Property CodPostalPai As String
-        Public Property CodigoPostal As String
         Public Property ConsentimentoEE As String
         Public Property DataNascimento As Date
         Public Property EMAIL As String
@@ -28,10 +28,6 @@ Namespace Relatorios.Alunos.EB008
         Public Property ImprimirAssEE As Boolean
         Public Property Morada_Concelho As Object
         Public Property Morada_Distrito As Object
-        Public Property NIF As Integer
-        Public Property NIFEE As String
-        Public Property NIFMae As Integer
-        Public Property NIFPai As Integer
         Public Property Nacionalidade As Object
         Public Property NacionalidadeEE As String
         Public Property NacionalidadeMae As Object
@@ -40,13 +36,17 @@ Namespace Relatorios.Alunos.EB008
         Public Property NaturalidadeEE As String
         Public Property NaturalidadeMae As Object
         Public Property NaturalidadePai As Object
+        Public Property NIF As Integer
+        Public Property NIFEE As String
+        Public Property NIFMae As Integer
+        Public Property NIFPai As Integer
         Public Property Nome As String
         Public Property NomeEE As String
         Public Property NomeMae As String
         Public Property NomePai As String
         Public Property NumBeneficiario As String
-        Public Property NumCGA As String
         Public Property NumCedula As String
+        Public Property NumCGA As String
         Public Property NumPassaporte As String
         Public Property NumProcesso As Integer
         Public Property NumSS As String
@@ -61,12 +61,12 @@ Namespace Relatorios.Alunos.EB008
         Public Property Sexo As String
         Public Property SistemaSaude As String
         Public Property TCEC As String
-        Public Property TIEC As String
         Public Property Telefone As String
         Public Property TelefoneEE As String
         Public Property TelefoneMae As String
         Public Property TelefonePai As String
         Public Property Telemovel As String
+        Public Property TIEC As String
         Public Property Validade As String
     End Class
 

@@ -8,8 +8,8 @@ Namespace Relatorios.Alunos.EB021
         Public Property AnosTurmasNumOrdens As System.Collections.Generic.List(Of String)
         Public Property ArquivoBI As String
         Public Property Cedula As Object
-        Public Property CodPostalEE As String
         Public Property CodigoPostal As String
+        Public Property CodPostalEE As String
         Public Property ContatoEE As String
         Public Property ContatoMae As String
         Public Property ContatoPai As String
@@ -27,9 +27,6 @@ Namespace Relatorios.Alunos.EB021
         Public Property LEII As String
         Public Property MoradaAluno As String
         Public Property MoradaEE As String
-        Public Property NBeneficiario As Object
-        Public Property NFiscal As Object
-        Public Property NISS As Object
         Public Property Nacionalidade As String
         Public Property NacionalidadeEE As String
         Public Property NacionalidadeMae As String
@@ -38,7 +35,10 @@ Namespace Relatorios.Alunos.EB021
         Public Property NaturalidadeEE As String
         Public Property NaturalidadeMae As String
         Public Property NaturalidadePai As String
+        Public Property NBeneficiario As Object
         Public Property NecessidadesEducEspeciais As String
+        Public Property NFiscal As Object
+        Public Property NISS As Object
         Public Property NomeAluno As String
         Public Property NomeEE As String
         Public Property NomeMae As String
@@ -51,11 +51,11 @@ Namespace Relatorios.Alunos.EB021
         Public Property ProfissaoEE As String
         Public Property ProfissaoMae As String
         Public Property ProfissaoPai As String
-        Public Property SSaude As String
         Public Property Sexo As String
         Public Property SituacaoEmpregoEE As String
         Public Property SituacaoEmpregoMae As String
         Public Property SituacaoEmpregoPai As String
+        Public Property SSaude As String
         Public Property TelfAluno As String
         Public Property TelmAluno As String
         Public Property TemComputadorCasa As String

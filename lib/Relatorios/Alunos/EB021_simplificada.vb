@@ -19,11 +19,11 @@ Namespace Relatorios.Alunos.EB021_simplificada
         Public Property FotoAluno As System.Drawing.Image
         Public Property IDRelatorio As String
         Public Property Morada As String
+        Public Property Nacionalidade As String
+        Public Property Naturalidade As String
         Public Property NBeneficiario As String
         Public Property NFiscal As String
         Public Property NISS As Object
-        Public Property Nacionalidade As String
-        Public Property Naturalidade As String
         Public Property NomeAluno As String
         Public Property NumDocIdent As String
         Public Property Sexo As String

@@ -21,6 +21,7 @@ Namespace Relatorios.Alunos
             Public Property Data As Object
             Public Property DataNascimento As String
             Public Property Estrangeiro As Object
+            Public Property frequenta As String
             Public Property IDRelatorio As String
             Public Property Local As String
             Public Property Morada As String
@@ -37,7 +38,6 @@ Namespace Relatorios.Alunos
             Public Property Situacao As String
             Public Property TipoDocID As Object
             Public Property Turma As String
-            Public Property frequenta As String
         End Class
     End Class
 

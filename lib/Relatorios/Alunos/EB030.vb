@@ -40,6 +40,23 @@ Namespace Relatorios.Alunos
         End Class
 
         Public Class NomeDisciplina
+
+            Public Property Disc1 As Object
+            Public Property Disc2 As Object
+            Public Property Disc3 As Object
+            Public Property Disc4 As Object
+            Public Property Disc5 As Object
+            Public Property Disc6 As Object
+            Public Property Disc7 As Object
+            Public Property Disc8 As Object
+            Public Property Disc9 As Object
+            Public Property Disc10 As Object
+            Public Property Disc11 As Object
+            Public Property Disc12 As Object
+            Public Property Disc13 As Object
+            Public Property Disc14 As Object
+            Public Property Disc15 As Object
+            Public Property Disc16 As Object
         End Class
     End Class
 

@@ -28,13 +28,13 @@ Namespace Relatorios.Alunos
 
             Public Property Ano As Object
             Public Property AnoLetivo As String
+            Public Property cargoDiretor As String
             Public Property CicloEnsino As String
             Public Property DT As Object
             Public Property Escola As Object
             Public Property IDRelatorio As String
             Public Property TituloDocente As Object
             Public Property Turma As Object
-            Public Property cargoDiretor As String
         End Class
     End Class
 

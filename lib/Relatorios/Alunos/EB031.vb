@@ -63,9 +63,91 @@ Namespace Relatorios.Alunos
             End Class
 
             Public Class Nota
+
+                Public Property Disc1doCabecalho As Object
+                Public Property Disc2doCabecalho As Object
+                Public Property Disc3doCabecalho As Object
+                Public Property Disc4doCabecalho As Object
+                Public Property Disc5doCabecalho As Object
+                Public Property Disc6doCabecalho As Object
+                Public Property Disc7doCabecalho As Object
+                Public Property Disc8doCabecalho As Object
+                Public Property Disc9doCabecalho As Object
+                Public Property Disc10doCabecalho As Object
+                Public Property Disc11doCabecalho As Object
+                Public Property Disc12doCabecalho As Object
+                Public Property Disc13doCabecalho As Object
+                Public Property Disc14doCabecalho As Object
+                Public Property Disc15doCabecalho As Object
+                Public Property Disc16doCabecalho As Object
             End Class
 
             Public Class Percentagem
+
+                Public Property PN_Disc1 As Object
+                Public Property PN_Disc2 As Object
+                Public Property PN_Disc3 As Object
+                Public Property PN_Disc4 As Object
+                Public Property PN_Disc5 As Object
+                Public Property PN_Disc6 As Object
+                Public Property PN_Disc7 As Object
+                Public Property PN_Disc8 As Object
+                Public Property PN_Disc9 As Object
+                Public Property PN_Disc10 As Object
+                Public Property PN_Disc11 As Object
+                Public Property PN_Disc12 As Object
+                Public Property PN_Disc13 As Object
+                Public Property PN_Disc14 As Object
+                Public Property PN_Disc15 As Object
+                Public Property PN_Disc16 As Object
+                Public Property PP_Disc1 As Object
+                Public Property PP_Disc2 As Object
+                Public Property PP_Disc3 As Object
+                Public Property PP_Disc4 As Object
+                Public Property PP_Disc5 As Object
+                Public Property PP_Disc6 As Object
+                Public Property PP_Disc7 As Object
+                Public Property PP_Disc8 As Object
+                Public Property PP_Disc9 As Object
+                Public Property PP_Disc10 As Object
+                Public Property PP_Disc11 As Object
+                Public Property PP_Disc12 As Object
+                Public Property PP_Disc13 As Object
+                Public Property PP_Disc14 As Object
+                Public Property PP_Disc15 As Object
+                Public Property PP_Disc16 As Object
+                Public Property TN_Disc1 As Object
+                Public Property TN_Disc2 As Object
+                Public Property TN_Disc3 As Object
+                Public Property TN_Disc4 As Object
+                Public Property TN_Disc5 As Object
+                Public Property TN_Disc6 As Object
+                Public Property TN_Disc7 As Object
+                Public Property TN_Disc8 As Object
+                Public Property TN_Disc9 As Object
+                Public Property TN_Disc10 As Object
+                Public Property TN_Disc11 As Object
+                Public Property TN_Disc12 As Object
+                Public Property TN_Disc13 As Object
+                Public Property TN_Disc14 As Object
+                Public Property TN_Disc15 As Object
+                Public Property TN_Disc16 As Object
+                Public Property TP_Disc1 As Object
+                Public Property TP_Disc2 As Object
+                Public Property TP_Disc3 As Object
+                Public Property TP_Disc4 As Object
+                Public Property TP_Disc5 As Object
+                Public Property TP_Disc6 As Object
+                Public Property TP_Disc7 As Object
+                Public Property TP_Disc8 As Object
+                Public Property TP_Disc9 As Object
+                Public Property TP_Disc10 As Object
+                Public Property TP_Disc11 As Object
+                Public Property TP_Disc12 As Object
+                Public Property TP_Disc13 As Object
+                Public Property TP_Disc14 As Object
+                Public Property TP_Disc15 As Object
+                Public Property TP_Disc16 As Object
             End Class
         End Class
     End Class

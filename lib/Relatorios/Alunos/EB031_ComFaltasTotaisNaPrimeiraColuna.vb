@@ -60,6 +60,23 @@ Namespace Relatorios.Alunos
         Public Class Formula
 
             Public Class Nota
+
+                Public Property Disc1doCabecalho As Object
+                Public Property Disc2doCabecalho As Object
+                Public Property Disc3doCabecalho As Object
+                Public Property Disc4doCabecalho As Object
+                Public Property Disc5doCabecalho As Object
+                Public Property Disc6doCabecalho As Object
+                Public Property Disc7doCabecalho As Object
+                Public Property Disc8doCabecalho As Object
+                Public Property Disc9doCabecalho As Object
+                Public Property Disc10doCabecalho As Object
+                Public Property Disc11doCabecalho As Object
+                Public Property Disc12doCabecalho As Object
+                Public Property Disc13doCabecalho As Object
+                Public Property Disc14doCabecalho As Object
+                Public Property Disc15doCabecalho As Object
+                Public Property Disc16doCabecalho As Object
             End Class
 
             Public Class Percentagem

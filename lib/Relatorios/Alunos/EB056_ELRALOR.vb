@@ -48,9 +48,9 @@ Namespace Relatorios.Alunos
             Public Property LocalidadeEE As String
             Public Property MedidasApoio As Object
             Public Property MoradaEE As String
-            Public Property NProcesso As Integer
             Public Property Nivel As String
             Public Property NomeAluno As String
+            Public Property NProcesso As Integer
             Public Property PAF As Object
             Public Property Periodo As String
             Public Property TituloDocente As String

@@ -47,9 +47,9 @@ Namespace Relatorios.Alunos
             Public Property LocalidadeEE As String
             Public Property MedidasApoio As String
             Public Property MoradaEE As String
-            Public Property NProcesso As Integer
             Public Property Nivel As String
             Public Property NomeAluno As String
+            Public Property NProcesso As Integer
             Public Property Periodo As String
             Public Property TituloDocente As Object
             Public Property Transita As String

@@ -52,8 +52,8 @@ Namespace Relatorios.Alunos
             Public Property LocalidadeEE As String
             Public Property MedidasApoio As String
             Public Property MoradaEE As String
-            Public Property NProcesso As String
             Public Property NomeAluno As Object
+            Public Property NProcesso As String
             Public Property Periodo As String
             Public Property ProfessorTitular As String
             Public Property TituloDocente As Object

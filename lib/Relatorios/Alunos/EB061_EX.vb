@@ -32,11 +32,11 @@ Namespace Relatorios.Alunos
 
             Public Property AAssistidas As Integer
             Public Property ADadas As Integer
-            Public Property APrevistas As Integer
             Public Property Alineas As String
             Public Property Ano As Object
             Public Property AnoLetivo As String
             Public Property ApreciacaoGlobal As String
+            Public Property APrevistas As Integer
             Public Property AulasOuDias As String
             Public Property AulasOuDiasAssistidas As String
             Public Property AulasOuDiasDadas As String

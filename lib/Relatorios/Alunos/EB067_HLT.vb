@@ -6,6 +6,13 @@ Namespace Relatorios.Alunos
         Inherits Telerik.Reporting.Report
 
         Public Property AssinaturaServicosAdministrativos As Boolean
+            Get
+                Return ReportParameters("AssinaturaServicosAdministrativos").Value
+            End Get
+            Set(value As Boolean)
+                ReportParameters("AssinaturaServicosAdministrativos").Value = value
+            End Set
+        End Property
 
         Public Sub New()
             Name = "EB067_HLT"

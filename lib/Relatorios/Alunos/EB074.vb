@@ -9,11 +9,13 @@ Namespace Relatorios.Alunos.EB074
         Public Property ChefeSA As String
         Public Property Ciclo As String
         Public Property ComAproveitamento As String
+        Public Property concelho As Object
         Public Property ConcelhoEscola As String
         Public Property Concluiu_Frequenta As String
         Public Property DataNascimento As String
         Public Property Escola As String
         Public Property Estrangeiro As Object
+        Public Property freguesia As String
         Public Property IncluirRegistosParticipacao As Object
         Public Property Mencao As String
         Public Property Naturalidade As Object
@@ -23,8 +25,6 @@ Namespace Relatorios.Alunos.EB074
         Public Property NumDocID As String
         Public Property NumProcesso As Integer
         Public Property TipoDocID As Object
-        Public Property concelho As Object
-        Public Property freguesia As String
     End Class
 
     Public Class RegistoParticipacao

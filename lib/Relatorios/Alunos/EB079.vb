@@ -27,6 +27,14 @@ Namespace Relatorios.Alunos
         Public Class Cabecalho
 
             Public Property Disc1 As Object
+            Public Property Disc2 As Object
+            Public Property Disc3 As Object
+            Public Property Disc4 As Object
+            Public Property Disc5 As Object
+            Public Property Disc6 As Object
+            Public Property Disc7 As Object
+            Public Property Disc8 As Object
+            Public Property Disc9 As Object
             Public Property Disc10 As Object
             Public Property Disc11 As Object
             Public Property Disc12 As Object
@@ -37,23 +45,15 @@ Namespace Relatorios.Alunos
             Public Property Disc17 As Object
             Public Property Disc18 As Object
             Public Property Disc19 As Object
-            Public Property Disc2 As Object
             Public Property Disc20 As Object
-            Public Property Disc3 As Object
-            Public Property Disc4 As Object
-            Public Property Disc5 As Object
-            Public Property Disc6 As Object
-            Public Property Disc7 As Object
-            Public Property Disc8 As Object
-            Public Property Disc9 As Object
         End Class
 
         Public Class Configuracao
 
             Public Property ComSombreado As Boolean
-            Public Property EscondeDT As Boolean
             Public Property EscondeData As Boolean
             Public Property EscondeDiretor As Boolean
+            Public Property EscondeDT As Boolean
             Public Property EscondeSecretario As Boolean
             Public Property MostraLogoFSE As Boolean
         End Class

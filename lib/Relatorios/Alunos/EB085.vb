@@ -27,6 +27,23 @@ Namespace Relatorios.Alunos
         End Sub
 
         Public Class CabecalhoDias
+
+            Public Property Dia1 As Object
+            Public Property Dia2 As Object
+            Public Property Dia3 As Object
+            Public Property Dia4 As Object
+            Public Property Dia5 As Object
+            Public Property Dia6 As Object
+            Public Property Dia7 As Object
+            Public Property Dia8 As Object
+            Public Property Dia9 As Object
+            Public Property Dia10 As Object
+            Public Property Dia11 As Object
+            Public Property Dia12 As Object
+            Public Property Dia13 As Object
+            Public Property Dia14 As Object
+            Public Property Dia15 As Object
+            Public Property Dia16 As Object
         End Class
 
         Public Class Construtor

@@ -42,8 +42,8 @@ Namespace Relatorios.Alunos
         Public Class Construtor
 
             Public Property AnoLetivo As String
-            Public Property NomeTurma As String
             Public Property isCEF As Boolean
+            Public Property NomeTurma As String
         End Class
     End Class
 

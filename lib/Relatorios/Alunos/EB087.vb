@@ -24,14 +24,16 @@ Namespace Relatorios.Alunos
         End Sub
 
         Public Class CabecalhoMes
+
+            Public Property setm As Object
         End Class
 
         Public Class Construtor
 
             Public Property AnoLetivo As String
             Public Property IDRelatorio As String
-            Public Property Turma As String
             Public Property isCEF As Boolean
+            Public Property Turma As String
         End Class
 
         Public Class Formula

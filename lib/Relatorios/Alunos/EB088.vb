@@ -24,6 +24,30 @@ Namespace Relatorios.Alunos
         End Sub
 
         Public Class CabecalhoMes
+
+            Public Property Dia1 As Object
+            Public Property Dia2 As Object
+            Public Property Dia3 As Object
+            Public Property Dia4 As Object
+            Public Property Dia5 As Object
+            Public Property Dia6 As Object
+            Public Property Dia7 As Object
+            Public Property Dia8 As Object
+            Public Property Dia9 As Object
+            Public Property Dia10 As Object
+            Public Property Dia11 As Object
+            Public Property Dia12 As Object
+            Public Property Dia13 As Object
+            Public Property Dia14 As Object
+            Public Property Dia15 As Object
+            Public Property Dia16 As Object
+            Public Property Dia17 As Object
+            Public Property Dia18 As Object
+            Public Property Dia19 As Object
+            Public Property Dia20 As Object
+            Public Property Dia21 As Object
+            Public Property Dia22 As Object
+            Public Property Dia23 As Object
         End Class
 
         Public Class Construtor

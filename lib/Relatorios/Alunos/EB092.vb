@@ -3,6 +3,14 @@
 Namespace Relatorios.Alunos.EB092
 
     Public Class Cabecalho
+
+        Public Property Mes1 As Object
+        Public Property Mes2 As Object
+        Public Property Mes3 As Object
+        Public Property Mes4 As Object
+        Public Property Mes5 As Object
+        Public Property Mes6 As Object
+        Public Property Mes7 As Object
     End Class
 
     Public Class Construtor

@@ -13,12 +13,12 @@ Namespace Relatorios.Alunos.EB101
         Public Property NomeAluno As String
         Public Property NomeMae As String
         Public Property NomePai As String
-        Public Property NumProcesso As String
-        Public Property Observacoes As String
-        Public Property SuprimirObservacoes As Boolean
         Public Property notNonoAno As Object
         Public Property notQuartoAno As Object
         Public Property notSextoAno As Object
+        Public Property NumProcesso As String
+        Public Property Observacoes As String
+        Public Property SuprimirObservacoes As Boolean
 
         Public Class classificacao
         End Class

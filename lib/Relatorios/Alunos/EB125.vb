@@ -11,8 +11,8 @@ Namespace Relatorios.Alunos.EB125
         Public Property Inicio As Object
         Public Property NProcesso As Object
         Public Property TDados As Object
-        Public Property TFaltas As Object
         Public Property Termo As Object
+        Public Property TFaltas As Object
         Public Property Turma As Object
     End Class
 

@@ -12,11 +12,11 @@ Namespace Relatorios.Alunos.EB139
         Public Class Dados
 
             Public Property DataNascimento As String
-            Public Property NProcesso As String
             Public Property Nome As String
+            Public Property NProcesso As String
             Public Property NumBI As String
-            Public Property NumNIF As String
             Public Property NumNib As String
+            Public Property NumNIF As String
             Public Property NumSS As String
             Public Property NumUtente As String
         End Class

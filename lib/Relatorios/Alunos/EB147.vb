@@ -14,12 +14,12 @@ Namespace Relatorios.Alunos.EB147
         Public Property Freguesia As Object
         Public Property IDRelatorio As String
         Public Property Local As String
-        Public Property NProcesso As Integer
         Public Property Naturalidade As Object
         Public Property NomeAluno As String
         Public Property NomeEscola As String
         Public Property NomeMae As String
         Public Property NomePai As String
+        Public Property NProcesso As Integer
         Public Property TipoOrgao As String
     End Class
 

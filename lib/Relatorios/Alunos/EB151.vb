@@ -6,6 +6,8 @@ Namespace Relatorios.Alunos.EB151
 
         Public Property AnoEscolar As Object
         Public Property AnoLetivo As String
+        Public Property beneficiarioEscalaoAaccaoSocial As Object
+        Public Property beneficiarioEscalaoBaccaoSocial As Object
         Public Property CodigoEscola As String
         Public Property CodigoPostal As String
         Public Property CodigoPostalEscola As String
@@ -29,8 +31,6 @@ Namespace Relatorios.Alunos.EB151
         Public Property NumBI As Object
         Public Property TelfEscola As String
         Public Property TipoDocIdent As String
-        Public Property beneficiarioEscalaoAaccaoSocial As Object
-        Public Property beneficiarioEscalaoBaccaoSocial As Object
     End Class
 
     Public Class MotivosAmbitoServicoTransporteEscolar

@@ -5,9 +5,9 @@ Namespace Relatorios.Alunos.EB172
     Public Class Formula
 
         Public Property Ano1 As String
+        Public Property Ano2 As String
         Public Property Ano10 As String
         Public Property Ano11 As String
-        Public Property Ano2 As String
         Public Property Disciplina As Object
         Public Property TotalHoras As String
     End Class

@@ -12,7 +12,6 @@ Namespace Relatorios.Alunos.EB189
         Public Property Disciplina As Object
         Public Property Freguesia As String
         Public Property IDRelatorio As String
-        Public Property NProcesso As String
         Public Property Nome As String
         Public Property NomeCurso As String
         Public Property NomeMae As String
@@ -20,8 +19,9 @@ Namespace Relatorios.Alunos.EB189
         Public Property NomePai As String
         Public Property NomeServicos As String
         Public Property Nota As Object
-        Public Property NumIdentificacao As String
+        Public Property NProcesso As String
         Public Property NumeroModulo As String
+        Public Property NumIdentificacao As String
         Public Property TipoIdentificacao As String
     End Class
 

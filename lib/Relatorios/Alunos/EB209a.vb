@@ -25,6 +25,23 @@ Namespace Relatorios.Alunos
         End Sub
 
         Public Class Cabecalho
+
+            Public Property Disciplina1 As Object
+            Public Property Disciplina2 As Object
+            Public Property Disciplina3 As Object
+            Public Property Disciplina4 As Object
+            Public Property Disciplina5 As Object
+            Public Property Disciplina6 As Object
+            Public Property Disciplina7 As Object
+            Public Property Disciplina8 As Object
+            Public Property Disciplina9 As Object
+            Public Property Disciplina10 As Object
+            Public Property Disciplina11 As Object
+            Public Property Disciplina12 As Object
+            Public Property Disciplina13 As Object
+            Public Property Disciplina14 As Object
+            Public Property Disciplina15 As Object
+            Public Property Disciplina16 As Object
         End Class
 
         Public Class Construtor
@@ -38,6 +55,22 @@ Namespace Relatorios.Alunos
         Public Class Dados
 
             Public Property Acomodacao As Object
+            Public Property Disciplina1 As Object
+            Public Property Disciplina2 As Object
+            Public Property Disciplina3 As Object
+            Public Property Disciplina4 As Object
+            Public Property Disciplina5 As Object
+            Public Property Disciplina6 As Object
+            Public Property Disciplina7 As Object
+            Public Property Disciplina8 As Object
+            Public Property Disciplina9 As Object
+            Public Property Disciplina10 As Object
+            Public Property Disciplina11 As Object
+            Public Property Disciplina12 As Object
+            Public Property Disciplina13 As Object
+            Public Property Disciplina14 As Object
+            Public Property Disciplina15 As Object
+            Public Property Disciplina16 As Object
             Public Property Grupo As Object
             Public Property GrupoMedida As Object
             Public Property Total As Integer

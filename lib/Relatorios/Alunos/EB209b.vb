@@ -24,6 +24,23 @@ Namespace Relatorios.Alunos
         End Sub
 
         Public Class Cabecalho
+
+            Public Property Aluno1 As Object
+            Public Property Aluno2 As Object
+            Public Property Aluno3 As Object
+            Public Property Aluno4 As Object
+            Public Property Aluno5 As Object
+            Public Property Aluno6 As Object
+            Public Property Aluno7 As Object
+            Public Property Aluno8 As Object
+            Public Property Aluno9 As Object
+            Public Property Aluno10 As Object
+            Public Property Aluno11 As Object
+            Public Property Aluno12 As Object
+            Public Property Aluno13 As Object
+            Public Property Aluno14 As Object
+            Public Property Aluno15 As Object
+            Public Property Aluno16 As Object
         End Class
 
         Public Class Construtor
@@ -37,6 +54,22 @@ Namespace Relatorios.Alunos
         Public Class Dados
 
             Public Property Acomodacao As Object
+            Public Property Aluno1 As Object
+            Public Property Aluno2 As Object
+            Public Property Aluno3 As Object
+            Public Property Aluno4 As Object
+            Public Property Aluno5 As Object
+            Public Property Aluno6 As Object
+            Public Property Aluno7 As Object
+            Public Property Aluno8 As Object
+            Public Property Aluno9 As Object
+            Public Property Aluno10 As Object
+            Public Property Aluno11 As Object
+            Public Property Aluno12 As Object
+            Public Property Aluno13 As Object
+            Public Property Aluno14 As Object
+            Public Property Aluno15 As Object
+            Public Property Aluno16 As Object
             Public Property Grupo As Object
             Public Property GrupoMedida As Object
             Public Property Total As Integer

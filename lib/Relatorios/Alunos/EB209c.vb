@@ -31,6 +31,23 @@ Namespace Relatorios.Alunos
         End Class
 
         Public Class Cabecalho
+
+            Public Property Disciplina1 As Object
+            Public Property Disciplina2 As Object
+            Public Property Disciplina3 As Object
+            Public Property Disciplina4 As Object
+            Public Property Disciplina5 As Object
+            Public Property Disciplina6 As Object
+            Public Property Disciplina7 As Object
+            Public Property Disciplina8 As Object
+            Public Property Disciplina9 As Object
+            Public Property Disciplina10 As Object
+            Public Property Disciplina11 As Object
+            Public Property Disciplina12 As Object
+            Public Property Disciplina13 As Object
+            Public Property Disciplina14 As Object
+            Public Property Disciplina15 As Object
+            Public Property Disciplina16 As Object
         End Class
 
         Public Class Construtor
@@ -57,6 +74,22 @@ Namespace Relatorios.Alunos
         Public Class Totais
 
             Public Property Total As Integer
+            Public Property TotalAlunosDisciplina1 As Object
+            Public Property TotalAlunosDisciplina2 As Object
+            Public Property TotalAlunosDisciplina3 As Object
+            Public Property TotalAlunosDisciplina4 As Object
+            Public Property TotalAlunosDisciplina5 As Object
+            Public Property TotalAlunosDisciplina6 As Object
+            Public Property TotalAlunosDisciplina7 As Object
+            Public Property TotalAlunosDisciplina8 As Object
+            Public Property TotalAlunosDisciplina9 As Object
+            Public Property TotalAlunosDisciplina10 As Object
+            Public Property TotalAlunosDisciplina11 As Object
+            Public Property TotalAlunosDisciplina12 As Object
+            Public Property TotalAlunosDisciplina13 As Object
+            Public Property TotalAlunosDisciplina14 As Object
+            Public Property TotalAlunosDisciplina15 As Object
+            Public Property TotalAlunosDisciplina16 As Object
         End Class
     End Class
 

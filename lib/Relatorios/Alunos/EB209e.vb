@@ -40,8 +40,8 @@ Namespace Relatorios.Alunos
             Public Property DataDeNascimento As Object
             Public Property Escola As Object
             Public Property EstrategiasUltrapassarDificuldadesApresentadas As Object
-            Public Property IDRelatorio As String
             Public Property Idade As Object
+            Public Property IDRelatorio As String
             Public Property Medidas As Object
             Public Property NivelEducacaoEnsino As Object
             Public Property Nome As Object

@@ -30,8 +30,8 @@ Namespace Relatorios.Alunos
 
             Public Property AnoLetivo As String
             Public Property IDRelatorio As String
-            Public Property NProcesso As String
             Public Property NomeAluno As String
+            Public Property NProcesso As String
             Public Property Periodo As String
             Public Property Turma As String
         End Class

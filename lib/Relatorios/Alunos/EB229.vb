@@ -29,10 +29,21 @@ Namespace Relatorios.Alunos
 
         Public Class Dados
 
+            Public Property NomeAluno As String
+            Public Property NumeroOrdemTurma As String
+            Public Property Valor3 As Object
+            Public Property Valor4 As Object
+            Public Property Valor5 As Object
+
             Public Sub New()
             End Sub
 
-            Public Sub New(nomeAluno As String, toString As String, valor3 As Object, valor4 As Object, valor5 As Object)
+            Public Sub New(nomeAluno As String, numeroOrdemTurma As String, valor3 As Object, valor4 As Object, valor5 As Object)
+                Me.NomeAluno = nomeAluno
+                Me.NumeroOrdemTurma = numeroOrdemTurma
+                Me.Valor3 = valor3
+                Me.Valor4 = valor4
+                Me.Valor5 = valor5
             End Sub
         End Class
     End Class

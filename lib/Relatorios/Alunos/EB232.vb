@@ -31,9 +31,9 @@ Namespace Relatorios.Alunos
             Public Property MostraMorada As Boolean
             Public Property MostraSintesesGlobais As Boolean
             Public Property MostraSintesesPorDisciplina As Boolean
-            Public Property NProcesso As Object
             Public Property NomeAluno As Object
             Public Property NomeEncEducacao As Object
+            Public Property NProcesso As Object
             Public Property NumMomentos As Object
             Public Property ResultadoFinal As Object
             Public Property SinteseGlobal1P As Object

@@ -22,7 +22,6 @@ Namespace Relatorios.Alunos.RelatorioSEC001_SEC001_CC
         Public Property MediaFinalAcessoSuperiorCursoSemEF As String
         Public Property MediaFinalCurso As String
         Public Property MediaFinalCursoSemEF As String
-        Public Property NProcesso As String
         Public Property Naturalidade As Object
         Public Property NomeAluno As String
         Public Property NomeCurso As Object
@@ -31,6 +30,7 @@ Namespace Relatorios.Alunos.RelatorioSEC001_SEC001_CC
         Public Property NomePai As String
         Public Property NomePat As Object
         Public Property NotaPat As Object
+        Public Property NProcesso As String
         Public Property Tecnologico As Boolean
         Public Property TextoMediaFinal As String
         Public Property TextoMediaFinalEnsinoSuperior As String

@@ -26,7 +26,6 @@ Namespace Relatorios.Alunos.S01a
         Public Property MediaFinalAcessoSuperiorCursoSemEF As String
         Public Property MediaFinalCurso As Object
         Public Property MediaFinalCursoSemEF As Object
-        Public Property NProcesso As String
         Public Property Naturalidade As Object
         Public Property NomeAluno As String
         Public Property NomeCurso As Object
@@ -35,6 +34,7 @@ Namespace Relatorios.Alunos.S01a
         Public Property NomePai As String
         Public Property NomePat As Object
         Public Property NotaPat As Object
+        Public Property NProcesso As String
         Public Property Tecnologico As Boolean
 
         Public Class Dados

@@ -14,11 +14,11 @@ Namespace Relatorios.Alunos.S21
         Public Class AlunoNota
 
             Public Property Nome As Object
-            Public Property Numero As Object
-            Public Property Proposta As String
             Public Property nota_10 As Object
             Public Property nota_11 As Object
             Public Property nota_12 As Object
+            Public Property Numero As Object
+            Public Property Proposta As String
         End Class
     End Class
 

@@ -17,8 +17,8 @@ Namespace Relatorios.Alunos.S22
         Public Property Mae_Aluno As String
         Public Property Morada As String
         Public Property Nome As String
-        Public Property NumBI As String
         Public Property Num_Processo As Integer
+        Public Property NumBI As String
         Public Property Observacoes As String
         Public Property Pai_Aluno As String
         Public Property Telefone As String

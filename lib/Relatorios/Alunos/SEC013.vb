@@ -11,9 +11,9 @@ Namespace Relatorios.Alunos.SEC013
         Public Property IDRelatorio As String
         Public Property MediaAcessoEnsinoSuperior As String
         Public Property MediaFinalCurso As String
-        Public Property NProcesso As String
         Public Property NomeAluno As String
         Public Property NomeCurso As Object
+        Public Property NProcesso As String
         Public Property Turma As String
     End Class
 

@@ -22,19 +22,33 @@ Namespace Relatorios.Alunos
 
         Public Class Dados
 
+            Public Property DadosTabela As Object
+            Public Property IdsLinhas As System.Collections.Generic.List(Of Global.Relatorios.Alunos.Subreport_TabelaComColunasPredefinidasUtilizador.Linhas)
+            Public Property Nome As String
+
             Public Sub New()
             End Sub
 
-            Public Sub New(nome As String, firstOrDefault As Object, idsLinhas As System.Collections.Generic.List(Of Global.Relatorios.Alunos.Subreport_TabelaComColunasPredefinidasUtilizador.Linhas))
+            Public Sub New(nome As String, dadosTabela As Object, idsLinhas As System.Collections.Generic.List(Of Global.Relatorios.Alunos.Subreport_TabelaComColunasPredefinidasUtilizador.Linhas))
+                Me.Nome = nome
+                Me.DadosTabela = dadosTabela
+                Me.IdsLinhas = idsLinhas
             End Sub
         End Class
 
         Public Class Linhas
 
+            Public Property Linhas As Object
+            Public Property NomeAluno As Object
+            Public Property NumOrdem As Object
+
             Public Sub New()
             End Sub
 
             Public Sub New(numOrdem As Object, nomeAluno As Object, linhas As Object)
+                Me.NumOrdem = numOrdem
+                Me.NomeAluno = nomeAluno
+                Me.Linhas = linhas
             End Sub
         End Class
     End Class

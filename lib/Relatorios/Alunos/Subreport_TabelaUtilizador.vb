@@ -22,19 +22,31 @@ Namespace Relatorios.Alunos
 
         Public Class Dados
 
+            Public Property IdsLinhas As System.Collections.Generic.List(Of Global.Relatorios.Alunos.Subreport_TabelaUtilizador.Linhas)
+            Public Property LC As System.Collections.Generic.List(Of String)
+            Public Property Nome As String
+            Public Property PrimeiraLinhaCabecalho As Object
+
             Public Sub New()
             End Sub
 
             Public Sub New(nome As String, lC As System.Collections.Generic.List(Of String), idsLinhas As System.Collections.Generic.List(Of Global.Relatorios.Alunos.Subreport_TabelaUtilizador.Linhas), primeiraLinhaCabecalho As Object)
+                Me.Nome = nome
+                Me.LC = lC
+                Me.IdsLinhas = idsLinhas
+                Me.PrimeiraLinhaCabecalho = primeiraLinhaCabecalho
             End Sub
         End Class
 
         Public Class Linhas
 
+            Public Property DadosNestaLinha As System.Collections.Generic.List(Of String)
+
             Public Sub New()
             End Sub
 
             Public Sub New(dadosNestaLinha As System.Collections.Generic.List(Of String))
+                Me.DadosNestaLinha = dadosNestaLinha
             End Sub
         End Class
     End Class

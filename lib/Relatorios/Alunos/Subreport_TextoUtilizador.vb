@@ -22,10 +22,15 @@ Namespace Relatorios.Alunos
 
         Public Class Dados
 
+            Public Property Comentario As Object
+            Public Property Nome As String
+
             Public Sub New()
             End Sub
 
             Public Sub New(nome As String, comentario As Object)
+                Me.Nome = nome
+                Me.Comentario = comentario
             End Sub
         End Class
     End Class

@@ -40,8 +40,8 @@ Namespace Relatorios.Profissional
             Public Property NomeMod As String
             Public Property NomePai As String
             Public Property NumBI As String
-            Public Property NumProcesso As Integer
             Public Property NumerosIdentificativos As String
+            Public Property NumProcesso As Integer
             Public Property TipoID As String
         End Class
     End Class

@@ -26,9 +26,9 @@ Namespace Relatorios.Profissional
             Public Property AnoLetivo As String
             Public Property CargoDireccao As String
             Public Property DataProfessor As String
-            Public Property EscondeDT As Boolean
             Public Property EscondeDataRelatorio As Boolean
             Public Property EscondeDiretor As Boolean
+            Public Property EscondeDT As Boolean
             Public Property NomeCurso As String
             Public Property NomeDisciplina As String
             Public Property NomeMod As String

@@ -28,14 +28,26 @@ Namespace Relatorios.Profissional
             Public Property ConcelhoNaturalidade As String
             Public Property ConcelhoResidencia As String
             Public Property DataNascimento As String
+            Public Property Disciplina1 As Object
+            Public Property Disciplina2 As Object
+            Public Property Disciplina3 As Object
+            Public Property Disciplina4 As Object
+            Public Property Disciplina5 As Object
+            Public Property Disciplina6 As Object
             Public Property FotoAluno As Object
             Public Property FreguesiaNaturalidade As String
+            Public Property NF_Disc1 As Object
+            Public Property NF_Disc2 As Object
+            Public Property NF_Disc3 As Object
+            Public Property NF_Disc4 As Object
+            Public Property NF_Disc5 As Object
+            Public Property NF_Disc6 As Object
             Public Property NomeAluno As Object
             Public Property NomeCurso As String
             Public Property NomeMae As String
             Public Property NomePai As String
-            Public Property NumProcesso As String
             Public Property NumeroIdentificacao As String
+            Public Property NumProcesso As String
             Public Property ResidenciaAluno As String
             Public Property TelefoneAluno As String
             Public Property TipoIdentificacao As String

@@ -35,6 +35,7 @@ Namespace Relatorios.Profissional
             Public Property Empresa As String
             Public Property EscolaLicenciada As String
             Public Property EscolaTransferencia As String
+            Public Property h_horasFCT As String
             Public Property HorasFCT As String
             Public Property IDRelatorio As String
             Public Property MostraLicenciamento As Boolean
@@ -46,7 +47,6 @@ Namespace Relatorios.Profissional
             Public Property NotaMCDDecLei139 As String
             Public Property NotaPAP As String
             Public Property Observacoes As String
-            Public Property h_horasFCT As String
         End Class
     End Class
 

@@ -25,24 +25,24 @@ Namespace Relatorios.Profissional
             Public Property Disciplina As Object
             Public Property FotoAluno As System.Drawing.Image
             Public Property FreguesiaNaturalidade As String
+            Public Property h_horasFCT As String
             Public Property HorasFCT As String
             Public Property IDRelatorio As String
             Public Property NomeAluno As String
             Public Property NomeCurso As String
             Public Property NomeMae As String
-            Public Property NomePAP As String
             Public Property NomePai As String
+            Public Property NomePAP As String
             Public Property NotaFCT As String
             Public Property NotaPAP As String
-            Public Property NumProcesso As String
             Public Property NumeroIdentificacao As String
+            Public Property NumProcesso As String
             Public Property Observacoes As String
             Public Property Portaria As String
             Public Property RegistosIndividuaisPercursoEscolar As Object
             Public Property ResidenciaAluno As String
             Public Property TelefoneAluno As String
             Public Property TipoIdentificacao As String
-            Public Property h_horasFCT As String
 
             Public Class RegistoIndividualPercursoEscolar
             End Class

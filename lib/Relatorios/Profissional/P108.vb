@@ -48,8 +48,8 @@ Namespace Relatorios.Profissional
             Public Property MostraLicenciamento As Boolean
             Public Property NomeAluno As String
             Public Property NomeEE As String
-            Public Property NumProcesso As String
             Public Property NumeroSigo As String
+            Public Property NumProcesso As String
             Public Property Observacoes As String
             Public Property ParentescoEE As String
             Public Property ResidenciaAluno As String

@@ -39,11 +39,6 @@ Namespace Relatorios.Profissional
         Public Class Dados
 
             Public Property CF1 As Object
-            Public Property CF10 As Object
-            Public Property CF11 As Object
-            Public Property CF12 As Object
-            Public Property CF13 As Object
-            Public Property CF14 As Object
             Public Property CF2 As Object
             Public Property CF3 As Object
             Public Property CF4 As Object
@@ -52,12 +47,13 @@ Namespace Relatorios.Profissional
             Public Property CF7 As Object
             Public Property CF8 As Object
             Public Property CF9 As Object
+            Public Property CF10 As Object
+            Public Property CF11 As Object
+            Public Property CF12 As Object
+            Public Property CF13 As Object
+            Public Property CF14 As Object
             Public Property CFC As Object
             Public Property Faltas1 As Object
-            Public Property Faltas10 As Object
-            Public Property Faltas11 As Object
-            Public Property Faltas12 As Object
-            Public Property Faltas13 As Object
             Public Property Faltas2 As Object
             Public Property Faltas3 As Object
             Public Property Faltas4 As Object
@@ -66,14 +62,13 @@ Namespace Relatorios.Profissional
             Public Property Faltas7 As Object
             Public Property Faltas8 As Object
             Public Property Faltas9 As Object
+            Public Property Faltas10 As Object
+            Public Property Faltas11 As Object
+            Public Property Faltas12 As Object
+            Public Property Faltas13 As Object
             Public Property Nome As Object
             Public Property Numero As Object
             Public Property Obs1 As Object
-            Public Property Obs10 As Object
-            Public Property Obs11 As Object
-            Public Property Obs12 As Object
-            Public Property Obs13 As Object
-            Public Property Obs14 As Object
             Public Property Obs2 As Object
             Public Property Obs3 As Object
             Public Property Obs4 As Object
@@ -82,6 +77,11 @@ Namespace Relatorios.Profissional
             Public Property Obs7 As Object
             Public Property Obs8 As Object
             Public Property Obs9 As Object
+            Public Property Obs10 As Object
+            Public Property Obs11 As Object
+            Public Property Obs12 As Object
+            Public Property Obs13 As Object
+            Public Property Obs14 As Object
             Public Property PAP_CF As Object
             Public Property PAP_OBS As Object
             Public Property SITFINAL As Object
@@ -91,9 +91,6 @@ Namespace Relatorios.Profissional
 
             Public Property Dados As System.Collections.Generic.List(Of Global.Relatorios.Profissional.P110_2022.Dados) = New System.Collections.Generic.List(Of Global.Relatorios.Profissional.P110_2022.Dados)
             Public Property Disciplina1 As Object
-            Public Property Disciplina10 As Object
-            Public Property Disciplina11 As Object
-            Public Property Disciplina12 As Object
             Public Property Disciplina2 As Object
             Public Property Disciplina3 As Object
             Public Property Disciplina4 As Object
@@ -102,6 +99,9 @@ Namespace Relatorios.Profissional
             Public Property Disciplina7 As Object
             Public Property Disciplina8 As Object
             Public Property Disciplina9 As Object
+            Public Property Disciplina10 As Object
+            Public Property Disciplina11 As Object
+            Public Property Disciplina12 As Object
             Public Property Pagina As Integer
         End Class
     End Class

@@ -39,12 +39,6 @@ Namespace Relatorios.Profissional
         Public Class Dados
 
             Public Property CF1 As Object
-            Public Property CF10 As Object
-            Public Property CF11 As Object
-            Public Property CF12 As Object
-            Public Property CF13 As Object
-            Public Property CF14 As Object
-            Public Property CF15 As Object
             Public Property CF2 As Object
             Public Property CF3 As Object
             Public Property CF4 As Object
@@ -53,13 +47,13 @@ Namespace Relatorios.Profissional
             Public Property CF7 As Object
             Public Property CF8 As Object
             Public Property CF9 As Object
+            Public Property CF10 As Object
+            Public Property CF11 As Object
+            Public Property CF12 As Object
+            Public Property CF13 As Object
+            Public Property CF14 As Object
+            Public Property CF15 As Object
             Public Property Faltas1 As Object
-            Public Property Faltas10 As Object
-            Public Property Faltas11 As Object
-            Public Property Faltas12 As Object
-            Public Property Faltas13 As Object
-            Public Property Faltas14 As Object
-            Public Property Faltas15 As Object
             Public Property Faltas2 As Object
             Public Property Faltas3 As Object
             Public Property Faltas4 As Object
@@ -68,15 +62,15 @@ Namespace Relatorios.Profissional
             Public Property Faltas7 As Object
             Public Property Faltas8 As Object
             Public Property Faltas9 As Object
+            Public Property Faltas10 As Object
+            Public Property Faltas11 As Object
+            Public Property Faltas12 As Object
+            Public Property Faltas13 As Object
+            Public Property Faltas14 As Object
+            Public Property Faltas15 As Object
             Public Property Nome As Object
             Public Property Numero As Object
             Public Property Obs1 As Object
-            Public Property Obs10 As Object
-            Public Property Obs11 As Object
-            Public Property Obs12 As Object
-            Public Property Obs13 As Object
-            Public Property Obs14 As Object
-            Public Property Obs15 As Object
             Public Property Obs2 As Object
             Public Property Obs3 As Object
             Public Property Obs4 As Object
@@ -85,18 +79,18 @@ Namespace Relatorios.Profissional
             Public Property Obs7 As Object
             Public Property Obs8 As Object
             Public Property Obs9 As Object
+            Public Property Obs10 As Object
+            Public Property Obs11 As Object
+            Public Property Obs12 As Object
+            Public Property Obs13 As Object
+            Public Property Obs14 As Object
+            Public Property Obs15 As Object
         End Class
 
         Public Class Formula
 
             Public Property Dados As System.Collections.Generic.List(Of Global.Relatorios.Profissional.P110_2022_UFCD.Dados) = New System.Collections.Generic.List(Of Global.Relatorios.Profissional.P110_2022_UFCD.Dados)
             Public Property Modulo1 As Object
-            Public Property Modulo10 As Object
-            Public Property Modulo11 As Object
-            Public Property Modulo12 As Object
-            Public Property Modulo13 As Object
-            Public Property Modulo14 As Object
-            Public Property Modulo15 As Object
             Public Property Modulo2 As Object
             Public Property Modulo3 As Object
             Public Property Modulo4 As Object
@@ -105,6 +99,12 @@ Namespace Relatorios.Profissional
             Public Property Modulo7 As Object
             Public Property Modulo8 As Object
             Public Property Modulo9 As Object
+            Public Property Modulo10 As Object
+            Public Property Modulo11 As Object
+            Public Property Modulo12 As Object
+            Public Property Modulo13 As Object
+            Public Property Modulo14 As Object
+            Public Property Modulo15 As Object
             Public Property Pagina As Integer
         End Class
     End Class

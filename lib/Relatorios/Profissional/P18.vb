@@ -39,14 +39,6 @@ Namespace Relatorios.Profissional
             Public Property Disciplina As Object
             Public Property IDDisciplina As Object
             Public Property ModuloAtraso1 As Object
-            Public Property ModuloAtraso10 As Object
-            Public Property ModuloAtraso11 As Object
-            Public Property ModuloAtraso12 As Object
-            Public Property ModuloAtraso13 As Object
-            Public Property ModuloAtraso14 As Object
-            Public Property ModuloAtraso15 As Object
-            Public Property ModuloAtraso16 As Object
-            Public Property ModuloAtraso17 As Object
             Public Property ModuloAtraso2 As Object
             Public Property ModuloAtraso3 As Object
             Public Property ModuloAtraso4 As Object
@@ -55,6 +47,14 @@ Namespace Relatorios.Profissional
             Public Property ModuloAtraso7 As Object
             Public Property ModuloAtraso8 As Object
             Public Property ModuloAtraso9 As Object
+            Public Property ModuloAtraso10 As Object
+            Public Property ModuloAtraso11 As Object
+            Public Property ModuloAtraso12 As Object
+            Public Property ModuloAtraso13 As Object
+            Public Property ModuloAtraso14 As Object
+            Public Property ModuloAtraso15 As Object
+            Public Property ModuloAtraso16 As Object
+            Public Property ModuloAtraso17 As Object
             Public Property Nome As Object
             Public Property NumProcesso As Object
         End Class

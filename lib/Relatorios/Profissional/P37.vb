@@ -44,7 +44,6 @@ Namespace Relatorios.Profissional
         Public Class NomeDisciplina
 
             Public Property Disc1 As String
-            Public Property Disc10 As String
             Public Property Disc2 As String
             Public Property Disc3 As String
             Public Property Disc4 As String
@@ -53,6 +52,7 @@ Namespace Relatorios.Profissional
             Public Property Disc7 As String
             Public Property Disc8 As String
             Public Property Disc9 As String
+            Public Property Disc10 As String
         End Class
     End Class
 

@@ -31,8 +31,8 @@ Namespace Relatorios.Profissional
         Public Class Configuracao
 
             Public Property MostraAssinaturaEE As Boolean
-            Public Property MostraAvalQualitativa As Boolean
             Public Property MostraAvaliacaoGlobal As Boolean
+            Public Property MostraAvalQualitativa As Boolean
             Public Property MostraAverbamento As Boolean
             Public Property MostraDificuldades As Boolean
             Public Property MostraDominio As Boolean

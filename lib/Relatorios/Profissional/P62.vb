@@ -26,14 +26,14 @@ Namespace Relatorios.Profissional
             Public Property AnoInicioFim As Object
             Public Property AnoLetivo As String
             Public Property CargoDireccao As String
-            Public Property EscondeDT As Boolean
             Public Property EscondeDataRelatorio As Boolean
             Public Property EscondeDiretor As Boolean
+            Public Property EscondeDT As Boolean
             Public Property EscondeSecretario As Boolean
             Public Property LocalidadeEscola As Object
             Public Property NomeCurso As Object
-            Public Property NomeDT As String
             Public Property NomeDireccao As String
+            Public Property NomeDT As String
             Public Property NomeMod As String
             Public Property NomeSecretario As String
             Public Property NomeTurma As String

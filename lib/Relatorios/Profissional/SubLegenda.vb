@@ -4,10 +4,15 @@ Namespace Relatorios.Profissional.SubLegenda
 
     Public Class Legenda
 
+        Public Property Descricao As String
+        Public Property Id As Object
+
         Public Sub New()
         End Sub
 
-        Public Sub New(id As Object, descricao As Object)
+        Public Sub New(id As Object, descricao As String)
+            Me.Id = id
+            Me.Descricao = descricao
         End Sub
     End Class
 

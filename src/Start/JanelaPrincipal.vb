@@ -1,0 +1,114 @@
+' The start's main window: plays the part of the program's main menu around this module. The user
+' picks the class and the student, which fill the session, and sees the report bars, regular and
+' professional, filled with every report button that the build holds.
+Imports System.Configuration
+Imports System.Reflection
+Imports Gizmox.WebGUI.Forms
+Imports InovarServices
+Imports InovarServices.DALDTOs
+
+Public Class JanelaPrincipal
+    Inherits Form
+
+    ''' <summary>The menu code under which the main window's bar keeps its buttons' visibility.</summary>
+    Public Const CodigoMenu As Integer = 1
+
+    Private ReadOnly _turmas As New ucSelectorTurmas()
+    Private ReadOnly _alunos As New ListBox()
+    Private ReadOnly _barraRegular As New BarraImpressoesBasico()
+    Private ReadOnly _barraProfissional As New BarraImpressoesBasico()
+    Private ReadOnly _estado As New Label()
+    Private ReadOnly _vigia As IO.FileSystemWatcher
+
+    Public Sub New()
+        Text = "EnsinoBasico"
+        Size = New Size(1200, 800)
+
+        Dim esquerda As New Panel() With {.Dock = DockStyle.Left, .Width = 420}
+        _turmas.Dock = DockStyle.Top
+        _turmas.Height = 460
+        _alunos.Dock = DockStyle.Fill
+        _alunos.DisplayMember = "NomeAluno"
+        esquerda.Controls.Add(_alunos)
+        esquerda.Controls.Add(_turmas)
+
+        Dim barras As New TabControl() With {.Dock = DockStyle.Fill}
+        Dim regular As New TabPage("Regular")
+        Dim profissional As New TabPage("Profissional")
+        _barraRegular.Dock = DockStyle.Fill
+        _barraProfissional.Dock = DockStyle.Fill
+        regular.Controls.Add(_barraRegular)
+        profissional.Controls.Add(_barraProfissional)
+        barras.TabPages.Add(regular)
+        barras.TabPages.Add(profissional)
+
+        _estado.Dock = DockStyle.Bottom
+        _estado.Height = 24
+
+        Controls.Add(barras)
+        Controls.Add(esquerda)
+        Controls.Add(_estado)
+
+        AddHandler _alunos.SelectedIndexChanged, AddressOf EscolheuAluno
+
+        ' What the host did with a finished file: it lands in the download folder, and the window says so.
+        Dim pasta = PastaDownloads()
+        IO.Directory.CreateDirectory(pasta)
+        _vigia = New IO.FileSystemWatcher(pasta) With {.SynchronizingObject = Me, .EnableRaisingEvents = True}
+        AddHandler _vigia.Created, Sub(s, e) _estado.Text = "Ficheiro escrito: " & e.FullPath
+        AddHandler _vigia.Changed, Sub(s, e) _estado.Text = "Ficheiro escrito: " & e.FullPath
+
+        _turmas.Populate(AddressOf EscolheuTurmas, False, False)
+        PreencheBarras()
+    End Sub
+
+    Public Shared Function PastaDownloads() As String
+        Return IO.Path.GetFullPath(ConfigurationManager.AppSettings("PastaDownloads"))
+    End Function
+
+    ''' <summary>A new instance of every report button of the build (the bars dispose the ones they held).</summary>
+    Public Shared Function BotoesDoBuild() As List(Of IAmReportButton)
+        Return GetType(JanelaPrincipal).Assembly.GetTypes().
+            Where(Function(t) GetType(IAmReportButton).IsAssignableFrom(t) AndAlso t.IsClass AndAlso Not t.IsAbstract AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing).
+            Select(Function(t) CType(Activator.CreateInstance(t), IAmReportButton)).ToList()
+    End Function
+
+    Private Shared Function EProfissional(botao As IAmReportButton) As Boolean
+        Return TypeOf botao Is ButtonReport_Profissional OrElse TypeOf botao Is ButtonReport_Profissional_Telerik
+    End Function
+
+    Private Sub PreencheBarras()
+        Dim botoes = BotoesDoBuild()
+        _barraRegular.PopulateForm(botoes.Where(Function(b) Not EProfissional(b)), CodigoMenu)
+        _barraProfissional.PopulateForm(botoes.Where(AddressOf EProfissional), CodigoMenu, Nothing, ModalidadeDeEnsino.Profissional)
+    End Sub
+
+    Private Sub EscolheuTurmas(turmas As List(Of DTOTurmas))
+        Dim report = SessionHelper.GetFromSession().Report
+        report.Turmas = turmas.ToDictionary(Function(t) t.PK_Turma, Function(t) t.Nome)
+        Dim turma = If(turmas.Count = 1, turmas(0), Nothing)
+        report.FK_Turma = If(turma Is Nothing, 0, turma.PK_Turma)
+        report.Nome_Turma = If(turma Is Nothing, "", turma.Nome)
+        report.FK_Aluno = 0
+        report.FK_Matricula = 0
+
+        _alunos.Items.Clear()
+        If turma IsNot Nothing Then
+            For Each aluno In (New EnsinoBasico.TurmaServiceNovoLayout()).DaListaAlunosTurma(turma.PK_Turma, False)
+                _alunos.Items.Add(aluno)
+            Next
+        End If
+        PreencheBarras()
+    End Sub
+
+    Private Sub EscolheuAluno(sender As Object, e As EventArgs)
+        If _alunos.SelectedItem Is Nothing Then Return
+        Dim aluno = _alunos.SelectedItem
+        Dim report = SessionHelper.GetFromSession().Report
+        report.FK_Aluno = aluno.PKAluno
+        report.FK_Matricula = aluno.PKMatricula
+        report.Matriculas = New Dictionary(Of Integer, Integer) From {{aluno.PKMatricula, aluno.PKAluno}}
+        PreencheBarras()
+    End Sub
+
+End Class
