@@ -62,6 +62,19 @@ Public Class JanelaPrincipal
         PreencheBarras()
     End Sub
 
+    ''' <summary>Signs in the user that the settings name, as the host did (it checked the password).</summary>
+    Public Shared Sub EntraUtilizador()
+        SessionHelper.GetFromSession().User.Username = ConfigurationManager.AppSettings("Utilizador")
+    End Sub
+
+    ''' <summary>The host's part of a request (Arranque.CriaContexto), the sign-in, then the module's own loading.</summary>
+    Public Shared Sub Carrega()
+        Arranque.CriaContexto()
+        EntraUtilizador()
+        ApplicationHelper.GetFromApplication()
+        Vars.Variaveis.CarregaSessionHelper()
+    End Sub
+
     Public Shared Function PastaDownloads() As String
         Return IO.Path.GetFullPath(ConfigurationManager.AppSettings("PastaDownloads"))
     End Function

@@ -54,4 +54,8 @@ Namespace Relatorios.Alunos.EB111_111b
         End Sub
     End Class
 
+    Public Enum TipoRelatorio
+        EB111_111b
+    End Enum
+
 End Namespace

@@ -15,6 +15,20 @@ Namespace Relatorios.Alunos
             Global.Relatorios.Conteudo.Recebe(Me, "lsi", lsi)
             Global.Relatorios.Conteudo.Recebe(Me, "dadosEB205", dadosEB205)
         End Sub
+
+        Public Class Indice
+
+            Public Property BookmarkId As String
+            Public Property Texto As String
+
+            Public Sub New()
+            End Sub
+
+            Public Sub New(bookmarkId As String, texto As String)
+                Me.BookmarkId = bookmarkId
+                Me.Texto = texto
+            End Sub
+        End Class
     End Class
 
 End Namespace
