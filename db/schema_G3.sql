@@ -123,3 +123,11 @@ CREATE TABLE IF NOT EXISTS profissional.documentoacta (pk_documentoacta serial P
 ALTER TABLE identaluno ADD COLUMN IF NOT EXISTS id_naturalidadepais integer;
 CREATE TABLE IF NOT EXISTS sumarioactividadenaolectiva (pk_sumarioactividadenaolectiva serial PRIMARY KEY, fk_professor integer, fk_turma integer,
     fk_actividadenaolectiva integer, data timestamp, horainicio varchar(5), horatermo varchar(5));
+-- Learning and citizenship records printed on the certificates (GetDTAprendizagem, GetDTCidadania).
+CREATE TABLE IF NOT EXISTS registoaprendizagem (pk_registoaprendizagem serial PRIMARY KEY, fk_aluno integer NOT NULL, anolectivo integer, fk_nivelensino integer,
+    area varchar(200), descricao varchar(1000), profissional boolean DEFAULT false, validado boolean DEFAULT true);
+CREATE TABLE IF NOT EXISTS registocidadania (pk_registocidadania serial PRIMARY KEY, fk_aluno integer NOT NULL, anolectivo integer, fk_nivelensino integer,
+    dominio varchar(200), descricao varchar(1000), profissional boolean DEFAULT false, validado boolean DEFAULT true);
+-- When the class director receives the guardians (weekday 1 = Sunday ... 7 = Saturday).
+ALTER TABLE profissional.turma ADD COLUMN IF NOT EXISTS diaatendimento integer, ADD COLUMN IF NOT EXISTS horaatendimento varchar(20);
+ALTER TABLE professor ADD COLUMN IF NOT EXISTS nif varchar(20);

@@ -189,7 +189,7 @@ Public Class A01D
         Dim escolasrv = New EscolaService
         Dim appHelper = ApplicationHelper.GetFromApplication
         Dim sessao = SessionHelper.GetFromSession
-        Dim utilSrv = New UtilService
+        Dim utilSrv = New InovarServices.GLOBAL_.UtilService
 
         'Dados de entrada da impressão/relatório
         Dim nomeEscola = escolasrv.DaNomeEscolaPelaTurma(pkTurma)

@@ -143,7 +143,7 @@ Public Class AO_11_2025
 
     Private Function GetStudentsViewModel(idTurma As Integer, ano As Integer, periodo As Integer) As Dictionary(Of Integer, AlunoAvaliar)
 
-        Dim ser = New TurmaService()
+        Dim ser = New InovarServices.EnsinoBasico.TurmaService()
         Dim alunos = ser.DaListaAlunosTurma(idTurma)
 
         'Se configuração estiver activa
@@ -183,7 +183,7 @@ Public Class AO_11_2025
         If alunos.Count = 0 Then Exit Sub
 
         Dim eSer As New EscolaService()
-        Dim tSer As New TurmaService
+        Dim tSer As New InovarServices.EnsinoBasico.TurmaService
         Dim tSerNovo As New TurmaServiceNovoLayout()
         Dim alAve As New CalculoDeAverbamentosAngola()
 

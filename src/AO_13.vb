@@ -101,7 +101,7 @@ Public Class AO_13
 
     Private Sub ImprimeMapa(ByVal dto As PrePrintDTO)
         Dim GlobalServiceE As New EscolaService
-        Dim EnsinoBasicoServiceTU As New TurmaService
+        Dim EnsinoBasicoServiceTU As New InovarServices.EnsinoBasico.TurmaService
         Dim EnsinoBasicoServiceNS As New TurmaServiceNovoLayout
         Dim EnsinoBasicoServicePE As New DominiosEParametrosIntercalares
         Dim GlobalService As New InovarServices.GLOBAL_.UtilService

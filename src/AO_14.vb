@@ -231,7 +231,7 @@ Public Class AO_14
         Dim tabelaEB056 = (New EB056).ListarA(idTurma, pkMatricula, periodo, calculaAulasPelosSumarios,
                                               _comParametros, True)
 
-        Dim ensinoBasicoService As New TurmaService
+        Dim ensinoBasicoService As New InovarServices.EnsinoBasico.TurmaService
         Dim globalService As New InovarServices.GLOBAL_.UtilService
         Dim transita As String = (New MatriculasNovoLayoutService).ListarMencaoByIdMatricula(m.Pk_Matricula, idTurma)
 

@@ -164,7 +164,7 @@ Public Class AO_15F
     ''' twice keeps only the last evaluation. The periodo argument is not read here.
     ''' </summary>
     Private Function GetStudentsViewModel(idTurma As Integer, ano As Integer, periodo As Integer) As Dictionary(Of Integer, AlunoAvaliar)
-        Dim lAlunosTurma = (New TurmaService()).DaListaAlunosTurma(idTurma)
+        Dim lAlunosTurma = (New InovarServices.EnsinoBasico.TurmaService()).DaListaAlunosTurma(idTurma)
         Dim oConfig = New InovarDal.DALENSINOBASICO.Configuracao(1)
         ' Alphabetical order takes priority over process number. Order number in the class is
         ' used only when neither setting is on.
@@ -199,7 +199,7 @@ Public Class AO_15F
         End If
 
         Dim bllEscola = New EscolaService()
-        Dim bllTurma = New TurmaService()
+        Dim bllTurma = New InovarServices.EnsinoBasico.TurmaService()
         Dim bllTurmaHTML = New TurmaServiceNovoLayout()
         Dim bllCalculoDeAverbamentosAngola = New CalculoDeAverbamentosAngola()
 

@@ -49,9 +49,9 @@ Public Class AO_17
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New NivelEnsino() {NivelEnsino.EBasico}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.EBasico}
         End Get
     End Property
 
@@ -129,7 +129,7 @@ Public Class AO_17
 
         Me.Cursor = Cursors.WaitCursor
 
-        Dim util As New UtilService
+        Dim util As New InovarServices.EnsinoBasico.UtilService
         Dim alunoService As New InovarServices.GLOBAL_.AlunoService
         Dim turmaService As New TurmaServiceNovoLayout
         Dim curriculosService As New CurriculosService
@@ -143,7 +143,7 @@ Public Class AO_17
         ' page in one batch uses the same layout.
         Dim isPOPH As Boolean = novoLayoutService.CheckTurmaFinanciadaPOPH(SessionHelper.GetFromSession.Report.FK_Turma)
 
-        Using r As New Relatorio(isPOPH)
+        Using r As New Global.Relatorios.Alunos.AN18.Relatorio(isPOPH)
 
             Dim Formulas As New List(Of Formula)
 
@@ -214,7 +214,7 @@ Public Class AO_17
             ' document type and number, even when a NISS is present.
             Dim sdsdsd As String = If(aluno.SubsidioNumero = "", "", ", com o NISS " & aluno.SubsidioNumero)
             If comBI Then
-                Dim util3 As New UtilService
+                Dim util3 As New InovarServices.GLOBAL_.UtilService
                 sdsdsd = ", com o " & util3.DaTipoIdentificacao(aluno.Id_TipoDocIdent, False) & " " & aluno.OutroDocIdent
             End If
 
@@ -257,13 +257,13 @@ Public Class AO_17
             ' then the free-text observations.
             NovoFormula.Obs = If(ComMorada, aluno.Residencia & " " & aluno.Residencia2 & Environment.NewLine, "")
             NovoFormula.Obs += If(obs.Length > 0, obs, "")
-            NovoFormula.Secundario = erer.Item(NivelEnsino.Secundario)
+            NovoFormula.Secundario = erer.Item(InovarServices.EnsinoBasico.NivelEnsino.Secundario)
             NovoFormula.IDRelatorio = ButtonText
 
             Dim cursoSecundario As String = ""
             ' For secondary level, an active secondary-qualification record decides the
             ' course. Without one, the course of the class is used.
-            If erer.Item(NivelEnsino.Secundario) Then
+            If erer.Item(InovarServices.EnsinoBasico.NivelEnsino.Secundario) Then
                 Dim dsd As HabilitacoesSecundarioCollection = DALIDENT.DB.Select.From(HabilitacoesSecundario.Schema) _
                     .Where(HabilitacoesSecundario.Columns.Fk_Aluno).IsEqualTo(pkAluno) _
                     .And(HabilitacoesSecundario.Columns.Activo).IsNotEqualTo(0) _
@@ -305,7 +305,7 @@ Public Class AO_17
             ' the level and 10 the success flag.
             If tevePass Then
                 Dim turmaService1 As New TurmaServiceNovoLayout
-                Dim utilService As New UtilService
+                Dim utilService As New InovarServices.GLOBAL_.UtilService
 
                 Dim ultimas As String() = Split(anosLetivosPassados.Last, "#")
 
@@ -321,11 +321,11 @@ Public Class AO_17
                     Dim texAproveitamento As String = If(CBool(ultimas(10)), "com", "sem")
                     Dim erer1 = turmaService1.VerificaNivelPeloAno(ultimas(8))
 
-                    Dim texNivel As String = If(erer1.Item(NivelEnsino.Curso), "do curso", "de escolaridade")
+                    Dim texNivel As String = If(erer1.Item(InovarServices.EnsinoBasico.NivelEnsino.Curso), "do curso", "de escolaridade")
 
                     ' Preschool gets a fixed sentence without success wording. Other levels
                     ' name the year and say "do curso" or "de escolaridade".
-                    Dim tresF = If(erer1.Item(NivelEnsino.PreEscolar), "- Frequentou, no ano letivo {0}, o Pré escolar".FormatWith(anoP), "- Frequentou, {0} aproveitamento, no ano letivo {1}, o(a) {2} {3}".FormatWith(texAproveitamento, anoP, ultimas(0), texNivel))
+                    Dim tresF = If(erer1.Item(InovarServices.EnsinoBasico.NivelEnsino.PreEscolar), "- Frequentou, no ano letivo {0}, o Pré escolar".FormatWith(anoP), "- Frequentou, {0} aproveitamento, no ano letivo {1}, o(a) {2} {3}".FormatWith(texAproveitamento, anoP, ultimas(0), texNivel))
 
                     NovoFormula.TextoFrequencia = tresF
                 End If

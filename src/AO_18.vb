@@ -40,9 +40,9 @@ Public Class AO_18
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New NivelEnsino() {NivelEnsino.EBasico}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.EBasico}
         End Get
     End Property
 
@@ -108,7 +108,7 @@ Public Class AO_18
             Return
         End If
 
-        Dim util As New UtilService
+        Dim util As New InovarServices.GLOBAL_.UtilService
 
         Dim morada = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
 
@@ -196,7 +196,7 @@ Public Class AO_18
 
             Dim numeroDoc As String = aluno.OutroDocIdent
 
-            NovoFormula.TipoDocID = (New UtilService).DaTipoIdentificacao(aluno.Id_TipoDocIdent, False)
+            NovoFormula.TipoDocID = (New InovarServices.GLOBAL_.UtilService).DaTipoIdentificacao(aluno.Id_TipoDocIdent, False)
             NovoFormula.NumDocID = numeroDoc
 
             NovoFormula.IDRelatorio = NomeReduzidoRelatorio

@@ -54,11 +54,11 @@ Public Class AO_26A
         btPrint_Click()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' The report is offered only for the general education subsystem.
-            Dim value(0) As NivelEnsino
-            value(0) = NivelEnsino.SubsistemaEnsinoGeral
+            Dim value(0) As InovarServices.EnsinoBasico.NivelEnsino
+            value(0) = InovarServices.EnsinoBasico.NivelEnsino.SubsistemaEnsinoGeral
 
             Return value
         End Get

@@ -39,7 +39,7 @@ Public Class AO_26A_2021
         ' Enrolments are split into groups of four, one group per page. With six enrolments
         ' the second page holds two, so the count guards below leave that page's third and
         ' fourth columns empty.
-        Dim rps = New UtilService().GetSplittedList(Of RegistoAO26A)(Reports, 4)
+        Dim rps = New InovarServices.GLOBAL_.UtilService().GetSplittedList(Of RegistoAO26A)(Reports, 4)
 
         Dim dto As New DTOReport
 

@@ -101,7 +101,7 @@ Public Class AO_26_2021
 
         ' Splits the enrolments into groups of three, one page per group. The last page may hold
         ' only one or two years, and the slots after lst.Count stay unset.
-        Dim lstSplited = New UtilService().GetSplittedList(Of AO_26_2021.Registo2021)(lstMatriculas, 3)
+        Dim lstSplited = New InovarServices.GLOBAL_.UtilService().GetSplittedList(Of AO_26_2021.Registo2021)(lstMatriculas, 3)
         Dim modelo As New DTOReport
 
         For Each lst In lstSplited

@@ -51,9 +51,9 @@ Public Class AO_26_2025
         btPrint_Click()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino() As NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {NivelEnsino.ENIND_EI_AO}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.ENIND_EI_AO}
         End Get
     End Property
 
@@ -114,7 +114,7 @@ Public Class AO_26_2025
 
         ' Pages hold up to three school years each. For example, seven enrolments give pages of 3,
         ' 3 and 1, and each page becomes its own Relatorio added to the same output.
-        Dim listOfLists = (New UtilService).GetSplittedList(Of Registo2025)(ListObjAlunosMatricula, 3)
+        Dim listOfLists = (New InovarServices.GLOBAL_.UtilService).GetSplittedList(Of Registo2025)(ListObjAlunosMatricula, 3)
         Dim listOfConfigs As New DTOReport
         For Each grupo In listOfLists
 
@@ -252,7 +252,7 @@ Public Class AO_26_2025
                 ObjFormulaDeCalculoDto.Legenda += ", " + $"{String.Join(", ", Averbamentos)}"
             End If
 
-            Dim rpt As New Relatorio(tipoRel)
+            Dim rpt As New Global.Relatorios.Alunos.AN26_2025.Relatorio(tipoRel)
             rpt.SetToReport(ObjFormulaDeCalculoDto)
 
             Me.AddPage(rpt)

@@ -11,7 +11,6 @@ Imports InovarServices.EnsinoBasico
 Imports InovarServices.EnsinoBasico.TurmaService
 Imports Relatorios.Alunos
 Imports Telerik.Reporting
-Imports Relatorios = Relatorios.Alunos.AN27_2021
 
 Public Class AO_27a_2021
     Inherits ButtonTelerik

@@ -167,7 +167,7 @@ Public Class AO_27a_2025
   ''' class.
   ''' </summary>
   Private Function GetStudentsViewModel(idTurma As Integer, ano as integer, periodo As Integer) As Dictionary(Of Integer, Angola.AlunoAvaliar)
-    Dim alunos = (New TurmaService).DaListaAlunosTurma(idTurma)
+    Dim alunos = (New InovarServices.EnsinoBasico.TurmaService).DaListaAlunosTurma(idTurma)
     Dim config = New Configuracao(1)
 
     ' Alphabetical order takes precedence over process number. Class order number is the
@@ -392,7 +392,7 @@ Public Class AO_27a_2025
 
   Protected Overridable Function GetRelatorio(dto As MyData, cabecalhoRelatorio As Relatorios.Alunos.AN27_2025.Formula.Nota, lista As List(Of Relatorios.Alunos.AN27_2025.Formula.Nota), legenda As List(Of String)) As Telerik.Reporting.Report
     Dim svcEscola = New EscolaService
-    Dim svcTurma = New TurmaService
+    Dim svcTurma = New InovarServices.EnsinoBasico.TurmaService
     Dim l = (New TurmaServiceNovoLayout).DaListaObservacoesTurma(dto.PK_Turma)
     ' The observations list must hold an entry for the period. For period 3 that means at least
     ' three entries.

@@ -16,7 +16,7 @@ Public Class AO_27b
 
   Protected Overrides Function GetRelatorio(dto As MyData, cabecalhoRelatorio As Relatorios.Alunos.AN27.Formula.Nota, lista As List(Of Relatorios.Alunos.AN27.Formula.Nota), legenda As List(Of String)) As Telerik.Reporting.Report
     Dim svcEscola = New EscolaService
-    Dim svcTurma = New TurmaService
+    Dim svcTurma = New InovarServices.EnsinoBasico.TurmaService
     Dim l = (New TurmaServiceNovoLayout).DaListaObservacoesTurma(dto.PK_Turma)
     Dim observacoesRelatorio = l(dto.Periodo - 1)
 

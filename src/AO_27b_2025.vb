@@ -26,7 +26,7 @@ Public Class AO_27b_2025
 
     Protected Overrides Function GetRelatorio(dto As MyData, cabecalhoRelatorio As Nota, lista As List(Of Nota), legenda As List(Of String)) As Telerik.Reporting.Report
         Dim escolasvc = New GLOBAL_.EscolaService
-        Dim turmasvc = New TurmaService
+        Dim turmasvc = New InovarServices.EnsinoBasico.TurmaService
         Dim turmaService As New TurmaServiceNovoLayout
         ' Terms are 1-based and the observations list is 0-based, so term 1 reads index 0. A list
         ' with fewer entries than the term number throws here.

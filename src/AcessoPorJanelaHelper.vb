@@ -157,7 +157,7 @@ Public Class AcessoPorJanelaHelper
         Dim minhaSessao As SessionHelperUser = SessionHelper.GetFromSession().User
 
         ' E_GALMELIO users bypass the rules entirely.
-        If (minhaSessao.E_GALMELIO()) Then
+        If (minhaSessao.E_INOVAR()) Then
             ' Procedimento rápido para aceder = sempre
             Return True
         End If
@@ -179,7 +179,7 @@ Public Class AcessoPorJanelaHelper
     Public Function DaVisibilidadeTab(pai As String, filho As String) As Boolean
         Dim minhaSessao As SessionHelperUser = SessionHelper.GetFromSession().User
 
-        If (minhaSessao.E_GALMELIO()) Then
+        If (minhaSessao.E_INOVAR()) Then
             ' Procedimento rápido para aceder = sempre
             Return True
         End If
@@ -197,7 +197,7 @@ Public Class AcessoPorJanelaHelper
         Dim minhaSessao As SessionHelperUser = SessionHelper.GetFromSession().User
         Dim configuracao As ConfiguracaoDeAcesso = LPerfis_Acesso_(minhaSessao.PerfilSelecionado.ToLower).FirstOrDefault(Function(x) x.DescMenuPai = pai AndAlso x.DescSubMenu = filho)
         If configuracao Is Nothing Then
-            Dim eGalmelio As Boolean = minhaSessao.E_GALMELIO()
+            Dim eGalmelio As Boolean = minhaSessao.E_INOVAR()
             ' With no matching rule, the fallback's first three flags equal E_GALMELIO() and the
             ' last is False.
             configuracao = New ConfiguracaoDeAcesso("", "", "", eGalmelio, eGalmelio, eGalmelio, False)

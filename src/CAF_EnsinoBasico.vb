@@ -126,7 +126,7 @@ Public Class P108
     Private Sub Print()
 
         ' Users with E_GALMELIO set never get the dialog, so nothing is printed for them.
-        If (SessionHelper.GetFromSession().User.E_GALMELIO) Then
+        If (SessionHelper.GetFromSession().User.E_INOVAR) Then
 
             Return
 

@@ -153,7 +153,7 @@ Partial Public Class CEF001
         ' no certificate and are not added to the access log.
         If Not listaMatriculas.Count = Nothing Then
 
-            Dim util = New UtilService
+            Dim util = New InovarServices.GLOBAL_.UtilService
             Dim aluno = New DALIDENT.IdentAluno(pkAluno)
 
             Dim codFreguesia = util.DaCodFreguesia(util.TryGetValue(aluno.Id_Naturalidade, 0))

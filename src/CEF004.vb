@@ -248,7 +248,7 @@ Public Class CEF004
     Private Function Imprime(pkAluno As Integer, dt As DataTable, fkAno As Integer, data As MyDto) As IO.Stream
         Dim ident = New IdentAluno(pkAluno)
 
-        Dim serviceUTIL As New UtilService
+        Dim serviceUTIL As New InovarServices.GLOBAL_.UtilService
         Dim matService As New MatriculaService
         Dim curricService As New CurriculosService()
 

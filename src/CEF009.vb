@@ -123,7 +123,7 @@ Public Class CEF009
                 dadosRelatorio.NomeAluno = New ECTService().Get_NomeAlunoFromPKMatriculaECT(itme.Key)
                 dadosRelatorio.NomeEmpresa = New EmpresaService().DaNomeEmpresaPelaMatriculaAlunoCEFECT(itme.Key)
 
-                Dim rpt As New Relatorio(dadosRelatorio)
+                Dim rpt As New Global.Relatorios.Alunos.CEF009.Relatorio(dadosRelatorio)
 
 
                 rpt.AddSource(d(itme.Key))

@@ -18,7 +18,7 @@ Public Class DiplomaPrinterMOD0026
     ''' word.
     ''' </summary>
     Const NumeroMaxLinhaCurso As Integer = 40
-    Private sUtils As UtilService = New UtilService()
+    Private sUtils As InovarServices.GLOBAL_.UtilService = New InovarServices.GLOBAL_.UtilService()
 
     Public Property FieldsPositions As DiplonaMOD0026
         Get

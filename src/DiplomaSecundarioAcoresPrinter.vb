@@ -14,7 +14,7 @@ Public Class DiplomaSecundarioAcoresPrinter
     Private _Info As DTODiplomaSecundario
     ReadOnly myfont As XFont = New XFont("Helvetica", 10, XFontStyle.Regular, New XPdfFontOptions(PdfSharp.Pdf.PdfFontEncoding.Unicode, PdfFontEmbedding.Always))
     Const NumeroMaxLinhaCurso As Integer = 40
-    Private sUtils As UtilService = New UtilService()
+    Private sUtils As InovarServices.GLOBAL_.UtilService = New InovarServices.GLOBAL_.UtilService()
 
     Public Property FieldsPositions As DiplomaSecundarioAcoresPrintHelper
         Get
@@ -66,7 +66,7 @@ Public Class DiplomaSecundarioAcoresPrinter
                     AddText(xgr, pos.PosicaoDiaNascimento, Info.Diplomado.DataNascimento.Day, height)
                     ' The month name is looked up by the month number of the birth date and
                     ' printed in lower case.
-                    AddText(xgr, pos.PosicaoMesNascimento, UtilService.GetDicionarioMeses()(Info.Diplomado.DataNascimento.Month).ToLower(), height)
+                    AddText(xgr, pos.PosicaoMesNascimento, InovarServices.GLOBAL_.UtilService.GetDicionarioMeses()(Info.Diplomado.DataNascimento.Month).ToLower(), height)
                     ' Drops the first two characters of the year, for example 2009 prints as "09".
                     AddText(xgr, pos.PosicaoAnoNascimento, Info.Diplomado.DataNascimento.Year.ToString().Substring(2), height)
                     AddText(xgr, pos.PosicaoNaturalidadeFeguesia, Info.Diplomado.FreguesiaNaturalidade, height)

@@ -154,7 +154,7 @@ Public Class EB003F
         Dim nivelEnsinoDaTurma = New TurmaServiceNovoLayout().DaNivelEnsinoTurma(pkTurma)
         Dim utils As New Global.InovarServices.GLOBAL_.UtilService
 
-        Dim servicoTurma = New TurmaService()
+        Dim servicoTurma = New InovarServices.EnsinoBasico.TurmaService()
         ' Later steps override this value. First the enrolment mention, then, in final cycle
         ' years, the recorded evaluation, and in Angola the annotation description replaces both.
         Dim transita = New MatriculasNovoLayoutService().ListarMencaoByIdMatricula(pkMatricula, pkTurma)

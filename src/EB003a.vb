@@ -176,7 +176,7 @@ Public Class EB003a
         Dim nivelEnsinoDaTurma = New TurmaServiceNovoLayout().DaNivelEnsinoTurma(pkTurma)
         Dim utils As New Global.InovarServices.GLOBAL_.UtilService
 
-        Dim servicoTurma = New TurmaService()
+        Dim servicoTurma = New InovarServices.EnsinoBasico.TurmaService()
         Dim eqp = (New ProfessorService).DaEquipaPedagogicaSintesesIntercalar(pkMatricula, data.dtoReport.PrePrintConfis.Periodo)
 
         Dim recomendations = eqp.MedidasApoio

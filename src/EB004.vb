@@ -131,7 +131,7 @@ Public Class EB004
         If agruparPorIdade Then
             ordered = From l In data Order By l.Idade
         End If
-        Dim oUtilService As New UtilService()
+        Dim oUtilService As New InovarServices.EnsinoBasico.UtilService()
 
         ' With NumPautaTurmaProcesso on, ties are broken by pupil name. Otherwise they are broken
         ' by the CInteger value of NMatricula, not its text.
@@ -206,7 +206,7 @@ Public Class EB004b
         If agruparPorIdade Then
             ordered = From l In data Order By l.Idade
         End If
-        Dim oUtilService As New UtilService()
+        Dim oUtilService As New InovarServices.EnsinoBasico.UtilService()
 
         If dto.MyApp.Config.NumPautaTurmaProcesso Then
             relatorio.AddSource(ordered.ThenBy(Function(l) l.NomeAluno))

@@ -112,7 +112,7 @@ Public Class EB005
         Dim ANO_ACTUAL = dtoReport.MySession.AnoLectivo.Inteiro
 
         Dim aluSrv As New InovarServices.GLOBAL_.AlunoService
-        Dim utilSrv = New UtilService
+        Dim utilSrv = New InovarServices.GLOBAL_.UtilService
         ' Key is the enrolment id and Value is the student id. A student with no record in the
         ' current year is printed for the last year attended. A student with no year attended
         ' at all gets no page and is not logged.
@@ -149,7 +149,7 @@ Public Class EB005
     Private Sub ImprimeMapa005(pkAluno As Integer, anoLectivo As Integer, ase As Boolean, obs As String, tipo As DownloadContentType, extensao As String, ComMorada As Boolean, comBI As Boolean, dtoReport As DTOReport)
         Me.Cursor = Cursors.WaitCursor
 
-        Dim _utilSRV = New UtilService
+        Dim _utilSRV = New InovarServices.GLOBAL_.UtilService
         Dim _alunosSRV = New InovarServices.GLOBAL_.AlunoService
         Dim _turmaSRV = New TurmaServiceNovoLayout
         Dim _curSRV = New CurriculosService
@@ -158,7 +158,7 @@ Public Class EB005
         Dim dtoMorada As DTOMoradaNaturalidadeAluno = New InovarServices.EnsinoBasico.AlunoService().Get_DadosMoradaNaturalidade(pkAluno)
         Dim esteEstaFinanciadaAQuadro = _nvSRV.CheckTurmaFinanciadaPOPH(dtoReport.MySession.Report.FK_Turma)
 
-        Using report As New Relatorio(esteEstaFinanciadaAQuadro)
+        Using report As New Global.Relatorios.Alunos.EB005.Relatorio(esteEstaFinanciadaAQuadro)
             Dim dtsFormulas As New List(Of Formula)
 
             Dim idAluno As New DALIDENT.IdentAluno(pkAluno)
@@ -228,7 +228,7 @@ Public Class EB005
             ' "Doc. Ident" or "NISS" to match.
             Dim tosend = If(idAluno.SubsidioNumero = "", "", $", com o NISS {idAluno.SubsidioNumero}")
             If comBI Then
-                Dim utilSrvDoc As New UtilService
+                Dim utilSrvDoc As New InovarServices.GLOBAL_.UtilService
                 tosend = $", com o {utilSrvDoc.DaTipoIdentificacao(idAluno.Id_TipoDocIdent)} {idAluno.OutroDocIdent}"
             End If
 
@@ -332,7 +332,7 @@ Public Class EB005
 
             If TeveFrequencia Then
                 Dim _turmaSRV2 = New TurmaServiceNovoLayout
-                Dim srvi = New UtilService
+                Dim srvi = New InovarServices.GLOBAL_.UtilService
                 ' Attendance is described only when last year's situation is one of those
                 ' counted as enrolled.
                 If srvi.GetSituacoesMatriculado.Contains(atmanoanterior.Fk_SituacaoDaMatricula) Then

@@ -87,7 +87,7 @@ Public Class EB007
             Tuple.Create(PrePrint.Opcao.AutorizacaoSaida, New Object() {}),
             Tuple.Create(PrePrint.Opcao.MostraConsentimentos, New Object() {}),
             Tuple.Create(PrePrint.Opcao.MostraEnquadramento, New Object() {}),
-            Tuple.Create(PrePrint.Opcao.ComAECs, New Object() {"Legenda em folha separada", New Action(Of Boolean, PrePrintDTO)(Sub(x, ops) ops.LegendaFolhaSeparada = x), True})
+            Tuple.Create(PrePrint.Opcao.LegendaFolhaSeparada, New Object() {"Legenda em folha separada", New Action(Of Boolean, PrePrintDTO)(Sub(x, ops) ops.LegendaFolhaSeparada = x), True})
         }.ToList()
         If app.Escola.NIF = "503378186" Then
             printOptions.Add(Tuple.Create(PrePrint.Opcao.MostraAECs, New Object() {}))

@@ -194,7 +194,7 @@ Public Class EB013
     ''' arguments of DaListaDeDisciplinasNaTurma are fixed here, whatever periodo is.
     ''' </summary>
     Public Overridable Function GetDisciplinas(pkTurma As Integer, periodo As Integer) As List(Of DALDTOs.DTODisciplina)
-        Dim tService = New EnsinoBasico.TurmaServiceNovoLayout
+        Dim tService = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
         Dim lDisciplinas = tService.DaListaDeDisciplinasNaTurma(pkTurma, True, False)
         Return lDisciplinas
     End Function
@@ -241,7 +241,7 @@ Public Class EB013
         ' selects the sheet without absence totals.
         If (momento Is Nothing) Then
             Dim dtsPeriodo = Impressao.Helper.BuildDatasPeriodos(periodo, listaDatasPeriodos, totalAulasFaltasPorPeriodo)
-            Return New EnsinoBasico.Impressao.EB013().Listar(pkTurma, periodo,
+            Return New InovarServices.EnsinoBasico.Impressao.EB013().Listar(pkTurma, periodo,
                                                                     dtsPeriodo.DataInicio,
                                                                     dtsPeriodo.DataTermo,
                                                                     dtsPeriodo.DataMaxSituacaoEF,
@@ -272,7 +272,7 @@ Public Class EB013
 
         If (momento Is Nothing) Then
             Dim dtsPeriodo = Impressao.Helper.BuildDatasPeriodos(periodo, listaDatasPeriodos, totalAulasFaltasPorPeriodo)
-            Return New EnsinoBasico.Impressao.EB013_ComFaltasTotais().Listar(pkTurma, periodo,
+            Return New InovarServices.EnsinoBasico.Impressao.EB013_ComFaltasTotais().Listar(pkTurma, periodo,
                                                                     dtsPeriodo.DataInicio,
                                                                     dtsPeriodo.DataTermo,
                                                                     dtsPeriodo.DataMaxSituacaoEF,
@@ -325,9 +325,9 @@ Public Class EB013
                           And x.Valor <> "MB"
                   End Function).ToList
 
-        Dim tService As New EnsinoBasico.TurmaService
+        Dim tService As New InovarServices.EnsinoBasico.TurmaService
         Dim eService As New GLOBAL_.EscolaService
-        Dim uService As New EnsinoBasico.TurmaServiceNovoLayout
+        Dim uService As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
         Dim Util = New GLOBAL_.UtilService
         Dim LegendaNota As String = BuildLegendaEB013(dt, _comFaltas, False)
         Dim Alinea As String = dt.Rows(0).Try("LegendaAlinea")
@@ -450,9 +450,9 @@ Public Class EB013
                           And x.Valor <> "MB"
                   End Function).ToList
 
-        Dim tService As New EnsinoBasico.TurmaService
+        Dim tService As New InovarServices.EnsinoBasico.TurmaService
         Dim eService As New GLOBAL_.EscolaService
-        Dim uService As New EnsinoBasico.TurmaServiceNovoLayout
+        Dim uService As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
         Dim Util = New GLOBAL_.UtilService
         Dim LegendaNota As String = BuildLegendaEB013(dt, _comFaltas, True)
         Dim Alinea As String = dt.Rows(0).Try("LegendaAlinea")

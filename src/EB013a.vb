@@ -110,7 +110,7 @@ Public Class EB013a
                           PrePrint.Opcao.ComFaltas)
     End Sub
 
-    Private Sub Imprime(data As InovarServices.GLOBAL_.PrePrintDTO)
+    Private Sub Imprime(data As PrePrintDTO)
         Me._tipo = data.Formato
         Me._periodo = data.Periodo
 

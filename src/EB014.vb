@@ -210,7 +210,7 @@ Public Class EB014
                                nomeTurma As String, legenda As List(Of String), is1Ciclo As Boolean, data As DTOReport)
 
         Dim matServ As New MatriculasNovoLayoutService()
-        Dim utilSer As New UtilService()
+        Dim utilSer As New InovarServices.GLOBAL_.UtilService()
         Dim rpt As New Relatorios.Alunos.EB014.Relatorio()
         Dim data1 As New Relatorios.Alunos.EB014.Formula()
 

@@ -160,7 +160,7 @@ Public Class EB017b
 
         ' Unlike EB017M, this sends no school year, ImpressaoSemDados, ComRespostasPreenchidas
         ' or QuestionariosPaginaSeguinte, so those fields stay at the Input defaults.
-        Dim input = New EB017.Input With {
+        Dim input = New InovarServices.EnsinoBasico.Impressao.EB017.Input With {
             .AlunosId = alunosIds,
             .BoletimNoTitulo = param.PrePrintConfis.TituloBoletimMatricula,
             .Comentario = param.PrePrintConfis.TextoBoletimRenovacao,

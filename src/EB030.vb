@@ -166,7 +166,7 @@ Public Class EB030
     Private Sub GenerateReport(obj As MyData)
         Dim serviceImpressao As New InovarServices.EnsinoBasico.Impressao.EB030
         Dim serviceEscola As New EscolaService
-        Dim serviceTurma As New TurmaService
+        Dim serviceTurma As New InovarServices.EnsinoBasico.TurmaService
         Dim serviceTurmaNL As New TurmaServiceNovoLayout
         Dim serviceCurriculo As New CurriculosService
 
@@ -195,7 +195,7 @@ Public Class EB030
                                     OrdenarPautaAlfabeticamente As Boolean, Dia As Integer, Ase As Boolean, NomeReduzido As String, PkCicloEnsino As Integer, nomeCurso As String) As Dados
         Dim serviceImpressao As New InovarServices.EnsinoBasico.Impressao.EB030
         Dim serviceEscola As New EscolaService
-        Dim serviceTurma As New TurmaService
+        Dim serviceTurma As New InovarServices.EnsinoBasico.TurmaService
         Dim serviceTurmaNL As New TurmaServiceNovoLayout
         Dim serviceCurriculo As New CurriculosService
 

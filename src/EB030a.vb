@@ -149,7 +149,7 @@ Public Class EB030a
     Private Sub GenerateReport(obj As MyData)
         Dim serviceImpressao As New InovarServices.EnsinoBasico.Impressao.EB030
         Dim serviceEscola As New EscolaService
-        Dim serviceTurma As New TurmaService
+        Dim serviceTurma As New InovarServices.EnsinoBasico.TurmaService
         Dim serviceTurmaNL As New TurmaServiceNovoLayout
         Dim serviceCurriculo As New CurriculosService
 

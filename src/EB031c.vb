@@ -179,7 +179,7 @@ Public Class EB031c
         Next
     End Sub
 
-    Private Sub ImprimeMapa031Final(lDisciplinas As IEnumerable(Of DTODisciplinasTurma), dto As EB031.MyData)
+    Private Sub ImprimeMapa031Final(lDisciplinas As IEnumerable(Of InovarServices.DALDTOs.DTODisciplinasTurma), dto As EB031.MyData)
         Dim nomePeriodo = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(dto.Momento, dto.Periodo)
         Dim ds = GetDataSource(lDisciplinas, dto)
         ' A page with no rows is skipped, which also keeps the Rows(0) reads below from failing.
@@ -247,7 +247,7 @@ Public Class EB031c
 
     End Sub
 
-    Private Function GetDataSource(lDisciplinas As IEnumerable(Of DTODisciplinasTurma), dto As EB031.MyData) As DataTable
+    Private Function GetDataSource(lDisciplinas As IEnumerable(Of InovarServices.DALDTOs.DTODisciplinasTurma), dto As EB031.MyData) As DataTable
         If dto.Momento Is Nothing Then
             Return GetDataSource_Periodos(lDisciplinas, dto)
         End If
@@ -255,7 +255,7 @@ Public Class EB031c
         Return GetDataSource_Semestres(lDisciplinas, dto)
     End Function
 
-    Private Function GetDataSource_Semestres(lDisciplinas As IEnumerable(Of DTODisciplinasTurma), dto As EB031.MyData) As DataTable
+    Private Function GetDataSource_Semestres(lDisciplinas As IEnumerable(Of InovarServices.DALDTOs.DTODisciplinasTurma), dto As EB031.MyData) As DataTable
         Return InovarServices.Semestres.Relatorios.EB031.Listar(
             dto.PK_Turma, dto.Momento,
             lDisciplinas,
@@ -265,7 +265,7 @@ Public Class EB031c
         )
     End Function
 
-    Private Function GetDataSource_Periodos(lDisciplinas As IEnumerable(Of DTODisciplinasTurma), dto As EB031.MyData) As DataTable
+    Private Function GetDataSource_Periodos(lDisciplinas As IEnumerable(Of InovarServices.DALDTOs.DTODisciplinasTurma), dto As EB031.MyData) As DataTable
         Dim source As DataTable = Nothing
         Dim helper = Impressao.Helper.BuildDatasPeriodos(dto.Periodo, dto.DaListaDatasPeriodos(dto.PK_Turma), dto.MyApp.Config.TotalAulasFaltasPorPeriodo)
         ' The CF setting picks which listing is used. Only the branch without CF uses the totals

@@ -113,7 +113,7 @@ Public Class EB039
     ''' Every ReportDataNeeded value starts as False so the dictionary holds a key for each one.
     ''' Then class, student and student list are switched on.
     ''' </summary>
-    Public ReadOnly Property NeededData As Dictionary(Of Global.ReportDataNeeded, Boolean) _
+    Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) _
     Implements IAmReportButton.NeededData
         Get
             Dim dict As New Dictionary(Of ReportDataNeeded, Boolean)
@@ -242,7 +242,7 @@ Public Class EB039
 
         ' The report is disposed when the Using block ends, so AddPage must take what it needs
         ' from it before then.
-        Using rc As New Relatorio(cround)
+        Using rc As New Global.Relatorios.Alunos.EB039.Relatorio(cround)
             rc.SetToReport(ro)
             Me.AddPage(rc)
         End Using

@@ -63,7 +63,7 @@ Public Class EB03DAcores
         End Get
     End Property
 
-    Public ReadOnly Property NeededData As Dictionary(Of Global.ReportDataNeeded, Boolean) _
+    Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) _
     Implements IAmReportButton.NeededData
         Get
             Dim dict As New Dictionary(Of ReportDataNeeded, Boolean)

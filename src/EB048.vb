@@ -302,7 +302,7 @@ Public Class EB048
         c.Nota4PriCiclo = " B"
         c.Nota5PriCiclo = " MB"
 
-        With New UtilService
+        With New InovarServices.GLOBAL_.UtilService
             .SetValuesOfDictionaryTo(NotasBasDicii, c)
             .SetValuesOfDictionaryTo(NotasSecDicii, c)
         End With

@@ -97,16 +97,16 @@ Partial Public Class EB055Pa
         Dim dadosParam As Dados = DirectCast(param, Dados)
         ' Teachers are sorted by name, so the combined document follows alphabetical teacher
         ' order.
-        Dim lp As List(Of DTOProfessores) = New ProfessorService().DaListaProfessores(dadosParam.EscolaId).OrderBy(Function(x) x.Nome).ToList()
+        Dim lp As List(Of InovarServices.DALDTOs.DTOProfessores) = New InovarServices.EnsinoBasico.ProfessorService().DaListaProfessores(dadosParam.EscolaId).OrderBy(Function(x) x.Nome).ToList()
         Dim AnoLetivo As Integer = dadosParam.AnoLetivo
         Dim [aS] As New ApoiosService
-        For Each Prof As DTOProfessores In lp
-            Dim ListaDisciplinas As List(Of DTODisciplinaAnoApoioIndividual) = [aS].DaListaDisciplinasAulasApoioIndividuaisProfessor(Prof.PK_Professor, AnoLetivo)
+        For Each Prof As InovarServices.DALDTOs.DTOProfessores In lp
+            Dim ListaDisciplinas As List(Of InovarServices.DALDTOs.DTODisciplinaAnoApoioIndividual) = [aS].DaListaDisciplinasAulasApoioIndividuaisProfessor(Prof.PK_Professor, AnoLetivo)
             ' Copies each subject into the InovarServices DTO type, marked with the Profissional
             ' modality.
             Dim l = New List(Of InovarServices.DALDTOs.DTODisciplinaAnoApoioIndividual)
             Dim lPRO As InovarServices.DALDTOs.DTODisciplinaAnoApoioIndividual
-            For Each DTO As DTODisciplinaAnoApoioIndividual In ListaDisciplinas
+            For Each DTO As InovarServices.DALDTOs.DTODisciplinaAnoApoioIndividual In ListaDisciplinas
                 lPRO = New InovarServices.DALDTOs.DTODisciplinaAnoApoioIndividual(DTO.idDisciplina, DTO.disciplina, DTO.grupo, DTO.idCurso)
                 lPRO.ModalidadeEnsino = InovarServices.ModalidadeDeEnsino.Profissional
                 l.Add(lPRO)

@@ -148,7 +148,7 @@ Public Class EB056Ex
                 firstMatriculaId = (New DALENSINOBASICO.Matricula(obj.MySession.Report.Matriculas.Keys.First)).Fk_Turma
             End If
             ' Pupils are ordered by name, so the pages come out alphabetically.
-            For Each item In (New EnsinoBasico.TurmaServiceNovoLayout).DaListaAlunosTurma(firstMatriculaId, {2, 3, 5}).OrderBy(Function(x) x.NomeAluno)
+            For Each item In (New InovarServices.EnsinoBasico.TurmaServiceNovoLayout).DaListaAlunosTurma(firstMatriculaId, {2, 3, 5}).OrderBy(Function(x) x.NomeAluno)
                 ImprimeMapa(obj, item.FK_Matricula)
             Next
         ElseIf obj.MySession.Report.Matriculas.Count > 0 Then
@@ -179,8 +179,8 @@ Public Class EB056Ex
     Private Sub ImprimeMapa(ByVal obj As DTOReport, ByVal matriculaId As Integer)
         Dim matricula As New DALENSINOBASICO.Matricula(matriculaId)
         Dim aluno As New DALIDENT.IdentAluno(matricula.Fk_Aluno)
-        Dim turmaServicenovoLayout As New EnsinoBasico.TurmaServiceNovoLayout
-        Dim dicionarioNiveis As Dictionary(Of EnsinoBasico.NivelEnsino, Boolean)
+        Dim turmaServicenovoLayout As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
+        Dim dicionarioNiveis As Dictionary(Of InovarServices.EnsinoBasico.NivelEnsino, Boolean)
         dicionarioNiveis = turmaServicenovoLayout.VerificaAnoTurmaPelaTurma(matricula.Fk_Turma)
         Dim cliloEnsino As String = turmaServicenovoLayout.DaNivelEnsinoTurma(matricula.Fk_Turma)
         Dim isNivelEE = dicionarioNiveis.Item(NivelEnsino.Ensino_Secundario)
@@ -193,10 +193,10 @@ Public Class EB056Ex
         Dim termo As DateTime
         Dim dtAvaliacoes As DataTable = New DataTable()
         If lastmomento Is Nothing Then
-            Dim dadosPeriodos = EnsinoBasico.Impressao.Helper.BuildDatasPeriodos(3, obj.DaListaDatasPeriodos)
+            Dim dadosPeriodos = InovarServices.EnsinoBasico.Impressao.Helper.BuildDatasPeriodos(3, obj.DaListaDatasPeriodos)
             inicio = dadosPeriodos.DataInicio
             termo = dadosPeriodos.DataTermo
-            dtAvaliacoes = (New EnsinoBasico.Impressao.EB056).ListarEX(isNivelEE, matricula.Fk_Turma, matriculaId, obj.MySession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(matricula.Fk_Turma), obj.MyApp.Escola.Acores, True, obj.PrePrintConfis.ComParametros)
+            dtAvaliacoes = (New InovarServices.EnsinoBasico.Impressao.EB056).ListarEX(isNivelEE, matricula.Fk_Turma, matriculaId, obj.MySession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(matricula.Fk_Turma), obj.MyApp.Escola.Acores, True, obj.PrePrintConfis.ComParametros)
         Else
             dtAvaliacoes = (New Semestres.Relatorios.EB056ex).ListarEX(isNivelEE, matricula.Fk_Turma, matriculaId, obj.MySession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(matricula.Fk_Turma), obj.MyApp.Escola.Acores, True, obj.PrePrintConfis.ComParametros)
             periodo = lastmomento.Id
@@ -208,12 +208,12 @@ Public Class EB056Ex
         ' needs the final period and dates, so it runs after the branch above.
         i9.Services.AtividadesExtra.Services.ConsultaService.GetAvaliacaoParaReports(dtAvaliacoes, matricula.Fk_Aluno, obj.MySession.AnoLectivo.Inteiro, periodo, inicio, termo, True, "Disciplina", "SinteseDescritiva",
                                                                                 "Avaliacao_Qualitativa", "F_Justificadas", "F_InJustificadas", "F_Total")
-        Dim ts As New EnsinoBasico.TurmaService
+        Dim ts As New InovarServices.EnsinoBasico.TurmaService
         Dim us As New GLOBAL_.UtilService
         Dim Transita As String = ""
         ' The transition mention is looked up only for classes that are not secondary.
         If Not isNivelEE Then
-            Transita = New EnsinoBasico.MatriculasNovoLayoutService().ListarMencaoByIdMatricula(matricula.Pk_Matricula, matricula.Fk_Turma)
+            Transita = New InovarServices.EnsinoBasico.MatriculasNovoLayoutService().ListarMencaoByIdMatricula(matricula.Pk_Matricula, matricula.Fk_Turma)
         End If
 
         Dim turmaTurma As New DALENSINOBASICO.Turma(matricula.Fk_Turma)
@@ -229,7 +229,7 @@ Public Class EB056Ex
         Dim localidadeEE As String = ""
         Dim codigopostalEE As String = ""
 
-        Dim dto = New EnsinoBasico.MatriculaService().DaDadosEncarregadoEducacao(matricula.Fk_EncarregadoEducacao)
+        Dim dto = New InovarServices.EnsinoBasico.MatriculaService().DaDadosEncarregadoEducacao(matricula.Fk_EncarregadoEducacao)
 
         encedu = dto.Nome
         moradaEE = dto.Residencia
@@ -242,7 +242,7 @@ Public Class EB056Ex
             alinea = InovarMais.Core.Extensions.Data.DataRows.[Try](dtAvaliacoes.Rows(0), "Alinea")
         End If
 
-        Dim dataSinteseEquipaPe As DALENSINOBASICO.EquipaPedagogicaSintese = (New EnsinoBasico.ProfessorService).DaEquipaPedagogicaSinteses(matricula.Pk_Matricula, periodo)
+        Dim dataSinteseEquipaPe As DALENSINOBASICO.EquipaPedagogicaSintese = (New InovarServices.EnsinoBasico.ProfessorService).DaEquipaPedagogicaSinteses(matricula.Pk_Matricula, periodo)
 
         ' 1st cycle and pre-school show "--". Other levels show the level name, or
         ' "level/year" when ImprimirNivelAno is set.
@@ -261,7 +261,7 @@ Public Class EB056Ex
             .AnoLetivo = obj.MySession.AnoLectivo.Texto, .Periodo = desigPeriodo, .Ano = ts.DaNomeAnoTurmaFormatado(matricula.Fk_Turma), .Turma = ts.DaDesignacaoTurma(matricula.Fk_Turma),
             .NomeAluno = aluno.Nome, .NProcesso = If(CInt(obj.PrePrintConfis.NumeroAluno) = 0, aluno.NumeroProcesso, matricula.NumeroOrdemTurma), .Nivel = nivel,
             .MedidasApoio = dataSinteseEquipaPe.MedidasApoio, .ApreciacaoGlobal = dataSinteseEquipaPe.ApreciacaoGlobal, .Alineas = alinea, .Transita = Transita,
-            .TituloDocente = EnsinoBasico.UtilService.GetDirectorDesignation(matricula.Fk_Nivel)}, cfg)
+            .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(matricula.Fk_Nivel)}, cfg)
 
         EB056Ex.AddSource(dtAvaliacoes)
         EB056Ex.AddSourceToAvaliacaoGlobal(obj.GetAvaliacaoGlobal(matricula.Pk_Matricula, periodo))

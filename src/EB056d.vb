@@ -205,7 +205,7 @@ Public Class EB056d
             det.ComMorada = options.ComMorada
 
             Dim tservice = New TurmaServiceNovoLayout
-            Dim oldService = New TurmaService
+            Dim oldService = New InovarServices.EnsinoBasico.TurmaService
 
             ' Levels and cycle are read once from the session class and reused for every
             ' student's page.
@@ -264,7 +264,7 @@ Public Class EB056d
     End Sub
 
     Private Sub ImprimeMapa(obj As MyData)
-        Dim tservice = New TurmaService
+        Dim tservice = New InovarServices.EnsinoBasico.TurmaService
         Dim utilSvc = New InovarServices.GLOBAL_.UtilService
 
         ' Pre-school gets no transfer record. The empty text keeps MostraTransita false, and

@@ -114,11 +114,11 @@ Public Class EB058
     Private Sub ImprimeRelacaoTurma2Ciclo(pkTurma As Integer, tipo As DownloadContentType, dia As Integer, nomeAbreviado As Boolean)
         Dim myapp = ApplicationHelper.GetFromApplication()
         Dim mysession = SessionHelper.GetFromSession()
-        Dim dados = New EnsinoBasico.Impressao.EB058
-        Dim turmaService As New EnsinoBasico.TurmaServiceNovoLayout
+        Dim dados = New InovarServices.EnsinoBasico.Impressao.EB058
+        Dim turmaService As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
         Dim escolaService As New GLOBAL_.EscolaService
-        Dim professorService As New EnsinoBasico.ProfessorService
-        Dim ts = New EnsinoBasico.TurmaService
+        Dim professorService As New InovarServices.EnsinoBasico.ProfessorService
+        Dim ts = New InovarServices.EnsinoBasico.TurmaService
         Dim nomeCiclo = ""
         Dim directorTurma As String = ""
 
@@ -132,7 +132,7 @@ Public Class EB058
             directorTurma = ""
         End If
 
-        Dim dicionarioNiveis As Dictionary(Of EnsinoBasico.NivelEnsino, Boolean) = turmaService.VerificaAnoTurmaPelaTurma(pkTurma)
+        Dim dicionarioNiveis As Dictionary(Of InovarServices.EnsinoBasico.NivelEnsino, Boolean) = turmaService.VerificaAnoTurmaPelaTurma(pkTurma)
         ' Picks the first level flagged in the order 2nd cycle, 3rd cycle, CEF, UNECA. Any other
         ' level, such as Din_Quinto, leaves nomeCiclo empty.
         Const checkBoxValue As Boolean = True
@@ -152,8 +152,8 @@ Public Class EB058
             .AnoLetivo = mysession.AnoLectivo.Texto, .Ciclo = nomeCiclo,
             .Turma = ts.DaNomeTurmaComAno(pkTurma, True),
             .DiretorTurma = directorTurma,
-            .TituloDocente = EnsinoBasico.UtilService.GetDirectorDesignation(ts.GetFKAnoDaTurma(pkTurma)),
-            .CursoEcoFinanciado = New EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(pkTurma)
+            .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(ts.GetFKAnoDaTurma(pkTurma)),
+            .CursoEcoFinanciado = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(pkTurma)
         })
 
         ' Pupil ids are taken before the table is disposed. Duplicates are removed per class here

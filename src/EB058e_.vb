@@ -55,7 +55,7 @@ Public Class EB058e
         End Get
     End Property
 
-    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of Relatorios.Common.ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
+    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim myReturn As New Generic.Dictionary(Of ReportDataNeeded, Boolean)
             ' All flags start False so that only the ones switched on below are requested.
@@ -269,7 +269,7 @@ Public Class EB067_Aluno
             Return {}
         End Get
     End Property
-    Public ReadOnly Property NeededData() As System.Collections.Generic.Dictionary(Of Relatorios.Common.ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
+    Public ReadOnly Property NeededData() As System.Collections.Generic.Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim myReturn As New Generic.Dictionary(Of ReportDataNeeded, Boolean)
             For Each ndn As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
@@ -431,7 +431,7 @@ Public Class EB067_Aluno
     End Sub
 
     Private Class MyData
-        Inherits Relatorios.Common.DTOReport
+        Inherits DTOReport
         Public Property Config() As PrePrintDTO
     End Class
 

@@ -241,7 +241,7 @@ Public Class EB060C
 
             periodo = momentoIntercalar.Id
         End If
-        Dim aluno = New AlunoService().GetIdentificacaoSimples(matricula.Fk_Aluno)
+        Dim aluno = New InovarServices.GLOBAL_.AlunoService().GetIdentificacaoSimples(matricula.Fk_Aluno)
 
         Dim turma As New InovarDal.DALENSINOBASICO.Turma(matricula.Fk_Turma)
         Dim prof As New InovarDal.DALIDENT.Professor(turma.Fk_ProfessorDirectorTurma)
@@ -304,7 +304,7 @@ Public Class EB060C
 
         Dim OMaulasOuDias = If(New PDAsService().PorDia(matricula.Fk_Turma) = True, "DIAS DE AULAS", "AULAS")
 
-        Dim ombapreson As New EB060b(New EB060b.Construtor With {
+        Dim ombapreson As New EB060b(New Global.Relatorios.Alunos.EB060b.Construtor With {
             .IDRelatorio = NomeReduzidoRelatorio,
             .A_Assistidas = OMAssistidas,
             .A_Dadas = OMdadas,
@@ -326,7 +326,7 @@ Public Class EB060C
             .Turma = OMtextoTurma,
             .MedidasApoio = mapActividades,
             .ApreciacaoGlobal = mapApreciacaoGlobal
-        }, New EB060b.Configuracao With {
+        }, New Global.Relatorios.Alunos.EB060b.Configuracao With {
         .MostraAvaliacaoGlobal = False,
         .Intercalar = True,
         .MostraTransita = False,

@@ -116,7 +116,7 @@ Public Class EB077
   Private Sub Imprime(pkTurma As Integer, dataInicio As Date, dataTermo As Date, comFaltasApoio As Boolean, comFaltasAtv As Boolean, format As InovarMais.Core.[Shared].DownloadContentType)
     Dim serv = New InovarServices.EnsinoBasico.Impressao.EB077()
     Dim escolaService = New EscolaService()
-    Dim tservice = New TurmaService()
+    Dim tservice = New InovarServices.EnsinoBasico.TurmaService()
     Dim app = ApplicationHelper.GetFromApplication()
     Dim ses = SessionHelper.GetFromSession()
     Dim td As DataTable = serv.Listar(pkTurma, app.Config.NumPautaTurmaProcesso, dataInicio, dataTermo, app.Config.OrdenarPautaAlfabeticamente, ses.AnoLectivo.Periodo, comFaltasApoio, comFaltasAtv)

@@ -192,7 +192,7 @@ Public Class EB081
             Dim MapNumerosProcessoAluno1 As IEnumerable(Of String) = (From c In DTAlunos.Columns.Cast(Of DataColumn)() Where c.ColumnName.StartsWith("NumProc_") Select c.ColumnName)
             Dim MapTurmasAluno1 As IEnumerable(Of String) = (From c In DTAlunos.Columns.Cast(Of DataColumn)() Where c.ColumnName.StartsWith("Turma_") Select c.ColumnName)
 
-            Dim Relatorio1 As New Relatorio()
+            Dim Relatorio1 As New Global.Relatorios.Alunos.EB081.Relatorio()
 
             For Each i As DataRow In DTAlunos.Rows
                 ' The printed date is the moment each row is built, not the moment the print was

@@ -79,7 +79,7 @@ Public Class EB087 : Inherits ButtonTelerik : Implements IAmReportButton
         End If
         Dim svc_t = New InovarServices.EnsinoBasico.TurmaService()
         Dim nomeTurma As String = svc_t.DaNomeTurmaParaImpressao(pkTurma, True)
-        Dim util = New UtilService()
+        Dim util = New InovarServices.GLOBAL_.UtilService()
         ' isCEF is fixed to True, which matches the CursoEFA-only level list.
         Dim construtor = New Relatorios.Alunos.EB087.Construtor With {
                        .AnoLetivo = SessionHelper.GetFromSession.AnoLectivo.Texto,

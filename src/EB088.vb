@@ -96,7 +96,7 @@ Public Class EB088
             listaDatas.Add(dataIni)
         Next
 
-        Dim util = New UtilService()
+        Dim util = New InovarServices.GLOBAL_.UtilService()
         ' The chunk size of 23 must equal the Dia1..Dia23 header fields filled below. For example,
         ' 31 dates give one page of 23 days and one of 8, with Dia9..Dia23 blank on the second
         ' page.

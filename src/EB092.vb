@@ -94,7 +94,7 @@ Public Class EB092
         Dim tabela = New ImpressoesService().ImprimirMapa092(n.MySession.Report.FK_Turma, key, n.MyApp.Config.NumPautaTurmaProcesso, n.MyApp.Config.OrdenarPautaAlfabeticamente, ValidarMinimoHoras)
         Dim svc_t = New InovarServices.EnsinoBasico.TurmaService()
         Dim nomeTurma As String = svc_t.DaNomeTurmaParaImpressao(n.MySession.Report.FK_Turma, True)
-        Dim svcUtil = New UtilService()
+        Dim svcUtil = New InovarServices.GLOBAL_.UtilService()
 
         ' The European Social Fund logo of the school becomes the footer image.
         Dim _logotipos = New ImagensService().DaLogotiposRelatoriosByte(_idEscola)

@@ -154,10 +154,10 @@ Public Class EB094
             Exit Sub
         End If
 
-        Dim UtilService As New UtilService
+        Dim UtilService As New InovarServices.GLOBAL_.UtilService
 
         Dim al As New IdentAluno(pkAluno)
-        Dim dadosAluno = (New AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
+        Dim dadosAluno = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
 
         Dim C As New Relatorios.Alunos.EB094.Construtor
         ' The signature block shows either the governing body or the head of administrative
@@ -185,7 +185,7 @@ Public Class EB094
         C.ConcelhoEscola = data.MyApp.Escola.LocalidadeImpressao
         C.ComGrelha = data.PrePrintConfis.ComGrelha
 
-        C.TipoDoc = (New UtilService).DaTipoIdentificacao(al.Id_TipoDocIdent, False)
+        C.TipoDoc = (New InovarServices.GLOBAL_.UtilService).DaTipoIdentificacao(al.Id_TipoDocIdent, False)
         C.NumDoc = al.OutroDocIdent
         C.NumProcAluno = al.NumeroProcesso.ToString
 

@@ -156,10 +156,10 @@ Public Class EB095
             Exit Sub
         End If
 
-        Dim UtilService As New UtilService
+        Dim UtilService As New InovarServices.GLOBAL_.UtilService
 
         Dim al As New IdentAluno(pkAluno)
-        Dim dadosAluno = (New AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
+        Dim dadosAluno = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
 
         Dim appHelper = data.MyApp
         Dim sessionHelper = data.MySession
@@ -174,7 +174,7 @@ Public Class EB095
         End If
 
         Dim _NumDoc_ = al.OutroDocIdent
-        Dim _TipoDoc_ = (New UtilService).DaTipoIdentificacao(al.Id_TipoDocIdent, False)
+        Dim _TipoDoc_ = (New InovarServices.GLOBAL_.UtilService).DaTipoIdentificacao(al.Id_TipoDocIdent, False)
 
         Dim zFezNivelEnsinoTodo As Boolean = DT.Rows(0)("FezNivelEnsinoTodo")
         Dim zAnoLectivoConclusao As Integer = DT.Rows(0)("AnoLectivoConclusao")

@@ -165,7 +165,7 @@ Public Class EB101
         Dim s = New TurmaServiceNovoLayout
         Dim p = s.VerificaNivelPeloAno(dto.FK_Ano)(NivelEnsino.EnsinoBasico)
 
-        Dim serviceGeo = New UtilService
+        Dim serviceGeo = New InovarServices.GLOBAL_.UtilService
         Dim mat = New Matricula(dto.PK_Matricula)
         ' For PIEF pupils, the PIEF level replaces FK_Ano. From here on it drives the
         ' notQuartoAno, notSextoAno and notNonoAno flags.

@@ -126,7 +126,7 @@ Public Class EB104
                 .Escola = ApplicationHelper.GetFromApplication().Escola.NomeImpressao,
                 .IDRelatorio = NomeReduzidoRelatorio}
 
-            Using report As New Relatorio(constr)
+            Using report As New Global.Relatorios.Alunos.EB104.Relatorio(constr)
 
                 ' The Transita table needs at least one row, or Rows(0) throws. Its Ano and
                 ' Transita columns must not be DBNull, since CStr and CBool reject it.

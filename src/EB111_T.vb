@@ -122,12 +122,12 @@ Public Class EB111_T
         Dim lNomeCurso As New List(Of String)
         ' Both lists keep the order of lPkTurma, one "class - course" line per class.
         lPkTurma.ForEach(Sub(c)
-                             Dim nomeTurma As String = (New TurmaService).DaNomeTurmaComAno(c, False)
+                             Dim nomeTurma As String = (New InovarServices.EnsinoBasico.TurmaService).DaNomeTurmaComAno(c, False)
                              lTurmaComAno.Add(nomeTurma)
                              lNomeCurso.Add(nomeTurma & " - " & (New CurriculosService).DaNomeCursoDaTurma(c))
                          End Sub)
 
-        Dim v = New UtilService()
+        Dim v = New InovarServices.GLOBAL_.UtilService()
         Dim pres = New ProfessorServiceNovoLayout()
 
         'verificar se é turma CEF

@@ -75,7 +75,7 @@ Public Class EB128
                 MyMsg.W("Não existem dados para imprimir")
                 Exit Sub
             End If
-            Using Report As New Relatorio("EB128")
+            Using Report As New Global.Relatorios.Alunos.EB128.Relatorio("EB128")
                 Dim formula As New Formula
                 formula.Lista = Datatable.ToTypedList(Of Formula.Dados)()
                 Report.SetToReport(formula)

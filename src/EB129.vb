@@ -104,7 +104,7 @@ Public Class EB129
                 Exit Sub
             End If
             Dim turmaService As New InovarServices.EnsinoBasico.TurmaService
-            Using Report As New Relatorio
+            Using Report As New Global.Relatorios.Alunos.EB129.Relatorio
                 Dim formula As New Formula
                 formula.Ano = turmaService.DaNomeAnoTurma(pkTurma)
                 formula.AnoLetivo = SessionHelper.GetFromSession.AnoLectivo.Texto

@@ -74,7 +74,7 @@ Public Class EB130
     ''' </summary>
     Private Sub Imprime(pkEmpresa As Integer)
         Dim applicaion = ApplicationHelper.GetFromApplication
-        Using Report As New Relatorio
+        Using Report As New Global.Relatorios.Alunos.EB130.Relatorio
             Dim uService As New InovarServices.GLOBAL_.UtilService
             Dim formula As New Formula
 

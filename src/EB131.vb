@@ -99,7 +99,7 @@ Public Class EB131
         ' apresentacao is passed into GetMapaEB131 and only read afterwards, so whatever that call
         ' adds reaches the formula below.
         Using datatable = (New InovarServices.EnsinoBasico.ImpressoesService).GetMapaEB131(pkEmpresa, pkProtocolo, apresentacao)
-            Using Report As New Relatorio
+            Using Report As New Global.Relatorios.Alunos.EB131.Relatorio
                 Dim uService As New InovarServices.GLOBAL_.UtilService
                 Dim formula As New Formula
                 'Os dados

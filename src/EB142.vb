@@ -119,9 +119,9 @@ Public Class EB142
         Dim report As New DTOReport
         Dim servico As New TurmaServiceNovoLayout
         Dim sImpressoes As New ImpressoesServiceNovoLayout
-        Dim sTurmas As New TurmaService
+        Dim sTurmas As New InovarServices.EnsinoBasico.TurmaService
         Dim sTurma As New TurmaServiceNovoLayout
-        Dim sUtil As New UtilService
+        Dim sUtil As New InovarServices.GLOBAL_.UtilService
 
         Dim turmaId As Integer = report.MySession.Report.FK_Turma
 
@@ -201,7 +201,7 @@ Public Class EB142
         End If
 
 
-        Dim sTurma As New TurmaService
+        Dim sTurma As New InovarServices.EnsinoBasico.TurmaService
 
         Dim turmaId As Integer = report.MySession.Report.FK_Turma
         Dim IDsOfertaTurno As List(Of Integer) = report.MySession.Report.IDsOfertaTurnoProfessor

@@ -106,7 +106,7 @@ Public Class EB144a
 
         Dim htmlRed = "<span style=""color:red"">{0}</span>"
 
-        For Each escola In DadosModal.MySession.Report.ListaEscolasEscolhidas
+        For Each escola As InovarServices.DALDTOs.DTOEscolasAgrup In DadosModal.MySession.Report.ListaEscolasEscolhidas
 
             Dim lista = fs.SumariosNaoElaboradosEntreDatasPorEscola(datainicio, dataTermo, DadosModal.MySession.AnoLectivo.Inicio1PGlobal, escola.PK_EscolaAgrupamento, False, DadosModal.MyApp.Config.NumPautaTurmaProcesso, True, DadosModal.MySession.Report.FK_Turma)
 

@@ -151,15 +151,15 @@ Public Class EB159
     End Sub
 
     Private Sub GenerateReport(data As MyData)
-        Dim ser As New EnsinoBasico.TurmaService
-        Dim serMatricula As New EnsinoBasico.MatriculaService
+        Dim ser As New InovarServices.EnsinoBasico.TurmaService
+        Dim serMatricula As New InovarServices.EnsinoBasico.MatriculaService
         Dim ses = data.MySession
         Dim app = data.MyApp
 
         ' Personal data is read from the current student in MyData, not from the selection made on
         ' screen.
         Dim ident As New IdentAluno(ses.Report.FK_Aluno)
-        Dim morada As DTOMoradaNaturalidadeAluno = (New EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(ses.Report.FK_Aluno)
+        Dim morada As DTOMoradaNaturalidadeAluno = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(ses.Report.FK_Aluno)
 
         'Obtem a turma transitada
         Dim transitou As Boolean
@@ -169,10 +169,10 @@ Public Class EB159
         ' (by UltimaDataMatricula) supplies the enrolment and class. Otherwise the session values
         ' are used.
         If (data.PrePrintConfis.PK_Curso <> 0) Then
-            Dim serMatriculas As New EnsinoBasico.Vocacional.MatriculaService
+            Dim serMatriculas As New InovarServices.EnsinoBasico.Vocacional.MatriculaService
             ' DefaultIfEmpty means a student with no enrolment in the course yields an empty
             ' MatriculaAluno rather than Nothing.
-            Dim matuc = (From x In serMatriculas.ListarMatriculasDoAluno(ses.Report.FK_Aluno, data.PrePrintConfis.PK_Curso).DefaultIfEmpty(New EnsinoBasico.Vocacional.MatriculaService.MatriculaAluno) Order By x.UltimaDataMatricula Descending).FirstOrDefault
+            Dim matuc = (From x In serMatriculas.ListarMatriculasDoAluno(ses.Report.FK_Aluno, data.PrePrintConfis.PK_Curso).DefaultIfEmpty(New InovarServices.EnsinoBasico.Vocacional.MatriculaService.MatriculaAluno) Order By x.UltimaDataMatricula Descending).FirstOrDefault
 
             matID = matuc.fkMatricula
             pkTurma = serMatricula.Get_PKTurma(matID)
@@ -189,7 +189,7 @@ Public Class EB159
             transitou = serMatricula.VerificaAlunoTransitouPelaMatricula(matID)
         End If
 
-        Dim serCurso As New EnsinoBasico.CurriculosService
+        Dim serCurso As New InovarServices.EnsinoBasico.CurriculosService
         Dim curso As DTOCursoTurma = serCurso.DaCursoDaTurma(pkTurma)
 
         Using rpt As New EB159_Registo_Individual

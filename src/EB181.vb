@@ -95,7 +95,7 @@ Public Class EB181
     End Sub
 
     Private Sub Generate(ByVal data As DTOReport)
-        Dim Report = New Relatorio
+        Dim Report = New Global.Relatorios.Alunos.EB181.Relatorio
 
         Dim Lista = New List(Of Formula)
 

@@ -58,10 +58,10 @@ Public Class EB184
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino() As NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino() As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             ' This list matches the levels offered in GetPrePrintOptions; change both together.
-            Return {NivelEnsino.Pre, NivelEnsino.Basico, NivelEnsino.CicloPreparatorioTelescola, NivelEnsino.Secundario, NivelEnsino.CursosProfissionais, NivelEnsino.ProfissionalCurso}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Pre, InovarServices.EnsinoBasico.NivelEnsino.Basico, InovarServices.EnsinoBasico.NivelEnsino.CicloPreparatorioTelescola, InovarServices.EnsinoBasico.NivelEnsino.Secundario, InovarServices.EnsinoBasico.NivelEnsino.CursosProfissionais, InovarServices.EnsinoBasico.NivelEnsino.ProfissionalCurso}
         End Get
     End Property
 
@@ -96,7 +96,7 @@ Public Class EB184
 
     Private Function GetPrePrintOptions() As Tuple(Of PrePrint.Opcao, Object())()
         Return {
-                 Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.NiveisEnsinoComDisciplinas, New Object() {NivelEnsino.Pre, NivelEnsino.Basico, NivelEnsino.CicloPreparatorioTelescola, NivelEnsino.Secundario, NivelEnsino.CursosProfissionais, NivelEnsino.ProfissionalCurso})
+                 Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.NiveisEnsinoComDisciplinas, New Object() {InovarServices.EnsinoBasico.NivelEnsino.Pre, InovarServices.EnsinoBasico.NivelEnsino.Basico, InovarServices.EnsinoBasico.NivelEnsino.CicloPreparatorioTelescola, InovarServices.EnsinoBasico.NivelEnsino.Secundario, InovarServices.EnsinoBasico.NivelEnsino.CursosProfissionais, InovarServices.EnsinoBasico.NivelEnsino.ProfissionalCurso})
                }
     End Function
 
@@ -234,28 +234,28 @@ Public Class EB184
 
             ' Each chosen level fills one form section, with the chosen number as its blank row
             ' count. A level that was not chosen leaves its section unset.
-            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(NivelEnsino.Pre) Then
-                f1.AvaliacoesAnuais_PrimeiroCiclo = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(NivelEnsino.Pre))
+            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(InovarServices.EnsinoBasico.NivelEnsino.Pre) Then
+                f1.AvaliacoesAnuais_PrimeiroCiclo = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(InovarServices.EnsinoBasico.NivelEnsino.Pre))
             End If
 
-            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(NivelEnsino.Basico) Then
-                f1.AvaliacoesAnuais_SegundoCiclo = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(NivelEnsino.Basico))
+            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(InovarServices.EnsinoBasico.NivelEnsino.Basico) Then
+                f1.AvaliacoesAnuais_SegundoCiclo = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(InovarServices.EnsinoBasico.NivelEnsino.Basico))
             End If
 
-            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(NivelEnsino.CicloPreparatorioTelescola) Then
-                f1.AvaliacoesAnuais_TerceiroCiclo = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(NivelEnsino.CicloPreparatorioTelescola))
+            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(InovarServices.EnsinoBasico.NivelEnsino.CicloPreparatorioTelescola) Then
+                f1.AvaliacoesAnuais_TerceiroCiclo = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(InovarServices.EnsinoBasico.NivelEnsino.CicloPreparatorioTelescola))
             End If
 
-            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(NivelEnsino.Secundario) Then
-                f1.AvaliacoesAnuais_Secundario = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(NivelEnsino.Secundario))
+            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(InovarServices.EnsinoBasico.NivelEnsino.Secundario) Then
+                f1.AvaliacoesAnuais_Secundario = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(InovarServices.EnsinoBasico.NivelEnsino.Secundario))
             End If
 
-            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(NivelEnsino.CursosProfissionais) Then
-                f1.AvaliacoesAnuais_CEF = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(NivelEnsino.CursosProfissionais))
+            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(InovarServices.EnsinoBasico.NivelEnsino.CursosProfissionais) Then
+                f1.AvaliacoesAnuais_CEF = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(InovarServices.EnsinoBasico.NivelEnsino.CursosProfissionais))
             End If
 
-            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(NivelEnsino.ProfissionalCurso) Then
-                f1.AvaliacoesAnuais_Vocacional = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(NivelEnsino.ProfissionalCurso))
+            If data.Config.NiveisEnsinoDisciplinas.ContainsKey(InovarServices.EnsinoBasico.NivelEnsino.ProfissionalCurso) Then
+                f1.AvaliacoesAnuais_Vocacional = DTOImplement(Of Relatorios.Alunos.EB184.Formula.AvaliacaoAnual)(New Relatorios.Alunos.EB184.Formula.AvaliacaoAnual, data.Config.NiveisEnsinoDisciplinas(InovarServices.EnsinoBasico.NivelEnsino.ProfissionalCurso))
             End If
 
             f1.CargoServicosAdministrativos = data.MyApp.Escola.TipoChefeServicosAdministrativos

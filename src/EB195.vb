@@ -99,7 +99,7 @@ Public Class EB195
         appl = ApplicationHelper.GetFromApplication
         anoLetivo = SessionHelper.GetFromSession.AnoLectivo
         Me._entUtilizador = RGPD_Helper.GetEntidadeUtilizador
-        Me._ip = UI.General.GetCallerIP(Me)
+        Me._ip = Web.Extensions.UI.General.GetCallerIP(Me)
         Me._vista = Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio
         ' The list is reset on every run so that the log covers only the students in this report.
         Me._idsAlunos = New List(Of Integer)
@@ -121,7 +121,7 @@ Public Class EB195
         rel.AddSource(dtAlunosMaioresIdade)
 
         AddPage(rel, Me._tipo)
-        Dim aluService As New EnsinoBasico.AlunoService
+        Dim aluService As New InovarServices.EnsinoBasico.AlunoService
         ' The distinct "Processo" values are converted to integers and resolved to student IDs for
         ' the current school. Only IDs present in the returned dictionary reach the log.
         Dim lstProcessos As List(Of String) = dtAlunosMaioresIdade.Distinct(Of String)("Processo")

@@ -108,7 +108,7 @@ Public Class EB198
     Private Sub Print()
         Dim session As SessionHelper = SessionHelper.GetFromSession
         Me._entUtilizador = RGPD_Helper.GetEntidadeUtilizador
-        Me._ip = UI.General.GetCallerIP(Me)
+        Me._ip = Web.Extensions.UI.General.GetCallerIP(Me)
         Me._vista = Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio
         Me._alunos = New List(Of IdsAlunoMatricula)
         ' Only the Excel option is offered, which is why the output is always a workbook.

@@ -40,7 +40,7 @@ Public Class EB202
 
     Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
-            Return Relatorios.PrintHelper.DevolveNomeRelatorioComCertificacao(DirectCast(Me, Gizmox.WebGUI.Forms.ComponentBase).ToString(), Me.ButtonText)
+            Return PrintHelper.DevolveNomeRelatorioComCertificacao(DirectCast(Me, Gizmox.WebGUI.Forms.ComponentBase).ToString(), Me.ButtonText)
         End Get
     End Property
 
@@ -76,7 +76,7 @@ Public Class EB202
 
     Public Sub New()
         MyBase.New()
-        Me.ButtonText = Relatorios.PrintHelper.DevolveNomeRelatorioComCertificacao(DirectCast(Me, Gizmox.WebGUI.Forms.ComponentBase).ToString(), "EB202")
+        Me.ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(DirectCast(Me, Gizmox.WebGUI.Forms.ComponentBase).ToString(), "EB202")
         Me.ButtonToolTip = "Pauta de avaliação (apenas avaliações)"
         Me.SetActionToPrintClick(New Action(AddressOf Print))
     End Sub
@@ -302,7 +302,7 @@ Public Class EB202
     ''' </summary>
     Private Sub ImprimeMapa202(lDisciplinas As IEnumerable(Of InovarServices.DALDTOs.DTODisciplinasTurma), dto As MyData)
 
-        Dim nomeperiodo = Relatorios.SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(dto.Momento, dto.Periodo)
+        Dim nomeperiodo = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(dto.Momento, dto.Periodo)
 
         Dim datasource As DataTable
         ' A set Momento means semesters; otherwise the period-based listings are used.

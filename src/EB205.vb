@@ -71,7 +71,7 @@ Public Class EB205
 
     Private _tipo As DownloadContentType
     Private sTurmaNL As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
-    Private su As New UtilService
+    Private su As New InovarServices.GLOBAL_.UtilService
     Private _profissional As Boolean
     Private _plano As List(Of InovarDal.IdentOrmModel.ConfiguradorPlanoTurma)
     Private _temEB135a As Boolean = False
@@ -311,7 +311,7 @@ Public Class EB205
     Private Sub GeneratePorTurma(conf As MyData, dto As DTOReport)
         Dim sTurmaNL As New TurmaServiceNovoLayout
         Dim sCurriculo As New CurriculosService()
-        Dim sTurma As New TurmaService()
+        Dim sTurma As New InovarServices.EnsinoBasico.TurmaService()
         Dim sEscola As New EscolaService()
 
         Dim dados As New Relatorios.Alunos.EB205_PlanoTurma.Construtor()
@@ -639,7 +639,7 @@ Public Class EB205
 
         If eb135a IsNot Nothing Then
             ' The plan comes first and the EB135a pages after it, which matches the index order.
-            pdfPlano = UtilService.JuntarVariosPDFsNumSo(New List(Of Byte()) From {pdfPlano, eb135a}, False, False)
+            pdfPlano = InovarServices.GLOBAL_.UtilService.JuntarVariosPDFsNumSo(New List(Of Byte()) From {pdfPlano, eb135a}, False, False)
         End If
 
         Return pdfPlano
@@ -741,7 +741,7 @@ Public Class EB205
                     Dim sALunos As New MatriculasNovoLayoutService()
                     Dim listaAlunos = sALunos.DaListaAlunosTurmaComEncEducacao(dados.PkTurma)
 
-                    UtilService.SetStudentsSorted(listaAlunos, Function(x) x.NomeAluno, Function(x) x.NumeroOrdemTurma, Function(x) x.NumeroProcesso, dados.OrdenarAlfabeticamente, dados.NumPautaProcesso)
+                    InovarServices.GLOBAL_.UtilService.SetStudentsSorted(listaAlunos, Function(x) x.NomeAluno, Function(x) x.NumeroOrdemTurma, Function(x) x.NumeroProcesso, dados.OrdenarAlfabeticamente, dados.NumPautaProcesso)
 
                     If respostas.DadosTabelaAlunos.Any Then
 
@@ -766,7 +766,7 @@ Public Class EB205
                     Dim sALunos As New InovarProfissionalDAL.DAL.TurmaService()
                     Dim listaAlunos = sALunos.DaListaAlunosTurma(dados.PkTurma)
 
-                    UtilService.SetStudentsSorted(listaAlunos, Function(x) x.NomeAluno, Function(x) x.NumOrdem, Function(x) x.Processo, dados.OrdenarAlfabeticamente, dados.NumPautaProcesso)
+                    InovarServices.GLOBAL_.UtilService.SetStudentsSorted(listaAlunos, Function(x) x.NomeAluno, Function(x) x.NumOrdem, Function(x) x.Processo, dados.OrdenarAlfabeticamente, dados.NumPautaProcesso)
 
                     If respostas.DadosTabelaAlunos.Any Then
 
@@ -1007,7 +1007,7 @@ Public Class EB205
             .And(ReuniaoEncarregadoEducacao.Columns.Aplicacao).IsEqualTo(dados.Aplicacao) _
             .ExecuteAsCollection(Of ReuniaoEncarregadoEducacaoCollection)()
 
-        Dim su = New UtilService()
+        Dim su = New InovarServices.GLOBAL_.UtilService()
 
         For Each rm In rms
             Dim obj = sTurmaNL.DaDadosReuniaoEncarregadoEducacao(rm.Pk_ReuniaoEncarregadoEducacao)

@@ -33,7 +33,7 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
     ''' </summary>
     Public Shared Function GetDataSourceProfissionalV2(ByVal idTurma As Integer, ByVal anoLetivo As Integer, Optional incluirAnoCurso As Boolean = False, Optional todasDisciplinasModulos As Boolean = True, Optional idDisciplina As Integer = 0, Optional idModulo As Integer = 0) As List(Of Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados)
 
-        Dim turmaSvc As New TurmaService
+        Dim turmaSvc As New InovarProfissionalDAL.DAL.TurmaService
         Dim cursoSvc As New CursoService
         Dim moduloSvc As New ModuloService
         Dim criteriosSvc As New CriteriosServices
@@ -109,7 +109,7 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
 
             ' These fields are Shared, so they are overwritten on each pass and by every call. The
             ' last call's values are what other members see.
-            _anoTurma = (New TurmaService).DaNomeDaTurma(idTurma, False)
+            _anoTurma = (New InovarProfissionalDAL.DAL.TurmaService).DaNomeDaTurma(idTurma, False)
             _nomeCurso = InovarServices.GLOBAL_.Profissional.ProfissionalCursoService.GetNomeCursoPelaOfertaCurso(oTurma.NumeroOfertaCurso)
             ' se não mostrar todas as disciplinas & modulos, filtrar apenas a seleção
             If Not todasDisciplinasModulos Then

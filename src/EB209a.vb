@@ -262,7 +262,7 @@ Public Class EB209a
       aplicacao = AppItem.Profissional
       nomeTurma = (New InovarProfissionalDAL.DAL.TurmaService).DaNomeDaTurma(idTurma)
     Else
-      nomeTurma = (New TurmaService).DaNomeTurmaComAno(idTurma, " ")
+      nomeTurma = (New InovarServices.EnsinoBasico.TurmaService).DaNomeTurmaComAno(idTurma, " ")
     End If
     Dim dados As New MyData() With {
                                                .Aplicacao = aplicacao,
@@ -302,7 +302,7 @@ Public Class EB209a
     _tipo = DownloadContentType.MSWord
     HideWarningMessage()
     Dim dados = PreencheDadosComuns(idTurma, anoLetivo, anoLetivoTexto, False)
-    Dim nomeAluno = AlunoService.GetNomeAluno(idAluno)
+    Dim nomeAluno = InovarServices.EnsinoBasico.AlunoService.GetNomeAluno(idAluno)
     GenerateRpts(dados, idAluno, idMatricula, nomeAluno)
     SendReport()
 

@@ -113,7 +113,7 @@ Public Class EB212
         ' it.
         Using report1 = New Relatorios.Alunos.EB212.Relatorio()
 
-            Dim utilService As New UtilService
+            Dim utilService As New InovarServices.GLOBAL_.UtilService
             Dim formula As New Relatorios.Alunos.EB212.Formula
             utilService.SetValuesOfDictionaryTo(Of Relatorios.Alunos.EB212.Formula)(
                 dic.ToDictionary(Function(key) key.Key, Function(value) CObj(value.Value)), formula)

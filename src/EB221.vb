@@ -192,7 +192,7 @@ Public Class EB221
     ''' pupil with FK_Curriculo 0 is also rejected, since the course name is looked up from it.
     ''' </summary>
     Private Function CheckCanPrintAndGetHAbilitacao(idAluno As Integer) As ValidationResult(Of DTOHabilitacoes3Ciclo)
-        Dim hab = New AlunoService().DaHabilitacoesAluno3Ciclo(idAluno)
+        Dim hab = New InovarServices.GLOBAL_.AlunoService().DaHabilitacoesAluno3Ciclo(idAluno)
         If hab Is Nothing OrElse hab.PK_Habilitacao3Ciclo = 0 Then
             Return ValidationResult(Of DTOHabilitacoes3Ciclo).NotValidResult($"O(a) aluno(a) selecionado(a) não tem habilitações.", Nothing)
         ElseIf hab.FK_Curriculo = 0 Then
@@ -213,8 +213,8 @@ Public Class EB221
                                       configDTO As DTOReport,
                                       showErrors As Boolean,
                                       fundoSocialLogo As Byte())
-        Dim _AlunoService As AlunoService = New AlunoService
-        Dim utilService As New UtilService
+        Dim _AlunoService As InovarServices.GLOBAL_.AlunoService = New InovarServices.GLOBAL_.AlunoService
+        Dim utilService As New InovarServices.GLOBAL_.UtilService
 
         Dim hab = CheckCanPrintAndGetHAbilitacao(idAluno)
         Dim habilitacoes3Ciclo = hab.ResultObject

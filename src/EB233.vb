@@ -88,7 +88,7 @@ Public Class EB233
         configTipo.Id = IdComboTipo
 
 
-        i9.Reporting.Helper.PrePrint.Open(AddressOf Imprime,
+        PrePrint.Open(AddressOf Imprime,
                                       Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.DataInicio_DataTermo, {}),
                                       Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ComboGenerica, {configTipo}),
                                       Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TodosDocentes, {})
@@ -299,7 +299,7 @@ Public Class EB207
 
 
     Private Sub GeneratePorTurma(conf As MyData)
-        Dim svc As New TurmaService
+        Dim svc As New InovarServices.EnsinoBasico.TurmaService
         conf.NomeTurma = svc.DaNomeTurmaComAno(conf.IdTurma)
 
         ' Each class adds its own page to the same output, in the chosen format.
@@ -332,7 +332,7 @@ Public Class EB207
         For Each i In disciplinas.OrderBy(Function(x) x.FK_Ano).ThenBy(Function(x) x.OrdemDisciplina)
             If i.MostrarNaPauta Then
                 ' First assumes the lookup returns an entry for the discipline's year.
-                Dim ano = New UtilService().DaListaNomeAnoEscolar(New List(Of Integer) From {i.FK_Ano}).First.Value
+                Dim ano = New InovarServices.GLOBAL_.UtilService().DaListaNomeAnoEscolar(New List(Of Integer) From {i.FK_Ano}).First.Value
 
                 Dim myDadosCurso As New EB207_PlanificacaoDasDisciplinas.Dados
                 ' Example: year "10º", discipline "Matemática" and an empty group give "10º

@@ -105,7 +105,7 @@ Public Class EB063 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
 
     Private Sub Imprime(ByVal pkAluno As Integer, data As DTOReport)
 
-        Dim U As New UtilService
+        Dim U As New InovarServices.GLOBAL_.UtilService
         Dim IdentAluno As New DALIDENT.IdentAluno(pkAluno)
 
 

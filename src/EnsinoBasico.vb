@@ -56,9 +56,9 @@ Public Class EB182 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {NivelEnsino.Fundamental}
+            Return {InovarServices.EnsinoBasico.NivelEnsino.Fundamental}
         End Get
     End Property
 
@@ -120,7 +120,7 @@ Public Class EB182 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
         ' GenerateReport reads them. Students must therefore be processed one at a time, and
         ' the last student's values remain afterwards.
         If data.PrePrintConfis.TodosAlunos Then
-            With New TurmaService
+            With New InovarServices.EnsinoBasico.TurmaService
                 Dim lista = .DaListaAlunosTurma(data.MySession.Report.FK_Turma)
                 For Each aluno In lista
                     data.MySession.Report.FK_Matricula = aluno.FK_Matricula
@@ -139,13 +139,13 @@ Public Class EB182 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
     End Sub
 
     Private Sub GenerateReport(data As DTOReport)
-        Dim servTurma As New TurmaService
+        Dim servTurma As New InovarServices.EnsinoBasico.TurmaService
         Dim ds As New Impressao.EB182
         Dim diretor As DTODirectorTurma = servTurma.DaDadosDirectorTurma(data.MySession.Report.FK_Turma)
 
         Dim form As New Relatorios.Alunos.EB182.Construtor
 
-        Dim serv As New AlunoService
+        Dim serv As New InovarServices.EnsinoBasico.AlunoService
         Dim aluno As IdentAluno = serv.LerIdentificacao(data.MySession.Report.FK_Aluno)
         Dim encEd As DTOEncEducacao = (New MatriculaService).DaDadosEncarregadoEducacaoPelaMatricula(data.MySession.Report.FK_Matricula)
         Dim codPt As New T_Codigos_Postai(encEd.Fk_CodigoPostal)
@@ -327,7 +327,7 @@ Public Class EB183 : Inherits ButtonTelerik : Implements IAmReportButton
         Print()
     End Sub
 
-    Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {}
         End Get

@@ -21,8 +21,8 @@ Public Class P115
     Implements IAmReportButton
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private sImpressoes As New ImpressoesService
-    Private sTurma As New TurmaService
+    Private sImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private sTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private sCurso As New CursoService
     Public ReadOnly Property PDF As Byte() Implements IAmReportButton.PDF
         Get
@@ -138,9 +138,9 @@ Public Class P116
     Implements IAmReportButton
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private sImpressoes As New ImpressoesService
+    Private sImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
     Private sCurso As New CursoService
-    Private sTurma As New TurmaService
+    Private sTurma As New InovarProfissionalDAL.DAL.TurmaService
     Public Sub New(nomeMenu As String)
         NomeOriginalBotao = "P116"
         ButtonText = (New EscolaService).DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P116")

@@ -154,7 +154,7 @@ Public Class EB111
         For Each pkEquipaPedagogica In lIDsEquipaPedagogica
             Dim dne As New EquipaPedagogicaActa(pkEquipaPedagogica)
             If Not dne.IsNew Then
-                Dim oService As New UtilService
+                Dim oService As New InovarServices.GLOBAL_.UtilService
                 Dim ProfessorService As New ProfessorServiceNovoLayout
                 Dim TurmaService As New InovarServices.EnsinoBasico.TurmaServiceNovoLayout
                 Dim oImpressoesService As New ImpressoesService
@@ -490,7 +490,7 @@ Public Class EB112
         Dim dadosMat = operations.DaMatriculaETurma(pkaluno, anoLectivo, False)
         Dim pkturma As Integer = 0
         Dim pkmatricula As Integer = 0
-        Dim oUtilService As New UtilService
+        Dim oUtilService As New InovarServices.GLOBAL_.UtilService
         ' If there is no enrolment or no valid DataInicioContrato, this 1900-01-01 default
         ' stays. The contract then shows that date written out in words.
         Dim dataInicioContrato As Date = New Date(1900, 1, 1)

@@ -81,7 +81,7 @@ Public Class JEscolhe_NivelEnsino_Disciplina_DataHoraSala_PDFouDOC
     End Sub
 
     Private Sub PreencheEscolas()
-        Dim utilsServ As New UtilService
+        Dim utilsServ As New InovarServices.GLOBAL_.UtilService
         Dim dt As DataTable = UiExtensions.BuildDataTable("Key", GetType(Integer), _
                                                       "Value", GetType(String), _
                                                       "Morada", GetType(String), _

@@ -2,7 +2,7 @@ Imports InovarDal
 Imports InovarServices
 Imports InovarServices.GLOBAL_.Profissional
 Imports InovarProfissionalDAL
-Imports MILALIA.CORE.Web
+Imports InovarMais.Core.Web
 Imports Gizmox.WebGUI.Forms
 Imports Gizmox.WebGUI.Common
 ''' <summary>

@@ -14,25 +14,25 @@ Public Class JEscolherDadosP123
 
 #Region "Declaração de Eventos"
 
-    Public EscolheuAlunos As Action(Of List(Of DTOAlunoTurma_LandaRia), Boolean)
+    Public EscolheuAlunos As Action(Of List(Of DTOAlunoTurma_InovarAlunos), Boolean)
 
 #End Region
 
 #Region "Fields"
 
     Private sTurma As New TurmaWebService
-    Private _ListaAlunos As New List(Of DTOAlunoTurma_LandaRia)
+    Private _ListaAlunos As New List(Of DTOAlunoTurma_InovarAlunos)
 
 #End Region
 
 #Region "Public Methods"
 
-    Public Sub PopulateForm(L As List(Of DTOAlunoTurma_LandaRia), FKTurma As Integer)
+    Public Sub PopulateForm(L As List(Of DTOAlunoTurma_InovarAlunos), FKTurma As Integer)
         _ListaAlunos = L
         ' A list passed in is shown as given and not re-sorted. Only Nothing or an empty list
         ' loads the class from the service.
         If _ListaAlunos Is Nothing OrElse _ListaAlunos.Count = 0 Then
-            _ListaAlunos = sTurma.GetListaAlunosTurma_LandaRia(FKTurma)
+            _ListaAlunos = sTurma.GetListaAlunosTurma_InovarAlunos(FKTurma)
             ' True sorts by name, otherwise by class order number.
             If ApplicationHelper.GetFromApplication().Config_profissional.NumPautaTurmaProcesso = True Then
                 _ListaAlunos = _ListaAlunos.OrderBy(Function(x) x._NomeAluno).ToList
@@ -46,7 +46,7 @@ Public Class JEscolherDadosP123
     Public Sub FillDG()
         Me.Cursor = Cursors.WaitCursor
         DGAlunos.Clear()
-        For Each _alunos As DTOAlunoTurma_LandaRia In _ListaAlunos
+        For Each _alunos As DTOAlunoTurma_InovarAlunos In _ListaAlunos
             Dim Mensagem = _alunos._NomeAluno
             ' The status is added only when present, giving "name - status (date)".
             If _alunos._SituacaoMatricula <> "" Then
@@ -77,14 +77,14 @@ Public Class JEscolherDadosP123
     End Sub
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
-        Dim ListaEscolhidos As New List(Of DTOAlunoTurma_LandaRia)
+        Dim ListaEscolhidos As New List(Of DTOAlunoTurma_InovarAlunos)
         If DGAlunos.Rows.Count = 0 Then
             MyMsg.W("Não existem alunos para imprimir", "Impressões")
             Return
         Else
             For Each Linha As DataGridViewRow In DGAlunos.Rows
                 If CBool(Linha.Cells(dgtImprimir.Name).Value) = True Then
-                    Dim AtrbAlunoTurma As DTOAlunoTurma_LandaRia = Linha.Tag
+                    Dim AtrbAlunoTurma As DTOAlunoTurma_InovarAlunos = Linha.Tag
                     ListaEscolhidos.Add(AtrbAlunoTurma)
                 End If
             Next

@@ -4,9 +4,9 @@ Imports i9.Services
 Imports InovarDal
 Imports InovarDal.IdentOrmModel
 Imports InovarMais.Core
-Imports BriteRix
-Imports BriteRix.DAL
-Imports BriteRix.DALDTOs
+Imports InovarProfissionalDAL
+Imports InovarProfissionalDAL.DAL
+Imports InovarProfissionalDAL.DALDTOs
 Imports InovarServices.Profissional
 Imports InovarServices.Profissional.P051
 Public Class JEscolherDadosSinteses
@@ -122,9 +122,9 @@ Public Class JEscolherDadosSinteses
 
         DGSeleccaoAlunoMatriculas.Clear()
 
-        Dim ls = New DAL.TurmaWebService().GetListaAlunosTurma_LandaRia(idTurma)
+        Dim ls = New DAL.TurmaWebService().GetListaAlunosTurma_InovarAlunos(idTurma)
 
-        Dim lst As New List(Of DTOAlunoTurma_LandaRia)
+        Dim lst As New List(Of DTOAlunoTurma_InovarAlunos)
 
         If ApplicationHelper.GetFromApplication.Config_profissional.NumPautaTurmaProcesso Then
             lst = ls.OrderBy(Function(x) x._NomeAluno).ToList
@@ -210,7 +210,7 @@ Public Class JEscolherDadosSinteses
 
             If rowAluno.Cells(dgtImprimir.Name).Value Then
 
-                Dim rb As DTOAlunoTurma_LandaRia = rowAluno.Tag
+                Dim rb As DTOAlunoTurma_InovarAlunos = rowAluno.Tag
 
                 lstAlunosMarcados.Add(New DTOListaAlunosDirectorTurma(rb._NumOrdem, rb._FKAluno, rb._NomeAluno, rb._Idade, rb._Processo, rb._IDMatricula))
 

@@ -107,7 +107,7 @@ Public Class P006b
 
         Dim User = SessionHelper.GetFromSession.User
         ' E_GALMELIO users get no dialog and no report.
-        If User.E_GALMELIO Then Exit Sub
+        If User.E_INOVAR Then Exit Sub
 
         Dim SH = SessionHelper.GetFromSession
 
@@ -416,7 +416,7 @@ Public Class P006c
     Private Sub Print()
 
         Dim User = SessionHelper.GetFromSession.User
-        If User.E_GALMELIO Then Exit Sub
+        If User.E_INOVAR Then Exit Sub
 
         Dim SH = SessionHelper.GetFromSession
 

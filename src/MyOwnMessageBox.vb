@@ -1,6 +1,6 @@
 Imports InovarServices
 Imports Gizmox.WebGUI.Forms
-Imports Galmelio.Utils
+Imports EnsinoBasico.Utils
 
 Friend Class MyOwnMessageBox
 

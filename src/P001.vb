@@ -73,7 +73,7 @@ Public Class P001
     Private Sub Print()
 
         ' Users flagged E_GALMELIO get no output. Print returns before any data is read.
-        If SessionHelper.GetFromSession.User.E_GALMELIO Then
+        If SessionHelper.GetFromSession.User.E_INOVAR Then
 
             Exit Sub
         End If

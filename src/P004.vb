@@ -463,13 +463,13 @@ Public Class P004
         End Select
 
         'Parametros
-        Dim Construtor = New EB030.Construtor With {.IDRelatorio = "", .Escola = nomeEscola, .DT = NomeDT, .AnoLetivo = TextoAnoLetivo,
+        Dim Construtor = New Global.Relatorios.Alunos.EB030.Construtor With {.IDRelatorio = "", .Escola = nomeEscola, .DT = NomeDT, .AnoLetivo = TextoAnoLetivo,
         .Ano = Ano, .Turma = NomeTurma, .CicloEnsino = "Ensino Profissional", .TituloDocente = "Director de turma", .EscondeRepetente = True}
 
-        Dim ListaAlunosPrintDtRet As New List(Of EB030.Formula)
+        Dim ListaAlunosPrintDtRet As New List(Of Global.Relatorios.Alunos.EB030.Formula)
 
         For Each row As DataRow In DtRet.Rows
-            Dim ALunoPrint As New EB030.Formula
+            Dim ALunoPrint As New Global.Relatorios.Alunos.EB030.Formula
 
             ALunoPrint.Num_Matric = row.Try("NumOrdem", 0)
             ALunoPrint.Nome = row.Try("Nome")
@@ -520,15 +520,15 @@ Public Class P004
     End Function
 
     Public Class Dados
-        Public Property Construtor As EB030.Construtor
-        Public Property DadosReport As List(Of EB030.Formula)
+        Public Property Construtor As Global.Relatorios.Alunos.EB030.Construtor
+        Public Property DadosReport As List(Of Global.Relatorios.Alunos.EB030.Formula)
         Public Property Disciplinas As List(Of String)
     End Class
 
     ''' <summary>
     ''' Maps subject names in order to Disc1..DiscN and adds an ASE column after them.
     ''' </summary>
-    Public Shared Function GetColumnNames(ByVal data As List(Of String), ByVal ase As Boolean) As EB030.NomeDisciplina
+    Public Shared Function GetColumnNames(ByVal data As List(Of String), ByVal ase As Boolean) As Global.Relatorios.Alunos.EB030.NomeDisciplina
         Dim dict As New Dictionary(Of String, Object)
         For I = 1 To data.Count
             Dim d = data(I - 1)
@@ -539,7 +539,7 @@ Public Class P004
         dict("Disc{0}".FormatWith(data.Count + 1)) = If(ase, "ASE", "")
 
         Dim s = New InovarServices.GLOBAL_.UtilService
-        Dim disciplinas As New EB030.NomeDisciplina
+        Dim disciplinas As New Global.Relatorios.Alunos.EB030.NomeDisciplina
         Call s.SetValuesOfDictionaryTo(dict, disciplinas)
 
         Return disciplinas

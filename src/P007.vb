@@ -109,7 +109,7 @@ Public Class P007
         Dim sessao As SessionHelper
         sessao = SessionHelper.GetFromSession()
 
-        If sessao.User.E_GALMELIO = False Then
+        If sessao.User.E_INOVAR = False Then
             Dim appHelper As ApplicationHelper
             appHelper = ApplicationHelper.GetFromApplication()
 

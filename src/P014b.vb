@@ -10,7 +10,7 @@ Imports InovarDal.DataStructRegular
 Imports InovarServices.EnsinoBasico
 Imports InovarServices.GLOBAL_
 Imports System.Linq
-Imports LandaRia
+Imports InovarAlunos
 Imports Telerik.Reporting
 Public Class P014b
     Inherits ButtonReport_Profissional_Telerik

@@ -96,7 +96,7 @@ Public Class P015
 
     Private Sub [Print]()
         ' Users flagged E_GALMELIO get no report and no message.
-        If SessionHelper.GetFromSession.User.E_GALMELIO Then Return
+        If SessionHelper.GetFromSession.User.E_INOVAR Then Return
         With SessionHelper.GetFromSession()
             _IDAluno = .Report.FK_Aluno
             _IDTurma = .Report.FK_Turma

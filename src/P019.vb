@@ -104,7 +104,7 @@ Public Class P019
 
     Private Sub Print()
         'Galmelio não pode imprimir certificados.
-        If SessionHelper.GetFromSession.User.E_GALMELIO = True Then
+        If SessionHelper.GetFromSession.User.E_INOVAR = True Then
             Exit Sub
         End If
 

@@ -99,7 +99,7 @@ Public Class P020
     Private Sub Print()
         ' Returns silently, with no dialog and no PDF, whenever E_GALMELIO() is true for the
         ' session user.
-        If SessionHelper.GetFromSession.User.E_GALMELIO() Then Return
+        If SessionHelper.GetFromSession.User.E_INOVAR() Then Return
 
         Dim sessao = SessionHelper.GetFromSession
         _IDAluno = sessao.Report.FK_Aluno

@@ -139,7 +139,7 @@ Public Class P032
 
         ' The whole flow runs only for users whose E_GALMELIO is False. For everyone else the
         ' click does nothing.
-        If SessionHelper.GetFromSession.User.E_GALMELIO = False Then
+        If SessionHelper.GetFromSession.User.E_INOVAR = False Then
 
             Dim sh As SessionHelper = SessionHelper.GetFromSession
 

@@ -96,7 +96,7 @@ Public Class P039
 
     Private Overloads Sub Print()
         ' Users for whom E_GALMELIO() is true get no dialog and no report.
-        If GetFromSession.User.E_GALMELIO() Then Exit Sub
+        If GetFromSession.User.E_INOVAR() Then Exit Sub
         Dim frm As New JEscolherDadosP039()
         frm.PodeImprimir = AddressOf GeraMapa
         frm.ShowDialog()

@@ -211,7 +211,7 @@ Public Class P051
         If dto.UsarDatasDoInicioPercurso Then
             Dim lista = ServicoTurma.DaLista3TurmasCurso(_IDTurma, _IDDaEscola)
             Dim AnoLetivoID As Integer = (New TurmaWebService).GetAnoLetivoTurma(lista(0))
-            Dim listaDatas = (New AnoLectivoService).GetDatasPeriodos(AnoLetivoID)
+            Dim listaDatas = (New InovarProfissionalDAL.DAL.AnoLectivoService).GetDatasPeriodos(AnoLetivoID)
             If listaDatas(0) <> Nothing Then
                 DataInicio = listaDatas(0)
             End If
@@ -406,7 +406,7 @@ Public Class P051
         MyConfig.MostraFCTPAP = _MostraFCTPAP
         MyConfig.MostraAverbamento = _MostraAverbamento
         If _MostraFCTPAP Then
-            Dim NotaPAP = CStr(New HabilitacaoService().DaNotaPAPAlunoTurma(IDAluno, IDTurma))
+            Dim NotaPAP = CStr(New InovarProfissionalDAL.DAL.HabilitacaoService().DaNotaPAPAlunoTurma(IDAluno, IDTurma))
             ' A PAP grade of 0 prints as blank.
             MyCabecalho.NotaPAP = If(NotaPAP = "0", "", NotaPAP)
         End If
@@ -488,11 +488,11 @@ Public Class P051
     ''' Per-instance state shared by Print, Xpto, the async task and the e-mail path. Values
     ''' persist between runs of the same button.
     ''' </summary>
-    Private ServicoImpressoes As New ImpressoesService()
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService()
     Private ServicoCurso As New CursoService()
-    Private ServicoTurma As New TurmaService()
-    Private ServicoProfessor As New ProfessorService()
-    Private ServicoMatricula As New MatriculaService()
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService()
+    Private ServicoProfessor As New InovarProfissionalDAL.DAL.ProfessorService()
+    Private ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService()
     Private ListaDisc As New List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma)
     Private DataInicio As Date
     Private DataFim As Date

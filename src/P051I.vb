@@ -92,7 +92,7 @@ Public Class P051I
         _send = send
         Dim Sessao As SessionHelper = SessionHelper.GetFromSession()
         ' Users with E_GALMELIO set get no dialog, and nothing is printed.
-        If Sessao.User.E_GALMELIO Then Exit Sub
+        If Sessao.User.E_INOVAR Then Exit Sub
         _IDTurma = Sessao.Report.FK_Turma
         _momento = Sessao.ReportProfissional.Reporting_MomentoAvaliacaoIntercalar
         ' Without an assessment moment there is nothing to print, so the user is warned and the
@@ -106,7 +106,7 @@ Public Class P051I
         DataInicio = Sessao.AnoLectivoProfissional.AnoLectivoInicio1Periodo
 
 
-        Dim jEscolher As New Inovarservices.JEscolherDadosSintesesIntercalar With {.mostraMoradaEE = True}
+        Dim jEscolher As New JEscolherDadosSintesesIntercalar With {.mostraMoradaEE = True}
         jEscolher.PopulateForm(False, True, _IDTurma, Sessao.Report.FK_Aluno, _momento, Sessao.ReportProfissional.Reporting_PK_MomentoAvaliacaoIntercalar)
         jEscolher.PodeImprimir = AddressOf Xpto
 
@@ -169,7 +169,7 @@ Public Class P051I
     ''' <summary>
     ''' Imprimir para tratar das Comunicações
     ''' </summary>
-    Public Function Print_EmailComunicacoes(IDTurma As Integer, NomeTurma As String, IDMatricula As Integer, IDAluno As Integer, DataDe As Date, DataAte As Date, ListaDisc As List(Of DTODisciplinasTurma), AnoLectivoTexto As String, ValorFormulaParaMinutosTempoLectivo As Double, momento As DTOMomentoAvalIntercalar) As IO.Stream
+    Public Function Print_EmailComunicacoes(IDTurma As Integer, NomeTurma As String, IDMatricula As Integer, IDAluno As Integer, DataDe As Date, DataAte As Date, ListaDisc As List(Of DTODisciplinasTurma), AnoLectivoTexto As String, ValorFormulaParaMinutosTempoLectivo As Double, momento As Inovarservices.DALDTOs.DTOMomentoAvalIntercalar) As IO.Stream
         Dim reportHelper = SessionHelper.GetFromSession().Report
         Dim app As ApplicationHelper = ApplicationHelper.GetFromApplication()
 

@@ -270,7 +270,7 @@ Public Class P051b
         Print(True)
     End Sub
 
-    Private Sub Xpto(dto As P051.DadosSinteses)
+    Private Sub Xpto(dto As InovarServices.Profissional.P051.DadosSinteses)
 
 
         ' Default label from the period number, replaced by the moment's Designacao when one
@@ -321,7 +321,7 @@ Public Class P051b
             _TituloDT = "O(A) Orientador(a) Educativo(a),"
         End If
 
-        Dim opcoesImpressao As New P051.OpcoesImpressao
+        Dim opcoesImpressao As New InovarServices.Profissional.P051.OpcoesImpressao
         opcoesImpressao.MostraMoradaEE = dto.MostraMoradaEE
         opcoesImpressao.MostraAvalQualitativa = dto.MostraAvaliacaoQualit
         opcoesImpressao.MostraDominiosParametros = dto.MostraDominio
@@ -339,7 +339,7 @@ Public Class P051b
     ''' of being thrown. The Finally always marks the task finished, so the completion callback
     ''' still runs after a failure.
     ''' </summary>
-    Private Sub ImprimirMapa051(opcoesImpressao As P051.OpcoesImpressao)
+    Private Sub ImprimirMapa051(opcoesImpressao As InovarServices.Profissional.P051.OpcoesImpressao)
         _ErroBarraProgresso = ""
         Try
 
@@ -400,7 +400,7 @@ Public Class P051b
             Observacoes = dados.Observacoes
         Else
             Dim dados As InovarServices.Profissional.P051.P051_Dados =
-                New P051().GetDados(IDTurma, _IDDaEscola, IDAluno, IDMatricula, _AnoLectivoPeriodoActivo, DataInicio, DataFim, _ConfigOrdemNAturalModulos,
+                New InovarServices.Profissional.P051().GetDados(IDTurma, _IDDaEscola, IDAluno, IDMatricula, _AnoLectivoPeriodoActivo, DataInicio, DataFim, _ConfigOrdemNAturalModulos,
                                     True, ListaDisc, _ValorFormulaParaMinutosTempoLectivo, _MostraApenasModulosComNotas, _AnoCurricular123, _MostraObservacoesDocente, _MostraFCTPAP, _MostraEstrategias, _MostraDificuldades, _CodigoEscolaMISI, mostraDominiosParametros, idAno)
 
             Sinteses = dados.Sinteses
@@ -420,7 +420,7 @@ Public Class P051b
 
         '== Dados da 1ª página ==
         Dim constr As New Construtor
-        Dim config As New Configuracao
+        Dim config As New Relatorios.Profissional.P51.Configuracao
         Dim form As New Formula
 
         ' Item2 of the result is the annotation text shown on the sheet.
@@ -466,7 +466,7 @@ Public Class P051b
             ' The global evaluation is keyed by the moment Id when a moment exists, otherwise
             ' by the period number.
             Dim momento As Integer = If(_momento IsNot Nothing, _momento.Id, _AnoLectivoPeriodoActivo)
-            mapa.AddSourceToAvaliacaoGlobal(New P051().GetAvaliacaoGlobal(IDMatricula, IDTurma, idAno, idCurso, False, momento))
+            mapa.AddSourceToAvaliacaoGlobal(New InovarServices.Profissional.P051().GetAvaliacaoGlobal(IDMatricula, IDTurma, idAno, idCurso, False, momento))
         End If
 
         ' The page format follows the Word option, and it must match the format used when

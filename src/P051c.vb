@@ -45,7 +45,7 @@ Public Class P051c
 
         Dim session = SessionHelper.GetFromSession()
         ' Users flagged E_GALMELIO leave without printing and without any log entry.
-        If session.User.E_GALMELIO Then Exit Sub
+        If session.User.E_INOVAR Then Exit Sub
 
         _IDTurma = session.Report.FK_Turma
         ' Without the class's period start and end dates there is no range for the grades, so
@@ -417,7 +417,7 @@ Public Class P051c
     Private ServicoTurma As New DAL.TurmaService
     Private ServicoProfessor As New DAL.ProfessorService
     Private ServicoMatricula As New DAL.MatriculaService
-    Private ListaDisc As New List(Of DALDTOs.DTODisciplinasTurma)
+    Private ListaDisc As New List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma)
     Private DataInicio As DateTime
     Private DataFim As DateTime
     Private _IDTurma As Integer = 0

@@ -231,7 +231,7 @@ Public Class P051d
 
         conP.NomeMod = "Mod. P051d"
 
-        Dim conf = New Configuracao
+        Dim conf = New Relatorios.Profissional.P51.Configuracao
         conf.MostraAssinaturaEE = _MostraAssinaturaEE
         conf.MostraDificuldades = False
         conf.MostraEstrategias = False

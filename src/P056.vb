@@ -247,7 +247,7 @@ Public Class P056
     Private Function ImprimeMapa056(ByVal IDAluno As Integer) As Stream
         Dim stream As Stream = Nothing
         Dim Ciclo As Integer = 0
-        Dim alna As New DALIDENT.IdentAluno(IDAluno)
+        Dim alna As New InovarProfissionalDAL.DALIDENT.IdentAluno(IDAluno)
 
         Dim Distrito As String = ""
         Dim Freguesia As String = ""

@@ -27,10 +27,10 @@ Public Class P056a
   Private _send As Boolean = True
   Private _pdf As Byte()
 
-  Private ServicoUtil As New UtilService
-  Private ServicoAluno As New AlunoService
-  Private ServicoMatricula As New MatriculaService
-  Private ServicoTurma As New TurmaService
+  Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
+  Private ServicoAluno As New InovarProfissionalDAL.DAL.AlunoService
+  Private ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService
+  Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
   Private _AnoLectivoInteiro As Integer = 0
   Private _LogotiposRelatoriosDataTable As New DataTable
   Private _EscolaNomeEscolaImpressao As String = ""
@@ -87,9 +87,9 @@ Public Class P056a
     End Get
   End Property
 
-  Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
+  Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
     Get
-      Return New NivelEnsino() {NivelEnsino.CursosProfissionais}
+      Return New InovarServices.EnsinoBasico.NivelEnsino() {InovarServices.EnsinoBasico.NivelEnsino.CursosProfissionais}
     End Get
   End Property
 
@@ -103,7 +103,7 @@ Public Class P056a
   Private Sub Print()
     ' Users whose session has E_GALMELIO set never reach the dialog, so nothing is printed or
     ' logged for them.
-    If SessionHelper.GetFromSession().User.E_GALMELIO = True Then Exit Sub
+    If SessionHelper.GetFromSession().User.E_INOVAR = True Then Exit Sub
     Dim sessao = SessionHelper.GetFromSession()
     Dim app = ApplicationHelper.GetFromApplication
     _AnoLectivoInteiro = sessao.AnoLectivoProfissional.AnoLectivoInteiro

@@ -111,7 +111,7 @@ Public Class P059a
     Private Sub Print()
         ' Users whose E_GALMELIO flag is set get no report and no message, because the whole
         ' flow sits inside this check.
-        If Not SessionHelper.GetFromSession.User.E_GALMELIO Then
+        If Not SessionHelper.GetFromSession.User.E_INOVAR Then
 
             Dim helper As SessionHelper = SessionHelper.GetFromSession()
 

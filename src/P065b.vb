@@ -18,12 +18,12 @@ Public Class P065b
     ''' </summary>
     Dim _send As Boolean = True
     Private _pdf() As Byte
-    Dim ServicoImpressoes As New ImpressoesService
+    Dim ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
     Dim ServicoCurso As New CursoService
-    Dim ServicoTurma As New TurmaService
-    Dim ServicoUtil As New UtilService
+    Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Dim ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
     Dim ServicoProf As New ProfessorWebServise
-    Dim ServicoAnoLet As New AnoLectivoService
+    Dim ServicoAnoLet As New InovarProfissionalDAL.DAL.AnoLectivoService
 
     Dim _IDTurma As Integer = 0, _NomeTurma As String = "", _AnoInicioFim As String = "", _NomeCurso As String = ""
     Dim _DataInicio As DateTime

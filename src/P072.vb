@@ -114,7 +114,7 @@ Public Class P072
 
     Private Sub Print()
         ' Users flagged E_GALMELIO get nothing: no check, no dialog and no sheet.
-        If Not SessionHelper.GetFromSession.User.E_GALMELIO Then
+        If Not SessionHelper.GetFromSession.User.E_INOVAR Then
             Dim session As SessionHelper = SessionHelper.GetFromSession
 
 

@@ -29,8 +29,8 @@ Public Class P072b
 
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private ServicoTurma As New TurmaService
-    Private ServicoMatricula As New MatriculaService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
+    Private ServicoMatricula As New InovarProfissionalDAL.DAL.MatriculaService
 
 #End Region 'Campos Privados
 
@@ -164,7 +164,7 @@ Public Class P072b
         sCodigoPostal = "" : sMoradaEncEduc = "" : sCodigoPostalEncEduc = "" : sFormacaoAcademicaEncEduc = ""
         sProfissaoEncEduc = "" : sSituacaoEmpregoEncEduc = ""
 
-        Dim ServicoDiversas As New UtilService
+        Dim ServicoDiversas As New InovarProfissionalDAL.DAL.UtilService
         Dim sIDed As String = ""
         Dim sNumDocIdent As String = ""
 

@@ -115,7 +115,7 @@ Public Class P078T
 
         ' Users flagged E_GALMELIO get no report and no message, and no student data is read or
         ' logged for them.
-        If S.User.E_GALMELIO Then
+        If S.User.E_INOVAR Then
             Return
         End If
 

@@ -87,7 +87,7 @@ Public Class P078c
 
 
         ' Users for whom E_GALMELIO is true get no report and no message.
-        If SessionHelper.GetFromSession().User.E_GALMELIO() Then
+        If SessionHelper.GetFromSession().User.E_INOVAR() Then
             Exit Sub
         End If
 

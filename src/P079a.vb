@@ -75,7 +75,7 @@ Public Class P079a
     End Sub
     Private Sub GeraMapa079(ByVal Dia As String, ByVal Hora As String, ByVal LPKDisciplina As List(Of Integer), ByVal NomeDisciplina As String, ByVal ImpWord As Boolean)
         Dim sProv As New ProvasRecuperacaoService
-        Dim serImp As New ImpressoesService
+        Dim serImp As New InovarProfissionalDAL.DAL.ImpressoesService
 
         Dim sessao As SessionHelper = SessionHelper.GetFromSession()
         Dim app As ApplicationHelper = ApplicationHelper.GetFromApplication()

@@ -112,7 +112,7 @@ Public Class P081
     End Sub
 
     Private sEpRecup As New ProvasRecuperacaoService
-    Private ServicoImpressoes As New ImpressoesService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
     Private _LogotiposRelatoriosDataTable As New DataTable
     Private _EscolaNomeEscolaImpressao As String = ""
     Private _AnoLectivoTexto As String = ""

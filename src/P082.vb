@@ -115,7 +115,7 @@ Public Class P082
     End Sub
 
     Private sEpRecup As New ProvasRecuperacaoService
-    Private ServicoImpressoes As New ImpressoesService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
     Private ServicoAluno As New InovarProfissionalDAL.DAL.AlunoService
     Private ServicoCurso As New InovarProfissionalDAL.DAL.CursoService
     Private _AnoLectivoInteiro As Integer = 0

@@ -73,8 +73,8 @@ Public Class P082xls
     End Sub
 
     Private sEpRecup As New ProvasRecuperacaoService
-    Private ServicoImpressoes As New ImpressoesService
-    Private ServicoAluno As New AlunoService
+    Private ServicoImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private ServicoAluno As New InovarProfissionalDAL.DAL.AlunoService
     Private ServicoCurso As New CursoService
 
 

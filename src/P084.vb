@@ -237,7 +237,7 @@ Public Class P084
                 IDMatricula = ServicoMatricula.DaIDMatriculaAluno(_IDAluno, _IDTurma, "")
             End If
 
-            Dim ident As New DALIDENT.IdentAluno(_IDAluno)
+            Dim ident As New InovarProfissionalDAL.DALIDENT.IdentAluno(_IDAluno)
 
             DsRelatorio = ServicoImpressoes.ImprimirRegistoIndividual(_IDAluno, ident.Nome, ident.NumeroProcesso, _IDTurma, IDEscola, 3, OrdemNaturalModulos, AnoCurricular123, _CodigoEscolaMISI, _DSDisciplinasImprimir)
 

@@ -118,7 +118,7 @@ Public Class P084b
 
         Dim __sh = SessionHelper.GetFromSession()
         ' Users flagged E_GALMELIO leave here without any message.
-        If __sh.User.E_GALMELIO = True Then Exit Sub
+        If __sh.User.E_INOVAR = True Then Exit Sub
 
         _IDTurma = __sh.Report.FK_Turma
 

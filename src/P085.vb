@@ -17,7 +17,7 @@ Public Class P085
     Private _pdf As Byte()
     Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private ServicoCurso As New CursoService
-    Private ServicoUtil As New UtilService
+    Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
 
     Private IDTurma As Integer = 0
     Private NomeTurma As String = ""

@@ -63,10 +63,10 @@ Public Class P090
         End Get
     End Property
 
-    Private ServicoTurma As New TurmaService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private ServicoCurso As New CursoService
-    Private ServicoHorario As New HorariosService
-    Private ServicoProfessor As New ProfessorService
+    Private ServicoHorario As New InovarProfissionalDAL.DAL.HorariosService
+    Private ServicoProfessor As New InovarProfissionalDAL.DAL.ProfessorService
     Private _IDTurma As Integer = 0
 
     Private _Opcoes As PrePrintDTO

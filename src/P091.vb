@@ -88,9 +88,9 @@ Public Class P091
 
     Private Sub ImprimeMapa091(ByVal Data As String)
 
-        Dim ServicoTurma As New TurmaService
+        Dim ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
         Dim ServicoCurso As New CursoService
-        Dim ServicoHorario As New HorariosService
+        Dim ServicoHorario As New InovarProfissionalDAL.DAL.HorariosService
 
         Dim mySession As SessionHelper = SessionHelper.GetFromSession()
         Dim myApp As ApplicationHelper = ApplicationHelper.GetFromApplication()

@@ -20,9 +20,9 @@ Public Class P092
     Dim _send As Boolean = True
 
     Private _pdf As Byte()
-    Private ServicoTurma As New TurmaService
+    Private ServicoTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private ServicoCurso As New CursoService
-    Private ServicoHorario As New HorariosService
+    Private ServicoHorario As New InovarProfissionalDAL.DAL.HorariosService
 
     Public Sub New(ByVal nomeMenu As String)
         Me.NomeOriginalBotao = "P092"

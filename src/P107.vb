@@ -16,7 +16,7 @@ Public Class P107
     Implements IAmReportButton
 
     Private _send As Boolean = True
-    Private ServicoHorario As New HorariosService
+    Private ServicoHorario As New InovarProfissionalDAL.DAL.HorariosService
 
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
@@ -147,7 +147,7 @@ Public Class P107
     End Sub
     Private _SumariosPorHoraInicioFim As Boolean = False
     Private Sub GeraMapa()
-        Dim _HorariosService As New HorariosService
+        Dim _HorariosService As New InovarProfissionalDAL.DAL.HorariosService
         Dim CursoStr As String = ""
         Dim AnoInicioFimStr As String = ""
         _ErroBarraProgresso = ""

@@ -13,8 +13,8 @@ Public Class P111
 
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Private sImpressoes As New ImpressoesService
-    Private sTurma As New TurmaService
+    Private sImpressoes As New InovarProfissionalDAL.DAL.ImpressoesService
+    Private sTurma As New InovarProfissionalDAL.DAL.TurmaService
     Private sCurso As New CursoService
     Private _LDisciplinas As New List(Of InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma)
     Private _FKTurma As Integer = 0

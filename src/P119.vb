@@ -96,7 +96,7 @@ Public Class P119
     Private Sub Print()
         Dim h2 = SessionHelper.GetFromSession()
         ' Users with E_GALMELIO set get nothing; the method returns without a message.
-        If h2.User.E_GALMELIO Then Exit Sub
+        If h2.User.E_INOVAR Then Exit Sub
         Dim h = ApplicationHelper.GetFromApplication()
 
         ' From the reports menu, a class and at least one enrolment must be chosen. Otherwise the

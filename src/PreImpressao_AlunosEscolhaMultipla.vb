@@ -11,7 +11,7 @@ Public Class PreImpressao_AlunosEscolhaMultipla
         InovarMais.Core.Web.Style.Styler.ForceApply(dg)
     End Sub
 
-    Public Sub OpcionalMethod(ParamArray param() As Object) Implements ImPrePrintable.OpcionalMethod
+    Public Sub OpcionalMethod(ByVal param() As Object) Implements ImPrePrintable.OpcionalMethod
 
     End Sub
 

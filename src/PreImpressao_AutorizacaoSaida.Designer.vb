@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Public Class PreImpressao_AutorizacaoSaida
+Partial Public Class PreImpressao_AutorizacaoSaida
     Inherits Gizmox.WebGUI.Forms.UserControl
 
     'UserControl overrides dispose to clean up the component list.

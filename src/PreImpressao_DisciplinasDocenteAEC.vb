@@ -6,7 +6,7 @@ Imports InovarMais.Core.Extensions.Collections
 Public Class PreImpressao_DisciplinasDocenteAEC
     Implements ImPrePrintable
     Dim sAEC As Municipios.MunicipioAECService
-    Dim sImp213 As New EB216
+    Dim sImp213 As New Impressao.EB216
 
     Private Sub PreImpressao_DisciplinasDocenteAEC_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim sessao = SessionHelper.GetFromSession
@@ -25,11 +25,11 @@ Public Class PreImpressao_DisciplinasDocenteAEC
         Me.SetChecks({sessao.Report.FK_Disciplina})
     End Sub
 
-    Public Sub OpcionalMethod(ParamArray param() As Object) Implements ImPrePrintable.OpcionalMethod
+    Public Sub OpcionalMethod(ByVal param() As Object) Implements ImPrePrintable.OpcionalMethod
 
     End Sub
 
-    Private Function GetDisciplinas(anoLectivo As Integer) As List(Of EB216.Disciplinas)
+    Private Function GetDisciplinas(anoLectivo As Integer) As List(Of Impressao.EB216.Disciplinas)
         Dim sessao As SessionHelper = SessionHelper.GetFromSession
 
         Dim hashNomesProf As New Dictionary(Of Integer, String)
@@ -42,7 +42,7 @@ Public Class PreImpressao_DisciplinasDocenteAEC
         ' afterwards.
         Dim profAEC As New Municipios.MunicipioAECService.Professor With {.IdProfessor = sessao.Report.FK_Professor, .Professor = hashNomesProf.Try(pkProf, "Professor não encontrado")}
 
-        Dim lstDisciplinas As New List(Of EB216.Disciplinas)
+        Dim lstDisciplinas As New List(Of Impressao.EB216.Disciplinas)
 
 
         lstDisciplinas = Me.sImp213.GetDisciplinasDoProfessorAEC(profAEC.IdProfessor, anoLectivo)
@@ -71,7 +71,7 @@ Public Class PreImpressao_DisciplinasDocenteAEC
             Next
         Else
             For i As Integer = 0 To ListaDisciplinas.Items.Count - 1
-                Dim disc = TryCast(ListaDisciplinas.Items(i), EB216.Disciplinas)
+                Dim disc = TryCast(ListaDisciplinas.Items(i), Impressao.EB216.Disciplinas)
                 If disc IsNot Nothing Then
                     ListaDisciplinas.SetItemChecked(i, pksASeleccionar.Contains(disc.Pk_Disciplina))
                 Else
@@ -89,11 +89,11 @@ Public Class PreImpressao_DisciplinasDocenteAEC
     End Function
 
     Public Sub Print(ByRef opcoes As PrePrintDTO) Implements ImPrePrintable.Print
-        Dim l As New List(Of EB216.Disciplinas)
+        Dim l As New List(Of Impressao.EB216.Disciplinas)
 
         ' With nothing ticked, the report receives an empty list.
         For Each item As Object In Me.ListaDisciplinas.CheckedItems
-            Dim d = TryCast(item, EB216.Disciplinas)
+            Dim d = TryCast(item, Impressao.EB216.Disciplinas)
             If d IsNot Nothing Then
                 l.Add(d)
             End If

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class PreImpressao_MomentosAnoLetivoIdAno
-    Inherits UserControlBase
+    Inherits InovarMais.Core.Web.UserControlBase
 
     'UserControl overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -160,6 +160,7 @@ Public Class PrePrint
         Periodos
         IncluirExamesExternos
         SimNao
+        LegendaFolhaSeparada
         IncluirRegistoParticipacao
         AlunosEscolhaMultipla
         IncluirAssiduidadeECT
@@ -380,6 +381,7 @@ Public Class PrePrint
         Children.Add(Opcao.Periodos, GetType(PreImpressao_PeriodosVarios))
         Children.Add(Opcao.IncluirExamesExternos, GetType(PreImpressao_IncluirExamesExternos))
         Children.Add(Opcao.SimNao, GetType(PreImpressao_SimNao))
+        Children.Add(Opcao.LegendaFolhaSeparada, GetType(PreImpressao_SimNao))
         Children.Add(Opcao.IncluirRegistoParticipacao, GetType(PreImpressao_IncluirRegistoParticipacao))
         Children.Add(Opcao.IncluirAssiduidadeECT, GetType(PreImpressao_ComAssiduidadeECT))
         Children.Add(Opcao.ColunasASENEE, GetType(PreImpressao_ColunasASENEE))

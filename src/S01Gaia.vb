@@ -123,7 +123,7 @@ Public Class S01Gaia : Inherits ButtonTelerik : Implements IAmReportButton, IHav
     End Sub
 
     Private Sub ImprimeMapaS01Telerik(data As PrePrintDTO)
-        Dim u As New UtilService()
+        Dim u As New InovarServices.EnsinoBasico.UtilService()
         Dim cS As New CurriculosService()
         Dim alS As New InovarServices.GLOBAL_.AlunoService()
         Dim eS As New SecundarioService()
@@ -219,7 +219,7 @@ Public Class S01Gaia : Inherits ButtonTelerik : Implements IAmReportButton, IHav
             eFinanciada = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(fkTurma)
         End If
 
-        Dim rel As New Relatorio(eFinanciada, "S01A")
+        Dim rel As New Global.Relatorios.Alunos.S01a.Relatorio(eFinanciada, "S01A")
         Dim appDal = ApplicationHelper.GetFromApplication()
 
         Dim logotipo As New InovarDal.DALIMAGENS.LogotiposRelatoriosEnsinoBasico(InovarDal.DALIMAGENS.LogotiposRelatoriosEnsinoBasico.Columns.Fk_Escola, 1)

@@ -231,7 +231,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
         Dim cService As New CurriculosService
         Dim ssService As New SecundarioService
         Dim aService As New AlunoService
-        Dim uService As New UtilService
+        Dim uService As New InovarServices.EnsinoBasico.UtilService
 
         Dim identHabilitacoes = CheckCanPrintAndGetHAbilitacao(idAluno, False)
         Dim DTOHab = identHabilitacoes.ResultObject
@@ -321,7 +321,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
             SEC002.SetFormula(Of String)("folha", DTOHab.Folha)
             SEC002.SetFormula(Of String)("livro", DTOHab.Livro)
             SEC002.SetFormula(Of String)("Localidade", .Escola.LocalidadeImpressao)
-            SEC002.SetFormula(Of String)("Mes", New UtilService().DaNomeMes(Data.Month, False))
+            SEC002.SetFormula(Of String)("Mes", New InovarServices.GLOBAL_.UtilService().DaNomeMes(Data.Month, False))
             SEC002.SetFormula(Of String)("Titular_Orgao_Admn", .Escola.NomeOrgaoGestao)
             SEC002.SetFormula(Of String)("areaFormacao", DTOHab.Projecto)
 
@@ -359,7 +359,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
         Dim cService As New CurriculosService
         Dim ssService As New SecundarioService
         Dim aService As New AlunoService
-        Dim uService As New UtilService
+        Dim uService As New InovarServices.EnsinoBasico.UtilService
 
         Dim identHabilitacoes = CheckCanPrintAndGetHAbilitacao(idAluno, False)
         Dim DTOHab = identHabilitacoes.ResultObject
@@ -469,7 +469,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
         Dim cService As New CurriculosService
         Dim ssService As New SecundarioService
         Dim aService As New AlunoService
-        Dim uService As New UtilService
+        Dim uService As New InovarServices.EnsinoBasico.UtilService
 
         Dim identHabilitacoes = CheckCanPrintAndGetHAbilitacao(idAluno, True)
         Dim DTOHab = identHabilitacoes.ResultObject

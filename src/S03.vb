@@ -216,12 +216,12 @@ Public Class S03
 
     Me.AddPage(rpt, _tipo, excelComRodape)
   End Sub
-  Friend Shared Function GetRPT(dt As DataTable, lDisciplinas As List(Of DALDTOs.DTODisciplinasTurma), comSombreado As Boolean, mostraLinhas As Boolean, comEstatistica As Boolean, dto As DTOReport, periodoClassico As Integer, momento As IdentOrmModel.OrganizacaoPeriodo, idTurma As Integer, turma As DALENSINOBASICO.Turma, ano As DALIDENT.NomeAnoEscolar, legenda As String, tipo As TipoRelatorio, idRelatorio As String, mostraFaltas As Boolean) As Relatorio
+  Friend Shared Function GetRPT(dt As DataTable, lDisciplinas As List(Of DALDTOs.DTODisciplinasTurma), comSombreado As Boolean, mostraLinhas As Boolean, comEstatistica As Boolean, dto As DTOReport, periodoClassico As Integer, momento As IdentOrmModel.OrganizacaoPeriodo, idTurma As Integer, turma As DALENSINOBASICO.Turma, ano As DALIDENT.NomeAnoEscolar, legenda As String, tipo As TipoRelatorio, idRelatorio As String, mostraFaltas As Boolean) As Global.Relatorios.Alunos.S003.Relatorio
     ' This runs before any row is read, so the faltas values seen below already reflect
     ' mostraFaltas.
     ImpressoesService.S03_CheckAndClearFaltasDatatable(mostraFaltas, dt)
     Dim footerData = dto.GetFooterDataPautaFrequencia(idTurma)
-    Dim rpt = New Relatorio(tipo, footerData.MostraLogoFSE)
+    Dim rpt = New Global.Relatorios.Alunos.S003.Relatorio(tipo, footerData.MostraLogoFSE)
     Dim curso As DALDTOs.DTOCursoTurma = (New InovarServices.EnsinoBasico.CurriculosService).DaCursoDaTurma(turma.Pk_Turma)
     Dim c As New DALENSINOBASICO.Curso(curso.PK_Curso)
     Dim nomeCurso As String = (New InovarServices.EnsinoBasico.CurriculosService).DaNomeCurso(c)

@@ -168,7 +168,7 @@ Public Class S05
 	''' HabilitacoesSecundario row or no habilitações DTO.
 	''' </summary>
 	Private Function GenerateReport(idAluno As Integer, conf As PrePrintDTO) As IO.Stream
-		Dim _utilService = New UtilService
+		Dim _utilService = New InovarServices.EnsinoBasico.UtilService
 		Dim _classesService = New CurriculosService
 		Dim _alunoService = New InovarServices.GLOBAL_.AlunoService
 		Dim _secundarioService = New SecundarioService

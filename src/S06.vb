@@ -175,7 +175,7 @@ Public Class S06
 	Private Sub ImprimeMapa006(idMatricula As Integer, listaDisciplinas As List(Of DTODisciplinaImpressaoS6), mostraAssinatuas As Boolean)
 		' Adds the pages for one enrolment. It returns without a page when there is no active
 		' habilitações row, no DTO, or no data rows.
-		Dim _utilService = New UtilService
+		Dim _utilService = New InovarServices.EnsinoBasico.UtilService
 		Dim _classesService = New CurriculosService
 		Dim _alunoService = New InovarServices.GLOBAL_.AlunoService
 		Dim _secundarioService = New SecundarioService

@@ -145,7 +145,7 @@ Public Class S09
     Private Sub PrintAsASync(ByVal data As MyData)
         Dim newListStream As New List(Of IO.Stream)
         If data.Config.TodosAlunos Then
-            Dim mTurmaService As New TurmaService()
+            Dim mTurmaService As New InovarServices.EnsinoBasico.TurmaService()
             For Each aluno In mTurmaService.DaListaAlunosTurma(data.MySession.Report.FK_Turma)
                 data.PK_Aluno = aluno.FK_Aluno
                 GerarMapa012(data)
@@ -256,7 +256,7 @@ Public Class S09
             dataNascimento = dmAluno.Nascimento.To_ddmmyyyy_ZeroPadded
         End If
 
-        Dim dtTipoIdent As DataTable = New UtilService().DaTipoIdentificacao(False)
+        Dim dtTipoIdent As DataTable = New InovarServices.GLOBAL_.UtilService().DaTipoIdentificacao(False)
 
         ' Another identity document takes priority over BI, Cedula and Passaporte. A missing type
         ' (0) defaults to type 1, the same type used for BI below. Select(...)(0) needs a matching

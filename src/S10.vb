@@ -240,7 +240,7 @@ Public Class S10
 
         Dim ret As IO.Stream
         Dim msrv As New InovarServices.EnsinoBasico.MatriculasNovoLayoutService
-        Dim usrv As New UtilService
+        Dim usrv As New InovarServices.GLOBAL_.UtilService
 
         Using rd As New SEC010_RegistoBiograficoAluno
             Dim ae = New InovarDal.DALIDENT.IdentAluno(idAluno)

@@ -163,7 +163,7 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
 #Region "async"
     Private Sub PrintAsASync(data As MyData)
         Dim app = data.dtoReport.MyApp
-        Dim alunosTurma = New TurmaService().DaListaAlunosTurma(data.dtoReport.MySession.Report.FK_Turma)
+        Dim alunosTurma = New InovarServices.EnsinoBasico.TurmaService().DaListaAlunosTurma(data.dtoReport.MySession.Report.FK_Turma)
         If Not data.Config.TodosAlunos Then
             ' Only entries with a value above zero count as selected. Their keys are matricula
             ' ids, which are matched against FK_Matricula below.
@@ -262,7 +262,7 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
         cargoservicosadministrativos = (data.dtoReport.MyApp.Escola.TipoChefeServicosAdministrativos)
 
         Dim rowDocIdent As DataRow()
-        Dim _query = New UtilService
+        Dim _query = New InovarServices.GLOBAL_.UtilService
         Dim ti As DataTable = _query.DaTipoIdentificacao(False)
 
         ' Precedence is other document, then BI, then Cedula, then Passport. Each lookup reads row

@@ -255,8 +255,8 @@ Public Class S15Ex
         i9.Services.AtividadesExtra.Services.ConsultaService.GetAvaliacaoParaReports(dtS15, pkAluno, _anoLectivoInteiro, periodo, dAux, dTAux, True, "Disciplina", "SinteseDescritiva", "Avaliacao_Qualitativa", "F_Justificadas", "F_InJustificadas", "F_Total")
 
 
-        Dim SERVt As New TurmaService
-        Dim SERVu As New UtilService
+        Dim SERVt As New InovarServices.EnsinoBasico.TurmaService
+        Dim SERVu As New InovarServices.EnsinoBasico.UtilService
 
 
 
@@ -304,7 +304,7 @@ Public Class S15Ex
         alineas &= " SP - Situação Pendente; NP - Não Progride; NA - Não Aprovado; A - Aprovado; P - Progride; AE - Admitido Exame"
         Dim es = New ProfessorService().DaEquipaPedagogicaSinteses(m.Pk_Matricula, periodo)
         ' Basic or pre-school classes show "--" instead of the enrolment level.
-        Dim rel As New S15(New S15.Construtor With {.IDRelatorio = NomeReduzidoRelatorio, .EncEducacao = encEduc, .Morada = moradaEncEduc, .Localidade = localidadeEncEduc, .Momento = periodoAbrev, .CodPostal = CodPostal, .CicloEnsino = cicloEnsino, .AnoLetivo = _anoLectivo, .Periodo = nomePeriodo, .Ano = SERVt.DaNomeAnoTurma(pkTurma), .Turma = SERVt.DaDesignacaoTurma(pkTurma), .NomeAluno = au.Nome, .NumProcesso = CStr(au.Processo), .Nivel = If(niveisTurma(NivelEnsino.Basico) OrElse niveisTurma(NivelEnsino.EducPreEscolar), "--", anoEscolar2.Designacao), .MedidasApoio = es.MedidasApoio, .TituloDocente = "O(A) Diretor(a) de Turma", .ApreciacaoGlobal = es.ApreciacaoGlobal, .Alineas = alineas, .Transita = transita2, .MostraTransita = True, .RelatorioS015X = True, .Imprimir3Logotipos = imprime3logotipos, .MostraMorada = _comMorada})
+        Dim rel As New Global.Relatorios.Alunos.S15(New Global.Relatorios.Alunos.S15.Construtor With {.IDRelatorio = NomeReduzidoRelatorio, .EncEducacao = encEduc, .Morada = moradaEncEduc, .Localidade = localidadeEncEduc, .Momento = periodoAbrev, .CodPostal = CodPostal, .CicloEnsino = cicloEnsino, .AnoLetivo = _anoLectivo, .Periodo = nomePeriodo, .Ano = SERVt.DaNomeAnoTurma(pkTurma), .Turma = SERVt.DaDesignacaoTurma(pkTurma), .NomeAluno = au.Nome, .NumProcesso = CStr(au.Processo), .Nivel = If(niveisTurma(NivelEnsino.Basico) OrElse niveisTurma(NivelEnsino.EducPreEscolar), "--", anoEscolar2.Designacao), .MedidasApoio = es.MedidasApoio, .TituloDocente = "O(A) Diretor(a) de Turma", .ApreciacaoGlobal = es.ApreciacaoGlobal, .Alineas = alineas, .Transita = transita2, .MostraTransita = True, .RelatorioS015X = True, .Imprimir3Logotipos = imprime3logotipos, .MostraMorada = _comMorada})
         rel.AddSource(dtS15)
         rel.SetToReport()
         Call AddPage(rel, tipo, False)

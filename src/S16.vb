@@ -252,8 +252,8 @@ Public Class S16
                             periodo As Integer, dto As DTOReport)
         Dim nivelEnsino = New TurmaServiceNovoLayout().DaNivelEnsinoTurma(pkTurma)
 
-        Dim utilService = New UtilService()
-        Dim serviceTurma = New TurmaService()
+        Dim utilService = New InovarServices.EnsinoBasico.UtilService()
+        Dim serviceTurma = New InovarServices.EnsinoBasico.TurmaService()
 
 
         Dim nomePeriodoSemestre As String = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(pkTurma, periodo)
@@ -542,8 +542,8 @@ Public Class S16Ex
                             periodo As Integer, utilizaSumarios As Boolean, dto As DTOReport)
         Dim nivelEnsino = New TurmaServiceNovoLayout().DaNivelEnsinoTurma(pkTurma)
 
-        Dim utilService = New UtilService()
-        Dim serviceTurma = New TurmaService()
+        Dim utilService = New InovarServices.EnsinoBasico.UtilService()
+        Dim serviceTurma = New InovarServices.EnsinoBasico.TurmaService()
 
         Dim nomePeriodoSemestre As String = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(pkTurma, periodo)
         Dim lastMomento = MomentosAvaliacaoHelper.GetLastMomento(pkTurma)

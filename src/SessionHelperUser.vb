@@ -64,7 +64,7 @@ Public Class SessionHelperUser
   End Function
   Public Function E_Administrador() As Boolean
     ' A selected GALMELIO role counts as administrator.
-    If Me.E_GALMELIO Then
+    If Me.E_INOVAR Then
       Return True
     Else
       Return Pode(Perfis.Administrador)
@@ -125,7 +125,7 @@ Public Class SessionHelperUser
     End If
     Return IDsTurmaDirectorCursoProfissional.Contains(pkTurma)
   End Function
-  Public Function E_GALMELIO() As Boolean
+  Public Function E_INOVAR() As Boolean
     Return Pode(Perfis.GALMELIO)
   End Function
   ''' <summary>

@@ -32,7 +32,7 @@ Public Class UserNameCache
             Return GetUserFullName(id, False)
         End Get
     End Property
-    Private Shared ReadOnly Property GetUserFullName(id, usaNomeReduzido As Boolean) As String
+    Private Shared ReadOnly Property GetUserFullName(id As Object, usaNomeReduzido As Boolean) As String
         Get
             ' The first lookup fills the cache without taking semaforoFillHash; only RestartUsers
             ' refills under that lock.
@@ -136,7 +136,7 @@ Public Class UserNameCache
 
     End Sub
 
-    Public Shared Sub AddItem(pkUtilizador, Nome As String)
+    Public Shared Sub AddItem(pkUtilizador As Object, Nome As String)
         ' Before the first fill this does nothing, because the next fill reads the names from the
         ' database.
         If hash Is Nothing Then Return

@@ -986,7 +986,7 @@ Public Class UtilsNewLayout
         ' Refused for users who are neither administrators nor services, for schools without
         ' either SASE program, and for school years before 2012.
         If (Not currSess.User.E_Administrador AndAlso Not currSess.User.E_Servicos) OrElse
-            (Not currApp.Config.TemProgramaSaseGalmelio AndAlso Not currApp.Config.TemProgramaSaseTruncatura) OrElse
+            (Not currApp.Config.TemProgramaSaseInovar AndAlso Not currApp.Config.TemProgramaSaseTruncatura) OrElse
             (currSess.AnoLectivo.Inteiro < 2012) Then
             Return False
         End If
@@ -1156,7 +1156,7 @@ Public Class UtilsNewLayout
     Public Shared Function TemAcessoFaturacao() As Boolean
         ' Users with E_GALMELIO skip the remote check. For everyone else the web service is called
         ' on every use, keyed by the school NIF.
-        If SessionHelper.GetFromSession.User.E_GALMELIO Then Return True
+        If SessionHelper.GetFromSession.User.E_INOVAR Then Return True
         Dim wsGerais As New Faturacao.ExternalServices.WebServiceFaturacao.WsGerais
         Dim nif As String = ApplicationHelper.GetFromApplication.Escola.NIF
         Return wsGerais.NifTemAcessoMenuFaturacao(nif)

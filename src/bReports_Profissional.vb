@@ -99,7 +99,7 @@ Public Class P068
     Private Sub Print()
         ' Users flagged E_GALMELIO get neither a message nor the pre-print dialog. The click
         ' does nothing for them.
-        If Not (SessionHelper.GetFromSession.User.E_GALMELIO) Then
+        If Not (SessionHelper.GetFromSession.User.E_INOVAR) Then
             Me._idTurma = SessionHelper.GetFromSession.Report.FK_Turma
             ' A class id of 0 means no class was chosen in the report session.
             If (Me._idTurma = 0) Then

@@ -12,8 +12,8 @@ Public Class SeleccionarTurma
 
     Public Sub PopulateForm(ByVal onSelectedTurmaChanged As Action(Of DTOTurmas))
         Dim serviceTurma As New TurmaService
-        Dim applicationHelper = ApplicationHelper.GetFromApplication()
-        Dim sessionHelper = SessionHelper.GetFromSession()
+        Dim applicationHelper = Global.EnsinoBasico.ApplicationHelper.GetFromApplication()
+        Dim sessionHelper = Global.EnsinoBasico.SessionHelper.GetFromSession()
         Dim listaTurmas = serviceTurma.DaListaTurmasParaUtilizador(applicationHelper.Escola.ID, sessionHelper.AnoLectivo.Inteiro, sessionHelper.AnoLectivoProfissional.AnoLectivoInteiro, sessionHelper.User.ID, 0, True, False, False, False, False, applicationHelper.Config_profissional.AnoCurricular123)
 
         ' Classes whose year is a free-course year are removed before anything is shown.

@@ -4,9 +4,11 @@ Namespace InovarServices
 
     ''' <summary>How teaching is organised for a class or a print bar.</summary>
     Public Enum ModalidadeDeEnsino
+        ''' <summary>No modality named: the regular school, which print bars show by default.</summary>
         NaoDefinido = 0
-        Regular = 1
+        Regular = 0
         Profissional = 2
+        CursosProfissionais = 2
         EFA = 3
     End Enum
 
@@ -71,6 +73,18 @@ Namespace InovarServices
         Public Function HasItems(source As IEnumerable) As Boolean
             If source Is Nothing Then Return False
             Return source.GetEnumerator().MoveNext()
+        End Function
+
+        ''' <summary>The address of the user's machine for a screen of the program.</summary>
+        <System.Runtime.CompilerServices.Extension>
+        Public Function GetCallerIP(c As Gizmox.WebGUI.Forms.Control) As String
+            Return InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(c)
+        End Function
+
+        ''' <summary>The identity-card number held in a citizen-card number.</summary>
+        <System.Runtime.CompilerServices.Extension>
+        Public Function TryGetBIFromCC(text As String) As String
+            Return InovarMais.Core.Extensions.StringExtMore.TryGetBIFromCC(text)
         End Function
     End Module
 

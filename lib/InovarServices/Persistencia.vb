@@ -34,6 +34,13 @@ Namespace InovarServices
         Public Shared Function GetUser(idUtilizador As Integer) As System.Web.Security.MembershipUser
             Return System.Web.Security.Membership.GetUser(CObj(idUtilizador), False)
         End Function
+
+        ''' <summary>Deletes the user of the key, with its profile and roles; False when there is no such user.</summary>
+        Public Shared Function DeleteUser(idUtilizador As Integer) As Boolean
+            Dim u = GetUser(idUtilizador)
+            If u Is Nothing Then Return False
+            Return System.Web.Security.Membership.DeleteUser(u.UserName, True)
+        End Function
     End Class
 
 End Namespace

@@ -1,5 +1,7 @@
-' The start: does what the host that ran this module did for each request (an HttpContext with
-' Application and Session state on the UI thread), then runs the module.
+' The start: does what the host that ran this module did (an HttpContext with Application and
+' Session state on the UI thread, the signed-in user), runs the module's own loading and opens the
+' main window.
+Imports System.Configuration
 Imports System.Web
 Imports System.Web.SessionState
 
@@ -7,15 +9,41 @@ Public Module Arranque
 
     ''' <summary>Gives the calling thread the HttpContext, Application and Session that the host gave each request.</summary>
     Public Sub CriaContexto()
+        ' Under Mono, the first HttpContext makes System.Web take over the configuration system,
+        ' which then looks for a web site's configuration and fails outside a web server; the
+        ' program's own settings file stays in charge, as it did for the host.
+        Dim sistemaConfiguracao = GetType(ConfigurationManager).GetField("configSystem", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        Dim configuracao = sistemaConfiguracao?.GetValue(Nothing)
         Dim ctx As New HttpContext(New HttpRequest("", "http://localhost/", ""), New HttpResponse(New IO.StringWriter()))
         Dim sessao As New HttpSessionStateContainer(Guid.NewGuid().ToString("N"), New SessionStateItemCollection(), New HttpStaticObjectsCollection(),
                                                     20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False)
         SessionStateUtility.AddHttpSessionStateToContext(ctx, sessao)
+        sistemaConfiguracao?.SetValue(Nothing, configuracao)
+        ' The membership and role providers read their settings once, as at the host's start.
+        If Security.Roles.Enabled Then
+            Dim fornecedores = {Security.Membership.Provider, Security.Roles.Provider}
+        End If
         HttpContext.Current = ctx
     End Sub
 
-    Public Sub Main()
+    ''' <summary>Signs in the user that the settings name, as the host did (it checked the password).</summary>
+    Public Sub EntraUtilizador()
+        SessionHelper.GetFromSession().User.Username = ConfigurationManager.AppSettings("Utilizador")
+    End Sub
+
+    ''' <summary>The host's part of a request, then the module's own loading.</summary>
+    Public Sub Carrega()
         CriaContexto()
+        EntraUtilizador()
+        ApplicationHelper.GetFromApplication()
+        Vars.Variaveis.CarregaSessionHelper()
+    End Sub
+
+    <STAThread>
+    Public Sub Main()
+        System.Windows.Forms.Application.EnableVisualStyles()
+        Carrega()
+        System.Windows.Forms.Application.Run(New JanelaPrincipal())
     End Sub
 
 End Module

@@ -62,19 +62,6 @@ Public Class JanelaPrincipal
         PreencheBarras()
     End Sub
 
-    ''' <summary>Signs in the user that the settings name, as the host did (it checked the password).</summary>
-    Public Shared Sub EntraUtilizador()
-        SessionHelper.GetFromSession().User.Username = ConfigurationManager.AppSettings("Utilizador")
-    End Sub
-
-    ''' <summary>The host's part of a request (Arranque.CriaContexto), the sign-in, then the module's own loading.</summary>
-    Public Shared Sub Carrega()
-        Arranque.CriaContexto()
-        EntraUtilizador()
-        ApplicationHelper.GetFromApplication()
-        Vars.Variaveis.CarregaSessionHelper()
-    End Sub
-
     Public Shared Function PastaDownloads() As String
         Return IO.Path.GetFullPath(ConfigurationManager.AppSettings("PastaDownloads"))
     End Function
@@ -98,16 +85,16 @@ Public Class JanelaPrincipal
 
     Private Sub EscolheuTurmas(turmas As List(Of DTOTurmas))
         Dim report = SessionHelper.GetFromSession().Report
-        report.Turmas = turmas.ToDictionary(Function(t) t.PK_Turma, Function(t) t.Nome)
+        report.Turmas = turmas.ToDictionary(Function(t) t.PK_Turma, Function(t) t.NomeTurma)
         Dim turma = If(turmas.Count = 1, turmas(0), Nothing)
         report.FK_Turma = If(turma Is Nothing, 0, turma.PK_Turma)
-        report.Nome_Turma = If(turma Is Nothing, "", turma.Nome)
+        report.Nome_Turma = If(turma Is Nothing, "", turma.NomeTurma)
         report.FK_Aluno = 0
         report.FK_Matricula = 0
 
         _alunos.Items.Clear()
         If turma IsNot Nothing Then
-            For Each aluno In (New EnsinoBasico.TurmaServiceNovoLayout()).DaListaAlunosTurma(turma.PK_Turma, False)
+            For Each aluno In (New InovarServices.EnsinoBasico.TurmaServiceNovoLayout()).DaListaAlunosTurma(turma.PK_Turma, False)
                 _alunos.Items.Add(aluno)
             Next
         End If
@@ -116,11 +103,11 @@ Public Class JanelaPrincipal
 
     Private Sub EscolheuAluno(sender As Object, e As EventArgs)
         If _alunos.SelectedItem Is Nothing Then Return
-        Dim aluno = _alunos.SelectedItem
+        Dim aluno = CType(_alunos.SelectedItem, InovarServices.DALDTOs.DTOAlunoDaTurmaEDisciplina)
         Dim report = SessionHelper.GetFromSession().Report
-        report.FK_Aluno = aluno.PKAluno
-        report.FK_Matricula = aluno.PKMatricula
-        report.Matriculas = New Dictionary(Of Integer, Integer) From {{aluno.PKMatricula, aluno.PKAluno}}
+        report.FK_Aluno = aluno.PK_Aluno
+        report.FK_Matricula = aluno.FK_Matricula
+        report.Matriculas = New Dictionary(Of Integer, Integer) From {{aluno.FK_Matricula, aluno.PK_Aluno}}
         PreencheBarras()
     End Sub
 

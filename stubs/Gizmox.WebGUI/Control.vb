@@ -33,4 +33,14 @@ Namespace Gizmox.WebGUI.Forms
 
     End Interface
 
+    ''' <summary>The framework's collection members that the Windows Forms twin lacks.</summary>
+    Public Module ControlCollectionExtensions
+        ''' <summary>Adds the control at the given position among its siblings.</summary>
+        <System.Runtime.CompilerServices.Extension>
+        Public Sub Insert(controls As System.Windows.Forms.Control.ControlCollection, index As Integer, value As System.Windows.Forms.Control)
+            controls.Add(value)
+            controls.SetChildIndex(value, index)
+        End Sub
+    End Module
+
 End Namespace

@@ -8,6 +8,24 @@ Namespace Gizmox.WebGUI.Forms
 
         Private menmBorderStyle As BorderStyle
 
+        ''' <summary>Whether the window shows its close box (the title bar's control box).</summary>
+        Public Property CloseBox As Boolean
+            Get
+                Return Me.ControlBox
+            End Get
+            Set(value As Boolean)
+                Me.ControlBox = value
+            End Set
+        End Property
+
+        ''' <summary>Timers the framework ran for the form on the client; kept as given.</summary>
+        Public Property RegisteredTimers As Timer()
+
+        ''' <summary>Shows the form as a popup over the current window, until it closes.</summary>
+        Public Sub ShowPopup()
+            ShowDialog()
+        End Sub
+
         ''' <summary>Name of the client-side template; kept as given.</summary>
         Public Property CustomTemplate As String
 

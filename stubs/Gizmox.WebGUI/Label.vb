@@ -8,6 +8,13 @@ Namespace Gizmox.WebGUI.Forms
 
         Private menmBorderStyle As BorderStyle
 
+        Public Sub New()
+        End Sub
+
+        Public Sub New(strText As String)
+            Me.Text = strText
+        End Sub
+
         ''' <summary>Name of the client-side template; kept as given.</summary>
         Public Property CustomTemplate As String
 

@@ -77,10 +77,10 @@ Namespace InovarDal.DataStructRegular
 
     <Serializable>
     Public Class ConfigTurmaCaracterizacao
-        ''' <summary>The questionnaire of the class's characterisation.</summary>
-        Public Property IdQuestionario As Integer
+        ''' <summary>The questionnaire (its ID) of the class's characterisation.</summary>
+        Public Property IdQuestionario As String
 
-        Public Function GetQuestionario() As Integer
+        Public Function GetQuestionario() As String
             Return IdQuestionario
         End Function
     End Class

@@ -14,9 +14,10 @@ Namespace InovarMais.Core.Extensions.Collections
 
         ''' <summary>The value under the key, as the fallback's type; the fallback when the key is absent.</summary>
         <Extension>
-        Public Function [Try](Of TKey, TValue)(ByVal dic As IDictionary, ByVal key As TKey, ByVal fallback As TValue) As TValue
-            If dic Is Nothing OrElse key Is Nothing OrElse Not dic.Contains(key) Then Return fallback
-            Return ConvertOr(dic(key), fallback)
+        Public Function [Try](Of TKey, TValue)(ByVal dic As IEnumerable, ByVal key As TKey, ByVal fallback As TValue) As TValue
+            Dim d = TryCast(dic, IDictionary)
+            If d Is Nothing OrElse key Is Nothing OrElse Not d.Contains(key) Then Return fallback
+            Return ConvertOr(d(key), fallback)
         End Function
 
         ''' <summary>A table with columns Key and Value, one row per entry.</summary>

@@ -49,6 +49,44 @@ Namespace InovarMais.Core.Extensions
             Return New CultureInfo("pt-PT").DateTimeFormat.GetDayName(d.DayOfWeek)
         End Function
 
+        ''' <summary>The date written yyyy-MM-dd.</summary>
+        <Extension>
+        Public Function To_yyyymmdd_ZeroPadded(ByVal d As Date) As String
+            Return d.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
+        End Function
+
+        <Extension>
+        Public Function To_yyyymmdd_ZeroPadded(ByVal d As Date?, Optional ByVal semData As String = "") As String
+            If Not d.HasValue Then Return semData
+            Return To_yyyymmdd_ZeroPadded(d.Value)
+        End Function
+
+        ''' <summary>The date written out in Portuguese: "15 de dezembro de 2026".</summary>
+        <Extension>
+        Public Function ToLongStringPortuguese(ByVal d As Date) As String
+            Dim pt As New CultureInfo("pt-PT")
+            Return d.Day & " de " & pt.DateTimeFormat.GetMonthName(d.Month).ToLower(pt) & " de " & d.Year
+        End Function
+
+        ''' <summary>The day of the date (no time), as a query takes it.</summary>
+        <Extension>
+        Public Function ToSqlDate(ByVal d As Date) As Date
+            Return d.Date
+        End Function
+
+        ''' <summary>The first date after the given one (the same day counting when inclusive) that falls on the week day.</summary>
+        Public Function GetNext(ByVal d As Date, ByVal day As DayOfWeek, Optional ByVal inclusive As Boolean = False) As Date
+            Dim diff As Integer = (CInt(day) - CInt(d.DayOfWeek) + 7) Mod 7
+            If diff = 0 AndAlso Not inclusive Then diff = 7
+            Return d.Date.AddDays(diff)
+        End Function
+
+        ''' <summary>The days of the week (Monday to Sunday, or Monday to Friday when soDiasUteis) that holds the date.</summary>
+        Public Function GetWeekDates(ByVal d As Date, Optional ByVal soDiasUteis As Boolean = False) As List(Of Date)
+            Dim monday As Date = d.Date.AddDays(-((CInt(d.DayOfWeek) + 6) Mod 7))
+            Return Enumerable.Range(0, If(soDiasUteis, 5, 7)).Select(Function(i) monday.AddDays(i)).ToList()
+        End Function
+
     End Module
 
 End Namespace

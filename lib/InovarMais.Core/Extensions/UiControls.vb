@@ -28,6 +28,25 @@ Namespace InovarMais.Core.Extensions
             End Try
         End Sub
 
+        ''' <summary>Gives the control the focus, also when it is not yet shown: then it takes it as soon as it is.</summary>
+        <Extension>
+        Public Sub FocusSure(ByVal gc As Gizmox.WebGUI.Forms.Control)
+            Dim c = TryCast(gc, Control)
+            If c Is Nothing Then Return
+            If c.CanFocus Then
+                c.Focus()
+            Else
+                Dim handler As EventHandler = Nothing
+                handler = Sub(s, e)
+                              If c.CanFocus Then
+                                  RemoveHandler c.VisibleChanged, handler
+                                  c.Focus()
+                              End If
+                          End Sub
+                AddHandler c.VisibleChanged, handler
+            End If
+        End Sub
+
         ''' <summary>Disposes every child control of the container and removes them.</summary>
         <Extension>
         Public Sub DisposeChildren(ByVal gc As Gizmox.WebGUI.Forms.Control)
@@ -63,6 +82,12 @@ Namespace InovarMais.Core.Extensions
             cmb.DisplayMember = displayMember
             cmb.ValueMember = valueMember
             cmb.DataSource = source
+        End Sub
+
+        ''' <summary>Binds the combo to the data (a table, view or list), showing displayMember and keeping valueMember as the value.</summary>
+        <Extension>
+        Public Sub FillCombo(ByVal cmb As ComboBox, ByVal data As Object, ByVal displayMember As String, ByVal valueMember As String)
+            SetDataSource(cmb, data, valueMember, displayMember)
         End Sub
 
         ''' <summary>The selected value of the combo.</summary>
@@ -103,7 +128,7 @@ Namespace InovarMais.Core.Extensions
         ''' skipDefault also when the value is T's default.
         ''' </summary>
         <Extension>
-        Public Function SkipSelectedValueChanged(Of T)(ByVal cmb As ComboBox, ByVal skipDefault As Boolean) As Boolean
+        Public Function SkipSelectedValueChanged(Of T)(ByVal cmb As ComboBox, Optional ByVal skipDefault As Boolean = False) As Boolean
             Dim value = cmb.SelectedValue
             If value Is Nothing OrElse TypeOf value Is DBNull Then Return True
             If Not TypeOf value Is T Then Return True
@@ -133,6 +158,19 @@ Namespace InovarMais.Core.Extensions
                 If w > widest Then widest = w
             Next
             cmb.DropDownWidth = widest
+        End Sub
+
+        ''' <summary>Widens the drop-down lists of the grid column to its widest item text, plus extra pixels.</summary>
+        <Extension>
+        Public Sub TrySetAutoDropDownWidthAccurate(ByVal col As DataGridViewComboBoxColumn, Optional ByVal extra As Integer = 0)
+            If col Is Nothing OrElse col.Items.Count = 0 Then Return
+            Dim font = If(col.DataGridView IsNot Nothing, col.DataGridView.Font, Control.DefaultFont)
+            Dim widest As Integer = col.Width
+            For Each item In col.Items
+                Dim w = TextRenderer.MeasureText(Convert.ToString(item), font).Width + SystemInformation.VerticalScrollBarWidth + extra
+                If w > widest Then widest = w
+            Next
+            col.DropDownWidth = widest
         End Sub
 
         ''' <summary>The named field, converted to T, of each checked item of the list.</summary>
@@ -230,7 +268,8 @@ Namespace InovarMais.Core.Web.Extensions.UI
         End Function
 
         ''' <summary>The address of the user's machine for a screen of the program.</summary>
-        Public Function GetCallerIP(ByVal c As Control) As String
+        <System.Runtime.CompilerServices.Extension>
+        Public Function GetCallerIP(ByVal c As Gizmox.WebGUI.Forms.Control) As String
             Dim ctx = System.Web.HttpContext.Current
             Dim request As System.Web.HttpRequest = Nothing
             If ctx IsNot Nothing Then
@@ -254,5 +293,21 @@ Namespace InovarMais.Core.Web.Extensions.UI
         End Function
 
     End Module
+
+End Namespace
+
+Namespace InovarMais.Core.Web.UI
+
+    ''' <summary>The user's machine, as the screens of the program see it.</summary>
+    Public NotInheritable Class General
+
+        Private Sub New()
+        End Sub
+
+        Public Shared Function GetCallerIP(ByVal c As Gizmox.WebGUI.Forms.Control) As String
+            Return Global.InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(c)
+        End Function
+
+    End Class
 
 End Namespace

@@ -50,6 +50,47 @@ Namespace InovarMais.Core.Extensions
             Next
         End Sub
 
+        ''' <summary>A copy of the list.</summary>
+        <Extension>
+        Public Function Clone(Of T)(ByVal list As List(Of T)) As List(Of T)
+            Return If(list Is Nothing, Nothing, New List(Of T)(list))
+        End Function
+
+        ''' <summary>A copy of the list whose items are copies too (made through their JSON form).</summary>
+        <Extension>
+        Public Function DeepClone(Of T)(ByVal list As List(Of T)) As List(Of T)
+            If list Is Nothing Then Return Nothing
+            Return Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of T))(Newtonsoft.Json.JsonConvert.SerializeObject(list))
+        End Function
+
+        ''' <summary>A new list holding the items of the collection, as T.</summary>
+        <Extension>
+        Public Function Clone(Of T)(ByVal items As IEnumerable) As List(Of T)
+            If items Is Nothing Then Return Nothing
+            Return items.Cast(Of T)().ToList()
+        End Function
+
+        ''' <summary>True when the table has rows.</summary>
+        <Extension>
+        Public Function HasRows(ByVal dt As DataTable) As Boolean
+            Return dt IsNot Nothing AndAlso dt.Rows.Count > 0
+        End Function
+
+        ''' <summary>True when one of the tables of the set has rows.</summary>
+        <Extension>
+        Public Function HasRows(ByVal ds As DataSet) As Boolean
+            Return ds IsNot Nothing AndAlso ds.Tables.Cast(Of DataTable)().Any(Function(t) t.Rows.Count > 0)
+        End Function
+
+        ''' <summary>A new table with the columns given as pairs of name and type: ("Key", GetType(Integer), "Value", GetType(String)).</summary>
+        Public Function BuildDataTable(ByVal ParamArray nameTypePairs() As Object) As DataTable
+            Dim dt As New DataTable()
+            For i = 0 To nameTypePairs.Length - 2 Step 2
+                dt.Columns.Add(CStr(nameTypePairs(i)), If(TryCast(nameTypePairs(i + 1), Type), GetType(String)))
+            Next
+            Return dt
+        End Function
+
         ''' <summary>Runs the action on every item.</summary>
         <Extension>
         Public Sub ForEach(Of T)(ByVal items As IEnumerable(Of T), ByVal action As Action(Of T))

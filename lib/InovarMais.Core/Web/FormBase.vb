@@ -49,6 +49,31 @@ Namespace InovarMais.Core.Web
             Downloads.SaveDownload(content, fileName, tipo)
         End Sub
 
+        ''' <summary>Hands the file at the path to the host under the file name.</summary>
+        Public Sub SendFile(ByVal path As String, ByVal fileName As String, Optional ByVal tipo As DownloadContentType = DownloadContentType.PDF)
+            Downloads.SaveDownload(File.ReadAllBytes(path), fileName, tipo)
+        End Sub
+
+        Private ReadOnly _AsyncWork As New AsyncWork
+
+        ''' <summary>
+        ''' Runs the work away from the UI thread; when the work has called SetAsyncTaskAsFinished,
+        ''' the follow-up runs on the UI thread. After timeOutSeconds the warning is shown once.
+        ''' </summary>
+        Public Sub StartAsyncTask(ByVal work As Action, ByVal followUp As Action, Optional ByVal timeOutSeconds As Integer = 300, Optional ByVal warning As String = "", Optional ByVal uiCulture As System.Globalization.CultureInfo = Nothing)
+            _AsyncWork.Start(work, followUp, timeOutSeconds, warning, uiCulture)
+        End Sub
+
+        ''' <summary>As StartAsyncTask, the work getting the argument.</summary>
+        Public Sub StartAsyncTask(ByVal work As Action(Of Object), ByVal argument As Object, ByVal followUp As Action, Optional ByVal timeOutSeconds As Integer = 300, Optional ByVal warning As String = "", Optional ByVal uiCulture As System.Globalization.CultureInfo = Nothing)
+            _AsyncWork.Start(Sub() work(argument), followUp, timeOutSeconds, warning, uiCulture)
+        End Sub
+
+        ''' <summary>Said by the work of StartAsyncTask when it is done: the follow-up may run.</summary>
+        Public Sub SetAsyncTaskAsFinished()
+            _AsyncWork.SetFinished()
+        End Sub
+
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
             If Not IsInDesignMode Then Style.Styler.Apply(Me)
             MyBase.OnLoad(e)

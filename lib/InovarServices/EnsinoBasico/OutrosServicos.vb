@@ -250,11 +250,11 @@ Namespace InovarServices.EnsinoBasico
             Return dc
         End Function
 
-        ''' <summary>The descriptions of the enrolment situations given, by key.</summary>
-        Public Shared Function HashSituacao(pks As IEnumerable(Of Integer)) As Dictionary(Of Integer, String)
-            Dim dc As New Dictionary(Of Integer, String)
-            For Each r As DataRow In Db.Q("SELECT pk_situacaodamatricula, descricao FROM situacaodamatricula WHERE pk_situacaodamatricula = ANY(@p)", "p", Db.Arr(pks)).Rows
-                dc(Db.I(r, "pk_situacaodamatricula")) = Db.Str(r, "descricao")
+        ''' <summary>The enrolment situations given (description and abbreviation), by key.</summary>
+        Public Shared Function HashSituacao(pks As IEnumerable(Of Integer)) As Dictionary(Of Integer, DTOSituacaoMatricula)
+            Dim dc As New Dictionary(Of Integer, DTOSituacaoMatricula)
+            For Each r As DataRow In Db.Q("SELECT pk_situacaodamatricula, descricao, abreviatura FROM situacaodamatricula WHERE pk_situacaodamatricula = ANY(@p)", "p", Db.Arr(pks)).Rows
+                dc(Db.I(r, "pk_situacaodamatricula")) = New DTOSituacaoMatricula With {.Id = Db.I(r, "pk_situacaodamatricula"), .Descricao = Db.Str(r, "descricao"), .Abreviatura = Db.Str(r, "abreviatura")}
             Next
             Return dc
         End Function

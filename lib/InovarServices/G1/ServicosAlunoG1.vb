@@ -9,8 +9,34 @@ Namespace InovarServices.DALDTOs
         Public Property Localidade As String = ""
         Public Property Freguesia As String = ""
         Public Property Concelho As String = ""
-        Public Property Naturalidade As String = ""
+        ''' <summary>The birthplace (parish, county, district; the country for a student born abroad).</summary>
+        Public Property Naturalidade As New DTONaturalidadeAluno
         Public Property Nacionalidade As String = ""
+    End Class
+
+    ''' <summary>
+    ''' A student's birthplace: parish, county and district, or the country when he was born
+    ''' abroad (Estrangeiro). As text it is "parish, county" (or the country).
+    ''' </summary>
+    Partial Public Class DTONaturalidadeAluno
+        Public Property Freguesia As String = ""
+        Public Property Concelho As String = ""
+        Public Property Distrito As String = ""
+        Public Property Estrangeiro As Boolean
+        Public Property NaturalidadePais As String = ""
+        Public Property Texto As String = ""
+
+        Public Shared Widening Operator CType(texto As String) As DTONaturalidadeAluno
+            Return New DTONaturalidadeAluno With {.Texto = If(texto, "")}
+        End Operator
+
+        Public Shared Widening Operator CType(n As DTONaturalidadeAluno) As String
+            Return If(n Is Nothing, "", n.Texto)
+        End Operator
+
+        Public Overrides Function ToString() As String
+            Return Texto
+        End Function
     End Class
 
     ''' <summary>A student's name, process number and enrolment.</summary>
@@ -74,11 +100,15 @@ Namespace InovarServices.EnsinoBasico
         Public Function Get_DadosMoradaNaturalidade(pkAluno As Integer) As DTOMoradaNaturalidadeAluno
             Dim dto As New DTOMoradaNaturalidadeAluno
             Dim dt = Db.Q("SELECT coalesce(a.residencia, '') AS morada, coalesce(cp.cp4, '') AS cp4, coalesce(cp.cp3, '') AS cp3, coalesce(cp.localidade, '') AS localidade, " &
-                          "coalesce(fr.freguesia, '') AS freguesia, coalesce(co.concelho, '') AS concelho, coalesce(fn.freguesia, '') AS naturalidade, coalesce(n.nacionalidade, '') AS nacionalidade " &
+                          "coalesce(fr.freguesia, '') AS freguesia, coalesce(co.concelho, '') AS concelho, coalesce(fn.freguesia, '') AS naturalidade, " &
+                          "coalesce(cn.concelho, '') AS concelhonat, coalesce(dn.distrito, '') AS distritonat, coalesce(n.nacionalidade, '') AS nacionalidade, " &
+                          "coalesce(np.nacionalidade, '') AS paisnat, a.id_naturalidadepais " &
                           "FROM identaluno a LEFT JOIN codigopostal cp ON cp.pk_codigopostal = a.id_codigo_postal " &
                           "LEFT JOIN freguesias_misi fr ON fr.pk_freguesias_misi = a.id_freguesia_residencia " &
                           "LEFT JOIN concelhos_misi co ON co.codigo = left(fr.codigo, 4) " &
                           "LEFT JOIN freguesias_misi fn ON fn.pk_freguesias_misi = a.id_naturalidade " &
+                          "LEFT JOIN concelhos_misi cn ON cn.codigo = left(fn.codigo, 4) LEFT JOIN distritos_misi dn ON dn.codigo = left(fn.codigo, 2) " &
+                          "LEFT JOIN nacionalidade_misi np ON np.pk_nacionalidade_misi = a.id_naturalidadepais " &
                           "LEFT JOIN nacionalidade_misi n ON n.pk_nacionalidade_misi = a.id_nacionalidade WHERE a.pk_identaluno = @a", "a", pkAluno)
             If dt.Rows.Count = 0 Then Return dto
             Dim r = dt.Rows(0)
@@ -87,7 +117,12 @@ Namespace InovarServices.EnsinoBasico
             dto.Localidade = Db.Str(r, "localidade")
             dto.Freguesia = Db.Str(r, "freguesia")
             dto.Concelho = Db.Str(r, "concelho")
-            dto.Naturalidade = Db.Str(r, "naturalidade")
+            dto.Residencia = New DTOResidenciaAluno With {.Morada = dto.Morada, .CodigoPostal = dto.CodigoPostal, .Localidade = dto.Localidade, .Freguesia = dto.Freguesia, .Concelho = dto.Concelho}
+            ' born abroad: a country of birth and no Portuguese parish
+            Dim estrangeiro = Db.Str(r, "naturalidade") = "" AndAlso Db.Str(r, "paisnat") <> ""
+            dto.Naturalidade = New DTONaturalidadeAluno With {.Freguesia = Db.Str(r, "naturalidade"), .Concelho = Db.Str(r, "concelhonat"), .Distrito = Db.Str(r, "distritonat"),
+                .Estrangeiro = estrangeiro, .NaturalidadePais = If(estrangeiro, Db.Str(r, "paisnat"), "Portugal"),
+                .Texto = If(estrangeiro, Db.Str(r, "paisnat"), If(Db.Str(r, "concelhonat") <> "", Db.Str(r, "naturalidade") & ", " & Db.Str(r, "concelhonat"), Db.Str(r, "naturalidade")))}
             dto.Nacionalidade = Db.Str(r, "nacionalidade")
             Return dto
         End Function

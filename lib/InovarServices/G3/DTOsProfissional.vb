@@ -8,6 +8,21 @@ Namespace InovarProfissionalDAL.DALDTOs
         Public Property NomeAbreviado As String
         Public Property Ordem As Integer
         Public Property ID_ComponenteFormacao As Integer
+        Public Property CargaHoraria As Double
+        Public Property Codigo As String
+        Public Property Pk_MatrizCurricular As Integer
+        Public Property Ano As Integer
+        Public Property Componente As String
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(pkDisciplina As Integer, nomeExtenso As String, pkOfertaCurricular As Integer, ordem As Integer, cargaHoraria As Double, nomeAbreviado As String,
+                       codigo As String, pkMatrizCurricular As Integer, ano As Integer, componente As String, idComponenteFormacao As Integer)
+            Me.Pk_Disciplina = pkDisciplina : Me.NomeExtenso = nomeExtenso : Me.Pk_OfertaCurricular = pkOfertaCurricular : Me.Ordem = ordem
+            Me.CargaHoraria = cargaHoraria : Me.NomeAbreviado = nomeAbreviado : Me.Codigo = codigo : Me.Pk_MatrizCurricular = pkMatrizCurricular
+            Me.Ano = ano : Me.Componente = componente : Me.ID_ComponenteFormacao = idComponenteFormacao
+        End Sub
     End Class
 
     ''' <summary>A student of a class, as listed for the class director.</summary>
@@ -137,17 +152,6 @@ Namespace InovarProfissionalDAL.DALDTOs
         Public Property Data As Date?
     End Class
 
-    ''' <summary>Address and birthplace of a student, as printed.</summary>
-    Partial Public Class DTOMoradaNaturalidadeAluno
-        Public Property Morada As String
-        Public Property CodigoPostal As String
-        Public Property Localidade As String
-        Public Property Freguesia As String
-        Public Property Concelho As String
-        Public Property Naturalidade As String
-        Public Property Nacionalidade As String
-    End Class
-
     ''' <summary>A module of a subject of a student, with the grade.</summary>
     Partial Public Class DTOMatriculaDeAlunoEmModulo
         Public Property PK_LinhaMatriculaModulo As Integer
@@ -164,6 +168,8 @@ Namespace InovarProfissionalDAL.DALDTOs
         Public Property NomeExtenso As String
         Public Property Nota As String
         Public Property _FKComponenteFormacao As Integer
+        ''' <summary>The final grade as a number (0 when the grade is no number).</summary>
+        Public Property ClassificacaoFinal As Double
     End Class
 
     ''' <summary>A student of a teacher's subject.</summary>
@@ -194,6 +200,23 @@ Namespace InovarServices.DALDTOs
     Partial Public Class DTOProfessores
         Public Property PK_Professor As Integer
         Public Property Nome As String
+        ''' <summary>The weekday on which the class director receives the guardians ("Segunda-feira"...).</summary>
+        Public Property DiaAtendimentoTexto As String = ""
+        Public Property HoraAtendimento As String = ""
+    End Class
+
+    ''' <summary>A student's address of residence with its parish and county.</summary>
+    Public Class DTOResidenciaAluno
+        Public Property Morada As String = ""
+        Public Property CodigoPostal As String = ""
+        Public Property Localidade As String = ""
+        Public Property Freguesia As String = ""
+        Public Property Concelho As String = ""
+    End Class
+
+    Partial Public Class DTOMoradaNaturalidadeAluno
+        ''' <summary>The residence (address, postal code, parish and county).</summary>
+        Public Property Residencia As New DTOResidenciaAluno
     End Class
 
     ''' <summary>A summary of a non-teaching activity (cargo) of a teacher.</summary>
@@ -204,6 +227,43 @@ Namespace InovarServices.DALDTOs
         Public Property DataSumario As Date
         Public Property HoraInicio As String
         Public Property HoraTermo As String
+    End Class
+
+End Namespace
+
+Namespace InovarProfissionalDAL.DALDTOs
+
+    ''' <summary>The dates of the work placement (FCT) grades of the student in the course's three curricular years (dd-MM-yyyy, "" when none).</summary>
+    Partial Public Class DTOAlunoParaAvaliacaoFCT
+
+        Public ReadOnly Property Data_1Ano As String
+            Get
+                Return DataFCTAno(1)
+            End Get
+        End Property
+
+        Public ReadOnly Property Data_2Ano As String
+            Get
+                Return DataFCTAno(2)
+            End Get
+        End Property
+
+        Public ReadOnly Property Data_3Ano As String
+            Get
+                Return DataFCTAno(3)
+            End Get
+        End Property
+
+        ''' <summary>The grade date of the student's placement in the class of the curricular year (the course offer of the placement given, when known).</summary>
+        Private Function DataFCTAno(ano As Integer) As String
+            Dim o = InovarProfissionalDAL.DAL.G3Db.PS(
+                "SELECT f.dataclassificacao FROM matriculaalunofct f JOIN turma t ON t.pk_turma = f.fk_turma JOIN anocurricular a ON a.pk_anocurricular = t.fk_ano " &
+                "WHERE f.fk_aluno = @a AND a.ordem = @n AND f.dataclassificacao IS NOT NULL AND (@f = 0 OR t.numeroofertacurso IS NOT DISTINCT FROM " &
+                "(SELECT t2.numeroofertacurso FROM matriculaalunofct f2 JOIN turma t2 ON t2.pk_turma = f2.fk_turma WHERE f2.pk_matriculaalunofct = @f)) " &
+                "ORDER BY f.dataclassificacao DESC LIMIT 1", "a", FK_Aluno, "n", ano, "f", PK_MatriculaAlunoFCT)
+            Return If(o Is Nothing, "", CDate(o).ToString("dd-MM-yyyy"))
+        End Function
+
     End Class
 
 End Namespace

@@ -210,6 +210,16 @@ Namespace InovarProfissionalDAL.DAL
             Return (ano & " " & RS(r, "designacao")).Trim()
         End Function
 
+        ''' <summary>The composite name of a class: "1.º Ano (10.º Ano) TGPSI", the curricular year and the school year with the class name.</summary>
+        Public Function DaNomeDaTurmaComposto(idTurma As Integer) As String
+            Dim dt = PQ(SqlNomeTurma, "t", idTurma)
+            If dt.Rows.Count = 0 Then Return ""
+            Dim r = dt.Rows(0)
+            Dim ano = RS(r, "ano")
+            If RI(r, "ordem") > 0 Then ano = RI(r, "ordem") & ".º Ano" & If(ano <> "", " (" & ano & ")", "")
+            Return (ano & " " & RS(r, "designacao")).Trim()
+        End Function
+
         ''' <summary>The first and last school years of the course offer of a class: "2021/2024".</summary>
         Public Function DaAnoInicioFimCurso(idTurma As Integer) As String
             Dim dt = PQ("SELECT o.anoinicio, o.anofim, t.anolectivo, coalesce(a.ordem, 1) AS ordem FROM turma t LEFT JOIN ofertacurso o ON o.pk_ofertacurso = t.numeroofertacurso " &
@@ -308,8 +318,13 @@ Namespace InovarProfissionalDAL.DAL
 
         ''' <summary>The class director(s) of a class.</summary>
         Public Function DaDadosDirectorTurma(idTurma As Integer) As List(Of InovarServices.DALDTOs.DTOProfessores)
-            Return PQ("SELECT p.pk_professor, p.nome FROM turma t JOIN professor p ON p.pk_professor = t.fk_professordirectorturma WHERE t.pk_turma = @t", "t", idTurma) _
-                .Rows.Cast(Of DataRow)().Select(Function(r) New InovarServices.DALDTOs.DTOProfessores With {.PK_Professor = RI(r, "pk_professor"), .Nome = RS(r, "nome")}).ToList()
+            Dim dias = {"", "Domingo", "Segunda-feira", "Terça-feira", "Quarta-feira", "Quinta-feira", "Sexta-feira", "Sábado"}
+            Return PQ("SELECT p.pk_professor, p.nome, coalesce(p.nomereduzido, '') AS nomereduzido, t.diaatendimento, t.horaatendimento FROM turma t " &
+                      "JOIN professor p ON p.pk_professor = t.fk_professordirectorturma WHERE t.pk_turma = @t", "t", idTurma) _
+                .Rows.Cast(Of DataRow)().Select(Function(r) New InovarServices.DALDTOs.DTOProfessores With {.PK_Professor = RI(r, "pk_professor"), .Nome = RS(r, "nome"),
+                    .NomeReduzido = If(RS(r, "nomereduzido") <> "", RS(r, "nomereduzido"), RS(r, "nome")),
+                    .DiaAtendimentoTexto = If(RI(r, "diaatendimento") >= 1 AndAlso RI(r, "diaatendimento") <= 7, dias(RI(r, "diaatendimento")), ""),
+                    .HoraAtendimento = RS(r, "horaatendimento")}).ToList()
         End Function
 
         ''' <summary>The school's classes of a school year (tipo 1: only those with students).</summary>

@@ -169,7 +169,8 @@ Namespace InovarProfissionalDAL.DAL
         Public Function DaListaDisciplinasHabilitacoes(idTurma As Integer, idAluno As Integer, idEscola As Integer, codigoMISI As String, idsAgrupados As String) As List(Of DTODisciplinasHabilitacoes)
             Return DaListaDisciplinasHabilitacoesDataTable(idTurma, idAluno, idEscola, codigoMISI, idsAgrupados).Rows.Cast(Of DataRow)().Select(Function(r) New DTODisciplinasHabilitacoes With {
                 .PK_LinhaMatricula = RI(r, "PK_LinhaMatricula"), .Pk_OfertaCurricular = RI(r, "PK_OfertaCurricular"), .Pk_Disciplina = RI(r, "PK_Disciplina"),
-                .NomeExtenso = RS(r, "NomeExtenso"), .Nota = RS(r, "Nota"), ._FKComponenteFormacao = RI(r, "FK_ComponenteFormacao")}).ToList()
+                .NomeExtenso = RS(r, "NomeExtenso"), .Nota = RS(r, "Nota"), ._FKComponenteFormacao = RI(r, "FK_ComponenteFormacao"),
+                .ClassificacaoFinal = TurmaService.NotaNumero(RS(r, "Nota"))}).ToList()
         End Function
 
         ''' <summary>Book and sheet of the student's qualification record: {book, sheet}.</summary>
@@ -221,10 +222,10 @@ Namespace InovarProfissionalDAL.DAL
                 .Rows.Cast(Of DataRow)().Select(Function(r) CDate(r(0))).ToList()
         End Function
 
-        ''' <summary>The work placement days of the classes in a month.</summary>
-        Public Function GetDiasFCTMesAno(idsTurma As List(Of Integer), ano As Integer, mes As Integer) As List(Of Date)
-            Return PQ("SELECT DISTINCT data FROM fctdia WHERE fk_turma = ANY(@t) AND extract(year FROM data) = @a AND extract(month FROM data) = @m ORDER BY data",
-                      "t", PArr(idsTurma), "a", ano, "m", mes).Rows.Cast(Of DataRow)().Select(Function(r) CDate(r(0))).ToList()
+        ''' <summary>The work placement days of a class in a month.</summary>
+        Public Function GetDiasFCTMesAno(idTurma As Integer, ano As Integer, mes As Integer) As List(Of Date)
+            Return PQ("SELECT DISTINCT data FROM fctdia WHERE fk_turma = @t AND extract(year FROM data) = @a AND extract(month FROM data) = @m ORDER BY data",
+                      "t", idTurma, "a", ano, "m", mes).Rows.Cast(Of DataRow)().Select(Function(r) CDate(r(0))).ToList()
         End Function
 
         Public Function GetEstagiosAlunosFCT(idsMatriculaFCT As List(Of Integer)) As List(Of DTOAlunosFCTEstagio)
@@ -392,10 +393,10 @@ Namespace InovarProfissionalDAL.DAL
                          "p", idProfessor, "a", anoLectivo, "e", idEscola)
         End Function
 
-        ''' <summary>True when the classes have lessons on a Saturday in the month.</summary>
-        Public Function checkSumariosAoSabado(idsTurma As List(Of Integer), ano As Integer, mes As Integer) As Boolean
-            Return PInt("SELECT count(*) FROM professorsumario WHERE fk_turma = ANY(@t) AND extract(year FROM datasumario) = @a AND extract(month FROM datasumario) = @m AND extract(isodow FROM datasumario) = 6",
-                        "t", PArr(idsTurma), "a", ano, "m", mes) > 0
+        ''' <summary>True when the class has lessons on a Saturday in the month.</summary>
+        Public Function checkSumariosAoSabado(idTurma As Integer, ano As Integer, mes As Integer) As Boolean
+            Return PInt("SELECT count(*) FROM professorsumario WHERE fk_turma = @t AND extract(year FROM datasumario) = @a AND extract(month FROM datasumario) = @m AND extract(isodow FROM datasumario) = 6",
+                        "t", idTurma, "a", ano, "m", mes) > 0
         End Function
 
     End Class
@@ -410,20 +411,28 @@ Namespace InovarProfissionalDAL.DAL
                 .Rows.Cast(Of DataRow)().Select(Function(r) RS(r, "ano") & "#" & RS(r, "designacao") & "#" & RI(r, "pk_turma")).ToList()
         End Function
 
-        Public Function Get_DadosMoradaNaturalidade(idAluno As Integer) As DTOMoradaNaturalidadeAluno
-            Dim dt = PQ("SELECT i.residencia, cp.cp4, cp.cp3, cp.localidade, f.freguesia, c.concelho, n.descricao AS nacionalidade FROM identaluno i " &
+        ''' <summary>The student's residence (address, postal code, parish and county of residence), birthplace and nationality.</summary>
+        Public Function Get_DadosMoradaNaturalidade(idAluno As Integer) As InovarServices.DALDTOs.DTOMoradaNaturalidadeAluno
+            Dim dt = PQ("SELECT i.residencia, cp.cp4, cp.cp3, cp.localidade, f.freguesia, c.concelho, fr.freguesia AS freguesiaresidencia, cr.concelho AS concelhoresidencia, " &
+                        "n.descricao AS nacionalidade, np.pais FROM identaluno i LEFT JOIN nacionalidade np ON np.pk_nacionalidade = i.id_naturalidadepais " &
                         "LEFT JOIN codigopostal cp ON cp.pk_codigopostal = i.id_codigo_postal LEFT JOIN freguesias_misi f ON f.pk_freguesias_misi = i.id_naturalidade " &
-                        "LEFT JOIN concelhos_misi c ON c.codigo = substr(f.codigo, 1, 4) LEFT JOIN nacionalidade n ON n.pk_nacionalidade = i.id_nacionalidade WHERE i.pk_identaluno = @a", "a", idAluno)
-            Dim dto As New DTOMoradaNaturalidadeAluno With {.Morada = "", .CodigoPostal = "", .Localidade = "", .Freguesia = "", .Concelho = "", .Naturalidade = "", .Nacionalidade = ""}
+                        "LEFT JOIN concelhos_misi c ON c.codigo = substr(f.codigo, 1, 4) LEFT JOIN freguesias_misi fr ON fr.pk_freguesias_misi = i.id_freguesia_residencia " &
+                        "LEFT JOIN concelhos_misi cr ON cr.codigo = substr(fr.codigo, 1, 4) LEFT JOIN nacionalidade n ON n.pk_nacionalidade = i.id_nacionalidade WHERE i.pk_identaluno = @a", "a", idAluno)
+            Dim dto As New InovarServices.DALDTOs.DTOMoradaNaturalidadeAluno
             If dt.Rows.Count = 0 Then Return dto
             Dim r = dt.Rows(0)
             dto.Morada = RS(r, "residencia")
             dto.CodigoPostal = If(RS(r, "cp4") <> "", RS(r, "cp4") & "-" & RS(r, "cp3"), "")
             dto.Localidade = RS(r, "localidade")
-            dto.Freguesia = RS(r, "freguesia")
-            dto.Concelho = RS(r, "concelho")
-            dto.Naturalidade = If(dto.Concelho <> "", dto.Freguesia & ", " & dto.Concelho, dto.Freguesia)
+            dto.Freguesia = RS(r, "freguesiaresidencia")
+            dto.Concelho = RS(r, "concelhoresidencia")
+            Dim estrangeiro = RS(r, "freguesia") = "" AndAlso RS(r, "pais") <> ""
+            dto.Naturalidade = New InovarServices.DALDTOs.DTONaturalidadeAluno With {.Freguesia = RS(r, "freguesia"), .Concelho = RS(r, "concelho"),
+                .Estrangeiro = estrangeiro, .NaturalidadePais = RS(r, "pais"),
+                .Texto = If(estrangeiro, RS(r, "pais"), If(RS(r, "concelho") <> "", RS(r, "freguesia") & ", " & RS(r, "concelho"), RS(r, "freguesia")))}
             dto.Nacionalidade = RS(r, "nacionalidade")
+            dto.Residencia = New InovarServices.DALDTOs.DTOResidenciaAluno With {.Morada = dto.Morada, .CodigoPostal = dto.CodigoPostal, .Localidade = dto.Localidade,
+                                                                                .Freguesia = dto.Freguesia, .Concelho = dto.Concelho}
             Return dto
         End Function
 
@@ -437,8 +446,7 @@ Namespace InovarProfissionalDAL.DAL
                 Return ""
             End Try
             Dim d = New AlunoService().Get_DadosMoradaNaturalidade(id)
-            If d.Naturalidade <> "" Then Return d.Naturalidade
-            Return PStr("SELECT n.pais FROM identaluno i JOIN nacionalidade n ON n.pk_nacionalidade = i.id_naturalidadepais WHERE i.pk_identaluno = @a", "a", id)
+            Return d.Naturalidade.Texto
         End Function
 
     End Class

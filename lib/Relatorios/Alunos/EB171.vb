@@ -3,6 +3,15 @@
 Namespace Relatorios.Alunos.EB171
 
     Public Class Formula
+        Public Property NomeBloco As String
+        Public Property Dia As String
+        Public Property Hora As String
+    End Class
+
+    ''' <summary>A class, with its school, that a meeting block applies to.</summary>
+    Public Class TurmaEscola
+        Public Property Turma As String
+        Public Property Escola As String
     End Class
 
     Public Class Relatorio

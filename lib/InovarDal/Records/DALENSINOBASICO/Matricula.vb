@@ -37,6 +37,7 @@ Namespace InovarDal.DALENSINOBASICO
                     t.AddColumn("Fk_Aluno", DbType.Int32)
                     t.AddColumn("Fk_AnoNaTurma", DbType.Int32)
                     t.AddColumn("Fk_EncarregadoEducacao", DbType.Int32)
+                    t.AddColumn("Fk_EscolaRegular", DbType.Int32)
                     t.AddColumn("Fk_Nivel", DbType.Int32)
                     t.AddColumn("Fk_SituacaoDaMatricula", DbType.Int32)
                     t.AddColumn("Fk_Turma", DbType.Int32)
@@ -263,6 +264,15 @@ Namespace InovarDal.DALENSINOBASICO
             End Get
         End Property
 
+        Public Property Fk_EscolaRegular As Integer
+            Get
+                Return GetColumnValue(Of Integer)(Columns.Fk_EscolaRegular)
+            End Get
+            Set(value As Integer)
+                SetColumnValue(Columns.Fk_EscolaRegular, value)
+            End Set
+        End Property
+
         Public Property Fk_Nivel As Integer
             Get
                 Return GetColumnValue(Of Integer)(Columns.Fk_Nivel)
@@ -430,6 +440,7 @@ Namespace InovarDal.DALENSINOBASICO
             Public Const Fk_Aluno As String = "Fk_Aluno"
             Public Const Fk_AnoNaTurma As String = "Fk_AnoNaTurma"
             Public Const Fk_EncarregadoEducacao As String = "Fk_EncarregadoEducacao"
+            Public Const Fk_EscolaRegular As String = "Fk_EscolaRegular"
             Public Const Fk_Nivel As String = "Fk_Nivel"
             Public Const Fk_SituacaoDaMatricula As String = "Fk_SituacaoDaMatricula"
             Public Const Fk_Turma As String = "Fk_Turma"

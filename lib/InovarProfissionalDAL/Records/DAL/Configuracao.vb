@@ -492,11 +492,11 @@ Namespace InovarProfissionalDAL.DAL
             End Get
         End Property
 
-        Public Property PortaSMTP As Integer
+        Public Property PortaSMTP As Integer?
             Get
-                Return GetColumnValue(Of Integer)(Columns.PortaSMTP)
+                Return GetColumnValue(Of Integer?)(Columns.PortaSMTP)
             End Get
-            Set(value As Integer)
+            Set(value As Integer?)
                 SetColumnValue(Columns.PortaSMTP, value)
             End Set
         End Property
