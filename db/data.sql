@@ -10,3 +10,18 @@ INSERT INTO utilizadornoperfil (fk_utilizador, fk_perfildaaplicacao) VALUES (1, 
 SELECT setval(pg_get_serial_sequence('dbo.utilizador', 'pk_utilizador'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.aplicacao', 'pk_aplicacao'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.perfildaaplicacao', 'pk_perfildaaplicacao'), 1);
+
+-- The school (ID 1, the one the program serves), its settings rows and its active school year.
+INSERT INTO escola (pk_escola, nomeescola, nome, nomeimpressao, codigoescola, nif, morada, localidadeimpressao, nomeorgaogestao, tipoorgaogestao, nomeservicosadm, tiposervicoadministrativo, usasemestres)
+VALUES (1, 'Escola Básica', 'Escola Básica', 'Escola Básica', '000000', '500000000', 'Rua da Escola', 'Lisboa', 'Diretor', 'Diretor', 'Chefe dos Serviços', 'Chefe dos Serviços Administrativos', FALSE);
+INSERT INTO configuracao (fk_escola, permiteimpressoesexcel, permiteimpressoesword, usasumarios) VALUES (1, TRUE, TRUE, TRUE);
+INSERT INTO anolectivo (pk_anolectivo, fk_escola, ano, anolectivo, activo, periodoactivo, disponivelparaconsulta,
+    p1datainicio, p1datafim, p2datainicio, p2datafim, p3datainicio, p3datafim)
+VALUES (1, 1, 2026, '2026/2027', TRUE, 1, TRUE, '2026-09-14', '2026-12-18', '2027-01-04', '2027-03-26', '2027-04-12', '2027-06-30');
+INSERT INTO profissional.escola (pk_escola, nomeimpressao, morada, nif, localidadeimpressao) VALUES (1, 'Escola Básica', 'Rua da Escola', '500000000', 'Lisboa');
+INSERT INTO profissional.configuracao (fk_escola) VALUES (1);
+INSERT INTO profissional.anolectivo (pk_anolectivo, ano, anolectivo, activo, periodoactivo, disponivelparaconsulta,
+    p1datainicio, p1datafim, p2datainicio, p2datafim, p3datainicio, p3datafim)
+VALUES (1, 2026, '2026/2027', TRUE, 1, TRUE, '2026-09-14', '2026-12-18', '2027-01-04', '2027-03-26', '2027-04-12', '2027-06-30');
+SELECT setval(pg_get_serial_sequence('dbo.escola', 'pk_escola'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.anolectivo', 'pk_anolectivo'), 1);

@@ -131,3 +131,9 @@ CREATE TABLE IF NOT EXISTS registocidadania (pk_registocidadania serial PRIMARY 
 -- When the class director receives the guardians (weekday 1 = Sunday ... 7 = Saturday).
 ALTER TABLE profissional.turma ADD COLUMN IF NOT EXISTS diaatendimento integer, ADD COLUMN IF NOT EXISTS horaatendimento varchar(20);
 ALTER TABLE professor ADD COLUMN IF NOT EXISTS nif varchar(20);
+-- District of birth of the professional students (first two digits of the parish code).
+CREATE TABLE IF NOT EXISTS distritos_misi (pk_distritos_misi serial PRIMARY KEY, distrito varchar(200));
+ALTER TABLE distritos_misi ADD COLUMN IF NOT EXISTS codigo varchar(10);
+-- Absences of the professional students in the sessions of non-teaching activities (tipo: FD, FI, FJ, FM).
+CREATE TABLE IF NOT EXISTS alunofaltaactividadenaolectiva (pk_alunofaltaactividadenaolectiva serial PRIMARY KEY, fk_sumarioactividadenaolectiva integer,
+    fk_matricula integer, fk_aluno integer, tipo varchar(5));

@@ -36,15 +36,15 @@ CREATE TABLE IF NOT EXISTS anocurricular (pk_anocurricular integer PRIMARY KEY, 
 -- escola, escolasmisi, escolasprivadomisi, perfildaaplicacao): created here only if schema.sql lacks
 -- them; the columns the services read are added if missing.
 CREATE TABLE IF NOT EXISTS turma (pk_turma serial PRIMARY KEY);
-ALTER TABLE turma ADD COLUMN IF NOT EXISTS nome varchar(100), ADD COLUMN IF NOT EXISTS fk_ano integer, ADD COLUMN IF NOT EXISTS anolectivo integer,
+ALTER TABLE turma ADD COLUMN IF NOT EXISTS fk_ano integer, ADD COLUMN IF NOT EXISTS anolectivo integer,
     ADD COLUMN IF NOT EXISTS fk_escola integer, ADD COLUMN IF NOT EXISTS fk_nivelensino integer, ADD COLUMN IF NOT EXISTS fk_curso integer,
-    ADD COLUMN IF NOT EXISTS fk_directorturma integer, ADD COLUMN IF NOT EXISTS fk_directorcurso integer, ADD COLUMN IF NOT EXISTS fk_secretario integer,
+    ADD COLUMN IF NOT EXISTS fk_directorcurso integer, ADD COLUMN IF NOT EXISTS fk_secretario integer,
     ADD COLUMN IF NOT EXISTS financiadapoph boolean DEFAULT false;
 CREATE TABLE IF NOT EXISTS matricula (pk_matricula serial PRIMARY KEY);
 ALTER TABLE matricula ADD COLUMN IF NOT EXISTS fk_aluno integer, ADD COLUMN IF NOT EXISTS fk_turma integer, ADD COLUMN IF NOT EXISTS fk_situacaodamatricula integer,
     ADD COLUMN IF NOT EXISTS pief boolean DEFAULT false;
 CREATE TABLE IF NOT EXISTS professor (pk_professor serial PRIMARY KEY);
-ALTER TABLE professor ADD COLUMN IF NOT EXISTS nome varchar(300), ADD COLUMN IF NOT EXISTS nomereduzido varchar(100), ADD COLUMN IF NOT EXISTS fk_utilizador integer,
+ALTER TABLE professor ADD COLUMN IF NOT EXISTS nome varchar(300), ADD COLUMN IF NOT EXISTS nomereduzido varchar(100),
     ADD COLUMN IF NOT EXISTS fk_escola integer, ADD COLUMN IF NOT EXISTS activo boolean DEFAULT true;
 CREATE TABLE IF NOT EXISTS anolectivo (pk_anolectivo serial PRIMARY KEY);
 ALTER TABLE anolectivo ADD COLUMN IF NOT EXISTS fk_escola integer, ADD COLUMN IF NOT EXISTS ano integer, ADD COLUMN IF NOT EXISTS anolectivox varchar(20),

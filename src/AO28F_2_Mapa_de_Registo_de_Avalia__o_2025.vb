@@ -202,7 +202,7 @@ Public Class AO_28_2025
         Else
             ' A zero student or enrolment id stops the print. With warnings suppressed this exits
             ' silently and leaves _PDF unchanged.
-            If IsIn(0, session.Report.FK_Aluno, session.Report.FK_Matricula) Then
+            If UiExtensions.IsIn(0, session.Report.FK_Aluno, session.Report.FK_Matricula) Then
                 If _showWarning Then
                     MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
                     Return
@@ -256,7 +256,7 @@ Public Class AO_28_2025
 
         ' For years 14, 15 and 16, a stored enrolment evaluation replaces the listed mention. This
         ' happens only when the record exists and its key is non-zero.
-        If IsIn(turma.Fk_Ano, 14, 15, 16) Then
+        If UiExtensions.IsIn(turma.Fk_Ano, 14, 15, 16) Then
             Dim avaliacaoMatriculaTurma = DALENSINOBASICO.DB.Select.From(DALENSINOBASICO.AvaliacaoMatriculaTurma.Schema).Where(DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Matricula).IsEqualTo(pkMatricula). _
                      And(DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteSingle(Of DALENSINOBASICO.AvaliacaoMatriculaTurma)
 
@@ -278,7 +278,7 @@ Public Class AO_28_2025
 
         ' Only years 74, 77 and 80 count here. Years 70 and 72 are not included, unlike the grade
         ' sheet.
-        Dim isSinteseValor = IsIn(turma.Fk_Ano, 74, 77, 80)
+        Dim isSinteseValor = UiExtensions.IsIn(turma.Fk_Ano, 74, 77, 80)
 
         Dim professorSrv = New ProfessorService()
         Dim sintese = professorSrv.DaEquipaPedagogicaSinteses(pkMatricula, periodo)
@@ -334,7 +334,7 @@ Public Class AO_28_2025
 
         Dim turma = New DALENSINOBASICO.Turma(pkTurma) 
 
-        If IsIn(turma.Fk_Ano, 14, 15, 16) Then
+        If UiExtensions.IsIn(turma.Fk_Ano, 14, 15, 16) Then
             Dim avaliacaoMatriculaTurma = DALENSINOBASICO.DB.Select.From(DALENSINOBASICO.AvaliacaoMatriculaTurma.Schema).Where(DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Matricula).IsEqualTo(pkMatricula). _
                      And(DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteSingle(Of DALENSINOBASICO.AvaliacaoMatriculaTurma)
 

@@ -1,3 +1,4 @@
+Imports InovarServices.DALDTOs
 Imports Relatorios.Alunos.AN11.Formula
 Imports Utils = Gizmox.WebGUI.Common.Resources.Utils
 Public Class AO_11 : Inherits ButtonTelerik
@@ -143,7 +144,7 @@ Public Class AO_11 : Inherits ButtonTelerik
     As Dictionary(Of Integer, InovarServices.Angola.AlunoAvaliar)
     'initiate alunos da turma
     Dim alunos = (New TurmaService).DaListaAlunosTurma(idTurma)
-    Dim configuracao As New DALENSINOBASICO.Configuracao(1)
+    Dim configuracao As New InovarDal.DALENSINOBASICO.Configuracao(1)
     Dim nomesNaPauta = configuracao.OrdenarPautasAlfabeticamente
 
     ' Student order comes from configuration: by name, then by process number, otherwise by
@@ -205,7 +206,7 @@ Public Class AO_11 : Inherits ButtonTelerik
 
 
         Dim notaAluno = New Nota
-        Dim infoAluno As New DALIDENT.IdentAluno(aluno.Key)
+        Dim infoAluno As New InovarDal.DALIDENT.IdentAluno(aluno.Key)
         notaAluno.Num_Matricula = CStr(infoAluno.NumeroProcesso)
         notaAluno.Nome = infoAluno.Nome
 

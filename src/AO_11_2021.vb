@@ -1,5 +1,7 @@
 Imports CrystalDecisions.Shared
 Imports System.Linq
+Imports InovarServices.Angola
+Imports InovarServices.DALDTOs
 
 Public Class AO_11_2021
     Inherits ButtonTelerik
@@ -154,7 +156,7 @@ Public Class AO_11_2021
         Dim lAlunos As New List(Of DTOAlunosTurma)
         Dim ts As New InovarServices.EnsinoBasico.TurmaService
         lAlunos = ts.DaListaAlunosTurma(idTurma)
-        Dim cfg As New DALENSINOBASICO.Configuracao(1)
+        Dim cfg As New InovarDal.DALENSINOBASICO.Configuracao(1)
         Dim outAvaliacoes As New Dictionary(Of Integer, AlunoAvaliar)
         ' The alphabetical setting takes precedence over process number. If neither is set,
         ' students are ordered by their number in the class.
@@ -207,7 +209,7 @@ Public Class AO_11_2021
 
         ' Classes whose year is 74, 77 or 80 use the MFD column. They also skip the term-3 PT and
         ' show a zero PT as "--".
-        Dim isEnsinoRegular As Boolean = IsIn(New DALENSINOBASICO.Turma(dto.PK_Turma).Fk_Ano, 74, 77, 80)
+        Dim isEnsinoRegular As Boolean = UiExtensions.IsIn(New InovarDal.DALENSINOBASICO.Turma(dto.PK_Turma).Fk_Ano, 74, 77, 80)
 
         Dim colMedia = If(isEnsinoRegular, "MFD", "MF")
 
@@ -217,7 +219,7 @@ Public Class AO_11_2021
         For Each aluK In lAlunos
             Dim not1 As New Relatorios.Alunos.AN11_2021.Formula.Nota
 
-            Dim aluno As New DALIDENT.IdentAluno(aluK.Key)
+            Dim aluno As New InovarDal.DALIDENT.IdentAluno(aluK.Key)
             not1.Num_Matricula = aluno.NumeroProcesso
             not1.Nome = aluno.Nome
 
@@ -334,7 +336,7 @@ Public Class AO_11_2021
             srv.SetValuesOfDictionaryTo(dicFaltInj, not1)
             Dim avb = calc.GetAverbamento(aluK.Value.MatriculaId, dto.PK_Turma, dto.Periodo, Nothing)
             ' These two outcomes print their full description and add nothing to the legend.
-            If IsIn(avb, AverbAngola.AptoParaTransitar, AverbAngola.NaoTransita) Then
+            If UiExtensions.IsIn(avb, AverbAngola.AptoParaTransitar, AverbAngola.NaoTransita) Then
                 not1.Averbamentos = avb.GetDescription
             Else
 

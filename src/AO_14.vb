@@ -12,7 +12,7 @@ Imports System.Linq
 Imports System.ComponentModel
 Imports Relatorios.Alunos.AN14
 Imports InovarMais.Core.Extensions.Data
-Imports PreImpressao_NumeroAluno
+Imports EnsinoBasico.PreImpressao_NumeroAluno
 Imports InovarMais.Core
 Imports InovarMais.Core.Shared
 Imports Gizmox.WebGUI.Forms
@@ -119,7 +119,7 @@ Public Class AO_14
     End Sub
 
     Private Sub Print()
-        Bus.Publish(New ClicouNumaImpressao(Me.SessionId))
+        Bus.Publish(New Msg.ClicouNumaImpressao(Me.SessionId))
 
         _showWarning = True
         _mysession = SessionHelper.GetFromSession
@@ -157,7 +157,7 @@ Public Class AO_14
     ''' runs.
     ''' </summary>
     Private Function CheckTemDataIntercalar(idTurma As Integer, options As PrePrintDTO) As Boolean
-        If Not AnoLectivoService.HasDataIntercalar(options.Periodo, idTurma) Then
+        If Not InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(options.Periodo, idTurma) Then
             If _showWarning Then _
                 MyMsg.W("Não é possível imprimir este relatório porque a data intercalar do " +
                         Lang.Periodo.ToLower + " não está definida.")
@@ -228,7 +228,7 @@ Public Class AO_14
         Dim isMatriculaAnual = ensinoBasicoServiceNew.VerificaAnoTurmaPelaTurma(idTurma)
         Dim nivelEnsinoTurma As String = ensinoBasicoServiceNew.DaNivelEnsinoTurma(idTurma)
 
-        Dim tabelaEB056 = (New EB056).ListarA(idTurma, pkMatricula, periodo, calculaAulasPelosSumarios,
+        Dim tabelaEB056 = (New InovarServices.EnsinoBasico.Impressao.EB056).ListarA(idTurma, pkMatricula, periodo, calculaAulasPelosSumarios,
                                               _comParametros, True)
 
         Dim ensinoBasicoService As New InovarServices.EnsinoBasico.TurmaService

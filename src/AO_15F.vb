@@ -32,7 +32,7 @@ Public Class AO_15F
 
     Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
-            Return DevolveNomeRelatorioComCertificacao(Me.ToString(), ButtonText)
+            Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), ButtonText)
         End Get
     End Property
 
@@ -90,7 +90,7 @@ Public Class AO_15F
 
 
     Public Sub New()
-        Me.ButtonText = DevolveNomeRelatorioComCertificacao(Me.ToString(), "AO15F")
+        Me.ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "AO15F")
         Me.ButtonToolTip = ("Pauta de avaliação final (MAC, CPP, CT, CAP, CPE/CE, CF), sem faltas")
         Me.SetActionToPrintClick(AddressOf Print)
     End Sub

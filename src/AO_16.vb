@@ -131,7 +131,7 @@ Public Class AO_16 : Inherits ButtonTelerik : Implements IAmReportButton
 
         ' JoinPages runs first and adds every page through AddPage; PrintIt runs after it and
         ' publishes the accumulated pages.
-        Dim worker = New WorkController.ASyncTask(300, "", Nothing)
+        Dim worker = New ASyncTask(300, "", Nothing)
         worker.Run(AddressOf JoinPages, mydata, AddressOf PrintIt)
     End Sub
 

@@ -86,7 +86,7 @@ Public Class AO_17
 
         ' The dialog calls back into the six-argument Print overload with the options chosen
         ' by the user.
-        Dim opcoes As New JEscolhe_ASE_Observacoes(Session.Report.FK_Aluno) With {.SelecionouOpcoes = AddressOf Print}
+        Dim opcoes As New JEscolhe_ASE_Observacoes(Session.Report.FK_Aluno) : AddHandler opcoes.SelecionouOpcoes, AddressOf Print
         opcoes.ShowDialog()
     End Sub
 
@@ -244,7 +244,7 @@ Public Class AO_17
             NovoFormula.Numero = numero
             NovoFormula.NumProcesso = aluno.NumeroProcesso
 
-            NovoFormula.ConcelhoEscola = GetLocalidadeEscola()
+            NovoFormula.ConcelhoEscola = UtilsNewLayout.GetLocalidadeEscola()
             NovoFormula.DataCertidao = ConstroiDataExtenso(Now, False)
 
             NovoFormula.ServicoAdmin = report.MyApp.Escola.TipoChefeServicosAdministrativos

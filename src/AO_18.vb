@@ -165,7 +165,7 @@ Public Class AO_18
             NovoFormula.DataNascimento = aluno.Nascimento.To_ddmmyyyy_ZeroPadded
             NovoFormula.CicloEnsino = cursoid
             NovoFormula.NumProcesso = aluno.NumeroProcesso
-            NovoFormula.Local = GetLocalidadeEscola()
+            NovoFormula.Local = UtilsNewLayout.GetLocalidadeEscola()
             NovoFormula.Data = Now.ToLongStringPortuguese
 
             NovoFormula.frequenta = textFreq

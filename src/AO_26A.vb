@@ -395,7 +395,7 @@ Public Class AO_26A
             rr.Classe = New NomeAnoEscolar(reg.Fk_Nivel).NomeAbreviadoParaTurma
             rr.Turma = t.Designacao
             rr.Numero = reg.NumeroOrdemTurma
-            rr.Situacao = New SituacaoMatricula(reg.Fk_SituacaoDaMatricula).Descricao
+            rr.Situacao = New InovarDal.DALMISI.SituacaoMatricula(reg.Fk_SituacaoDaMatricula).Descricao
             rr.Avaliacoes = lAvaliacoes
             rr.temExameRec = (t.Fk_Ano = 1)
             rr.idAno = reg.Fk_Nivel

@@ -265,7 +265,7 @@ Public Class AO_26_2021
                 itm.Classe = New NomeAnoEscolar(matr.Fk_Nivel).NomeAbreviadoParaTurma
                 itm.Turma = turma.Designacao
                 itm.Numero = matr.NumeroOrdemTurma
-                itm.Situacao = New SituacaoMatricula(matr.Fk_SituacaoDaMatricula).Descricao
+                itm.Situacao = New InovarDal.DALMISI.SituacaoMatricula(matr.Fk_SituacaoDaMatricula).Descricao
                 itm.Avaliacoes = lstAvaliacoes
                 itm.temExameRec = turma.Fk_Ano = 1
                 itm.ComExame = eExame

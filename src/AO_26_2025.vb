@@ -301,7 +301,7 @@ Public Class AO_26_2025
                     .Classe = New NomeAnoEscolar(item.Fk_Nivel).NomeAbreviadoParaTurma,
                     .Turma = objTurma.Designacao,
                     .Numero = item.NumeroOrdemTurma,
-                    .Situacao = New SituacaoMatricula(item.Fk_SituacaoDaMatricula).Descricao,
+                    .Situacao = New InovarDal.DALMISI.SituacaoMatricula(item.Fk_SituacaoDaMatricula).Descricao,
                     .Avaliacoes = ListObjAvaliacoes,
                     .temExameRec = (objTurma.Fk_Ano = 1),
                     .ComExame = ComExame,

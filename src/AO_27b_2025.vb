@@ -36,8 +36,8 @@ Public Class AO_27b_2025
         
         Dim legenda_mfd_faltas_am = "MFD - Média Final da Disciplina; EXA - Classificação do Exame; EXAR - Classificação do Exame de Recurso; MF - Média Final; FT - Faltas Totais; FI - Faltas Injustificadas"
         ' Year ids 70, 72, 74, 77 and 80 switch the report to its summary-value layout.
-        Dim isSinteseValor = IsIn(turmasvc.DaIDAnoPeloIDTurma(dto.PK_Turma), 70, 72)
-        If IsIn(turmasvc.DaIDAnoPeloIDTurma(dto.PK_Turma), 74, 77, 80) Then isSinteseValor = True 
+        Dim isSinteseValor = UiExtensions.IsIn(turmasvc.DaIDAnoPeloIDTurma(dto.PK_Turma), 70, 72)
+        If UiExtensions.IsIn(turmasvc.DaIDAnoPeloIDTurma(dto.PK_Turma), 74, 77, 80) Then isSinteseValor = True 
         
         ' Extra legend entries are joined with "; " into a single line under the fixed legend.
         Dim relAtas = New Relatorios.Alunos.AN27_2025(Me.NomeReduzidoRelatorio, dto.MySession.AnoLectivo.Texto, turmasvc.DaNomeAnoTurma(dto.PK_Turma), escolasvc.DaNomeEscolaPelaTurma(dto.PK_Turma), turmasvc.DaDesignacaoTurma(dto.PK_Turma), legenda_mfd_faltas_am, footerDataPautaFrequencia.DT, footerDataPautaFrequencia.TituloDocente, footerDataPautaFrequencia.NomeOrgaoGestao, footerDataPautaFrequencia.EscondeDiretor, footerDataPautaFrequencia.EscondeDT, "", String.Join("; ", legenda), observacao, "PAUTA DE AVALIAÇÃO", isSinteseValor)

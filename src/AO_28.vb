@@ -169,7 +169,7 @@ Public Class AO_28
 
         Else
             ' Stops when either the student or the enrolment key is 0; printing needs both.
-            If IsIn(0, sessao.Report.FK_Aluno, sessao.Report.FK_Matricula) Then
+            If UiExtensions.IsIn(0, sessao.Report.FK_Aluno, sessao.Report.FK_Matricula) Then
                 If _showWarning Then
                     MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
                 End If
@@ -228,7 +228,7 @@ Public Class AO_28
 
         ' For these year keys, the mention stored on the enrolment's evaluation replaces the
         ' listed one, but only when a row exists and it has an evaluation key other than 0.
-        If IsIn(turma.Fk_Ano, 14, 15, 16) Then
+        If UiExtensions.IsIn(turma.Fk_Ano, 14, 15, 16) Then
             Dim avMat = Global.InovarDal.DALENSINOBASICO.DB.[Select]().From(Global.InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma.Schema).
                 Where(Global.InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Matricula).IsEqualTo(pkMatricula).
                 And(Global.InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteSingle(Of Global.InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma)()
@@ -269,7 +269,7 @@ Public Class AO_28
                 .ApreciacaoGlobal = sintese.ApreciacaoGlobal,
                 .TituloDocente = Global.InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(turma.Fk_Ano),
                 .Transita = mencao,
-                .NomeColunaCPECE = If(IsIn(turma.Fk_Ano, 74, 77, 80), "CE", "CPE"),
+                .NomeColunaCPECE = If(UiExtensions.IsIn(turma.Fk_Ano, 74, 77, 80), "CE", "CPE"),
                 .Legenda = ""
         }
 

@@ -76,7 +76,7 @@ Partial Public Class CEF001
         _orgaoGestao = ApplicationHelper.GetFromApplication().Escola.TipoOrgaoGestao
 
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
         ' A fresh list on every print keeps earlier runs out of this log.
         _idsAlunos = New List(Of Integer)

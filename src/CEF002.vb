@@ -94,7 +94,7 @@ Public Class CEF002
         ' User, IP and view name are captured at click time because the log is written later, from
         ' the dialog callback.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = Me.GetCallerIP()
+        _ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio + " " + NomeExtensoRelatorio
 
         Dim f As New JOpcoesCEF002()

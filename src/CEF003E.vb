@@ -103,7 +103,7 @@ Public Class CEF003E
         ' These are captured before the dialog because SaveRGPDLog uses them later from the
         ' Imprime callback.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador
-        _ip = GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
 
         Dim form As New JOpcoesCEF003
@@ -234,7 +234,7 @@ Public Class CEF003E
         ' stored bytes.
         Dim _pdf As Stream = Nothing
         Dim app = ApplicationHelper.GetFromApplication()
-        Dim aluno = (New AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
+        Dim aluno = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno)
 
         Dim report = New DTOReport
         Dim dtRegistoParticipacao As DataTable = ImpressoesService.GetDTRegistoParticipacao(pkAluno, app.Config.TemProfissional, app.Escola_Profissional.Nome, app.Config_profissional.AnoCurricular123, True, {14, 15, 16, 17}.ToList)
@@ -297,7 +297,7 @@ Public Class CEF003E
         ' stored bytes.
         Dim _pdf As Stream = Nothing
         Dim app = ApplicationHelper.GetFromApplication()
-        Dim moradaNaturalidade = (New AlunoService).Get_DadosMoradaNaturalidade(aluno.Pk_IdentAluno)
+        Dim moradaNaturalidade = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(aluno.Pk_IdentAluno)
 
         Dim report = New DTOReport
         Dim dtRegistoParticipacao As DataTable = Nothing

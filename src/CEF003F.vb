@@ -87,7 +87,7 @@ Public Class CEF003F
         ' User entity, caller IP and view name are captured here because Imprime runs later as the
         ' PrePrint callback, and SaveRGPDLog reads these fields.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = Me.GetCallerIP
+        _ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
 
         ' Only the PDF/Word choice is offered to the user.

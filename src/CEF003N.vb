@@ -83,7 +83,7 @@ Partial Public Class CEF003N
         ' User, IP and view name are kept in fields because Imprime runs later as the PrePrint
         ' callback and SaveRGPDLog reads them there.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
         PrePrint.Open(AddressOf Imprime, {PrePrint.Opcao.PDF_DOC, PrePrint.Opcao.ComCabecalho, PrePrint.Opcao.ComUFCD, PrePrint.Opcao.IncluirRegistoParticipacao})
     End Sub

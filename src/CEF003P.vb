@@ -198,7 +198,7 @@ Public Class CEF003P
         Dim appHelper As ApplicationHelper = ApplicationHelper.GetFromApplication()
 
         'Busca dados do aluno
-        Dim alunoSrv = New AlunoService()
+        Dim alunoSrv = New InovarServices.EnsinoBasico.AlunoService()
         Dim _dict = alunoSrv.Get_DadosMoradaNaturalidade(aluno.Pk_IdentAluno)
 
         'Inicializacao

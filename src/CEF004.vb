@@ -195,7 +195,7 @@ Public Class CEF004
 
     ' ver se o aluno possui e CEF 2 e 3 C
     Private Sub VeQualReportImprime(pkAluno As Integer, data As MyDto)
-        Dim percurso = New AlunoService().VerificaPercursoAluno(pkAluno)
+        Dim percurso = New GLOBAL_.AlunoService().VerificaPercursoAluno(pkAluno)
         Dim percurso2ciclo = percurso(NivelEnsino.SEGUNDO_CICLO)
         Dim percurso3ciclo = percurso(NivelEnsino.TERCEIRO_CICLO)
         Dim percursoSecundario = percurso(NivelEnsino.SECUNDÁRIO)
@@ -252,7 +252,7 @@ Public Class CEF004
         Dim matService As New MatriculaService
         Dim curricService As New CurriculosService()
 
-        Dim dtoMoradaNaturalidadeAluno = New AlunoService().Get_DadosMoradaNaturalidade(pkAluno)
+        Dim dtoMoradaNaturalidadeAluno = New InovarServices.EnsinoBasico.AlunoService().Get_DadosMoradaNaturalidade(pkAluno)
 
         ' Buscar a data de conclusao do aluno
         Dim dados_matricula_aluno = New MatriculasNovoLayoutService().DaListaPKMatriculasCEFEDataConclusaoDoAluno(pkAluno)

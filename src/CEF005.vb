@@ -172,7 +172,7 @@ Public Class CEF005
     ''' KeyNotFoundException for a missing key.
     ''' </summary>
     Private Sub VeQualReportImprime(ByVal pkAluno As Integer, data As MyDTO)
-        Dim dict As Dictionary(Of InovarServices.EnsinoBasico.NivelEnsino, DTOVerificaPercurso) = (New AlunoService).VerificaPercursoAluno(pkAluno)
+        Dim dict As Dictionary(Of InovarServices.EnsinoBasico.NivelEnsino, DTOVerificaPercurso) = (New GLOBAL_.AlunoService).VerificaPercursoAluno(pkAluno)
         Dim percurso2Ciclo As DTOVerificaPercurso = dict(InovarServices.EnsinoBasico.NivelEnsino.NivelEnsinoBasico_2Ciclo)
         Dim percurso3Ciclo As DTOVerificaPercurso = dict(InovarServices.EnsinoBasico.NivelEnsino.NivelEnsinoBasico_3Ciclo)
         Dim percursoSec As DTOVerificaPercurso = dict(InovarServices.EnsinoBasico.NivelEnsino.Secundario)
@@ -226,7 +226,7 @@ Public Class CEF005
     Private Function Imprime(pkAluno As Integer, ByVal dt As DataTable, ByVal fkAno As Integer, data As MyDTO) As IO.Stream
         Dim aluno = New InovarDal.DALIDENT.IdentAluno(pkAluno),
                 utilService As New InovarServices.GLOBAL_.UtilService,
-                dtoAluno = (New AlunoService).Get_DadosMoradaNaturalidade(pkAluno),
+                dtoAluno = (New InovarServices.EnsinoBasico.AlunoService).Get_DadosMoradaNaturalidade(pkAluno),
                 gestao As String = "", cargo As String = ""
 
         ' Yes signs with the management body's title and name. No signs with the head of

@@ -121,7 +121,7 @@ Public Class CEF009
                 Dim dadosRelatorio As New Construtor With {.AnoLetivo = dto.MySession.AnoLectivo.Texto, .IDRelatorio = Me.NomeReduzidoRelatorio, .Turma = New TurmaService().DaNomeTurmaComAno(pkTurma, True)}
 
                 dadosRelatorio.NomeAluno = New ECTService().Get_NomeAlunoFromPKMatriculaECT(itme.Key)
-                dadosRelatorio.NomeEmpresa = New EmpresaService().DaNomeEmpresaPelaMatriculaAlunoCEFECT(itme.Key)
+                dadosRelatorio.NomeEmpresa = New InovarProfissionalDAL.DAL.EmpresaService().DaNomeEmpresaPelaMatriculaAlunoCEFECT(itme.Key)
 
                 Dim rpt As New Global.Relatorios.Alunos.CEF009.Relatorio(dadosRelatorio)
 

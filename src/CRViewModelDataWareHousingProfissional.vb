@@ -322,11 +322,11 @@ Partial Public Class CRViewModelDataWareHousingProfissional
                 ' of 20 valid students give 4 and "20.00".
                 Dim somaNotaNegativa As Integer = alunosOk.ComNotas(Me.Periodo, chn, mod2.Codigo, Me._todasNotasNegativas).CountDistinct + modulosEmAtraso
 
-                Dim rate1 As String = Utils.Percent(somaNotaNegativa, somaTotais).ToString("0.00")
+                Dim rate1 As String = DW.Utils.Percent(somaNotaNegativa, somaTotais).ToString("0.00")
 
                 Dim somaNotasMerito As Integer = alunosOk.ComNotas(Me.Periodo, chn, mod2.Codigo, Me._todasNotasMerito).CountDistinct
 
-                Dim rate2 As String = Utils.Percent(somaNotasMerito, somaTotais).ToString("0.00")
+                Dim rate2 As String = DW.Utils.Percent(somaNotasMerito, somaTotais).ToString("0.00")
 
                 ' The rates are compared after formatting to two decimals, so any rate that
                 ' formats as 50.00 or more sets the flag. The two named subjects never get either
@@ -744,7 +744,7 @@ Partial Public Class CRViewModelDataWareHousingProfissional
         ' Unless moral is set, the moral subjects are left out of the merit selection and of the
         ' averages printed below.
         If Not Me.moral Then
-            nlineas = Utils.NomeDisciplinasMoral()
+            nlineas = DW.Utils.NomeDisciplinasMoral()
         End If
 
         Dim meritoLinhas = alunosComNotas.DoQuadroDeMerito(Me.Periodo, notaMerito, nlineas.ToArray) _
@@ -854,7 +854,7 @@ Partial Public Class CRViewModelDataWareHousingProfissional
 
             Dim totalMasc As Integer = alunosThis.DoGenero(GenderEnum.Masculino).CountDistinct
 
-            result.Rows.Add(i.ToString, totalFem & " - " & totalMasc, Utils.Percent(totalFem + totalMasc, alunos.CountDistinct).ToString("0.0"))
+            result.Rows.Add(i.ToString, totalFem & " - " & totalMasc, DW.Utils.Percent(totalFem + totalMasc, alunos.CountDistinct).ToString("0.0"))
         Next
 
         Dim alunosAcima = negativasPorAluno.Where(Function(x) x.Value > 5)
@@ -862,7 +862,7 @@ Partial Public Class CRViewModelDataWareHousingProfissional
         Dim totalFem6 As Integer = alunosAcima.Where(Function(x) x.Key.Sexo = GenderEnum.Feminino).Select(Function(x) x.Key).CountDistinct
         Dim totalMasc6 As Integer = alunosAcima.Where(Function(x) x.Key.Sexo = GenderEnum.Masculino).Select(Function(x) x.Key).CountDistinct
 
-        result.Rows.Add(">5", totalFem6 & " - " & totalMasc6, Utils.Percent(totalFem6 + totalMasc6, alunos.CountDistinct).ToString("0.0"))
+        result.Rows.Add(">5", totalFem6 & " - " & totalMasc6, DW.Utils.Percent(totalFem6 + totalMasc6, alunos.CountDistinct).ToString("0.0"))
 
         Return result
 
@@ -1123,5 +1123,54 @@ Partial Public Class CRViewModelDataWareHousingProfissional
 
     End Function
 
+
+#Region "Alíneas comuns (profissional)"
+
+    ''' <summary>
+    ''' The alíneas every professional class report shares, in this order: half and full absence
+    ''' limit per module (or per subject, by the school's setting; unjustified, unregistered and
+    ''' disciplinary absences from the start of the year, recovered absences left out when they do
+    ''' not count), modules in arrears, students excluded for absences, disciplinary absences,
+    ''' behaviour records and the DL 54 measures.
+    ''' </summary>
+    Private Sub GetDetalhesReportComumProfissional(ByRef result As DataTable, idTurma As String, alunos As List(Of Student), turmaTemConfigComportamento As Boolean, alineasHelper As AlineasHelper)
+        Dim id As Integer = idTurma.CInteger
+        Dim tipos = New AbsenceTypeEnum() {AbsenceTypeEnum.Injustificada, AbsenceTypeEnum.SemRegisto, AbsenceTypeEnum.Indisciplina}
+        Dim recuperadas = GetIdsFaltasRecuperadas(id, _inicioPrimeiroPeriodo, _fimPeriodo)
+        Dim limites = GetLimitesFaltas(id)
+
+        FillDetalhesAtingiuFaltas(result, alineasHelper.GetNextAlinea, alunos.QueAtingiramMetadeLimiteDeFaltasModulos(limites, tipos, _inicioPrimeiroPeriodo, _fimPeriodo, recuperadas), True, 4)
+        FillDetalhesAtingiuFaltas(result, alineasHelper.GetNextAlinea, alunos.QueAtingiramLimiteDeFaltasModulos(limites, tipos, _inicioPrimeiroPeriodo, _fimPeriodo, recuperadas), False, 4)
+
+        ' Modules in arrears: one row per student, then one per subject with its modules.
+        Dim alinea As String = alineasHelper.GetNextAlinea
+        Dim atraso = GetModulosAtrasoAluno(idTurma, alunos, GetModulosAtraso(idTurma))
+        Dim tituloAtraso As String = "Alunos com módulos em atraso: " & atraso.Count
+        If atraso.Count = 0 Then result.Rows.Add(alinea, tituloAtraso, "")
+        For Each a In atraso.OrderBy(Function(x) x.Key.Nome)
+            result.Rows.Add(alinea, tituloAtraso, AlineasGetAlunoAsString(a.Key))
+            For Each d In a.Value.GroupBy(Function(x) x.Disciplina)
+                result.Rows.Add(alinea, tituloAtraso, AddWithSpacesHTML(d.Key & ": " & StringToSmallItalycHTML(String.Join(", ", d.Select(Function(m) "Módulo: " & m.CodModulo))), 4))
+            Next
+        Next
+
+        ' Students excluded for absences (annulled subjects or modules).
+        alinea = alineasHelper.GetNextAlinea
+        Dim excluidos = GetAlunosEF(alunos, id)
+        Dim tituloEF As String = "Alunos excluídos por faltas: " & excluidos.Count
+        If excluidos.Count = 0 Then result.Rows.Add(alinea, tituloEF, "")
+        For Each a In excluidos
+            result.Rows.Add(alinea, tituloEF, a.Aluno)
+            For Each linha In a.Linhas
+                result.Rows.Add(alinea, tituloEF, AddWithSpacesHTML(linha, 4))
+            Next
+        Next
+
+        Alineas_FaltasFD(result, alineasHelper.GetNextAlinea, alunos)
+        Alineas_Comportamentos(result, alineasHelper, alunos, turmaTemConfigComportamento)
+        GetDetalhesDL54(result, alineasHelper)
+    End Sub
+
+#End Region
 
 End Class

@@ -2,6 +2,7 @@ Imports System.Data
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.ReportSource
 Imports DW
+Imports DW.Entities
 Imports DW.ApoiosWareHouse
 Imports InovarAlunos.Relatorios.Crystal
 Imports InovarDestaques
@@ -239,14 +240,14 @@ Public Class CRViewModelDataWareHousingTurmaBase
             ' The second column reads "female - male". The percentage divides by every distinct
             ' student in the list, not only those of the two genders. For example, 2 + 1 out of 20
             ' gives "15.0".
-            result.Rows.Add(The5.ToString(), numAlunosFem & " - " & numAlunosMasc, Utils.Percent(numAlunosFem + numAlunosMasc, alunos.CountDistinct()).ToString("0.0"))
+            result.Rows.Add(The5.ToString(), numAlunosFem & " - " & numAlunosMasc, DW.Utils.Percent(numAlunosFem + numAlunosMasc, alunos.CountDistinct()).ToString("0.0"))
             The5 += 1
         End While
 
         valorMaisCincoNegativasFem = alunosFemininos.ComTotalNotasSuperiorA(Periodo, 5, _todasNotasNegativas).CountDistinct()
         valorMaisCincoNegativasMasc = alunosMasculinos.ComTotalNotasSuperiorA(Periodo, 5, _todasNotasNegativas).CountDistinct()
 
-        result.Rows.Add(">5", valorMaisCincoNegativasFem & " - " & valorMaisCincoNegativasMasc, Utils.Percent(valorMaisCincoNegativasFem + valorMaisCincoNegativasMasc, alunos.CountDistinct()).ToString("0.0"))
+        result.Rows.Add(">5", valorMaisCincoNegativasFem & " - " & valorMaisCincoNegativasMasc, DW.Utils.Percent(valorMaisCincoNegativasFem + valorMaisCincoNegativasMasc, alunos.CountDistinct()).ToString("0.0"))
 
         Return result
 
@@ -477,6 +478,66 @@ Public Class CRViewModelDataWareHousingTurmaBase
 
         Return da
     End Function
+#End Region
+
+#Region "Habilitações e alíneas comuns"
+
+    ''' <summary>
+    ''' Builds one row per schooling level (habilitação literária) of the students' mothers
+    ''' (porMae), fathers, or with porEncarregado their guardians, in the levels' order, with class
+    ''' and year totals and values formatted "0.00"; students without a level are left out.
+    ''' First-cycle classes use the percentage of positive grades instead of a numeric average.
+    ''' Desvio is the class value minus the year value.
+    ''' </summary>
+    Protected Function GetAvaliacoesPorHabilitacao(alunosTurma As List(Of Student), alunosAno As List(Of Student), porEncarregado As Boolean, porMae As Boolean, isPrimeiroCiclo As Boolean) As DataTable
+
+        Dim result As New DataTable()
+        result.Columns.Add("Habilitacao", GetType(String))
+        result.Columns.Add("TotalTurma", GetType(Integer))
+        result.Columns.Add("TotalAno", GetType(Integer))
+        result.Columns.Add("MediaTurma", GetType(String))
+        result.Columns.Add("MediaAno", GetType(String))
+        result.Columns.Add("Desvio", GetType(String))
+
+        Dim parente = If(porEncarregado, ParenteHabilitacao.EncarregadoEducacao, If(porMae, ParenteHabilitacao.Mae, ParenteHabilitacao.Pai))
+        Dim habilitacoes = alunosAno.Union(alunosTurma).HabilitacoesDe(parente)
+
+        For Each habilitacao In habilitacoes.Values.OrderBy(Function(x) x.Item2).ThenBy(Function(x) x.Item1).Select(Function(x) x.Item1).Distinct()
+
+            Dim h = habilitacao
+            Dim alunosTurmaComHabilitacao = alunosTurma.Where(Function(x) habilitacoes.ContainsKey(x.Id) AndAlso habilitacoes(x.Id).Item1 = h).ToList()
+            Dim alunosAnoComHabilitacao = alunosAno.Where(Function(x) habilitacoes.ContainsKey(x.Id) AndAlso habilitacoes(x.Id).Item1 = h).ToList()
+
+            Dim mediaTurma As Double
+            Dim mediaAno As Double
+            If isPrimeiroCiclo Then
+                mediaTurma = alunosTurmaComHabilitacao.PercentagemNotas(Periodo, _todasNotasPositivas, _todasNotas)
+                mediaAno = alunosAnoComHabilitacao.PercentagemNotas(Periodo, _todasNotasPositivas, _todasNotas)
+            Else
+                mediaTurma = alunosTurmaComHabilitacao.MediaNotasNumericas(Periodo)
+                mediaAno = alunosAnoComHabilitacao.MediaNotasNumericas(Periodo)
+            End If
+
+            result.Rows.Add(h, alunosTurmaComHabilitacao.CountDistinct(), alunosAnoComHabilitacao.CountDistinct(), mediaTurma.ToString("0.00"), mediaAno.ToString("0.00"), (mediaTurma - mediaAno).ToString("0.00"))
+        Next
+
+        Return result
+    End Function
+
+    ''' <summary>
+    ''' The alíneas every class report shares, in this order: half and full absence limit
+    ''' (unjustified and disciplinary absences, by the class's per-subject limits of the period),
+    ''' disciplinary absences, behaviour records and the DL 54 measures.
+    ''' </summary>
+    Protected Sub Alineas_Comum(ByRef result As DataTable, idTurma As String, alunos As List(Of Student), turmaTemConfigComportamento As Boolean, alineasHelper As AlineasHelper)
+        Dim disciplinas = GetTodasDisciplinasTurma(idTurma).ToArray()
+        Dim limites = Armazem.GetLimitesFaltasPorDisciplina(idTurma, Periodo, TIPO_ENSINO)
+        Alineas_AtingiramFaltas(result, idTurma, alunos, disciplinas, limites, alineasHelper, {AbsenceTypeEnum.Injustificada, AbsenceTypeEnum.FaltasDisciplinares_FD_PorParteDoAluno})
+        Alineas_FaltasFD(result, alineasHelper.GetNextAlinea(), alunos)
+        Alineas_Comportamentos(result, alineasHelper, alunos, turmaTemConfigComportamento)
+        GetDetalhesDL54(result, alineasHelper)
+    End Sub
+
 #End Region
 
 End Class

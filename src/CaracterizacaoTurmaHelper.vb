@@ -237,7 +237,7 @@ Public Class CaracterizacaoTurmaHelper
         Dim _TurmaWebService = New InovarProfissionalDAL.DAL.TurmaWebService
 
         For Each t In turmasProfissional
-            Dim listaAlunos = _TurmaWebService.GetListaAlunosTurma_LandaRia(t.PK_Turma)
+            Dim listaAlunos = _TurmaWebService.GetListaAlunosTurma_InovarAlunos(t.PK_Turma)
             Dim listaAlunosProcessada = listaAlunos.Select(Function(al)
                                                                Return New DadosDoAlunoTurma() With {.Ano_Turma = t.AnoEscolar, .Nome_Turma = t.NomeTurma, .Num_Processo = al._Processo, .Nome_Aluno = al._NomeAluno, .FK_Ano = t.FK_Ano}
                                                            End Function)
@@ -306,7 +306,7 @@ Public Class CaracterizacaoTurmaHelper
         End If
     End Sub
 
-    Private Sub GuardaAlunosProfissionalConsultados(alunos As IEnumerable(Of InovarProfissionalDAL.DALDTOs.DTOAlunoTurma_LandaRia))
+    Private Sub GuardaAlunosProfissionalConsultados(alunos As IEnumerable(Of InovarProfissionalDAL.DALDTOs.DTOAlunoTurma_InovarAlunos))
         If _alunosConsultados Is Nothing Then _alunosConsultados = New List(Of InovarServices.IdsAlunoMatricula)
 
         If alunos.HasItems Then

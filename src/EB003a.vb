@@ -98,7 +98,7 @@ Public Class EB003a
 
             ' Printing needs either an interim date for the period in this class or a chosen
             ' interim moment. Either one is enough; without both it stops with a warning.
-            If (Not AnoLectivoService.HasDataIntercalar(options.Periodo, data.dtoReport.MySession.Report.FK_Turma) AndAlso (options.MomentoIntercalar Is Nothing)) Then
+            If (Not InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(options.Periodo, data.dtoReport.MySession.Report.FK_Turma) AndAlso (options.MomentoIntercalar Is Nothing)) Then
                 MyMsg.W("Não é possível imprimir este relatório porque a data intercalar do " & Resources.Lang.Periodo.ToLower & " não está definida.")
                 Return
             End If
@@ -139,7 +139,7 @@ Public Class EB003a
         MDTO.TituloDocente = titulo
 
         ' This repeats the email-path check with the dialog's own Periodo and MomentoIntercalar.
-        If (Not AnoLectivoService.HasDataIntercalar(MDTO.dtoReport.PrePrintConfis.Periodo, MDTO.dtoReport.MySession.Report.FK_Turma) AndAlso (MDTO.dtoReport.PrePrintConfis.MomentoIntercalar Is Nothing)) Then
+        If (Not InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(MDTO.dtoReport.PrePrintConfis.Periodo, MDTO.dtoReport.MySession.Report.FK_Turma) AndAlso (MDTO.dtoReport.PrePrintConfis.MomentoIntercalar Is Nothing)) Then
             MyMsg.W("Não é possível imprimir este relatório porque a data intercalar do " & Resources.Lang.Periodo.ToLower & " não está definida.")
             Return
         End If
@@ -268,7 +268,7 @@ Public Class EB003a
         data.dtoReport.PrePrintConfis = options
         data.TituloDocente = Global.InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(New DALENSINOBASICO.Turma(idTurma).Fk_Ano)
 
-        If (AnoLectivoService.HasDataIntercalar(options.Periodo, idTurma) OrElse (options.MomentoIntercalar IsNot Nothing)) Then
+        If (InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(options.Periodo, idTurma) OrElse (options.MomentoIntercalar IsNot Nothing)) Then
             ImprimeMapa(idAluno, idMatricula, idTurma, data)
             Me.Finish(data)
         End If

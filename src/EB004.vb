@@ -160,14 +160,14 @@ Public Class EB004
                           entUtilizador As RGPD_LOG_Entidade)
         ' An empty class writes no access log at all.
         If idAlunoIdMatricula.HasItems Then
-            Dim tDados As Dictionary(Of RGPD_Helper.TipoEntidadeRGPD, List(Of String)) = New Dictionary(Of RGPD_Helper.TipoEntidadeRGPD, List(Of String))
-            tDados(RGPD_Helper.TipoEntidadeRGPD.Aluno) = {"Data nascimento"}.ToList
+            Dim tDados As Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String)) = New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+            tDados(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) = {"Data nascimento"}.ToList
             ' The matricula flag passed to SaveRGPDLogAlunosMatriculas comes from whether this key
             ' was added, so it stays in step with tDados.
             If idAlunoIdMatricula.Any(Function(x) x.IdMatricula <> 0) Then
-                tDados(RGPD_Helper.TipoEntidadeRGPD.Matricula) = {"NEE", "ASE"}.ToList
+                tDados(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Matricula) = {"NEE", "ASE"}.ToList
             End If
-            RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula, True, tDados.ContainsKey(RGPD_Helper.TipoEntidadeRGPD.Matricula), False, False, False, False, ip, "InovarAlunos", vista, entUtilizador, tDados)
+            InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula, True, tDados.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Matricula), False, False, False, False, ip, "InovarAlunos", vista, entUtilizador, tDados)
         End If
     End Sub
 End Class

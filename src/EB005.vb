@@ -92,12 +92,13 @@ Public Class EB005
 
         ' Captured before the dialog so the log in Finish records the user, IP and view of
         ' this request.
-        _entUtilizador = GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
+        _ip = General.GetCallerIP(Me)
         _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
 
         ' Generate runs only when the user confirms the options in the dialog.
-        Dim escolhe As New JEscolhe_ASE_Observacoes(my.Report.FK_Aluno) With {.SelecionouOpcoes = AddressOf Generate}
+        Dim escolhe As New JEscolhe_ASE_Observacoes(my.Report.FK_Aluno)
+        AddHandler escolhe.SelecionouOpcoes, AddressOf Generate
         escolhe.ShowDialog()
     End Sub
 
@@ -254,7 +255,7 @@ Public Class EB005
             formula.ConcelhoEscola =
                 If(dtoReport.MyApp.Escola.LocalidadeImpressao = "", dtoReport.MyApp.Escola.Freguesia,
                    dtoReport.MyApp.Escola.LocalidadeImpressao)
-            formula.DataCertidao = Utils.ConstroiDataExtenso(Now)
+            formula.DataCertidao = Utils.ConstroiDataExtenso(Now, False)
             formula.ServicoAdmin = dtoReport.MyApp.Escola.TipoChefeServicosAdministrativos
             formula.PrintaASE = ase
             formula.Ase = escalao

@@ -470,7 +470,7 @@ Public Class EB008
 
         ' The same check hides the travel section and, together with EB008a, selects that
         ' school's layout.
-        Dim ehColegioSJSyvadex As Boolean = SingularCases.ColegioSaoJoaoSyvadex(param.MyApp.Escola.NIF)
+        Dim ehColegioSJSyvadex As Boolean = SingularCases.GetManager(param.MyApp.Escola.NIF).ColegioSaoJoaoSyvadex()
 
         c.ExibirDeslocacao = Not ehColegioSJSyvadex
 

@@ -184,8 +184,8 @@ Public Class EB009
         ' field shown.
         If idsAlunos.HasItems Then
             Dim rgpdCampos = {"Data de nascimento"}.ToList
-            Dim fks = GetEntidadeFromAlunos(idsAlunos.Distinct.ToList)
-            Dim log = BuildLog(Me._ip, Me._vista, fks, rgpdCampos, Me._entUtilizador)
+            Dim fks = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList)
+            Dim log = RGPD_Helper.BuildLog(Me._ip, Me._vista, fks, rgpdCampos, Me._entUtilizador)
             RGPD_Helper.SaveRGPDLog(log)
         End If
     End Sub

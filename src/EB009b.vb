@@ -190,7 +190,7 @@ Public Class EB009b
             Dim d = New Dictionary(Of TipoEntidadeRGPD, List(Of String))
             d(TipoEntidadeRGPD.Aluno) = camposAluno
             d(TipoEntidadeRGPD.Matricula) = camposMatricula
-            RGPD_Helper.SaveRGPDLogAlunosMatriculas(idsAlunosMatriculas.ToList, True,
+            InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(idsAlunosMatriculas.ToList, True,
                                                     True, False,
                                                     False, False, False,
                                                     Me._ip, "InovarAlunos",

@@ -33,7 +33,7 @@ Public Class EB009c
     Private _idsAlunos As List(Of Integer)
 
     Public Sub New(Optional fromRelatorios As Boolean = False)
-        Dim MySession = SessionHelper.SessionHelper.GetFromSession
+        Dim MySession = SessionHelper.GetFromSession
         If Not fromRelatorios Then
             ' The class selection is pre-filled only when the button is not created from the
             ' reports menu.
@@ -81,7 +81,7 @@ Public Class EB009c
     End Property
 
     Private Sub Print()
-        Dim MySession = SessionHelper.SessionHelper.GetFromSession
+        Dim MySession = SessionHelper.GetFromSession
 
         ' The report needs either a single class or a multi-class selection. With neither, only a
         ' warning is shown and no dialog opens.
@@ -91,7 +91,7 @@ Public Class EB009c
             ' The user, IP and view name are captured before the dialog opens so Imprime can log
             ' with them later.
             _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-            _ip = Me.GetCallerIP()
+            _ip = General.GetCallerIP(Me)
             _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
             ' Reset on every print so students from an earlier run are not logged again.
             _idsAlunos = New List(Of Integer)()
@@ -102,7 +102,7 @@ Public Class EB009c
     End Sub
 
     Private Sub Imprime(data As PrePrintDTO)
-        Dim MySession = SessionHelper.SessionHelper.GetFromSession
+        Dim MySession = SessionHelper.GetFromSession
         ' A multi-class selection takes precedence over FK_Turma when both are set.
         If MySession.Report.Turmas.Count > 0 Then
             For Each turma In MySession.Report.Turmas
@@ -119,8 +119,8 @@ Public Class EB009c
     End Sub
 
     Private Sub ImprimeRelacaoTurma1Ciclo(pkTurma As Integer, tipo As InovarMais.Core.Shared.DownloadContentType, nomeAbreviado As Boolean, agruparPorAno As Boolean)
-        Dim MySession = SessionHelper.SessionHelper.GetFromSession
-        Dim appHelper As ApplicationHelper.ApplicationHelper = ApplicationHelper.ApplicationHelper.GetFromApplication
+        Dim MySession = SessionHelper.GetFromSession
+        Dim appHelper As ApplicationHelper = ApplicationHelper.GetFromApplication
         Dim Service As New Impressao.EB009c()
         Dim TService As New TurmaServiceNovoLayout()
         Dim EService As New InovarServices.GLOBAL_.EscolaService

@@ -8,7 +8,7 @@ Public Class EB012
     Inherits ButtonTelerik
     Implements IAmReportButton, IHaveDadosSensiveis, IAmReportComunicacoes
 
-    Private _mysession As SessionHelper.SessionHelper
+    Private _mysession As SessionHelper
     Private _fromMatriculas As Boolean
     Private _send As Boolean = True
     Private _pdf As Byte()
@@ -71,7 +71,7 @@ Public Class EB012
     End Property
 
     Private Sub Btn_Click()
-        _mysession = SessionHelper.SessionHelper.GetFromSession
+        _mysession = SessionHelper.GetFromSession
 
         ' The levels must be set before the dialog opens so the NivelEnsinoEB012 option can list
         ' them. StartPrintTask clears them again.
@@ -79,7 +79,7 @@ Public Class EB012
         SetDadosRGPD(RGPD_Helper.GetEntidadeUtilizador())
 
         ' Read now because StartPrintTask uses the NIF to choose the signature title.
-        _NifEscola = ApplicationHelper.ApplicationHelper.GetFromApplication.Escola.NIF
+        _NifEscola = ApplicationHelper.GetFromApplication.Escola.NIF
         If _fromMatriculas Then
             If _mysession.Report.FK_Turma = 0 Then
                 MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
@@ -164,7 +164,7 @@ Public Class EB012
         _semRegistos = False
 
         Dim printedIDs As New List(Of Integer)
-        For Each toP In param.Conf.Alunos
+        For Each toP As KeyValuePair(Of Integer, String) In param.Conf.Alunos
             printedIDs.Add(toP.Key)
         Next
         Dim MySession = param.dtoReport.MySession
@@ -205,7 +205,7 @@ Public Class EB012
         }
 
         ' The signature title depends on the school's NIF.
-        Dim printName As String = If(EnsinoBasico.Vars.SingularCases.WelnoLin(_NifEscola),
+        Dim printName As String = If(EnsinoBasico.Vars.SingularCases.GetManager(_NifEscola).WelnoLin(),
                                      "O(A) DIRETOR(A) PEDAGÓGICO(A)",
                                      "COORDENADOR DA ESCOLA")
         ' Nothing means no student had records. The access is still logged for every requested
@@ -239,7 +239,7 @@ Public Class EB012
             "Foto do aluno"
             }
 
-        RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList()), camposAcedidos)
+        RGPD_SaveLog({InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList())}.ToList(), camposAcedidos)
 
     End Sub
 

@@ -167,7 +167,7 @@ Public Class EB013
         ' adds its own pages to the same output. Both branches pass a name format taken from
         ' data.FormatoNomeAluno.
         If (data.PKs_Turma.Count > 0) Then
-            For Each id In data.PKs_Turma
+            For Each id As Integer In data.PKs_Turma
                 DivideDisciplinas(data,
                                   id, data.Periodo,
                                   data.PrePrintConfis.Sombreado,

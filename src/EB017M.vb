@@ -105,21 +105,21 @@ Public Class EB017M
 
         ' definir as opções que se quer mostrar
         Dim opt = {
-             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TextoBoletimRenovacao),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TituloBoletimMatricula),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ImpressaoSemDados),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TodosAlunos),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.QuestionariosPaginaSeguinte),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MudancaEscola),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TituloParaObservacoes),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.DadosDoAnoLectivoSeguinte),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.PDF_DOC),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.AutorizacaoSaida),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ApenasDadosDoAlunoEEncEdc),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.Moral),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MostraConsentimentos),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MostraEnquadramento),
-             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.LegendaFolhaSeparada, "Legenda em folha separada", CType(Sub(x As Boolean, ops As PrePrintDTO) ops.LegendaFolhaSeparada = x, Action(Of Boolean, PrePrintDTO)), True)
+             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TextoBoletimRenovacao, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TituloBoletimMatricula, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ImpressaoSemDados, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TodosAlunos, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.QuestionariosPaginaSeguinte, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MudancaEscola, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TituloParaObservacoes, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.DadosDoAnoLectivoSeguinte, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.PDF_DOC, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.AutorizacaoSaida, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ApenasDadosDoAlunoEEncEdc, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.Moral, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MostraConsentimentos, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MostraEnquadramento, New Object() {}),
+             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.LegendaFolhaSeparada, New Object() {"Legenda em folha separada", CType(Sub(x As Boolean, ops As PrePrintDTO) ops.LegendaFolhaSeparada = x, Action(Of Boolean, PrePrintDTO)), True})
             }
 
         ' StartPrinting receives the PrePrintDTO filled in from the options listed above.

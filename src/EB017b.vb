@@ -113,18 +113,18 @@ Public Class EB017b
 
         ' definir as opções que se quer mostrar
         Dim opt = {
-             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TextoBoletimRenovacao),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TituloBoletimMatricula),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TodosAlunos),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MudancaEscola),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TituloParaObservacoes),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.PDF_DOC),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.AutorizacaoSaida),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ApenasDadosDoAlunoEEncEdc),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.Moral),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MostraConsentimentos),
-            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MostraEnquadramento),
-             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.LegendaFolhaSeparada, "Legenda em folha separada", CType(Sub(x As Boolean, ops As PrePrintDTO) ops.LegendaFolhaSeparada = x, Action(Of Boolean, PrePrintDTO)), True)
+             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TextoBoletimRenovacao, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TituloBoletimMatricula, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TodosAlunos, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MudancaEscola, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.TituloParaObservacoes, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.PDF_DOC, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.AutorizacaoSaida, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ApenasDadosDoAlunoEEncEdc, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.Moral, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MostraConsentimentos, New Object() {}),
+            Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.MostraEnquadramento, New Object() {}),
+             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.LegendaFolhaSeparada, New Object() {"Legenda em folha separada", CType(Sub(x As Boolean, ops As PrePrintDTO) ops.LegendaFolhaSeparada = x, Action(Of Boolean, PrePrintDTO)), True})
             }
 
         PrePrint.Open(startTask, opt)
@@ -146,7 +146,7 @@ Public Class EB017b
     Private Sub StartPrint(param As DTOReport)
         ' This resolves through the imported InovarServices.EnsinoBasico.Impressao to the
         ' report service. The button's own class is EB017b, so no qualification is needed.
-        Dim serv As New EB017
+        Dim serv As New Impressao.EB017
 
         Dim alunosIds = param.MySession.Report.Matriculas.Values.ToList
         Dim turmaId = param.MySession.Report.FK_Turma

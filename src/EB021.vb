@@ -73,7 +73,7 @@ Public Class EB021
             ' Every ReportDataNeeded value gets a key, so callers can index any value without a
             ' missing-key error. Only Turma, Aluno and Alunos are requested.
             Dim x = New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In System.Enum.GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In System.Enum.GetValues(GetType(ReportDataNeeded))
                 x(val) = False
             Next
             x(ReportDataNeeded.Turma) = True
@@ -386,7 +386,7 @@ Public Class EB021
         Dim objMatricula = New Matricula(IdMatriculaP)
         If IdMatriculaP > 0 Then
             ' EscalaoAse is copied only when the row exists and the column is not DBNull.
-            If Not objMatricula.IsNew AndAlso objMatricula.EscalaoAse IsNot DBNull.Value Then
+            If Not objMatricula.IsNew AndAlso CObj(objMatricula.EscalaoAse) IsNot DBNull.Value Then
                 escalaoase = objMatricula.EscalaoAse
             End If
 
@@ -560,19 +560,19 @@ Public Class EB021
                                                                     Let eeProprio = [Try](dicEE, fkEncEdu, New EncarregadoEducacao).Tipo = 9
                                                                     Select New IdsAlunoMatricula(ids.Item1, ids.Item2, fkEncEdu, eeProprio, AppItem.EntidadesEscolares_ControloAcessoAlunos)).ToList
 
-            RGPD_Helper.GetEntidadesAlunos(lstAlunosMatriculas, True, False, True, True, True, True)
+            InovarServices.RGPD_Helper.GetEntidadesAlunos(lstAlunosMatriculas, True, False, True, True, True, True)
 
             ' These labels record which categories of personal data the sheet exposes. They should
             ' stay in step with the fields passed to the Construtor in ImprimeMapa021.
-            Dim dadosAcessos As New Dictionary(Of RGPD_Helper.TipoEntidadeRGPD, List(Of String))
-            dadosAcessos(RGPD_Helper.TipoEntidadeRGPD.DadosCriticos) = {"Data de nascimento", "Doc. Ident", "NIF", "NISS", "Morada", "Contactos", "Foto do aluno"}.ToList()
-            dadosAcessos(RGPD_Helper.TipoEntidadeRGPD.DadosMobilidade) = {"Contactos"}.ToList()
-            dadosAcessos(RGPD_Helper.TipoEntidadeRGPD.EE) = {"Contactos"}.ToList()
-            dadosAcessos(RGPD_Helper.TipoEntidadeRGPD.DadosAgregados) = {"Morada", "Contactos"}.ToList()
-            dadosAcessos(RGPD_Helper.TipoEntidadeRGPD.DadosAseNee) = {"ASE", "NEE"}.ToList()
+            Dim dadosAcessos As New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+            dadosAcessos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.DadosCriticos) = {"Data de nascimento", "Doc. Ident", "NIF", "NISS", "Morada", "Contactos", "Foto do aluno"}.ToList()
+            dadosAcessos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.DadosMobilidade) = {"Contactos"}.ToList()
+            dadosAcessos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.EE) = {"Contactos"}.ToList()
+            dadosAcessos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.DadosAgregados) = {"Morada", "Contactos"}.ToList()
+            dadosAcessos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.DadosAseNee) = {"ASE", "NEE"}.ToList()
 
             ' _ip, _vista and _entUtilizador were set in Print() before the task started.
-            RGPD_Helper.SaveRGPDLogAlunosMatriculas(lstAlunosMatriculas, True, True, True, True, True, True, _ip, "LandaRia", _vista, _entUtilizador, dadosAcessos)
+            InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(lstAlunosMatriculas, True, True, True, True, True, True, _ip, "LandaRia", _vista, _entUtilizador, dadosAcessos)
         End If
     End Sub
 

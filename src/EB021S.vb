@@ -89,8 +89,8 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
     Private Overloads Sub Print(conf As PrePrintDTO)
         ' The caller's entity, IP and view name are captured here for the access log written after
         ' publishing.
-        _entUtilizador = GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
+        _ip = General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
 
         Dim list As New List(Of Integer)
@@ -277,7 +277,7 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
             ' These are the personal fields this record exposes. One log entry covers all printed
             ' students, and an empty list writes none.
             Dim campos As List(Of String) = {"Data de nascimento", "Doc. Ident", "NIF", "NISS", "Morada", "Foto do aluno"}.ToList
-            RGPD_Helper.SaveRGPDLog(BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList), campos, _entUtilizador))
+            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList), campos, _entUtilizador))
         End If
     End Sub
 

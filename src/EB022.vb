@@ -70,7 +70,7 @@ Public Class EB022
             idsAlunos.Add(data.MySession.Report.FK_Aluno)
         End If
 
-        For Each id In idsAlunos
+        For Each id As Integer In idsAlunos
             ImprimeMapa022(id, data, localidadeEscola)
         Next
 
@@ -92,8 +92,8 @@ Public Class EB022
             Exit Sub
         End If
         ' Log details are captured before the dialog opens, outside the async task.
-        _entUtilizador = GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
+        _ip = General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
 
         PrePrint.Open(AddressOf Me.Imprime, PrePrint.Opcao.PDF_DOC)
@@ -223,7 +223,7 @@ Public Class EB022
             If Aluno IsNot Nothing AndAlso Not Aluno.IsNew Then
                 Dim campos As List(Of String) = {"Data de nascimento", "Doc. Ident"}.ToList
 
-                RGPD_Helper.SaveRGPDLog(BuildLog(_ip, _vista, InovarServices.RGPD_Helper.BuildEntidadeFromAluno(Aluno), campos, _entUtilizador))
+                RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.BuildEntidadeFromAluno(Aluno), campos, _entUtilizador))
 
             End If
         Next

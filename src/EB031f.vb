@@ -149,7 +149,7 @@ Public Class EB031f
 
 	Private Sub Imprime(ByVal escola As String, ByVal FK_NivelEnsino As InovarServices.EnsinoBasico.NivelEnsino, ByVal Fase As Integer, ByVal FK_Turmas As List(Of Integer), tipo As [Shared].DownloadContentType, extensao As String,
 				formatoNome As FormatoNomeAluno)
-		Dim sessionHelper = SessionHelper.GetFromSession()
+		Dim sessionHelper As SessionHelper = SessionHelper.GetFromSession()
 		Dim appHelper = ApplicationHelper.GetFromApplication()
 		Dim data = New MyData(FK_Turmas, FK_Turmas.FirstOrDefault, FK_NivelEnsino, Fase, sessionHelper.AnoLectivo.Inteiro, sessionHelper.AnoLectivo.Texto, Nothing, appHelper.Escola.ID, escola, appHelper.Config.OrdenarPautaAlfabeticamente, appHelper.Escola.Acores, formatoNome)
 		data.PrePrintConfis = New PrePrintDTO() With {.Formato = tipo, .Extensao = extensao}

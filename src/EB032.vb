@@ -132,6 +132,6 @@ Public Class EB032
     End Sub
 
     Private Sub SendReport(conf As PrePrintDTO)
-        Me._pdf = Publish(relatorio, _send, conf.Formato, conf.Extensao, NomeReduzidoRelatorio)
+        Me._pdf = PublishWithFileName(relatorio, _send, conf.Formato, conf.Extensao, NomeReduzidoRelatorio)
     End Sub
 End Class

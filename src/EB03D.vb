@@ -126,7 +126,7 @@ Public Class EB03D
         Me.Controls.Add(sPrinter)
         '' create() como argumento deve conter o nome do ficheiro como é apresentado ao utilizador, na acção de "gerar PDF"
         '' As action name b/c na tabela de log é guardado o nome da funcionalidade que gerou o PDF (agrupando assim facilmente em RELs por nome da funcionalidade)
-        sPrinter.Create("Diploma" & ss.Report.FK_Aluno & ".pdf", ss.Report.FK_Aluno, Me.GetCallerIP(), "LandaRia", Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio, RGPD_Helper.GetEntidadeUtilizador())
+        sPrinter.Create("Diploma" & ss.Report.FK_Aluno & ".pdf", ss.Report.FK_Aluno, General.GetCallerIP(Me), "LandaRia", Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio, RGPD_Helper.GetEntidadeUtilizador())
 
     End Sub
 

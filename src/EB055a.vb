@@ -72,7 +72,7 @@ Public Class EB055a
         Get
             ' Every entry is False, so this report needs no extra data from its caller.
             Dim ret As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 ret(val) = False
             Next
             Return ret

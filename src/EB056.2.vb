@@ -365,7 +365,7 @@ Public Class EB056a
                         .Ano = TService.DaNomeAnoTurmaFormatado(Me._pkTurma),
                       .Turma = TService.DaDesignacaoTurma(Me._pkTurma),
                       .NomeAluno = aluno.Nome,
-                      .NProcesso = If(data.dtoReport.PrePrintConfis.NumeroAluno = NumeroAluno.Processo, CStr(aluno.Processo), CStr(matr.NumeroOrdemTurma)),
+                      .NProcesso = If(data.dtoReport.PrePrintConfis.NumeroAluno = PreImpressao_NumeroAluno.NumeroAluno.Processo, CStr(aluno.Processo), CStr(matr.NumeroOrdemTurma)),
                       .Nivel = _Nivel,
                       .MedidasApoio = If(MA Is Nothing, "", MA),
                       .ApreciacaoGlobal = If(AG Is Nothing, "", AG),
@@ -378,7 +378,7 @@ Public Class EB056a
                                 .MostraAvaliacaoGlobal = data.dtoReport.PrePrintConfis.ComAvaliacoesGlobais,
                                 .MostraTransita = False,
                                 .DisciplinaNaMesmaPagina = Not data.dtoReport.PrePrintConfis.ImpressaoContinua,
-                               .NumeroAluno = If(data.dtoReport.PrePrintConfis.NumeroAluno = NumeroAluno.Processo, Enums.NumeroAluno.Processo, Enums.NumeroAluno.NumTurma),
+                               .NumeroAluno = If(data.dtoReport.PrePrintConfis.NumeroAluno = PreImpressao_NumeroAluno.NumeroAluno.Processo, Enums.NumeroAluno.Processo, Enums.NumeroAluno.NumTurma),
                                 .MostraMorada = data.ComMorada
                     })
 

@@ -174,7 +174,7 @@ Public Class EB056
         ' Schools that use semesters get the period/moment picker instead of the date option.
         ' That choice later decides which Listar path ImprimeMapa takes.
         Dim lista As List(Of PrePrint.Opcao) = New PrePrint.Opcao() {
-                                                 If(SingularCases.EscolaUsaSemestres(_mysession.AnoLectivo.Inteiro),
+                                                 If(Vars.SingularCases.EscolaUsaSemestres(_mysession.AnoLectivo.Inteiro),
                                                           PrePrint.Opcao.PeriodoMomento, PrePrint.Opcao.Data),
                                                  PrePrint.Opcao.TodosAlunos,
                                                  PrePrint.Opcao.PDF_DOC,
@@ -429,7 +429,7 @@ Public Class EB056
 
     Private Sub SaveRGPDLog(ByVal encEdus As IEnumerable(Of DTOEncEducacao))
         RGPD_SaveLog(
-            RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.MatriculaEncEducacao),
+            InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.MatriculaEncEducacao),
             {"Morada"}.ToList())
     End Sub
 

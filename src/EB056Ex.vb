@@ -264,7 +264,7 @@ Public Class EB056Ex
             .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(matricula.Fk_Nivel)}, cfg)
 
         EB056Ex.AddSource(dtAvaliacoes)
-        EB056Ex.AddSourceToAvaliacaoGlobal(obj.GetAvaliacaoGlobal(matricula.Pk_Matricula, periodo))
+        EB056Ex.AddSourceToAvaliacaoGlobal(obj.GetAvaliacaoGlobal(matricula.Pk_Matricula, periodo, False))
         MyBase.AddPage(EB056Ex, obj.PrePrintConfis.Formato)
         ' The page was built from this table before it is disposed here.
         dtAvaliacoes.Dispose()

@@ -88,7 +88,7 @@ Public Class EB058
         ' User, IP and view name are captured here because SaveRGPDLog reads them after printing.
         ' They must be set before Imprime runs.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = Helpers.Web.UI.General.GetCallerIP(Me)
+        _ip = Web.UI.General.GetCallerIP(Me)
         _vista = String.Concat(NomeReduzidoRelatorio, " ", NomeExtensoRelatorio)
         _idsAlunos = New List(Of Integer)()
         PrePrint.Open(AddressOf Imprime, PrePrint.Opcao.DiaCalculoIdade, PrePrint.Opcao.PDF_DOC_Excel, PrePrint.Opcao.NomeAlunoAbreviado)

@@ -86,7 +86,7 @@ Public Class EB058e
         End If
 
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = Me.GetCallerIP()
+        _ip = General.GetCallerIP(Me)
         _vista = Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio
         ' The list is reset each time the dialog is opened. It then collects every student
         ' printed across all classes in this run, so the RGPD log covers exactly what was
@@ -191,23 +191,23 @@ Public Class EB058e
         End Using
 
         ' Each class is appended as its own page in the format chosen in the dialog.
-        Me.AddPage(rel, tipo, isPrinting:=False)
+        Me.AddPage(rel, tipo, False)
 
         ''''''''''''''''''''''''''''''''''''''''''
     End Sub
 
     Private Sub SaveRGPDLog(idsAlunosMatriculas As IEnumerable(Of IdsAlunoMatricula))
-        Dim TiposEntidades As Dictionary(Of RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+        Dim TiposEntidades As Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
 
         ' No log entry is written when no student rows were listed.
         If idsAlunosMatriculas.HasItems() Then
-            TiposEntidades = New Dictionary(Of RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+            TiposEntidades = New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
             ' These are the personal data categories recorded as viewed: birth date for the
             ' student, and ASE and NEE for the enrolment.
-            TiposEntidades(RGPD_Helper.TipoEntidadeRGPD.Aluno) = {"Data de nascimento"}.ToList()
-            TiposEntidades(RGPD_Helper.TipoEntidadeRGPD.DP_SAS_Matriculas) = {"ASE", "NEE"}.ToList()
+            TiposEntidades(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) = {"Data de nascimento"}.ToList()
+            TiposEntidades(InovarServices.RGPD_Helper.TipoEntidadeRGPD.DP_SAS_Matriculas) = {"ASE", "NEE"}.ToList()
 
-            RGPD_Helper.SaveRGPDLogAlunosMatriculas(idsAlunosMatriculas.ToList(), True, True, False, False, False, False, _ip, "LandaRia", _vista, _entUtilizador, TiposEntidades)
+            InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(idsAlunosMatriculas.ToList(), True, True, False, False, False, False, _ip, "LandaRia", _vista, _entUtilizador, TiposEntidades)
         End If
     End Sub
 
@@ -288,7 +288,7 @@ Public Class EB067_Aluno
         ' because ListarAlunos runs after it.
         Me._appItem = ss.Report.AppItemTurma
 
-        _usarNomeReduzidoDocenteHorario = EnsinoBasico.Vars.SingularCases.EscolaProfissionalIxtalor()
+        _usarNomeReduzidoDocenteHorario = EnsinoBasico.Vars.SingularCases.GetManager.EscolaProfissionalIxtalor()
 
 
         ''Defino a semana
@@ -458,7 +458,7 @@ Public Class EB067_Aluno
         ElseIf (_appItem = AppItem.InovarProfissional) Then
 
             Dim servTurm As New InovarProfissionalDAL.DAL.TurmaWebService()
-            For Each dtoAluno In servTurm.GetListaAlunosTurma_LandaRia(PKTurma)
+            For Each dtoAluno In servTurm.GetListaAlunosTurma_InovarAlunos(PKTurma)
                 Dim idMatr As Integer = dtoAluno._IDMatricula
                 If (idMatr > 0) Then
                     If Not myReturn.Contains(idMatr) Then

@@ -297,7 +297,7 @@ Public Class EB060
         ' For levels 1 to 4 the year name comes from the pupil's age on 31 December of the class's
         ' school year. Age 3 maps to ordem 1, age 4 to ordem 2, and any other age, younger or
         ' older, to ordem 3. Other levels use the year in the class, followed by "º Ano".
-        If IsIn(db.Fk_Nivel, {1, 2, 3, 4}) Then
+        If UiExtensions.IsIn(db.Fk_Nivel, {1, 2, 3, 4}) Then
             Dim idade As Integer = New InovarServices.GLOBAL_.UtilService().CalculaIdade(dbAluno.Nascimento, New Date(turma.AnoLectivo, 12, 31))
             Dim ordemAno As Integer = 0
             Select Case idade
@@ -421,7 +421,7 @@ Public Class EB060
 
     Private Sub SaveRGPDLog(encEdus As IEnumerable(Of InovarServices.DALDTOs.DTOEncEducacao))
         ' Only the "Morada" field is recorded as accessed.
-        RGPD_SaveLog(RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.EncEducacao), {"Morada"}.ToList)
+        RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.EncEducacao), {"Morada"}.ToList)
     End Sub
 
     ''' <summary>

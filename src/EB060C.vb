@@ -151,7 +151,7 @@ Public Class EB060C
     Private Function ChecktemDataIntercalar(idTurma As Integer, options As PrePrintDTO) As Boolean
         ' Printing is blocked only when the period has no interim date and no interim moment was
         ' chosen. Either one is enough.
-        If AnoLectivoService.HasDataIntercalar(options.Periodo, idTurma) = False AndAlso options.MomentoIntercalar Is Nothing Then
+        If InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(options.Periodo, idTurma) = False AndAlso options.MomentoIntercalar Is Nothing Then
             If _showWarning Then
                 MyMsg.W($"Não é possível imprimir este relatório porque a data intercalar do {Resources.Lang.Periodo.ToLower} não está definida.")
             End If
@@ -304,7 +304,7 @@ Public Class EB060C
 
         Dim OMaulasOuDias = If(New PDAsService().PorDia(matricula.Fk_Turma) = True, "DIAS DE AULAS", "AULAS")
 
-        Dim ombapreson As New EB060b(New Global.Relatorios.Alunos.EB060b.Construtor With {
+        Dim ombapreson As New Global.Relatorios.Alunos.EB060b(New Global.Relatorios.Alunos.EB060b.Construtor With {
             .IDRelatorio = NomeReduzidoRelatorio,
             .A_Assistidas = OMAssistidas,
             .A_Dadas = OMdadas,
@@ -353,7 +353,7 @@ Public Class EB060C
         End If
     End Sub
 
-    Private Sub SetDadosRGPD(entidadeUser As RGPD_LOG_Entidade) Implements IHaveDadosSensiveis.SetDadosRGPD
+    Private Sub SetDadosRGPD(entidadeUser As RGPD_LOG_Entidade)
         RGPD_SetDados(entidadeUser, $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}")
         ' Starts a fresh list for every run, so earlier runs never add to this log.
         _encEdus = New List(Of DTOEncEducacao)
@@ -361,7 +361,7 @@ Public Class EB060C
 
 
     Private Sub SaveRGPDLog(encEdus As IEnumerable(Of DTOEncEducacao))
-        RGPD_SaveLog(RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.EncarregadoEducacao), New List(Of String) From {"Morada"})
+        RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.EncarregadoEducacao), New List(Of String) From {"Morada"})
     End Sub
 
     Public Sub PrintComunicacoes(send As Boolean, idMatricula As Integer, idAluno As Integer, idTurma As Integer, dtoR As DTOReport) Implements IAmReportComunicacoes.PrintComunicacoes

@@ -305,7 +305,7 @@ Public Class EB060EX
                     .MoradaEE = ResidenciaEE,
                     .Nivel = If(dic(NivelEnsino.Basico), "", NivelAluno.Designacao),
                     .NomeAluno = identity.Nome,
-                    .NProcesso = If(numeroAluno = PreImpressao_NumeroAluno.NumeroAluno.NumProcesso, identity.Processo, myMatricula.NumeroOrdemTurma),
+                    .NProcesso = If(numeroAluno = PreImpressao_NumeroAluno.NumeroAluno.Processo, identity.Processo, myMatricula.NumeroOrdemTurma),
                     .Periodo = periodoExtenso,
                     .TituloDocente = UtilService.GetDirectorDesignation(dTurma.Fk_Ano),
                     .Transita = transita,
@@ -321,7 +321,7 @@ Public Class EB060EX
                     .MostraTransita = carregaAverbamento,
                     .PreenchePDA = fillPDA,
                     .DisciplinaNaMesmaPagina = Not impressaoContinua,
-                    .NumeroAluno = If(numeroAluno = PreImpressao_NumeroAluno.NumeroAluno.NumProcesso, Relatorios.Alunos.Enums.NumeroAluno.NumProcesso, Relatorios.Alunos.Enums.NumeroAluno.NumLista),
+                    .NumeroAluno = If(numeroAluno = PreImpressao_NumeroAluno.NumeroAluno.Processo, Relatorios.Alunos.Enums.NumeroAluno.NumProcesso, Relatorios.Alunos.Enums.NumeroAluno.NumLista),
                     .MostraMorada = comMorada
                     })
         ' The interactive path creates this on first use, while communications runs supply
@@ -352,7 +352,7 @@ Public Class EB060EX
     End Sub
 
     Private Sub SaveRGPDLog(encEdus As IEnumerable(Of DTOEncEducacao))
-        MyBase.RGPD_SaveLog(RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.Morada),
+        MyBase.RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, BdItem.Morada),
                                New String() {"Morada"}.ToList)
     End Sub
 

@@ -140,7 +140,7 @@ Public Class EB060PDA
         Dim calculaAulasPelosSumarios As Boolean = _mysession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(mat.Fk_Turma)
 
         Dim nomeperiodo As String
-        nomeperiodo = Semestres.SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(mat.Fk_Turma, periodo)
+        nomeperiodo = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(mat.Fk_Turma, periodo)
         Dim ignoraTransita As Boolean = (periodo <> 3) ' desliga as menções qualitativas desde que não seja no ultimo semestre
         Dim dataInicial As DateTime
         Dim dataFinal As DateTime

@@ -279,7 +279,7 @@ Public Class EB060a
                                                            .MoradaEE = moradaEE,
                                                            .Nivel = nivel.Designacao,
                                                            .NomeAluno = dto.Nome,
-                                                           .NProcesso = If(numeroAluno = PreImpressao_NumeroAluno.NumeroAluno.Inoirsa, CStr(dto.Processo), CStr(mat.NumeroOrdemTurma)),
+                                                           .NProcesso = If(numeroAluno = PreImpressao_NumeroAluno.NumeroAluno.Processo, CStr(dto.Processo), CStr(mat.NumeroOrdemTurma)),
                                                            .Periodo = strPeriodo,
                                                            .TituloDocente = InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(turmaOBJ.Fk_Ano),
                                                            .Turma = turma},
@@ -288,7 +288,7 @@ Public Class EB060a
                                                       .Intercalar = True,
                                                       .AlunoDoPre = False,
                                                          .DisciplinaNaMesmaPagina = Not impressaoContinua,
-                                                         .NumeroAluno = If(numeroAluno = PreImpressao_NumeroAluno.NumeroAluno.Inoirsa, Relatorios.Alunos.Enums.NumeroAluno.Inoirsa, Relatorios.Alunos.Enums.NumeroAluno.NIAA),
+                                                         .NumeroAluno = If(numeroAluno = PreImpressao_NumeroAluno.NumeroAluno.Processo, Relatorios.Alunos.Enums.NumeroAluno.Inoirsa, Relatorios.Alunos.Enums.NumeroAluno.NIAA),
                                                           .MostraMorada = comMorada}
                                                        )
         rEb60.AddSource(dt)

@@ -346,7 +346,7 @@ Public Class EB060b
     End Sub
 
     Private Sub SaveRGPDLog(encEdus As IEnumerable(Of DTOEncEducacao))
-        Me.RGPD_SaveLog(RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Encarregado_Educacao), {"Morada"}.ToList)
+        Me.RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Encarregado_Educacao), {"Morada"}.ToList)
     End Sub
 
 #End Region

@@ -356,7 +356,7 @@ Public Class EB061
         baddata(MyMsg.MyWarnings.NaoSelecionouATurma.GetDescription) = idTurma = 0
         baddata(MyMsg.MyWarnings.NaoSelecionouOAluno.GetDescription) = idMatricula = 0
 
-        If BadDataOn(baddata) Then
+        If Utils.BadDataOn(baddata) Then
             Exit Sub
         End If
 
@@ -396,7 +396,7 @@ Public Class EB061
     Private Sub SaveRGPDLog(encEdus As IEnumerable(Of DTOEncEducacao))
         If encEdus.HasItems Then
             MyBase.RGPD_SaveLog(
-                    RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Alunos),
+                    InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Alunos),
                     {"Morada"}.ToList
                 )
         End If

@@ -83,7 +83,7 @@ Public Class EB061Ex
         ' The state is reset on every print so that guardians, IP or view from an earlier run
         ' are not logged again with this one.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = Me.GetCallerIP()
+        _ip = General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
         _encEdus = New List(Of DALDTOs.DTOEncEducacao)
 
@@ -343,7 +343,7 @@ Public Class EB062
         End If
         Cursor = Cursors.WaitCursor
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = Me.GetCallerIP()
+        _ip = General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
         _idsEncEdu = New List(Of Integer)
         ' A multi-selection takes precedence over the single FK_Turma, and each selected turma

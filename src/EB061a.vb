@@ -95,7 +95,7 @@ Public Class EB061a
         baddata(MyMsg.MyWarnings.NaoSelecionouATurma.GetDescription) = _mysession.Report.FK_Turma = 0
         baddata(MyMsg.MyWarnings.NaoSelecionouOAluno.GetDescription) = _mysession.Report.FK_Matricula = 0
 
-        If BadDataOn(baddata) Then
+        If Utils.BadDataOn(baddata) Then
             Exit Sub
         End If
 
@@ -319,7 +319,7 @@ Public Class EB061a
     ''' </summary>
     Private Sub SaveRGPDLog(encEdus As IEnumerable(Of DTOEncEducacao))
         MyBase.RGPD_SaveLog(
-                RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Alunos),
+                InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Alunos),
                 {"Morada"}.ToList
             )
     End Sub
@@ -341,7 +341,7 @@ Public Class EB061a
         baddata(MyMsg.MyWarnings.NaoSelecionouATurma.GetDescription) = idTurma = 0
         baddata(MyMsg.MyWarnings.NaoSelecionouOAluno.GetDescription) = idMatricula = 0
 
-        If BadDataOn(baddata) Then
+        If Utils.BadDataOn(baddata) Then
             Exit Sub
         End If
 

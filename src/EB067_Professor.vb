@@ -77,7 +77,7 @@ Public Class EB067_Professor
         Dim s As SessionHelper = SessionHelper.GetFromSession
         ' Captured on click and read later by GenerateReportPage to hide the FSE image for this
         ' case.
-        eObvaRio = Vars.SingularCases.ObvaRio
+        eObvaRio = Vars.SingularCases.GetManager.ObvaRio
         ' Either a single teacher or a selection list is required; with neither, it warns and
         ' stops before the options dialog opens.
         If s.Report.FK_Professor = 0 AndAlso s.Report.Professores Is Nothing Then

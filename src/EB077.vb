@@ -45,9 +45,9 @@ Public Class EB077
     End Get
   End Property
 
-  Public ReadOnly Property NeededData As Collections.Generic.Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
+  Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
     Get
-      Dim dictionaryNeeded As New Collections.Generic.Dictionary(Of ReportDataNeeded, Boolean)
+      Dim dictionaryNeeded As New Dictionary(Of ReportDataNeeded, Boolean)
       ' Every enum value gets an entry set to False, so lookups never miss a key; only the class
       ' entries below are switched on.
       For Each neededDataItem As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
@@ -61,7 +61,7 @@ Public Class EB077
   End Property
 
   Private Sub Print()
-    Dim sessionHelper = SessionHelper.GetFromSession()
+    Dim sessionHelper As SessionHelper = SessionHelper.GetFromSession()
     ' Warns only when neither a single class nor a list of classes was chosen; either one alone
     ' is enough.
     If sessionHelper.Report.FK_Turma = 0 AndAlso sessionHelper.Report.Turmas.Count = 0 Then
@@ -99,11 +99,11 @@ Public Class EB077
 
   Private Sub PrintR(options As PrePrintDTO)
     Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
-    Dim sessionHelper = SessionHelper.GetFromSession()
+    Dim sessionHelper As SessionHelper = SessionHelper.GetFromSession()
     ' When a list of classes exists, FK_Turma is not printed on its own, even though it was part
     ' of the level check.
     If sessionHelper.Report.Turmas.Count > 0 Then
-      For Each Turma As Collections.Generic.KeyValuePair(Of Integer, String) In sessionHelper.Report.Turmas
+      For Each Turma As KeyValuePair(Of Integer, String) In sessionHelper.Report.Turmas
         Imprime(Turma.Key, options.DataInicio, options.DataTermo, options.ComFaltasApoio, options.ComFaltasAtividadesNaoLetivas, options.Formato)
       Next
     Else
@@ -135,7 +135,7 @@ Public Class EB077
         .LocalidadeEscola = UtilsNewLayout.GetLocalidadeEscola()
     })
 
-    Dim NomeDisciplinas As New Collections.Generic.Dictionary(Of String, Object)
+    Dim NomeDisciplinas As New Dictionary(Of String, Object)
     ' Any column whose name contains "Disc_" supplies a table heading, read from the first row,
     ' which exists because empty tables returned above.
     For Each x As DataColumn In td.Columns

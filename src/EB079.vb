@@ -57,7 +57,7 @@ Public Class EB079
             Dim tmpDict As New Generic.Dictionary(Of ReportDataNeeded, Boolean)
             ' Every enum value is first given a False entry, so looking up any value finds a
             ' key. Only the class selections are marked as needed.
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 tmpDict(val) = False
             Next
             tmpDict(ReportDataNeeded.Turma) = True

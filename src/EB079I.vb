@@ -34,7 +34,7 @@ Public Class EB079i
     End Property
 
     Public Sub New()
-        Me.ButtonText = MVC.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "EB079i")
+        Me.ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "EB079i")
         Me.ButtonToolTip = "Pauta de Avaliação Intercalar (CEF)"
 
         Me.SetActionToPrintClick(AddressOf Print)
@@ -50,7 +50,7 @@ Public Class EB079i
 
     Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
-            Return MVC.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
+            Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
         End Get
     End Property
 

@@ -50,7 +50,7 @@ Public Class EB081
     End Property
 
     Public Sub New()
-        Me.ButtonText = MVC.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "EB081")
+        Me.ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "EB081")
         Me.ButtonToolTip = "Autorização de Saída"
 
         Me.SetActionToPrintClick(AddressOf Print)
@@ -105,7 +105,7 @@ Public Class EB081
     End Property
     Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
-            Return MVC.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, Me.ButtonText)
+            Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, Me.ButtonText)
         End Get
     End Property
 

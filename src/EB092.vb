@@ -71,7 +71,8 @@ Public Class EB092
             Exit Sub
         End If
 
-        Dim f = New JEscolhe_EB092 With {.Escolheu = AddressOf Imprime}
+        Dim f = New JEscolhe_EB092
+        AddHandler f.Escolheu, AddressOf Imprime
         Dim dic = New Dictionary(Of System.Int32, System.String)
         With dic
             ' Keys 1 and 2 are the period codes that Imprime passes to the service and uses to

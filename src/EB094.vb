@@ -89,7 +89,7 @@ Public Class EB094
 
         ' Needs either a single student or an enrolment list; with neither, nothing would print.
         If MySession.Report.FK_Aluno = 0 AndAlso MySession.Report.Matriculas.Count = 0 Then
-            Core.MyMsg.W(Core.MyMsg.MyWarnings.NaoSelecionouOAluno)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
             Exit Sub
         End If
 
@@ -320,7 +320,7 @@ Public Class EB094
                "Doc. Ident"
             }
 
-            SaveRGPDLog(BuildLog(Web.UI.General.GetCallerIP(Me), $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}", GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), dadosUtilizados, GetEntidadeUtilizador()))
+            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(Web.UI.General.GetCallerIP(Me), $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}", InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), dadosUtilizados, RGPD_Helper.GetEntidadeUtilizador()))
         End If
 
     End Sub

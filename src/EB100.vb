@@ -100,7 +100,7 @@ Public Class EB100 : Inherits ButtonTelerik : Implements IAmReportButton : Imple
     Private Sub StartPrinting(data As PrePrintDTO)
         ' The caller IP is taken here and carried in the DTO. The print call later receives it
         ' along with the user's entity.
-        Dim _data = New DTOReport With {.PrePrintConfis = data, .IP = GetCallerIP(Me)}
+        Dim _data = New DTOReport With {.PrePrintConfis = data, .IP = General.GetCallerIP(Me)}
         Dim myTaks As New ASyncTask
         ' The same DTO goes to both the background step and the finish step, which reads
         ' Formato and Extensao from it.

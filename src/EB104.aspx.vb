@@ -92,7 +92,7 @@ Public Class EB104
         ' These three values are captured here, before any dialog opens, because SaveRGPDLog reads
         ' them later. That can happen after the subject picker calls back into Print(data).
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _ip = General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
 
         ' With no subjects available, the sheet prints at once with an empty subject list.
@@ -165,7 +165,7 @@ Public Class EB104
 #Region "RGPD"
 
     Private _pdf As Byte()
-    Public ReadOnly Property PDF As Byte() Implements IHaveDadosSensiveis.PDF
+    Public ReadOnly Property PDF As Byte() Implements IAmReportButton.PDF
         Get
             Return _pdf
         End Get

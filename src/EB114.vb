@@ -20,7 +20,7 @@ Public Class EB114
     End Property
     Public Sub New()
         MyBase.New
-        ButtonText = InovarServices.Reports.PrintHelper.DevolveNomeRelatorioComCertificacao(ToString(), "EB114")
+        ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(ToString(), "EB114")
         ButtonToolTip = "Relação de sumários não elaborados por professor"
 
         SetActionToPrintClick(AddressOf Print)

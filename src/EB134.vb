@@ -192,7 +192,7 @@ Public Class EB134b
 
     Overridable Sub ConfigPrePrint()
         Dim frmConfig As New JEscolhe_NivelEnsino_Disciplina_DataHoraSala_PDFouDOC
-        frmConfig.SelecionouOpcoes = AddressOf Print
+        AddHandler frmConfig.SelecionouOpcoes, AddressOf Print
         frmConfig.ShowDialog()
     End Sub
 

@@ -74,7 +74,7 @@ Public Class EB135cWH
         End Get
     End Property
 
-    Public ReadOnly Property NeededData() As Dictionary(Of InovarServices.ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
+    Public ReadOnly Property NeededData() As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim d = New Dictionary(Of ReportDataNeeded, Boolean)()
             ' Every data kind starts as not needed, and then only Anos is switched on, so year

@@ -73,7 +73,7 @@ Public Class EB135dWH
     Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim res As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 res(val) = False
             Next
             Return res

@@ -25,7 +25,7 @@ Public Class EB135m
     Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim res As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 res(val) = False
             Next
             ' Aluno is the only data flagged as needed.

@@ -64,7 +64,7 @@ Public Class EB135priWH
             Dim res As New Dictionary(Of EnsinoBasico.ReportDataNeeded, Boolean)
             ' Every ReportDataNeeded value is given an entry so callers always find every key.
             ' Only TurmasAno is True.
-            For Each val In [Enum].GetValues(GetType(EnsinoBasico.ReportDataNeeded))
+            For Each val As EnsinoBasico.ReportDataNeeded In [Enum].GetValues(GetType(EnsinoBasico.ReportDataNeeded))
                 res.Item(val) = False
             Next
             res.Item(ReportDataNeeded.TurmasAno) = True

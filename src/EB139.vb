@@ -108,7 +108,7 @@ Public Class EB139
         ' Log context is reset on every print, so ids from an earlier print are never logged
         ' again.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _ip = General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
         _idsAlunos = New List(Of Integer)
 

@@ -65,7 +65,7 @@ Public Class EB144a
             ' Every ReportDataNeeded key is first set to False so the dictionary holds them all.
             ' Only the chosen schools are requested.
             Dim res As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 res(val) = False
             Next
             res(ReportDataNeeded.Escolas) = True

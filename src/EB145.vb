@@ -61,7 +61,7 @@ Public Class EB145
     Public ReadOnly Property NeededData() As System.Collections.Generic.Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim res As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 res(val) = False
             Next
             ' All False: every filter comes from the pre-print dialog, not from session

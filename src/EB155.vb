@@ -75,7 +75,7 @@ Public Class EB155 : Inherits ButtonTelerik : Implements IAmReportButton
         ' previous run's file.
         If _session.Report.FK_Turma = 0 Then
             _pdf = Nothing
-            W(MyWarnings.NaoSelecionouATurma)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Exit Sub
         End If
         _session.Report.FK_Matricula = _session.Report.FK_Matricula
@@ -99,7 +99,7 @@ Public Class EB155 : Inherits ButtonTelerik : Implements IAmReportButton
         ' requested.
         If Not data.TodosAlunos AndAlso _lista.Count = 0 Then
             _pdf = Nothing
-            W(MyWarnings.NaoSelecionouOAluno)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
             Exit Sub
         End If
 

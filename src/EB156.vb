@@ -66,7 +66,7 @@ Public Class EB156 : Inherits ButtonTelerik : Implements IAmReportButton
         Dim _session = SessionHelper.GetFromSession
         If _session.Report.FK_Turma = 0 Then
             _pdf = Nothing
-            W(MyWarnings.NaoSelecionouATurma)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Exit Sub
         End If
         ' Every option chosen here comes back in PrePrintDTO and feeds the service query and
@@ -84,7 +84,7 @@ Public Class EB156 : Inherits ButtonTelerik : Implements IAmReportButton
 
         If Not data.TodosAlunos AndAlso _lista.Count = 0 Then
             _pdf = Nothing
-            W(MyWarnings.NaoSelecionouOAluno)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
             Exit Sub
         End If
 

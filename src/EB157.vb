@@ -63,7 +63,7 @@ Public Class EB157 : Inherits ButtonTelerik : Implements IAmReportButton
 
         ' A single class or a list of classes from the filters is enough.
         If _session.Report.FK_Turma = 0 AndAlso _session.Report.Turmas.Count = 0 Then
-            W(MyWarnings.NaoSelecionouATurma)
+            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Exit Sub
         End If
 

@@ -259,7 +259,7 @@ Public Class EB159
             }.ToList
             ' Distinct means a student with several enrolments is logged once. For example, two
             ' enrolments of student 7 produce one entity.
-            Dim logs As List(Of MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade) = RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), camposEncriptados, _entUtilizador)
+            Dim logs As MembershipRolesProfiles.RGPD.RGPD_Log = RGPD_Helper.BuildLog(_ip, _vista, InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), camposEncriptados, _entUtilizador)
             RGPD_Helper.SaveRGPDLog(logs)
         End If
     End Sub

@@ -81,7 +81,7 @@ Public Class EB160
     Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim dict As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 dict(CType(val, ReportDataNeeded)) = False
             Next
             ' Only the class and the class list are requested; every other kind of data is set to
@@ -109,7 +109,7 @@ Public Class EB160
         ' The caller, IP and view name are kept in fields because SaveRGPDLog reads them later,
         ' from the pre-print callback, after this method has returned.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = Me.GetCallerIP()
+        _ip = General.GetCallerIP(Me)
         _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
 
         PrePrint.Open(AddressOf Print, PrePrint.Opcao.PDF_DOC)
@@ -271,7 +271,7 @@ Public Class EB161
     Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim dict As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 dict(CType(val, ReportDataNeeded)) = False
             Next
             ' No session data is requested; the report depends only on the school year and the
@@ -401,7 +401,7 @@ Public Class EB162
     Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim dict As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 dict(CType(val, ReportDataNeeded)) = False
             Next
 
@@ -510,7 +510,7 @@ Public Class EB163
     Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim dict As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 Dim i = CType(val, ReportDataNeeded)
                 dict(i) = False
             Next

@@ -96,7 +96,7 @@ Public Class EB176
         ' report classes. Any Elementos value other than Nada or Presidente falls through to
         ' the chair-and-secretary variant.
         If conf.AgrupaPorEscola Then
-            If conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Nada Then
+            If conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Nenhum Then
                 AddPage(GeneratePorEscolaSemNada(ggg), conf.Formato, False)
             ElseIf conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Presidente Then
                 AddPage(GeneratePorEscolaComPresidente(ggg), conf.Formato, False)
@@ -104,7 +104,7 @@ Public Class EB176
                 AddPage(GeneratePorEscolaComPresidenteSecretario(ggg), conf.Formato, False)
             End If
         Else
-            If conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Nada Then
+            If conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Nenhum Then
                 AddPage(GeneratePorAgrupamentoSemNada(ggg), conf.Formato, False)
             ElseIf conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Presidente Then
                 AddPage(GeneratePorAgrupamentoComPresidente(ggg), conf.Formato, False)

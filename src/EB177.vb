@@ -96,7 +96,7 @@ Public Class EB177
         ' Six report layouts, chosen by grouping and meeting members. Any members option other
         ' than VazioNada and Presidente gets the chair and secretary layout.
         If conf.AgrupaPorEscola Then
-            If conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.VazioNada Then
+            If conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Nenhum Then
                 AddPage(GeneratePorEscolaSemNada(groupped), conf.Formato, False)
             ElseIf conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Presidente Then
                 AddPage(GeneratePorEscolaComPresidente(groupped), conf.Formato, False)
@@ -104,7 +104,7 @@ Public Class EB177
                 AddPage(GeneratePorEscolaComPresidenteSecretario(groupped), conf.Formato, False)
             End If
         Else
-            If conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.VazioNada Then
+            If conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Nenhum Then
                 AddPage(GeneratePorAgrupamentoSemNada(groupped), conf.Formato, False)
             ElseIf conf.Elementos = PreImpressao_ElementosReuniao.ElementosReuniao.Presidente Then
                 AddPage(GeneratePorAgrupamentoComPresidente(groupped), conf.Formato, False)

@@ -166,7 +166,7 @@ Public Class EB181
         SaveRGPDLog(_idsAlunos)
     End Sub
 
-    Private Sub SaveRGPDLog(idsAlunos As IEnumerable(Of Integer)) Implements IHaveDadosSensiveis.SaveRGPDLog
+    Private Sub SaveRGPDLog(idsAlunos As IEnumerable(Of Integer))
         If idsAlunos.HasItems Then
             Dim dadosEnvolvidos = {"Foto do aluno"}.ToList
             ' Distinct keeps a student who appears in two selected classes from being logged

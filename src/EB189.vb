@@ -88,7 +88,7 @@ Public Class EB189
         ' These are kept in fields because SaveRGPDLog runs later, inside the PrePrint
         ' callback, and needs them.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = CType(Me, Gizmox.WebGUI.Forms.Control).GetCallerIP()
+        _ip = General.GetCallerIP(Me)
         _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
         PrePrint.Open(AddressOf GenerateReport, {PrePrint.Opcao.PDF_DOC})
     End Sub

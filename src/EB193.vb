@@ -76,7 +76,7 @@ Public Class EB193
 		_helper = New CaracterizacaoTurmaHelper(helper.AnoLectivo.Inteiro, ApplicationHelper.GetFromApplication.Escola.ID)
 		Dim frm As New JEscolheQuestionarioETurmas
 		frm.PopulateForm(_helper)
-		frm.OnImprimirEvent = AddressOf StartPrinting
+		AddHandler frm.OnImprimir, AddressOf StartPrinting
 		frm.ShowDialog()
 	End Sub
 

@@ -77,7 +77,7 @@ Public Class EB193b
 		Dim c As New CaracterizacaoTurmaHelper(app.AnoLectivo.Inteiro, ApplicationHelper.GetFromApplication.Escola.ID)
 		Dim jc As New JEscolheQuestionarioETurmas
 		jc.PopulateForm(c)
-		jc.OnImprimirEvent = AddressOf StartPrinting
+		AddHandler jc.OnImprimir, AddressOf StartPrinting
 
 		jc.ShowDialog()
 

@@ -143,7 +143,7 @@ Public Class EB195
                 RGPD_Helper.BuildLog(
                     Me._ip,
                     Me._vista,
-                    RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList),
+                    InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList),
                     lstCampos,
                     Me._entUtilizador
                 )

@@ -166,16 +166,16 @@ Public Class EB198
         If idAlunoIdMatricula.HasItems Then
             ' Fields declared as accessed, grouped by RGPD entity type: personal data, special
             ' needs, and address and contacts.
-            Dim lstFksProfParaLog As New Dictionary(Of RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+            Dim lstFksProfParaLog As New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
             '        Data de Nascimento e Documento de identificação, NIF
-            lstFksProfParaLog(RGPD_Helper.TipoEntidadeRGPD.Dados_Pessoais) = {
+            lstFksProfParaLog(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Dados_Pessoais) = {
                 "Data nascimento", "Doc. Ident", "NIF"
             }.ToList
             '        NEE
-            lstFksProfParaLog(RGPD_Helper.TipoEntidadeRGPD.Dados_NEE) = {"NEE"}.ToList
+            lstFksProfParaLog(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Dados_NEE) = {"NEE"}.ToList
             '        Morada e Contactos
-            lstFksProfParaLog(RGPD_Helper.TipoEntidadeRGPD.Contactos) = {"Morada", "Contactos"}.ToList
-            RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula, True, True, False, False, True, True, Me._ip, "InovarAlunos", Me._vista, Me._entUtilizador, lstFksProfParaLog)
+            lstFksProfParaLog(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Contactos) = {"Morada", "Contactos"}.ToList
+            InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula, True, True, False, False, True, True, Me._ip, "InovarAlunos", Me._vista, Me._entUtilizador, lstFksProfParaLog)
         End If
     End Sub
 

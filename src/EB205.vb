@@ -161,12 +161,12 @@ Public Class EB205
         End If
 
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _ip = General.GetCallerIP(Me)
 
         _vista = Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio
         _idsAlunos = New List(Of Integer)
 
-        _IncluirNomeReduzidoDocenteHorario = Vars.SingularCases.EscolaProfissionalIxtalor()
+        _IncluirNomeReduzidoDocenteHorario = Vars.SingularCases.GetManager.EscolaProfissionalIxtalor()
 
         ' The plan is looked up from FK_Turma alone and the same _plano is used for every class in
         ' IdsTurmas.
@@ -1164,7 +1164,7 @@ Public Class EB205
 
         Dim stop1 = ""
 
-        For Each val In vals
+        For Each val As String In vals
             If Not toRemove.Contains(val.ToLower()) Then
                 Dim c = val.First.ToString().ToUpper()
                 stop1 = stop1 & c

@@ -270,7 +270,7 @@ Public Class EB209L
         ' If the student is not returned, no page is built and SendReport is not called, so
         ' _pdf stays Nothing.
         If processoEOrdem.ContainsKey(idAluno) Then
-            Dim nOrdem = InovarServices.GLOBAL_.MatriculaService.GetNumeroOrdem(aplicacao, idMatricula, idTurma)
+            Dim nOrdem = InovarServices.EnsinoBasico.MatriculaService.GetNumeroOrdem(aplicacao, idMatricula, idTurma)
             ' Item1 is the process number and Item2 is the name, matching the argument order
             ' of GenerateRpts.
             Dim up = processoEOrdem(idAluno)

@@ -172,7 +172,7 @@ Public Class EB209e
 		End If
 
 		If conf.AssinaturaEE Then
-			Dim enc As InovarServices.DALDTOs.DTOEncEducacao = (New InovarServices.GLOBAL_.MatriculaService).DaDadosEncarregadoEducacaoPelaMatricula(r.Turma.IdMatricula, r.Turma.DadosTurma.Aplicacao)
+			Dim enc As InovarServices.DALDTOs.DTOEncEducacao = (New InovarServices.EnsinoBasico.MatriculaService).DaDadosEncarregadoEducacaoPelaMatricula(r.Turma.IdMatricula, r.Turma.DadosTurma.Aplicacao)
 			d.NomeAssinaturasAlunoEE.Add(New Relatorios.Alunos.EB209e.AssinaturaAlunoEE(enc.Nome, "Nome do EE"))
 		End If
 

@@ -23,7 +23,7 @@ Public Class EB209i
         SetActionToPrintClick(AddressOf Print)
     End Sub
 
-    Public Overrides Sub PrintComunicacoesImplementation(send As Boolean, idAluno As Integer, dtoR As DTOReport, assinaturaAluno As Boolean, assinaturaEE As Boolean)
+    Public Overrides Sub PrintComunicacoesImplementation(send As Boolean, idAluno As Integer, dtoR As DTOReport, Optional assinaturaAluno As Boolean = False, Optional assinaturaEE As Boolean = False)
         ' Both signature flags are always forced to True, whatever the caller passes.
         MyBase.PrintComunicacoesImplementation(send, idAluno, dtoR, True, True)
     End Sub

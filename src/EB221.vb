@@ -42,7 +42,7 @@ Public Class EB221
     ''' <summary>
     ''' Nome do relatório por extenso
     ''' </summary>
-    Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio, IHaveDadosSensiveis.NomeExtensoRelatorio
+    Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
             Return ButtonToolTip
         End Get
@@ -51,7 +51,7 @@ Public Class EB221
     ''' <summary>
     ''' Nome reduzido do relatório
     ''' </summary>
-    Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio, IHaveDadosSensiveis.NomeReduzidoRelatorio
+    Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
             Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), ButtonText)
         End Get
@@ -331,7 +331,7 @@ Public Class EB221
     Dim _vista As String
     Private Sub SetDadosRGPD()
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = Me.GetCallerIP()
+        _ip = General.GetCallerIP(Me)
         _vista = Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio
     End Sub
 

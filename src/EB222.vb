@@ -496,7 +496,7 @@ Public Class EB222
 
         ' Distinct is needed because a student is added once per generated page.
         Dim entAlunos = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.Distinct.ToList())
-        Dim log = RGPD_Helper.BuildLog(Me.GetCallerIP, $"{Me.NomeReduzidoRelatorio} {Me.NomeExtensoRelatorio}", entAlunos, campos, RGPD_Helper.GetEntidadeUtilizador())
+        Dim log = RGPD_Helper.BuildLog(General.GetCallerIP(Me), $"{Me.NomeReduzidoRelatorio} {Me.NomeExtensoRelatorio}", entAlunos, campos, RGPD_Helper.GetEntidadeUtilizador())
 
         RGPD_Helper.SaveRGPDLog(log)
     End Sub

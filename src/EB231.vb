@@ -176,13 +176,13 @@ Public Class EB231
 
         ' These labels are what the log records as read for each entity type. They must change if
         ' the fields shown on the report change.
-        Dim dictCampos = New Dictionary(Of RGPD_Helper.TipoEntidadeRGPD, List(Of String))
-        dictCampos(RGPD_Helper.TipoEntidadeRGPD.Aluno) = New List(Of String) From {"Data de nascimento", "Doc. Ident", "NIF", "NISS", "Morada", "Contactos", "Foto do aluno"}
-        dictCampos(RGPD_Helper.TipoEntidadeRGPD.EE) = New List(Of String) From {"Contactos"}
-        dictCampos(RGPD_Helper.TipoEntidadeRGPD.JP) = New List(Of String) From {"Contactos"}
-        dictCampos(RGPD_Helper.TipoEntidadeRGPD.ORG) = New List(Of String) From {"Morada", "Contactos"}
-        dictCampos(RGPD_Helper.TipoEntidadeRGPD.ASE_NEE) = New List(Of String) From {"ASE", "NEE"}
+        Dim dictCampos = New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+        dictCampos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) = New List(Of String) From {"Data de nascimento", "Doc. Ident", "NIF", "NISS", "Morada", "Contactos", "Foto do aluno"}
+        dictCampos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.EE) = New List(Of String) From {"Contactos"}
+        dictCampos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.JP) = New List(Of String) From {"Contactos"}
+        dictCampos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.ORG) = New List(Of String) From {"Morada", "Contactos"}
+        dictCampos(InovarServices.RGPD_Helper.TipoEntidadeRGPD.ASE_NEE) = New List(Of String) From {"ASE", "NEE"}
 
-        RGPD_Helper.SaveRGPDLogAlunosMatriculas(listaIds, True, True, True, True, True, True, _ip, "LandaRia", _vista, _entUtilizador, dictCampos)
+        InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(listaIds, True, True, True, True, True, True, _ip, "LandaRia", _vista, _entUtilizador, dictCampos)
     End Sub
 End Class

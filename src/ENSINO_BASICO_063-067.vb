@@ -193,7 +193,7 @@ Public Class EB063 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
         If iDsAlunos.HasItems Then
             ' These are the personal fields shown on the bulletin and named in the log.
             Dim changes As List(Of String) = {"Data de nascimento", "Doc. Ident", "Morada"}.ToList
-            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(Me.GetCallerIP, $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}", InovarServices.RGPD_Helper.GetEntidadeFromAlunos(iDsAlunos.Distinct.ToList), changes, RGPD_Helper.GetEntidadeUtilizador))
+            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(General.GetCallerIP(Me), $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}", InovarServices.RGPD_Helper.GetEntidadeFromAlunos(iDsAlunos.Distinct.ToList), changes, RGPD_Helper.GetEntidadeUtilizador))
         End If
     End Sub
 
@@ -448,7 +448,7 @@ Public Class EB067 : Inherits ButtonTelerik : Implements IAmReportButton
         Dim M As SessionHelper = SessionHelper.GetFromSession
         ' Read again on each print, so the short teacher name setting follows the current
         ' school.
-        _UsarNomeReduzidoDocenteHorario = EnsinoBasico.Vars.SingularCases.EscolaProfissionalIxtalor()
+        _UsarNomeReduzidoDocenteHorario = EnsinoBasico.Vars.SingularCases.GetManager.EscolaProfissionalIxtalor()
         If M.Report.FK_Turma = 0 AndAlso M.Report.Turmas.Count = 0 Then
             MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Exit Sub

@@ -1,10 +1,11 @@
 Imports Gizmox.WebGUI.Common
+Imports Gizmox.WebGUI.Common.Resources
 Imports InovarMais.Core.Web
 Imports InovarServices
 Imports InovarAlunos.EmbeddedResources
 Public Class HelperAlunosFotos
 
-    Public Shared ReadOnly DefaultImage As Resources.AssemblyResourceHandle = MyResources.GetImage(MyResourcesImages.UserDefaultPhoto)
+    Public Shared ReadOnly DefaultImage As AssemblyResourceHandle = MyResources.GetImage(MyResourcesImages.UserDefaultPhoto)
 
 
     ''' <summary>
@@ -13,7 +14,7 @@ Public Class HelperAlunosFotos
     Private Shared Property AlunosFotos As New Dictionary(Of Integer, Byte())
     Private Shared lock As New Object()
 
-    Public Shared Function GetFotoAlunoAsResourceHandle(id As Integer, Optional defaultImageIfEmpty As Boolean = True) As Resources.ResourceHandle
+    Public Shared Function GetFotoAlunoAsResourceHandle(id As Integer, Optional defaultImageIfEmpty As Boolean = True) As ResourceHandle
         AddToCacheFotosAlunos(New Integer() {id})
 
         If AlunosFotos.ContainsKey(id) Then

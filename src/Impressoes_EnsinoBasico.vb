@@ -455,7 +455,7 @@ Public Class EB112
         ' User, IP and view name are taken before the dialog opens. The callback then logs
         ' with this context, not with the context at generation time.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _ip = General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
         ' The list is reset on every click, so a log covers only this run's students and never
         ' earlier prints.

@@ -358,7 +358,7 @@ Public Class P121
 
         Me.Cursor = Cursors.WaitCursor
         ' Merges the streams in list order into one PDF.
-        Dim f As IO.Stream = Utils.JuntarVariosPDFsNumSo(Me, _LPDFS, False)
+        Dim f As Byte() = Utils.JuntarVariosPDFsNumSo(Me, _LPDFS, False)
         SendFile(f, "Atribuicao_Docentes.pdf", DownloadContentType.PortableDocFormat)
         Me.Cursor = Cursors.Default
     End Sub

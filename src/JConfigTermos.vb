@@ -172,7 +172,7 @@ Public Class JConfigTermos
 
         Dim editor As New JEscolheDisciplinaS6
         editor.PopulateForm(dicComDisciplinas(ATurma))
-        editor.PassaLista = AddressOf RecebeLista
+        AddHandler editor.PassaLista, AddressOf RecebeLista
         editor.ShowDialog()
     End Sub
 

@@ -27,7 +27,7 @@ Public Class JDiplomasSecundarioMassa
 
             ' This must stay the first column: GetSelected and select-all read Cells(0), and
             ' FillGrid passes the checkbox value first.
-            Dim colSelect As New SemestresDGHelper.Coluna("colCheckAll", " ", 40) With {
+            Dim colSelect As New SemestresDGHelper.Coluna("colCheckAll", " ", 40, Nothing) With {
                 .Tipo = SemestresDGHelper.ColumnType.CheckBox,
                 .IsReadonly = False,
                 .Alignment = DataGridViewContentAlignment.MiddleCenter

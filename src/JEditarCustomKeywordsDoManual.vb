@@ -5,7 +5,7 @@ Imports ManuaisAjuda.Manuais
 ''' closes itself.
 ''' </summary>
 Public Class JEditarCustomKeywordsDoManual
-    Inherits FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     Dim dirtyWarning As New WarningOnDirty
 

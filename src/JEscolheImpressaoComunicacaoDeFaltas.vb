@@ -4,7 +4,7 @@ Imports InovarMais.Core.Web
 Imports InovarServices
 Imports InovarServices.DALDTOs
 Imports InovarServices.EnsinoBasico
-Imports PreImpressao_TiposFaltas
+Imports EnsinoBasico.PreImpressao_TiposFaltas
 
 Public Class JEscolheImpressaoComunicacaoDeFaltas
     Inherits FormBase

@@ -48,7 +48,7 @@ Public Class JEscolherDadosP019
 
     Private Sub BtImprimir_Click(sender As Object, e As EventArgs) Handles BtImprimir.Click
         If Not IsValid() Then
-            Core.MyMsg.W("Não selecionou um modelo válido", "Impressões")
+            MyMsg.W("Não selecionou um modelo válido", "Impressões")
             Return
         End If
         Dim DTO = New PrePrintDTO

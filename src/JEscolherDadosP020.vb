@@ -37,7 +37,7 @@ Public Class JEscolherDadosP020
 
         ' The choices are read into preDto before closing, so the callback still gets them after
         ' disposal; it is skipped when the caller set none.
-        If OnSelect IsNot Nothing Then OnSelect(preDto)
+        If OnSelect IsNot Nothing Then OnSelect.Invoke(preDto)
 
     End Sub
 

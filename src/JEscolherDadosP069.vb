@@ -18,7 +18,7 @@ Public Class JEscolherDadosP069
     End Property
 
     Public Sub PopulateForm()
-        If Vars.SingularCases.EscolaProfissionalIxtalor() Then
+        If Vars.SingularCases.GetManager.EscolaProfissionalIxtalor() Then
             Me.chkOrdemNaTurma.Checked = Not ApplicationHelper.GetFromApplication().Config_profissional.NumPautaTurmaProcesso
         End If
 

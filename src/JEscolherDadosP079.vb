@@ -69,7 +69,7 @@ Public Class JEscolherDadosP079
         If Not ListaIdsTurmas.Contains(IDTurma) Then
           Dim anoletivo As Integer = (New DAL.TurmaWebService).GetAnoLetivoTurma(IDTurma)
           ' Label shows the school year, e.g. year 2023 gives "10A (2023/24)".
-          dtRec.Rows.Add(IDTurma, aluno.Turma & " (" & CStr(anoletivo) & "/" & Right(CStr(anoletivo + 1), 2) & ")")
+          dtRec.Rows.Add(IDTurma, aluno.Turma & " (" & CStr(anoletivo) & "/" & Strings.Right(CStr(anoletivo + 1), 2) & ")")
           dtRec.AcceptChanges()
         End If
         ' IDs are added even when already present; the list is only used by Contains, so repeats

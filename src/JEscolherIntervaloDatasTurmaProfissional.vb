@@ -57,7 +57,7 @@ Public Class JEscolherIntervaloDatasTurmaProfissional
 
         ' Or evaluates both sides. The bounds are inclusive and also compare time, so an end value
         ' carrying today's time exceeds a midnight Data_Maxima on that day.
-        If InovarMais.Core.Properties.Settings4Web.GetFromApplication.Config_profissional.ConfigTotalFaltasPorAnoLectivo Or (validaIntervaloDatas) Then
+        If ApplicationHelper.GetFromApplication.Config_profissional.ConfigTotalFaltasPorAnoLectivo Or (validaIntervaloDatas) Then
             If DTPDataInicio.Value < Data_Minima Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub

@@ -23,7 +23,7 @@ Public Class JEscolherDadosP006
         End If
         ' Or evaluates both sides, so the Core configuration is always read, even when
         ' validaIntervaloDatas is True.
-        If New Core(Application).Config_profissional.ConfigTotalFaltasPorAnoLectivo Or validaIntervaloDatas Then
+        If ApplicationHelper.GetFromApplication().Config_profissional.ConfigTotalFaltasPorAnoLectivo Or validaIntervaloDatas Then
             ' Only the date part is compared, so both bounds are inclusive: an end date equal to
             ' Data_Maxima passes.
             If DTPDataInicio.Value.Date < Data_Minima Then

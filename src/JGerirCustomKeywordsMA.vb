@@ -5,7 +5,7 @@ Imports ManuaisAjuda.Manuais
 ''' editor.
 ''' </summary>
 Public Class JGerirCustomKeywordsMA
-    Inherits FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     Public Event GravouKeywords()
 
@@ -21,7 +21,7 @@ Public Class JGerirCustomKeywordsMA
 
         ' This is the same list file that JPesquisaManuaisAjuda searches, so saved keywords show
         ' up there after it repopulates.
-        csvPath = GetPhysicalWebPath(Me) + "Manuais\ListaManuais.csv"
+        csvPath = Utils.GetPhysicalWebPath(Me) + "Manuais\ListaManuais.csv"
 
         ' Add any initialization after the InitializeComponent() call.
 

@@ -61,10 +61,10 @@ Public Class JListaRenovacoes
 
     Private Sub SaveRGPDLog(ficheiro As String)
 
-        Dim entidadesComAlteracoes As New Dictionary(Of RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+        Dim entidadesComAlteracoes As New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
 
         ' 0 - Aluno
-        entidadesComAlteracoes(RGPD_Helper.TipoEntidadeRGPD.DadosPessoaisAluno) = New List(Of String) From {
+        entidadesComAlteracoes(InovarServices.RGPD_Helper.TipoEntidadeRGPD.DadosPessoaisAluno) = New List(Of String) From {
             "Data de nascimento",
             "Doc. Ident",
             "NIF",
@@ -76,20 +76,20 @@ Public Class JListaRenovacoes
         }
 
         ' 1 - Ficha saude
-        entidadesComAlteracoes(RGPD_Helper.TipoEntidadeRGPD.FichaSaude) = New List(Of String) From {
+        entidadesComAlteracoes(InovarServices.RGPD_Helper.TipoEntidadeRGPD.FichaSaude) = New List(Of String) From {
             "NEE",
             "Autorização de saída"
         }
 
         ' 4 - Pais - encarregados de educação
-        entidadesComAlteracoes(RGPD_Helper.TipoEntidadeRGPD.EncarregadosEducacao) = New List(Of String) From {
+        entidadesComAlteracoes(InovarServices.RGPD_Helper.TipoEntidadeRGPD.EncarregadosEducacao) = New List(Of String) From {
             "Morada",
             "Contactos",
             "NIF"
         }
 
 
-        RGPD_Helper.SaveRGPDLogAlunosMatriculas(
+        InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(
           New List(Of IdsAlunoMatricula) From {_alunoParaRGPD},
           True,
           True,

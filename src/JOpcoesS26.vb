@@ -8,7 +8,7 @@ Partial Public Class JOpcoesS26
     ''' Set by the caller before showing; if left Nothing, the print button only closes the
     ''' dialog.
     ''' </summary>
-    Public Opcoes As Action(Of S26.Tipo, String, DownloadContentType)
+    Public Opcoes As Action(Of InovarServices.EnsinoSecundario.Impressao.S26.Tipo, String, DownloadContentType)
 
     Private Sub btnSave_Click(sender As Object, e As EventArgs) Handles btnSave.Click
 
@@ -18,9 +18,9 @@ Partial Public Class JOpcoesS26
         If rbtDoc.Checked Then formato = DownloadContentType.Word
         If rbtPDF.Checked Then formato = DownloadContentType.Pdf
 
-        Dim tipo As S26.Tipo
-        If rbtEntidade.Checked Then tipo = S26.Tipo.EntidadeClassificacao
-        If rbtHoras.Checked Then tipo = S26.Tipo.MapaHoras
+        Dim tipo As InovarServices.EnsinoSecundario.Impressao.S26.Tipo
+        If rbtEntidade.Checked Then tipo = InovarServices.EnsinoSecundario.Impressao.S26.Tipo.EntidadeClassificacao
+        If rbtHoras.Checked Then tipo = InovarServices.EnsinoSecundario.Impressao.S26.Tipo.MapaHoras
 
         Me.Close()
 

@@ -3,7 +3,7 @@ Imports InovarMais.Core.Shared
 ''' Help search window. Its button for configuring keywords is shown only to administrators.
 ''' </summary>
 Public Class JPesquisaManuaisAjuda
-    Inherits FormBase
+    Inherits InovarMais.Core.Web.FormBase
 
     Dim csvPath As String, manuaisPath As String
 
@@ -15,7 +15,7 @@ Public Class JPesquisaManuaisAjuda
         pma1.SetCustomTemplate(Me.CustomTemplate, "TemporarioLegendas", _
         "TemporarioNovoStyle", "TemporarioCheckBox", "BtPesquisar", "BtLimpar", "BtDescarregar")
 
-        manuaisPath = GetPhysicalWebPath(Me) + "Manuais\"
+        manuaisPath = Utils.GetPhysicalWebPath(Me) + "Manuais\"
         csvPath = manuaisPath + "ListaManuais.csv"
 
         ' Add any initialization after the InitializeComponent() call.

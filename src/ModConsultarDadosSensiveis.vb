@@ -116,7 +116,7 @@ Public Class P006b
         ' the range is 01-09-2023 to 31-08-2024.
         f.Data_Minima = Utils.CDateMinha("01-09-" & SH.AnoLectivoProfissional.AnoLectivoInteiro)
         f.Data_Maxima = Utils.CDateMinha("31-08-" & (SH.AnoLectivoProfissional.AnoLectivoInteiro + 1))
-        f.PodeImprimir = AddressOf CheckImpressao
+        AddHandler f.PodeImprimir, AddressOf CheckImpressao
         f.PopulateForm(Now.Date, "Imprimir todas as Turmas", True, False)
         f.ShowDialog()
 
@@ -295,7 +295,7 @@ Public Class P006b
     Private Sub SaveRGPD(LFKDocentes As List(Of Integer))
         Dim ListaColunas As List(Of String) = {"NIF"}.ToList
 
-        Dim ListaEntidades = RGPD_Helper.GetEntidadeFromDocentes(LFKDocentes)
+        Dim ListaEntidades = InovarServices.RGPD_Helper.GetEntidadeFromDocentes(LFKDocentes)
 
         Dim ListaLogs As New List(Of RGPD_Log)
         ' The report name in the log is the short and long names joined by "-".
@@ -303,9 +303,9 @@ Public Class P006b
 
         ' One log entry covers every teacher of the class, recording that only the NIF column was
         ' shown.
-        ListaLogs.Add(RGPD_Helper.BuildLog(_IP, NomeRelatorio, ListaEntidades, ListaColunas, SessionHelper.GetFromSession.User.GetEntidade))
+        ListaLogs.Add(RGPD_Helper.BuildLog(_IP, NomeRelatorio, ListaEntidades, ListaColunas, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
         If ListaLogs.Any Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(ListaLogs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(ListaLogs)
         End If
 
     End Sub
@@ -428,7 +428,7 @@ Public Class P006c
         f.Data_Maxima = Utils.CDateMinha("31-08-" & (CInt(Mid(SH.ReportProfissional.Cursos_AnoLectivo3, 1, 4)) + 1))
         ' The default date is the course start, not today.
         f.PopulateForm(Utils.CDateMinha("01-09-" & Mid(SH.ReportProfissional.Cursos_AnoLectivo1, 1, 4)), "Imprimir todas as Turmas", True, False)
-        f.PodeImprimir = AddressOf CheckImpressao
+        AddHandler f.PodeImprimir, AddressOf CheckImpressao
         f.ShowDialog()
 
     End Sub
@@ -581,14 +581,14 @@ Public Class P006c
     Private Sub SaveRGPD(LFKDocentes As List(Of Integer))
         Dim ListaColunas As List(Of String) = {"NIF"}.ToList
 
-        Dim ListaEntidades = RGPD_Helper.GetEntidadeFromDocentes(LFKDocentes)
+        Dim ListaEntidades = InovarServices.RGPD_Helper.GetEntidadeFromDocentes(LFKDocentes)
 
         Dim ListaLogs As New List(Of RGPD_Log)
         Dim NomeRelatorio As String = String.Concat(NomeReduzidoRelatorio, "-", NomeExtensoRelatorio)
 
-        ListaLogs.Add(RGPD_Helper.BuildLog(_IP, NomeRelatorio, ListaEntidades, ListaColunas, SessionHelper.GetFromSession.User.GetEntidade))
+        ListaLogs.Add(RGPD_Helper.BuildLog(_IP, NomeRelatorio, ListaEntidades, ListaColunas, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
         If ListaLogs.Any Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(ListaLogs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(ListaLogs)
         End If
 
     End Sub

@@ -127,10 +127,10 @@ Public Class P001
         Dim EntidadeAluno = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim LogsToAdd As New List(Of RGPD_Log)
         Dim nome = Me.NomeReduzidoRelatorio & "-" & Me.NomeExtensoRelatorio
-        LogsToAdd.Add(InovarServices.RGPD_Helper.BuildLog(IPAddress, nome,
+        LogsToAdd.Add(RGPD_Helper.BuildLog(IPAddress, nome,
                                            EntidadeAluno,
                                            CamposImportantes,
-                                           InovarServices.RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
+                                           RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
 
         If LogsToAdd.Any Then Call InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(LogsToAdd)

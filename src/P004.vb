@@ -413,7 +413,7 @@ Public Class P004
         Dim entidadesAlunos = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim logs As New List(Of RGPD_Log)
         Dim report As String = NomeReduzidoRelatorio & "-" & NomeExtensoRelatorio
-        logs.Add(InovarServices.RGPD_Helper.BuildLog(ip, report, entidadesAlunos, list, InovarServices.RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession().User)))
+        logs.Add(RGPD_Helper.BuildLog(ip, report, entidadesAlunos, list, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession().User)))
         If (logs.Any()) Then
             InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(logs)
         End If
@@ -443,7 +443,7 @@ Public Class P004
             ListaOfertas.Add(row.Try("PK_OfertaCurricular", 0))
         Next
 
-        Dim ListaAlunos As DataTable = sT.DaListaAlunosTurma(PkTurma)
+        Dim ListaAlunos As DataTable = sI.DaListaAlunosTurma(PkTurma)
 
         ' Age is measured on 15 September of the school year's first year, e.g. 2023 gives
         ' 15/09/2023. All offers go into one range, with no 14-column split.

@@ -108,7 +108,7 @@ Public Class P006
             Dim janela As New JEscolherDadosP006()
             janela.Data_Minima = DataMin
             janela.Data_Maxima = DataMax
-            janela.PodeImprimir = AddressOf CheckImpressao
+            AddHandler janela.PodeImprimir, AddressOf CheckImpressao
 
             janela.PopulateForm(Date.Now.Date, "Imprimir todas as Turmas", True, True)
             janela.ShowDialog()

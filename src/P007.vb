@@ -232,7 +232,7 @@ Public Class P007
     ''' </summary>
     Private Sub SaveRGPD(LFKDocentes As List(Of Integer))
         Dim LinfoAccedida As New List(Of String) From {"Email", "Telefone", "Telémovel"}
-        Dim LEntidades = RGPD_Helper.GetEntidadeFromDocentes(LFKDocentes)
+        Dim LEntidades = InovarServices.RGPD_Helper.GetEntidadeFromDocentes(LFKDocentes)
 
         Dim LRGPD_Log As New List(Of RGPD_Log)
         ' Example: with ButtonText "P007", the action is "P007-Relação de professores".
@@ -243,7 +243,7 @@ Public Class P007
         If LRGPD_Log.Any Then
             ' The entries are passed to SaveRGPDLogsAsParallel once the report data has been
             ' read, before the report is exported.
-            RGPD_Helper.SaveRGPDLogsAsParallel(LRGPD_Log)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(LRGPD_Log)
         End If
     End Sub
 

@@ -274,7 +274,7 @@ Public Class P010
         ' The printed-report label is the short name, a hyphen, then the tooltip text.
         Dim RelatorioImpresso As String = NomeReduzidoRelatorio & "-" & NomeExtensoRelatorio
 
-        lsLogs.Add(InovarServices.RGPD_Helper.BuildLog(General.GetCallerIP(Me), RelatorioImpresso, lsEntidades, lsCamposAlterados, InovarServices.RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
+        lsLogs.Add(RGPD_Helper.BuildLog(General.GetCallerIP(Me), RelatorioImpresso, lsEntidades, lsCamposAlterados, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         ' Save log
         If lsLogs.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(lsLogs)

@@ -571,7 +571,7 @@ Public Class P013
                 Dim Concelho As String = ""
                 If i.Id_NaturalidadeHasValue Then
                     ' N.º 139 Adenda
-                    Dim cc_Freguesia As String = Me.ServicoUtil.DaCodFreguesia(VerificaCampoNuloVemDaBaseDados(i.Id_Naturalidade, 0))
+                    Dim cc_Freguesia As String = Me.ServicoUtil.DaCodFreguesia(Utils.VerificaCampoNuloVemDaBaseDados(i.Id_Naturalidade, 0))
                     ' The first four characters of the parish code are used as the
                     ' municipality code. For example, "123456" gives "1234".
                     Dim cc_Concelho As String = Mid(cc_Freguesia, 1, 4)
@@ -675,13 +675,13 @@ Public Class P013
             If _ImpWord Then
                 SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Registo_Individual.zip", InovarMais.Core.Shared.DownloadContentType.Zip)
             Else
-                SendFile(JuntarVariosPDFsNumSo(Me, _ListaPDF, _TodosAlunos), "Registo_Individual.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+                SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, _TodosAlunos), "Registo_Individual.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
             End If
         Else
             If _ImpWord Then
                 Bus.Publish(New Msg.ImprimeRelatorio(SessionId, Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Modulos_Atraso_Turma", ".zip", InovarMais.Core.Shared.DownloadContentType.Zip))
             Else
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, JuntarVariosPDFsNumSo(Me, _ListaPDF, _TodosAlunos), "Modulos_Atraso_Turma", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, _TodosAlunos), "Modulos_Atraso_Turma", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
             End If
         End If
         Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default

@@ -211,7 +211,7 @@ Public Class P013DT
             _NomeCurso = NomeCurso
 
             ' Access is logged before the PDF is generated, for the single chosen student.
-            SaveRGPD(Linq.Enumerable.ToList(Of Integer)(New Integer() {_PKAluno}))
+            SaveRGPD(System.Linq.Enumerable.ToList(Of Integer)(New Integer() {_PKAluno}))
 
             StartAsyncTask(AddressOf ImprimeMapa013, True, AddressOf MostraResultado, 300, "", Nothing)
         End If
@@ -234,7 +234,7 @@ Public Class P013DT
 
             ' Student ids are made distinct so that a student with several enrolments is
             ' logged once. The loop below still prints one record per enrolment.
-            Dim LFKAlunos As List(Of Integer) = Linq.Enumerable.ToList(Linq.Enumerable.Distinct(Of Integer)(Linq.Enumerable.Select(LMatriculas, Function(x) x.FK_Aluno)))
+            Dim LFKAlunos As List(Of Integer) = System.Linq.Enumerable.ToList(System.Linq.Enumerable.Distinct(Of Integer)(System.Linq.Enumerable.Select(LMatriculas, Function(x) x.FK_Aluno)))
             ' An empty class writes no access log.
             If LFKAlunos.Count > 0 Then SaveRGPD(LFKAlunos)
 
@@ -648,6 +648,6 @@ Public Class P013DT
         Dim NomeLog As String = Me.NomeReduzidoRelatorio & "-" & Me.NomeExtensoRelatorio
 
         _logs.Add(RGPD_Helper.BuildLog(_IP, NomeLog, LEntidade, selectedFields, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
-        If _logs.Any Then RGPD_Helper.SaveRGPDLogsAsParallel(_logs)
+        If _logs.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(_logs)
     End Sub
 End Class

@@ -43,7 +43,7 @@ Public Class P014d
     ''' and option field is reset here, so nothing carries over from an earlier print on the same
     ''' instance.
     ''' </summary>
-    Public Sub Print(send As Boolean) Implements IAmReportButton.Print
+    Public Shadows Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Dim MyApp = ApplicationHelper.GetFromApplication
         _MyApp = MyApp

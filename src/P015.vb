@@ -471,11 +471,11 @@ Public Class P015
         Dim LCampos = (New String() {"Data Nascimento", "Número Identificação", "Nome Pai", "Nome Mãe", "Freguesia Naturalidade", "Concelho Naturalidade"}).ToList()
 
         Dim llog = New List(Of RGPD_Log)
-        Dim le As List(Of RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim le As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         ' For example "P015-Certidão de habilitações" when the label is the default.
         Dim ID_Acao As String = NomeReduzidoRelatorio & "-" & NomeExtensoRelatorio
-        llog.Add(RGPD_Helper.BuildLog(Me.GetCallerIP(), ID_Acao, le, LCampos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
-        If llog.Any() Then RGPD_Helper.SaveRGPDLogsAsParallel(llog)
+        llog.Add(RGPD_Helper.BuildLog(General.GetCallerIP(Me), ID_Acao, le, LCampos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
+        If llog.Any() Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(llog)
     End Sub
 
 End Class

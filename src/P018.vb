@@ -97,7 +97,7 @@ Public Class P018
 
         ' The handler is assigned before ShowDialog because the chosen students are delivered
         ' only through it.
-        frm.EscolheuAlunos = AddressOf ImprimeMapa
+        AddHandler frm.EscolheuAlunos, AddressOf ImprimeMapa
         frm.ShowDialog()
 
     End Sub

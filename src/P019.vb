@@ -228,7 +228,7 @@ Public Class P019
         Dim MatriculaService As New InovarProfissionalDAL.DAL.MatriculaService
         Dim CursoService As New InovarProfissionalDAL.DAL.CursoService
         Dim TurmaService As New InovarProfissionalDAL.DAL.TurmaService
-        Dim HabService As New HabilitacaoService
+        Dim HabService As New InovarProfissionalDAL.DAL.HabilitacaoService
 
         'variaveis que vamos necessitar
         Dim Nome As String = ""
@@ -636,7 +636,7 @@ Public Class P019
                 Dim PKDiscEMR As Integer = (New InovarProfissionalDAL.DAL.CursoService).GetPKDisciplinaPeloCodigoInterno("1")
 
                 ' Only the third-year class is searched for the EMR grade.
-                Dim DTEMRFim = (New HabilitacaoService).DaListaDisciplinasHabilitacoes(IDAno3, IDAluno, app.Escola.ID, app.Escola_Profissional.CodigoMISI, "")
+                Dim DTEMRFim = (New InovarProfissionalDAL.DAL.HabilitacaoService).DaListaDisciplinasHabilitacoes(IDAno3, IDAluno, app.Escola.ID, app.Escola_Profissional.CodigoMISI, "")
                 Dim mostraEMR As Boolean = DTEMRFim IsNot Nothing AndAlso DTEMRFim.Any(Function(x) x.Pk_Disciplina = PKDiscEMR)
                 If mostraEMR Then
                     Dim DTEMR = DTEMRFim.Where(Function(x) x.Pk_Disciplina = PKDiscEMR)
@@ -955,7 +955,7 @@ Public Class P019
         Dim cds As New List(Of Date)
 
         ' Only disciplines of the OPF training component contribute module grade dates.
-        For Each dto As DTODisciplinasHabilitacoes In (New HabilitacaoService).DaListaDisciplinasHabilitacoes(idTurma, idAluno, escolaId, codigoMISI, "").Where(Function(x) x._FKComponenteFormacao = ComponenteFormacao.OPF)
+        For Each dto As DTODisciplinasHabilitacoes In (New InovarProfissionalDAL.DAL.HabilitacaoService).DaListaDisciplinasHabilitacoes(idTurma, idAluno, escolaId, codigoMISI, "").Where(Function(x) x._FKComponenteFormacao = ComponenteFormacao.OPF)
             Dim mods As List(Of DTOMatriculaDeAlunoEmModulo) = (New InovarProfissionalDAL.DAL.MatriculaService).DaModulosMatriculaDisciplinaDosAnosTurmas(dto.PK_LinhaMatricula, dto.Pk_OfertaCurricular, idAluno, dto.Pk_Disciplina, True, anoCurricular123)
             For Each mod_ In mods
                 Dim date1 As Date

@@ -34,7 +34,7 @@ Public Class P019a
     Private mySession As SessionHelper = SessionHelper.GetFromSession
 
     Private ServicoImpressoes As New ImpressoesServiceNew
-    Private ServicoHabilitacoes As New HabilitacaoService
+    Private ServicoHabilitacoes As New InovarProfissionalDAL.DAL.HabilitacaoService
 
     Private ServicoUtil As New InovarProfissionalDAL.DAL.UtilService
     Private ServicoCurso As New CursoService
@@ -296,7 +296,7 @@ Public Class P019a
 
         ' This fixed list is what the log records as viewed, whatever the report actually prints.
         Dim CamposSensiveis As List(Of String) = New List(Of String) From {"Data Nascimento", "Número Identificação", "Nome Pai", "Nome Mãe", "Freguesia Naturalidade", "Concelho Naturalidade"}
-        Dim LEntidades = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim LEntidades = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
 
         Dim LLogs As New List(Of RGPD_Log)
 
@@ -305,7 +305,7 @@ Public Class P019a
         LLogs.Add(RGPD_Helper.BuildLog(_IP, _NomeRelatorio, LEntidades, CamposSensiveis, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         ' The list always holds exactly one entry at this point, so Any is always true.
-        If LLogs.Any Then RGPD_Helper.SaveRGPDLogsAsParallel(LLogs)
+        If LLogs.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(LLogs)
 
     End Sub
 

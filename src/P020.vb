@@ -150,11 +150,11 @@ Public Class P020
         Dim Concelho As String = ""
         Dim freguesia = ""
         If Aluno.Id_Freguesia_ResidenciaHasValue Then
-            Dim codFregResid = ServicoUtil.DaCodFreguesia(VerificaCampoNuloVemDaBaseDados(Aluno.Id_Freguesia_Residencia, 0))
+            Dim codFregResid = ServicoUtil.DaCodFreguesia(Utils.VerificaCampoNuloVemDaBaseDados(Aluno.Id_Freguesia_Residencia, 0))
             ' The concelho code is taken as the first four characters of the parish code.
             Dim CodConcelhoResid = Mid(codFregResid, 1, 4)
-            freguesia = New Freguesias_Misi(ServicoUtil.DaIDFreguesia(codFregResid)).Freguesia
-            Concelho = New Concelhos_Misi(ServicoUtil.DaIDConcelho(CodConcelhoResid)).Concelho
+            freguesia = New InovarDal.DALMISI.Freguesias_Misi(ServicoUtil.DaIDFreguesia(codFregResid)).Freguesia
+            Concelho = New InovarDal.DALMISI.Concelhos_Misi(ServicoUtil.DaIDConcelho(CodConcelhoResid)).Concelho
         End If
         Dim BI As String = ""
         If Aluno.BiHasValue Then
@@ -355,16 +355,16 @@ Public Class P020
         Dim LDadosType As New List(Of String) From {"Data Nascimento", "Número Identificação", "Nome Pai", "Nome Mãe", "NISS"}
         If _Opcoes.Ase = True Then LDadosType.Add("Escalão ASE")
         'guarda log
-        Dim LRGPD_Log_Entidade As List(Of RGPD_LOG_Entidade) = GetEntidadeFromAlunos(LFKAlunos)
+        Dim LRGPD_Log_Entidade As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim LRGPD_Log = New List(Of RGPD_Log)
         ' The log type is the short name and the tooltip joined by a hyphen, e.g.
         ' "<ButtonText>-Certidão de matrícula".
         Dim typeLog = Me.NomeReduzidoRelatorio & "-" & Me.NomeExtensoRelatorio
-        LRGPD_Log.Add(BuildLog(Extensions.GetCallerIP(Me), typeLog, LRGPD_Log_Entidade, LDadosType, GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
+        LRGPD_Log.Add(RGPD_Helper.BuildLog(Extensions.GetCallerIP(Me), typeLog, LRGPD_Log_Entidade, LDadosType, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
         ' The list always holds the one entry added above, so this check always passes here.
         If LRGPD_Log.Any() Then
             'Guardar Logs
-            SaveRGPDLogsAsParallel(LRGPD_Log)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(LRGPD_Log)
         End If
     End Sub
 End Class

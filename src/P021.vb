@@ -336,7 +336,7 @@ Public Class P021
 
         If IncluirActividades Then
             'ACTIVIDades NÃO LETIVAS
-            Dim actvNL As New InovarServices.AtividadesNaoLetivas
+            Dim actvNL As New InovarServices.AtividadesNaoLetivas.AtividadesNaoLetivas
             ' Non-teaching activities become extra rows in the same table as the subjects.
             Dim ls = actvNL.GetAtividadesDoAlunoComFaltas(Alu.PK_Alunos,
                                                           AnoLectivo,
@@ -521,7 +521,7 @@ Public Class P021
                                           RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         If (rgpdLogs.Any) Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(rgpdLogs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(rgpdLogs)
         End If
 
     End Sub

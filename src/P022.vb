@@ -324,13 +324,13 @@ Public Class P022
     lCampos.Add("Código Postal")
     lCampos.Add("Número Identificação")
 
-    Dim listaEntidadeLog As List(Of RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+    Dim listaEntidadeLog As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
     Dim listaLog As New List(Of RGPD_Log)
 
     ' The logged report name joins the short and long names with "-".
     Dim NomeRelatorio As String = NomeReduzidoRelatorio & "-" & NomeExtensoRelatorio
 
-    listaLog.Add(RGPD_Helper.BuildLog(GetCallerIP(Me), NomeRelatorio, listaEntidadeLog, lCampos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession().User)))
+    listaLog.Add(RGPD_Helper.BuildLog(General.GetCallerIP(Me), NomeRelatorio, listaEntidadeLog, lCampos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession().User)))
     ' listaLog always holds the single entry added above.
     If listaLog.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(listaLog)
   End Sub

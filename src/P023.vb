@@ -555,17 +555,17 @@ Public Class P023
         Dim listaDadosSensiveis = New List(Of String) From {"Morada", "Código Postal", "Número Identificação"}
 
         'Determinar a entidade que será gravada no RGPD
-        Dim lEntidades = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim lEntidades = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
 
 
         'Determinar log de inserção
         Dim lLogs As New List(Of RGPD_Log)
         ' One log entry covers all the given students. It records the caller IP, the report's
         ' short and long names, and the current user's entity.
-        lLogs.Add(RGPD_Helper.BuildLog(Me.GetCallerIP(), String.Concat(NomeReduzidoRelatorio, "-", NomeExtensoRelatorio), lEntidades, listaDadosSensiveis, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
+        lLogs.Add(RGPD_Helper.BuildLog(General.GetCallerIP(Me), String.Concat(NomeReduzidoRelatorio, "-", NomeExtensoRelatorio), lEntidades, listaDadosSensiveis, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         'Começar a gravar...
-        If lLogs.Any Then RGPD_Helper.SaveRGPDLogsAsParallel(lLogs)
+        If lLogs.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(lLogs)
     End Sub
 #End Region
 

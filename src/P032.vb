@@ -717,7 +717,7 @@ Public Class P032
         ' affected students.
         Dim LCamposModif As New List(Of String) From {"Número Identificação"}
 
-        Dim EntidadeAfetadas = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim EntidadeAfetadas = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim LRGPD_LOG As New List(Of MembershipRolesProfiles.RGPD.RGPD_Log)
         Dim ReportName = $"{NomeReduzidoRelatorio}-{NomeExtensoRelatorio}"
         ' One log entry covers the whole batch. It includes the caller's IP, the report name
@@ -725,7 +725,7 @@ Public Class P032
         LRGPD_LOG.Add(RGPD_Helper.BuildLog(InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me), ReportName, EntidadeAfetadas, LCamposModif, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         If LRGPD_LOG.Any Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(LRGPD_LOG)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(LRGPD_LOG)
         End If
 
     End Sub

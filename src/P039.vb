@@ -203,15 +203,15 @@ Public Class P039
 
     Private Sub SaveRGPD(LFKAlunos As List(Of Integer))
         Dim listaCampos = {"Foto"}.ToList()
-        Dim IP = GetCallerIP(Me)
-        Dim listaEntidades = GetEntidadeFromAlunos(LFKAlunos)
+        Dim IP = General.GetCallerIP(Me)
+        Dim listaEntidades = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
 
 
         Dim listaLogs As New List(Of RGPD_Log)
         ' This is the button text, a hyphen, then the tooltip text.
         Dim texto As String = NomeReduzidoRelatorio & "-" & NomeExtensoRelatorio
-        listaLogs.Add(BuildLog(IP, texto, listaEntidades, listaCampos, GetEntidadeUtilizador(GetFromSession.User)))
-        If listaLogs.Any Then RGPD_Helper.SaveRGPDLogsAsParallel(listaLogs)
+        listaLogs.Add(RGPD_Helper.BuildLog(IP, texto, listaEntidades, listaCampos, RGPD_Helper.GetEntidadeUtilizador(GetFromSession.User)))
+        If listaLogs.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(listaLogs)
     End Sub
 
 

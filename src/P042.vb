@@ -502,7 +502,7 @@ Public Class P042
                 ' Each stream becomes one .xls entry in the zip, one per class and month page.
                 SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Relacao_Horas_Frequentadas_Alunos.zip", DownloadContentType.App_Zip)
             Else
-                SendFile(JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Relacao_Horas_Frequentadas_Alunos.pdf", DownloadContentType.Pdf)
+                SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Relacao_Horas_Frequentadas_Alunos.pdf", DownloadContentType.Pdf)
             End If
         Else
             If _impressaoEmExcel Then
@@ -513,7 +513,7 @@ Public Class P042
                                                  DownloadContentType.App_Zip))
             Else
                 Bus.Publish(New ImprimeRelatorio(SessionId,
-                                                 JuntarVariosPDFsNumSo(Me, _ListaPDF, False),
+                                                 Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False),
                                                  "Relacao_Horas_Frequentadas_Alunos",
                                                  ".pdf",
                                                  DownloadContentType.Pdf))

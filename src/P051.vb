@@ -470,12 +470,12 @@ Public Class P051
     Private Sub SaveRGPD(LFKEE As List(Of Integer))
         If LFKEE.Count = 0 Then Exit Sub
         Dim listCampos As List(Of String) = {"Morada EE", "Código Postal EE"}.ToList
-        Dim list As List(Of RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
+        Dim list As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
         Dim logs As New List(Of RGPD_Log)
         Dim descricao As String = Me.NomeReduzidoRelatorio & "-" & Me.NomeExtensoRelatorio
         logs.Add(RGPD_Helper.BuildLog(_IP, descricao, list, listCampos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession().User)))
         If (logs.Any) Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(logs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(logs)
         End If
     End Sub
 

@@ -285,7 +285,7 @@ Public Class P051I
 
         ' The caller IP is read here, before the background task starts, because SaveRGPD later
         ' writes it into the data-protection log.
-        _IP = GetCallerIP(Me)
+        _IP = General.GetCallerIP(Me)
 
         _TodasDisciplinas = dto.TodasDisciplinas
 
@@ -405,7 +405,7 @@ Public Class P051I
         ' The guardian fields whose access is being logged.
         Dim LStrings = New List(Of String)({"Morada EE", "Código Postal EE"})
 
-        Dim ListClassMembers = RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
+        Dim ListClassMembers = InovarServices.RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
 
         Dim ListaLog = New List(Of RGPD_Log)
 
@@ -417,7 +417,7 @@ Public Class P051I
         ListaLog.Add(RGPD_Helper.BuildLog(_IP, local, ListClassMembers, LStrings, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         If ListaLog.Any() Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(ListaLog)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(ListaLog)
         End If
     End Sub
 

@@ -162,7 +162,7 @@ Public Class P051c
         _MostraAverbamento = dto.MostraAverbamento
         ' The caller IP has to be read here, before StartAsyncTask, because SaveRGPD runs inside
         ' the background task and only reads the stored _IP.
-        _IP = Me.GetCallerIP
+        _IP = General.GetCallerIP(Me)
 
         '***CONTEXTO EMPRESARIAL
         If UtilsProfissional._ListaNIFsEscolasContextoEmpresarial.Contains(__app.Escola_Profissional.NIF) Then
@@ -397,7 +397,7 @@ Public Class P051c
         ' These are the guardian fields recorded as accessed.
         Dim lstCampos As New List(Of String)({"Morada EE", "Código Postal EE"})
 
-        Dim lstEnt = RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
+        Dim lstEnt = InovarServices.RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
 
         Dim lstLogs As New List(Of RGPD_Log)
         ' The report name stored in the log is cut to 100 characters.
@@ -406,7 +406,7 @@ Public Class P051c
                                          RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
 
-        If lstLogs.Any Then RGPD_Helper.SaveRGPDLogsAsParallel(lstLogs)
+        If lstLogs.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(lstLogs)
 
     End Sub
 #End Region

@@ -780,7 +780,7 @@ Public Class P056
                                                                 "Área Profissional Mãe"}).ToList
 
         Dim RGPDLogs_EE As New List(Of RGPD.RGPD_LOG_Entidade)
-        RGPDLogs_EE = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        RGPDLogs_EE = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
 
         Dim logs__ As New List(Of RGPD.RGPD_Log)
 
@@ -793,7 +793,7 @@ Public Class P056
                              RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         If logs__.Any Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(logs__)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(logs__)
         End If
 
         If LFKEE.Count <> 0 Then
@@ -804,7 +804,7 @@ Public Class P056
                                              "Naturalidade EE",
                                              "Área Profissional EE"}).ToList
 
-            RGPDLogs_EE = RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
+            RGPDLogs_EE = InovarServices.RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
             logs__ = New List(Of RGPD.RGPD_Log)
             logs__.Add(RGPD_Helper.BuildLog(_IP,
                              relatorio__Nome,
@@ -813,7 +813,7 @@ Public Class P056
                              RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
             If logs__.Any Then
-                RGPD_Helper.SaveRGPDLogsAsParallel(logs__)
+                InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(logs__)
             End If
         End If
 

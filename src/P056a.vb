@@ -192,7 +192,7 @@ Public Class P056a
     Me.Cursor = Cursors.WaitCursor
 
     ' The PDFs are merged in the order they were added, which is the dictionary's order.
-    SendFile(JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Pedido_Actualizacao_Dados.pdf", DownloadContentType.PDF)
+    SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Pedido_Actualizacao_Dados.pdf", DownloadContentType.PDF)
     Me.Cursor = Cursors.Default
   End Sub
 
@@ -551,17 +551,17 @@ Public Class P056a
          "Telemóvel", "Email", "NISS", "Nº Sistema Saúde",
          "Telefone Pai", "Email Pai", "NIF Pai", "Nacionalidade Pai", "Naturalidade Pai", "Área Profissional Pai",
          "Telefone Mãe", "Email Mãe", "NIF Mãe", "Nacionalidade Mãe", "Naturalidade Mãe", "Área Profissional Mãe"}.ToList
-      Dim Alunos As List(Of RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+      Dim Alunos As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
       Dim Logs As New List(Of RGPD_Log)
       Dim Modulo = NomeReduzidoRelatorio & "-" & NomeExtensoRelatorio
       Logs.Add(RGPD_Helper.BuildLog(_IP, Modulo, Alunos, CNAluno, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
-      If Logs.Any Then RGPD_Helper.SaveRGPDLogsAsParallel(Logs)
+      If Logs.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(Logs)
       If LFKEE.Count Then
         CNAluno = {"Telefone EE", "Email EE", "NIF EE", "Nacionalidade EE", "Naturalidade EE", "Área Profissional EE"}.ToList
-        Alunos = RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
+        Alunos = InovarServices.RGPD_Helper.GetEntidadesEncEduProfissional(LFKEE)
         Logs = New List(Of RGPD_Log)
         Logs.Add(RGPD_Helper.BuildLog(_IP, Modulo, Alunos, CNAluno, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
-        If Logs.Any Then RGPD_Helper.SaveRGPDLogsAsParallel(Logs)
+        If Logs.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(Logs)
       End If
     End If
   End Sub

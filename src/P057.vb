@@ -163,9 +163,9 @@ Public Class P057
 
             ' MostraResultados runs when the task ends. It reads _ErroBarraProgresso, _DTExcel
             ' and _ListaPDFS, which the task fills.
-            PBar.Terminou(AddressOf MostraResultados)
-            PBar.ProgressBarValueChanged(AddressOf ProgressBarValueChanged)
-            PBar.DataReceived(AddressOf DataReceived)
+            AddHandler PBar.Terminou, AddressOf MostraResultados
+            AddHandler PBar.ProgressBarValueChanged, AddressOf ProgressBarValueChanged
+            AddHandler PBar.DataReceived, AddressOf DataReceived
 
             ' Counts the companies processed in whichever branch runs.
             Dim j As Integer = 0
@@ -300,11 +300,11 @@ Public Class P057
                 Else
                     Me.Cursor = Cursors.WaitCursor
                     If _ImpWord Then
-                        Me.SendFile(CompressStreamsToByteArray(Me._ListaPDFS, ".doc"), "Ficha_Empresa.zip", InovarMais.Core.Shared.DownloadContentType.Word)
+                        Me.SendFile(Zip.CompressStreamsToByteArray(Me._ListaPDFS, ".doc"), "Ficha_Empresa.zip", InovarMais.Core.Shared.DownloadContentType.Word)
                     ElseIf _ImpExcel Then
-                        Me.SendFile(CompressStreamsToByteArray(Me._ListaPDFS, ".xls"), "Ficha_Empresa.zip", InovarMais.Core.Shared.DownloadContentType.Excel)
+                        Me.SendFile(Zip.CompressStreamsToByteArray(Me._ListaPDFS, ".xls"), "Ficha_Empresa.zip", InovarMais.Core.Shared.DownloadContentType.Excel)
                     Else
-                        Me.SendFile(JuntarVariosPDFsNumSo(Me, Me._ListaPDFS, False), "Ficha_Empresa.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+                        Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, Me._ListaPDFS, False), "Ficha_Empresa.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
                     End If
                     ' Disposed only after SendFile has received the built byte array; the
                     ' streams are its source.

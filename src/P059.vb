@@ -142,7 +142,7 @@ Public Class P059
         Dim nascimento As String = ""
 
         If IA.Id_NaturalidadeHasValue Then
-            Dim IdFreguesia = ServicoUtil.DaCodFreguesia(VerificaCampoNuloVemDaBaseDados(IA.Id_Naturalidade, 0))
+            Dim IdFreguesia = ServicoUtil.DaCodFreguesia(Utils.VerificaCampoNuloVemDaBaseDados(IA.Id_Naturalidade, 0))
             ' The first four characters of the parish code are used as the municipality code, for
             ' example "110604" gives "1106". Mid is 1-based.
             Dim concelho_temp = Mid(IdFreguesia, 1, 4)
@@ -227,14 +227,14 @@ Public Class P059
         ' These are the personal-data categories recorded as accessed. They match the fields this
         ' report prints.
         Dim campos As List(Of String) = {"Doc. Identificação", "Data Nascimento", "Freguesia", "Concelho"}.ToList()
-        Dim sujeitos As List(Of RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim sujeitos As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim toSaveLogs As List(Of RGPD_Log) = New List(Of RGPD_Log)
         Dim nomeReport = NomeReduzidoRelatorio & "-" & NomeExtensoRelatorio
         ' A single log entry covers all given students and records the caller IP, the report name
         ' and the session user.
         toSaveLogs.Add(RGPD_Helper.BuildLog(InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me), nomeReport, sujeitos, campos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
         If toSaveLogs.Any() Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(toSaveLogs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(toSaveLogs)
         End If
     End Sub
 

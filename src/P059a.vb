@@ -93,9 +93,9 @@ Public Class P059a
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return New NivelEnsino() {SecundarioProfissional}
+            Return New InovarServices.EnsinoBasico.NivelEnsino() {SecundarioProfissional}
         End Get
     End Property
 
@@ -288,7 +288,7 @@ Public Class P059a
                                                               "Freguesia",
                                                               "Concelho"})
 
-        Dim LEntidadesAfetadas As List(Of RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim LEntidadesAfetadas As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
 
         Dim LLogsRGPD As List(Of RGPD_Log) = New List(Of RGPD_Log)
         Dim DescricaoRelatorio As String = NomeReduzidoRelatorio + "-" + NomeExtensoRelatorio
@@ -297,7 +297,7 @@ Public Class P059a
         LLogsRGPD.Add(RGPD_Helper.BuildLog(Me.GetCallerIP, DescricaoRelatorio, LEntidadesAfetadas, LCampos, _entidade))
 
         If LLogsRGPD.Any Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(LLogsRGPD)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(LLogsRGPD)
         End If
 
     End Sub

@@ -327,7 +327,7 @@ Public Class P071
                 .PrintOptions.PaperOrientation = PaperOrientation.Landscape
                 Dim _logot = AppH.Escola_Profissional.LogotiposRelatoriosDataTable
                 ' 20952 - COC Mapa de Faltas Medidas Correctivas 
-                If SingularCases.IsIPTL(AppH.Escola.NIF) Then
+                If Vars.SingularCases.IsIPTL(AppH.Escola.NIF) Then
                     RedimensionaPictureBoxsSubReports(_Rel)
                     _logot = RedimensionaLogosSubReportsProfissional(_Rel, AppH.Escola_Profissional.LogotiposRelatoriosDataTable, DefaultPictureBoxHeight, DefaultPictureBoxWidth, DefaultPictureBoxHeightPOPH, DefaultPictureBoxWidthPOPH)
                 End If

@@ -165,7 +165,7 @@ Public Class P072
         ' The caller's IP and user entity are taken now because SaveRGPD writes them into every
         ' access log.
         _ip = Me.GetCallerIP()
-        _entidadeUtilizadorRGPD = InovarServices.RGPD_Helper.GetEntidadeUtilizador(session.User)
+        _entidadeUtilizadorRGPD = RGPD_Helper.GetEntidadeUtilizador(session.User)
 
         ' The menu path can print many students and runs as an async task with a completion
         ' callback. The direct path prints one student synchronously.
@@ -212,7 +212,7 @@ Public Class P072
                     ' with the given extension. PDF sheets are joined into one document.
                     SendFile(Zip.CompressStreamsToByteArray(_listaPDF, ".doc"), "Ficha_Identificacao.zip", [Shared].DownloadContentType.Zip)
                 Case [Shared].DownloadContentType.Pdf_Normal
-                    SendFile(JuntarVariosPDFsNumSo(Me, _listaPDF, False), "Ficha_Identificacao.pdf", [Shared].DownloadContentType.Pdf)
+                    SendFile(Utils.JuntarVariosPDFsNumSo(Me, _listaPDF, False), "Ficha_Identificacao.pdf", [Shared].DownloadContentType.Pdf)
                 Case [Shared].DownloadContentType.Excel
                     SendFile(Zip.CompressStreamsToByteArray(_listaPDF, ".xls"), "Ficha_Identificacao.zip", [Shared].DownloadContentType.Zip)
             End Select
@@ -223,7 +223,7 @@ Public Class P072
                 Case [Shared].DownloadContentType.Doc
                     Bus.Publish(New Msg.ImprimeRelatorio(SessionId, Zip.CompressStreamsToByteArray(_listaPDF, ".doc"), "Ficha_Identificacao", ".zip", [Shared].DownloadContentType.Zip))
                 Case [Shared].DownloadContentType.Pdf_Normal
-                    Bus.Publish(New Msg.ImprimeRelatorio(SessionId, JuntarVariosPDFsNumSo(Me, _listaPDF, False), "Ficha_Identificacao", ".pdf", [Shared].DownloadContentType.Pdf))
+                    Bus.Publish(New Msg.ImprimeRelatorio(SessionId, Utils.JuntarVariosPDFsNumSo(Me, _listaPDF, False), "Ficha_Identificacao", ".pdf", [Shared].DownloadContentType.Pdf))
                 Case [Shared].DownloadContentType.Excel
                     Bus.Publish(New Msg.ImprimeRelatorio(SessionId, Zip.CompressStreamsToByteArray(_listaPDF, ".xls"), "Ficha_Identificacao", ".zip", [Shared].DownloadContentType.Zip))
             End Select
@@ -481,7 +481,7 @@ Public Class P072
         End If
 
         '[Direita baixo]
-        Dim localPostal() As String = Split(u.DaDadosCodigoPostal(VerificaCampoNuloVemDaBaseDados(aluno.Id_Codigo_Postal, "0")), "#")
+        Dim localPostal() As String = Split(u.DaDadosCodigoPostal(Utils.VerificaCampoNuloVemDaBaseDados(aluno.Id_Codigo_Postal, "0")), "#")
         aluno_CodigoPostal = localPostal(0) 'Código Postal
         aluno_CodigoPostal &= "-" & localPostal(1) 'Número
         aluno_CodigoPostal &= " " & localPostal(2) 'Localidade
@@ -837,7 +837,7 @@ Public Class P072
         ' aluno".
         Dim nomeRelatorio As String = NomeReduzidoRelatorio + "-" + NomeExtensoRelatorio
 
-        logs.Add(InovarServices.RGPD_Helper.BuildLog(ip, nomeRelatorio, listaEntidades, colunas, entidadeUtilizador))
+        logs.Add(RGPD_Helper.BuildLog(ip, nomeRelatorio, listaEntidades, colunas, entidadeUtilizador))
 
         If logs.Any Then
             InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(logs)

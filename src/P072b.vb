@@ -562,8 +562,8 @@ Public Class P072b
                         "Naturalidade (EE)", "Nacionalidade (EE)", "Contacto (EE)",
                         "Formação Académica (EE)", "Profissão (EE)", "Situação Emprego (EE)"}).ToList
 
-        Dim IP = Me.GetCallerIP
-        Dim LEnt = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim IP = General.GetCallerIP(Me)
+        Dim LEnt = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim LLogs As New List(Of RGPD_Log)
         ' With ButtonText "P072b", this gives "P072b-Ficha de identificação do aluno".
         Dim nomeFicha = $"{NomeReduzidoRelatorio}-{NomeExtensoRelatorio}"

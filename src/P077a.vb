@@ -109,7 +109,7 @@ Public Class P077a
         f.mapaP018 = False
         ' The report is built only from the callback, after students are chosen in the dialog.
         ' Closing it without choosing prints nothing.
-        f.EscolheuAlunos = AddressOf VerificaAlunos
+        AddHandler f.EscolheuAlunos, AddressOf VerificaAlunos
         f.PopulateForm()
         f.ShowDialog()
 

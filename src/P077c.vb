@@ -252,7 +252,7 @@ Public Class P077c
             Case Else
                 ' Only PDFs are merged into a single file. Excel and Word weeks are sent as
                 ' separate entries in a zip.
-                Me.SendFile(JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Docente.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+                Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Docente.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
         End Select
 
     End Sub

@@ -402,7 +402,7 @@ Public Class P078T
 
         Dim Ip As String = _IP
 
-        Dim listaAlunos As List(Of MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim listaAlunos As List(Of MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
 
         Dim rgpdLogList As New List(Of MembershipRolesProfiles.RGPD.RGPD_Log)
 
@@ -417,7 +417,7 @@ Public Class P078T
 
         If rgpdLogList.Any Then
 
-            RGPD_Helper.SaveRGPDLogsAsParallel(rgpdLogList)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(rgpdLogList)
 
         End If
 

@@ -484,7 +484,7 @@ Public Class P078c
         Dim Campos As New List(Of String) From {"Nome", "Data Nascimento", "Telefone", "Tipo Identificação", "Número Identificação", "Freguesia Naturalidade", "Concelho Naturalidade", "Pai", "Mãe", "Morada", "Concelho Residência"}
 
         Dim UserIP As String = UI.General.GetCallerIP(Me)
-        Dim LRGPD_LOG_Entidades As List(Of RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim LRGPD_LOG_Entidades As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim RGPD_Logs As New List(Of RGPD_Log)
 
         ' The log identifies the report by its short and long names joined with a hyphen.
@@ -493,7 +493,7 @@ Public Class P078c
         RGPD_Logs.Add(RGPD_Helper.BuildLog(UserIP, relatorio, LRGPD_LOG_Entidades, Campos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         If RGPD_Logs.Any Then
-            RGPD_Helper.SaveRGPDLogsAsParallel(RGPD_Logs)
+            InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(RGPD_Logs)
         End If
 
     End Sub

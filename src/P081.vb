@@ -175,7 +175,7 @@ Public Class P081
             If _ListaPDF.Count = 0 Then
                 MyMsg.W("Não existem dados para imprimir.", "Impressões")
             Else
-                Me.SendFile(JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Calendario_Epoca_Recuperacao.pdf", DownloadContentType.Pdf)
+                Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Calendario_Epoca_Recuperacao.pdf", DownloadContentType.Pdf)
             End If
         End If
     End Sub

@@ -204,7 +204,7 @@ Public Class P082
             If _ListaPDF.Count = 0 Then
                 MyMsg.W("Não existem dados para imprimir.", "Impressões")
             Else
-                Me.SendFile(JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Boletim_Inscricao_EpocaRecuperacao.pdf", DownloadContentType.Pdf)
+                Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Boletim_Inscricao_EpocaRecuperacao.pdf", DownloadContentType.Pdf)
             End If
         End If
     End Sub

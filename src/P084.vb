@@ -98,20 +98,20 @@ Public Class P084
         End Get
     End Property
 
-    Public ReadOnly Property NeededData As Generic.Dictionary(Of Enums.ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
+    Public ReadOnly Property NeededData As Generic.Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             ' Every enum value gets an explicit False entry so callers always find a key; only
             ' Aluno and Turma are then switched on.
-            Dim result As New Generic.Dictionary(Of Enums.ReportDataNeeded, Boolean)()
+            Dim result As New Generic.Dictionary(Of ReportDataNeeded, Boolean)()
 
-            For Each item In [Enum].GetValues(GetType(Enums.ReportDataNeeded))
-                Dim report As Enums.ReportDataNeeded = CType(item, Enums.ReportDataNeeded)
+            For Each item In [Enum].GetValues(GetType(ReportDataNeeded))
+                Dim report As ReportDataNeeded = CType(item, ReportDataNeeded)
 
                 result(report) = False
             Next
 
-            result(Enums.ReportDataNeeded.Aluno) = True
-            result(Enums.ReportDataNeeded.Turma) = True
+            result(ReportDataNeeded.Aluno) = True
+            result(ReportDataNeeded.Turma) = True
 
             Return result
         End Get
@@ -480,7 +480,7 @@ Public Class P084
         ' parents and place of birth.
         LCampos = {"Doc. Identificação", "Data Nascimento", "Nome Pai", "Nome Mãe", "Freguesia Naturalidade", "Concelho Naturalidade"}.ToList()
 
-        Dim Entidades As List(Of RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim Entidades As List(Of RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
         Dim LLOGS As New List(Of RGPD_Log)
 
         Dim IPAddress As String = _IP
@@ -491,6 +491,6 @@ Public Class P084
         LLOGS.Add(RGPD_Helper.BuildLog(IPAddress, TipoOperacao, Entidades, LCampos, RGPD_Helper.GetEntidadeUtilizador(SessionHelper.GetFromSession.User)))
 
         ' One entry is always added above, so the save always runs.
-        If LLOGS.Any Then RGPD_Helper.SaveRGPDLogsAsParallel(LLOGS)
+        If LLOGS.Any Then InovarServices.RGPD_Helper.SaveRGPDLogsAsParallel(LLOGS)
     End Sub
 End Class

@@ -25,7 +25,7 @@ Public Class P090
     ''' <summary>
     ''' Stores the flag, then opens the same date dialog as a button click.
     ''' </summary>
-    Sub Print(ByVal send As Boolean)
+    Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
     End Sub
@@ -121,7 +121,7 @@ Public Class P090
 
         ' PASSAR CAMPOS PARA OS IMPRIMIR
 
-        Form.PodeImprimir = AddressOf ColocaDatas
+        AddHandler Form.PodeImprimir, AddressOf ColocaDatas
         Form.ShowDialog()
 
     End Sub

@@ -19,7 +19,7 @@ Public Class P091
 
     Private _send As Boolean = True
     Private _pdf As Byte()
-    Sub Print(ByVal send As Boolean)
+    Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
     End Sub

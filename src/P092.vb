@@ -74,7 +74,7 @@ Public Class P092
         End Get
     End Property
 
-    Sub Print(ByVal send As Boolean)
+    Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
     End Sub

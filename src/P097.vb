@@ -174,7 +174,7 @@ Public Class P097
             Exit Sub
         Else
             ' All per-student reports are merged into one file.
-            SendFile(JuntarVariosPDFsNumSo(Me, ListaPDFS, False), "SumariosPAP.pdf", DownloadContentType.Pdf)
+            SendFile(Utils.JuntarVariosPDFsNumSo(Me, ListaPDFS, False), "SumariosPAP.pdf", DownloadContentType.Pdf)
         End If
 
         Cursor = Cursors.Default

@@ -138,8 +138,8 @@ Public Class P110
        ''' because the async task later works only from these fields.
        ''' </summary>
        Private Sub Print()
-		Dim Escola As Global.ApplicationHelperEscola = ApplicationHelper.GetFromApplication.Escola
-           Dim AnoLectivo As Global.SessionHelperAnoLectivoProfissional = SessionHelper.GetFromSession.AnoLectivoProfissional
+		Dim Escola As ApplicationHelperEscola = ApplicationHelper.GetFromApplication.Escola
+           Dim AnoLectivo As SessionHelperAnoLectivoProfissional = SessionHelper.GetFromSession.AnoLectivoProfissional
 	
 		' The lists are recreated so a second print from the same button does not reuse the
 		' previous run's classes.
@@ -234,7 +234,7 @@ Public Class P110
            End If
            ' With no class selected, the user is warned and no task is started.
            If _LTurmas.Count = 0 Then
-               Global.MyMsg.W("Não indicou a turma.", "Impressões")
+               MyMsg.W("Não indicou a turma.", "Impressões")
                Exit Sub
            End If
 

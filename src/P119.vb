@@ -147,7 +147,7 @@ Public Class P119
         _ListaPDF.Clear()
         ' The caller IP is read here, before the background task, and is later written to the RGPD
         ' log.
-        _IP = GetCallerIP(Me)
+        _IP = General.GetCallerIP(Me)
 
         If _veioDoMenuRelatorios Then
             ' Distinct collapses enrolments that share a student ID, so each student is printed

@@ -183,6 +183,24 @@ Public Class PrePrint
         ListaTempos
         IncluirSintesesDisciplinas
         IncluirSintesesGlobais
+        AvaliacaoQualitativa
+        CiclosDeEscolaridade
+        CiclosDeEscolaridade_Intercalar_Semestre
+        DataPeriodo
+        Data_PreImpressao_Intercalar
+        Data_PreImpressao_Intercalar_Semestres
+        EB135_PERIODOS
+        EB135_SEMESTRES
+        Momento
+        MomentoIntercalar
+        PeriodoMomento
+        PeriodoSemetre
+        PeriodoTrimestre
+        Semestre
+        SemestreIntercalar
+        Semestres
+        SemestresIntercalares
+        SemestresTurmas
     End Enum
 
     ''' <summary>

@@ -12,7 +12,7 @@ Public Class QFlowCheckBox_Horiz
 
     Public Valor As New List(Of QResposta)
 
-    Public Sub PopulateForm(p As QPergunta, valor As List(Of QResposta), Optional horizontalLayout As Boolean = False) Implements IEuSouUmaPergunta.PopulateForm
+    Public Sub PopulateForm(p As QPergunta, valor As List(Of QResposta), Optional horizontalLayout As Boolean = False)
 
 
         ' Cleared while rebuilding, so cbxlDados_ItemCheck raises no events while earlier answers

@@ -21,7 +21,7 @@ Public Class QStringTextBox_Vert
     Dim p As QPergunta
     Dim valor As String = String.Empty
 
-    Public Sub PopulateForm(p As QPergunta, ByVal valor As List(Of QResposta), ByVal showExpandOnTextBox As Boolean) Implements IEuSouUmaPergunta.PopulateForm
+    Public Sub PopulateForm(p As QPergunta, ByVal valor As List(Of QResposta), ByVal showExpandOnTextBox As Boolean)
         Me.p = p
         lblLegenda.Text = p.FormatTextoObrigatorio
         Dim size As Integer = System.Windows.Forms.TextRenderer.MeasureText(lblLegenda.Text, lblLegenda.Font).Width

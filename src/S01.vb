@@ -121,7 +121,7 @@ Public Class S01
         ' User, IP and view name are captured before the options dialog opens, and the log written
         ' after printing uses them.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         _vista = String.Concat(Me.NomeReduzidoRelatorio, " ", Me.NomeExtensoRelatorio)
 
         ' The yes/no option writes its answer into AssinaturaPeloOrgaoGestao, which later picks

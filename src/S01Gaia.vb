@@ -108,7 +108,7 @@ Public Class S01Gaia : Inherits ButtonTelerik : Implements IAmReportButton, IHav
         ' User, caller IP and view name are captured here, before the pre-print dialog, and
         ' SaveRGPDLog reads them only after the export.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GetCallerIP(Me)
+        _ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
         ' Collects the output format and the signature choice; the lambda stores the yes/no answer
         ' in AssinaturaPeloOrgaoGestao, which decides who signs.
@@ -124,7 +124,7 @@ Public Class S01Gaia : Inherits ButtonTelerik : Implements IAmReportButton, IHav
 
     Private Sub ImprimeMapaS01Telerik(data As PrePrintDTO)
         Dim u As New InovarServices.EnsinoBasico.UtilService()
-        Dim cS As New CurriculosService()
+        Dim cS As New EnsinoSecundario.CurriculosService()
         Dim alS As New InovarServices.GLOBAL_.AlunoService()
         Dim eS As New SecundarioService()
 
@@ -152,9 +152,9 @@ Public Class S01Gaia : Inherits ButtonTelerik : Implements IAmReportButton, IHav
 
         Dim dtDadosTurma As DataTable
         If (comComponente) Then
-            dtDadosTurma = New ImpressoesService().ImprimirMapa001Complemento(habilitacoes)
+            dtDadosTurma = New EnsinoSecundario.ImpressoesService().ImprimirMapa001Complemento(habilitacoes)
         Else
-            dtDadosTurma = New ImpressoesService().ImprimirMapa001(habilitacoes)
+            dtDadosTurma = New EnsinoSecundario.ImpressoesService().ImprimirMapa001(habilitacoes)
         End If
 
         ' Each average prints as the number plus its value in words. A zero average prints as

@@ -161,7 +161,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
         End If
 
         'se tem classificacao final
-        Dim DTOHab = New AlunoService().DaHabilitacoesSecundario(idAluno, habilitacoes.Fk_Curriculo)
+        Dim DTOHab = New GLOBAL_.AlunoService().DaHabilitacoesSecundario(idAluno, habilitacoes.Fk_Curriculo)
         If DTOHab Is Nothing Then
             Return ValidationResult(Of DTOHabilitacoesSecundario).NotValidResult("O(a) aluno(a) selecionado(a) não tem habilitações.", Nothing)
 
@@ -187,7 +187,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
             ' method.
             Dim DTOHab = DTOHabilitacoesSecundario.GetEmpty()
             If (habilitacoes IsNot Nothing) Then
-                DTOHab = New AlunoService().DaHabilitacoesSecundario(idAluno, habilitacoes.Fk_Curriculo)
+                DTOHab = New GLOBAL_.AlunoService().DaHabilitacoesSecundario(idAluno, habilitacoes.Fk_Curriculo)
             End If
             Dim bCurso As New Curso(DTOHab.FK_Curriculo)
             Dim isArtistico As Boolean = CodigosCursoSecundario.IsArtistico(bCurso.Codigo_Interno)
@@ -205,7 +205,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
             Dim rpt As ReportDocument = GetReportPorAluno(idAluno, configDTO, showErrors, fundoSocialLogo)
             If rpt IsNot Nothing Then
                 Dim ids As New List(Of Integer)({idAluno}.ToList())
-                Dim idsIdents = New AlunoService().GetIdentificacoesSimples(ids)
+                Dim idsIdents = New GLOBAL_.AlunoService().GetIdentificacoesSimples(ids)
                 ' 0 means no identification row was found. The page is then added without a
                 ' process-number file name.
                 Dim NumProcesso As Integer = If(idsIdents IsNot Nothing AndAlso idsIdents.Any(), idsIdents.FirstOrDefault().Processo, 0)
@@ -228,9 +228,9 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
                                        fundoSocialLogo As Byte()
                                        ) As ReportDocument
 
-        Dim cService As New CurriculosService
+        Dim cService As New EnsinoSecundario.CurriculosService
         Dim ssService As New SecundarioService
-        Dim aService As New AlunoService
+        Dim aService As New GLOBAL_.AlunoService
         Dim uService As New InovarServices.EnsinoBasico.UtilService
 
         Dim identHabilitacoes = CheckCanPrintAndGetHAbilitacao(idAluno, False)
@@ -356,9 +356,9 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
     End Function
 
     Private Sub GetReportPorAluno2022(idAluno As Integer, configDTO As DTOReport, showErrors As Boolean, fundoSocialLogo As Byte())
-        Dim cService As New CurriculosService
+        Dim cService As New EnsinoSecundario.CurriculosService
         Dim ssService As New SecundarioService
-        Dim aService As New AlunoService
+        Dim aService As New GLOBAL_.AlunoService
         Dim uService As New InovarServices.EnsinoBasico.UtilService
 
         Dim identHabilitacoes = CheckCanPrintAndGetHAbilitacao(idAluno, False)
@@ -445,7 +445,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
                 ' as it is.
                 Dim dtLogoRedimensionado = RedimensionaLogosCrystal(diploma, _dtLogo, 1.45, 4.6, 0, 0)
                 diploma.Database.Tables(0).SetDataSource(dtLogoRedimensionado)
-                Dim dtQRCode = ImpressoesService.GetDTQRCode(DTOHab.LinkDiploma)
+                Dim dtQRCode = InovarServices.EnsinoBasico.ImpressoesService.GetDTQRCode(DTOHab.LinkDiploma)
                 diploma.Database.Tables(1).SetDataSource(dtQRCode)
                 SaveRGPDLog(ident)
 
@@ -466,9 +466,9 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
                                                comRegime As Boolean,
                                                nivel As Integer)
 
-        Dim cService As New CurriculosService
+        Dim cService As New EnsinoSecundario.CurriculosService
         Dim ssService As New SecundarioService
-        Dim aService As New AlunoService
+        Dim aService As New GLOBAL_.AlunoService
         Dim uService As New InovarServices.EnsinoBasico.UtilService
 
         Dim identHabilitacoes = CheckCanPrintAndGetHAbilitacao(idAluno, True)
@@ -548,7 +548,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
                 If (financiadoPOPH) Then logoCopia.Rows(0)("POPH") = fundoSocialLogo
                 Dim dtLogoRedimensionado = RedimensionaLogosCrystal(diploma, logoCopia, 1.45, 4.6, 0, 0)
                 diploma.Database.Tables(0).SetDataSource(dtLogoRedimensionado)
-                Dim dtQRCode = ImpressoesService.GetDTQRCode(DTOHab.LinkDiploma)
+                Dim dtQRCode = InovarServices.EnsinoBasico.ImpressoesService.GetDTQRCode(DTOHab.LinkDiploma)
                 diploma.Database.Tables(1).SetDataSource(dtQRCode)
 
                 diploma.SetFormula(Of String)("ClassificacaoFinal", ClassificacaoFinal & " (" & uService.DaNotaPorExtenso(ClassificacaoFinal) & ")")
@@ -599,7 +599,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
 
     Private Sub SetDadosRGPD()
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = Me.GetCallerIP()
+        _ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         ' The log view name joins the short and long report names, e.g. "S02 Diploma".
         _vista = $"{NomeReduzidoRelatorio} {NomeExtensoRelatorio}"
     End Sub

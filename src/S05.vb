@@ -14,6 +14,7 @@ Imports InovarServices
 Imports InovarServices.EnsinoBasico
 Imports InovarServices.EnsinoSecundario
 Imports InovarServices.GLOBAL_
+Imports InovarServices.DALDTOs
 Imports InovarSisoDal
 Imports Relatorios.Alunos
 Imports SubSonic
@@ -169,7 +170,7 @@ Public Class S05
 	''' </summary>
 	Private Function GenerateReport(idAluno As Integer, conf As PrePrintDTO) As IO.Stream
 		Dim _utilService = New InovarServices.EnsinoBasico.UtilService
-		Dim _classesService = New CurriculosService
+		Dim _classesService = New EnsinoSecundario.CurriculosService
 		Dim _alunoService = New InovarServices.GLOBAL_.AlunoService
 		Dim _secundarioService = New SecundarioService
 
@@ -207,7 +208,7 @@ Public Class S05
 				strdata = _habilitacoes.Data_Diploma
 			End If
 
-			_dt = New ImpressoesService().ImprimirMapa005(_habilitacoes, _habilitacoesSecundario.Fk_Curriculo)
+			_dt = New EnsinoSecundario.ImpressoesService().ImprimirMapa005(_habilitacoes, _habilitacoesSecundario.Fk_Curriculo)
 
 			' Format is value, then words in brackets. For example, 14 becomes "14(" &
 			' DaNotaPorExtenso(14) & ")". A zero average prints "--".

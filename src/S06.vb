@@ -176,7 +176,7 @@ Public Class S06
 		' Adds the pages for one enrolment. It returns without a page when there is no active
 		' habilitações row, no DTO, or no data rows.
 		Dim _utilService = New InovarServices.EnsinoBasico.UtilService
-		Dim _classesService = New CurriculosService
+		Dim _classesService = New EnsinoSecundario.CurriculosService
 		Dim _alunoService = New InovarServices.GLOBAL_.AlunoService
 		Dim _secundarioService = New SecundarioService
 

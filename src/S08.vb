@@ -3,6 +3,7 @@ Imports System.Linq
 Imports Gizmox.WebGUI.Forms
 Imports InovarMais.Core.Shared
 Imports InovarMais.Core.Web.Extensions
+Imports InovarMais.Core.Web.Extensions.UI
 Imports InovarServices
 Imports MembershipRolesProfiles.RGPD
 
@@ -84,7 +85,7 @@ Public Class S08
 
         ' Captured before the dialog opens, because the log is written later in PreencheReport.
         Me._entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        Me._ip = Me.GetCallerIP()
+        Me._ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         Me._vista = String.Concat(NomeReduzidoRelatorio, " ", NomeExtensoRelatorio)
 
         Me._user = mySession.User.Nome
@@ -105,7 +106,7 @@ Public Class S08
         disciplinaForm.PopulateForm(dtDisciplinas)
         ' The report is built only when the form calls this action. The form supplies the chosen
         ' subjects and whether to include the reason.
-        disciplinaForm.ActualizaDisciplinas = New Action(Of DataTable, Boolean)(AddressOf PreencheReport)
+        AddHandler disciplinaForm.ActualizaDisciplinas, New Action(Of DataTable, Boolean)(AddressOf PreencheReport)
         ' Nothing is printed or logged unless the form invokes ActualizaDisciplinas.
         disciplinaForm.ShowDialog()
     End Sub

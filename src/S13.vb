@@ -82,7 +82,7 @@ Public Class S13 : Inherits ButtonTelerik : Implements IAmReportButton
         ' PrePrint opens only if BadDataOn returns False.
         bd(MyMsg.MyWarnings.NaoSelecionouOAluno.GetDescription()) = session.Report.FK_Aluno = 0
 
-        If Not BadDataOn(bd) Then
+        If Not Utils.BadDataOn(bd) Then
             PrePrint.Open(AddressOf Imprime, PrePrint.Opcao.TodosAlunos)
         End If
     End Sub
@@ -202,7 +202,7 @@ Public Class S13 : Inherits ButtonTelerik : Implements IAmReportButton
                                                 .Turma = Nivel,
                                                 .NomeAluno = ia.Nome,
                                                 .NProcesso = CStr(ia.NumeroProcesso),
-                                                .ConcelhoEscola = GetLocalidadeEscola(),
+                                                .ConcelhoEscola = UtilsNewLayout.GetLocalidadeEscola(),
                                                 .IDRelatorio = "S13"}
         Dim retorno As List(Of Formula) = New List(Of Formula)
         retorno = InovarMais.Core.Extensions.Data.DataTables.ToTypedList(Of Formula)(dtFormulas)

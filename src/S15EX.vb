@@ -268,10 +268,10 @@ Public Class S15Ex
 
         ' When there is no progression record for this enrolment and class, the progression text
         ' stays empty.
-        Dim a2 = DB.Select().From(AvaliacaoMatriculaTurma.Schema).Where(AvaliacaoMatriculaTurma.Columns.Fk_Matricula).IsEqualTo(pkMatricula).And(AvaliacaoMatriculaTurma.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteSingle(Of AvaliacaoMatriculaTurma)()
+        Dim a2 = InovarDal.DALENSINOBASICO.DB.Select().From(AvaliacaoMatriculaTurma.Schema).Where(AvaliacaoMatriculaTurma.Columns.Fk_Matricula).IsEqualTo(pkMatricula).And(AvaliacaoMatriculaTurma.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteSingle(Of AvaliacaoMatriculaTurma)()
         If a2 IsNot Nothing Then transita2 = New AvaliacaoMatricula(a2.Fk_AvaliacaoMatricula).Avaliacao
 
-        Dim au As DTOAlunoIdentSimples = New AlunoService().GetIdentificacaoSimples(pkAluno)
+        Dim au As DTOAlunoIdentSimples = New GLOBAL_.AlunoService().GetIdentificacaoSimples(pkAluno)
         Dim m As New Matricula(pkMatricula)
         Dim t As New Turma(pkTurma)
 

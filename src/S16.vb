@@ -287,7 +287,7 @@ Public Class S16
         End If
 
         Dim equipa = New ProfessorService().DaEquipaPedagogicaSinteses(pkMatricula, periodo)
-        Dim nomeAluno As String = New AlunoService().ListarNomeAluno(pkAluno)
+        Dim nomeAluno As String = New InovarServices.EnsinoBasico.AlunoService().ListarNomeAluno(pkAluno)
 
         Dim Alineas = ""
         ' The alinea text is read from the first row only. With an empty table, only the legend
@@ -573,7 +573,7 @@ Public Class S16Ex
         End If
 
         Dim equipa = New ProfessorService().DaEquipaPedagogicaSinteses(pkMatricula, periodo)
-        Dim nomeAluno As String = New AlunoService().ListarNomeAluno(pkAluno)
+        Dim nomeAluno As String = New InovarServices.EnsinoBasico.AlunoService().ListarNomeAluno(pkAluno)
         Dim Alineas = ""
         ' The alinea text comes from the first row only. An empty table leaves just the legend.
         If dt.Rows.Count > 0 Then

@@ -120,7 +120,7 @@ Public Class S22
         ' The user, IP and view name are captured before printing because SaveRGPDLog reads
         ' them from these fields.
         _entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
-        _ip = GetCallerIP()
+        _ip = InovarMais.Core.Web.UI.General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
 
         ' PreencheIdent appends one entry per printed student, so the list starts fresh on

@@ -149,8 +149,11 @@ Namespace InovarServices
 
         ''' <summary>The grade bands of a scale (BASICO, SECUNDARIO, PROFISSIONAL), in their order.</summary>
         Public Shared Function CorrespondenciaNotas(escala As String) As List(Of ClassesNotas)
-            Return DwSql.Q("SELECT id, minimo, maximo, descricao FROM dw_correspondencia_notas WHERE escala = @e ORDER BY ordem, minimo", "e", escala).Rows.Cast(Of DataRow)().
-                Select(Function(r) New ClassesNotas With {.Id = DwSql.Int(r, "id"), .Minimo = CDbl(r("minimo")), .Maximo = CDbl(r("maximo")), .Descricao = DwSql.Str(r, "descricao")}).ToList()
+            ' Each band's Gama holds the whole grades from its minimum to its maximum, as written.
+            Return DwSql.Q("SELECT id, ordem, minimo, maximo, descricao FROM dw_correspondencia_notas WHERE escala = @e ORDER BY ordem, minimo", "e", escala).Rows.Cast(Of DataRow)().
+                Select(Function(r) New ClassesNotas With {.Id = DwSql.Int(r, "id"), .Ordem = DwSql.Int(r, "ordem"), .Minimo = CDbl(r("minimo")), .Maximo = CDbl(r("maximo")),
+                                                          .Descricao = DwSql.Str(r, "descricao"), .Nome = DwSql.Str(r, "descricao"),
+                                                          .Gama = Enumerable.Range(CInt(Math.Ceiling(CDbl(r("minimo")))), Math.Max(0, CInt(Math.Floor(CDbl(r("maximo")))) - CInt(Math.Ceiling(CDbl(r("minimo")))) + 1)).Select(Function(v) v.ToString()).ToList()}).ToList()
         End Function
 
         ''' <summary>The exam subjects of a school year, from table dw_prova (by year key).</summary>

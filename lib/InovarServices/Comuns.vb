@@ -10,6 +10,10 @@ Namespace InovarServices
         Profissional = 2
         CursosProfissionais = 2
         EFA = 3
+        EnsinoFormacaoDeAdultos = 3
+        EnsinoBasico = 0
+        EnsinoPrescolarBasico = 0
+        JS_CJ_SP = 0
     End Enum
 
     ''' <summary>How a student's name is printed.</summary>

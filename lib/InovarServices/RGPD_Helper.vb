@@ -22,6 +22,33 @@ Namespace InovarServices
             Pai
             Mae
             Docente
+            Ident
+            Matricula
+            Financeiro
+            EE
+            EEProprio
+            EENaoProprio
+            EEAluno
+            EncarregadosEducacao
+            FichaSaude
+            DadosCriticos
+            DadosMobilidade
+            DadosAgregados
+            DadosAseNee
+            DP_SAS_Matriculas
+            JP
+            ORG
+            ASE_NEE
+            Dados_Pessoais
+            Dados_NEE
+            Contactos
+            DadosPessoaisAluno
+            EncEducacao
+            Encarregado_de_Educacao
+            Outra_Entidade_Encarregado_de_Educacao
+            Outra_Entidade_Mae
+            Outra_Entidade_Pai
+            Utilizador
         End Enum
 
         Private Const SelectAluno As String =

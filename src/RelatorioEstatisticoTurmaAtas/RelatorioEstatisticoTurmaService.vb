@@ -32,7 +32,7 @@ Namespace RelatorioEstatisticoTurmaAtas
             Using cn = IdentDataConnection.DBFactory.OpenDbConnection()
                 ' Only Id, Data and Title are selected, so the JSON in Dados is never loaded for
                 ' the list. Newest reports come first.
-                Return cn.SqlList(Of RelatorioEstatisticoItem)(cn.CreateExpression(Of RelatorioEstatisticoTurma)() _
+                Return cn.SqlList(Of RelatorioEstatisticoItem)(cn.CreateExpression(Of IdentOrmModel.RelatorioEstatisticoTurma)() _
                     .Select(Function(x) New With {x.Id, x.Data, x.Title}) _
                     .Where(Function(x) x.AnoLetivo = anoLetivo AndAlso x.App = app AndAlso x.IdTurma = idTurma AndAlso x.IdMomento = idMomento) _
                     .OrderByDescending(Function(x) x.Data) _
@@ -42,7 +42,7 @@ Namespace RelatorioEstatisticoTurmaAtas
         End Function
 
         Public Shared Function GetDadosById(id As Integer) As RelatorioEstatisticoResult
-            Dim dadosJson = IdentDataConnection.GetScalar(Of RelatorioEstatisticoTurma, String)(Function(x) x.Dados, Function(w) w.Id = id)
+            Dim dadosJson = IdentDataConnection.GetScalar(Of IdentOrmModel.RelatorioEstatisticoTurma, String)(Function(x) x.Dados, Function(w) w.Id = id)
 
             ' A row with blank Dados, or no row for this id, returns Nothing instead of being
             ' deserialized.
@@ -53,7 +53,7 @@ Namespace RelatorioEstatisticoTurmaAtas
         Public Shared Function Save(anoLetivo As Integer, app As AppItem, idTurma As Integer, idMomento As Integer, title As String, dados As RelatorioEstatisticoResult, user As String, ip As String) As InovarServices.ValidationResult(Of RelatorioEstatisticoItem)
             ' Data is the server's local time. The same value is put in the returned item, so it
             ' matches the stored row.
-            Dim dadosGuardarBase = New RelatorioEstatisticoTurma() With {
+            Dim dadosGuardarBase = New IdentOrmModel.RelatorioEstatisticoTurma() With {
                 .AnoLetivo = anoLetivo,
                 .App = app,
                 .Data = Date.Now,
@@ -76,7 +76,7 @@ Namespace RelatorioEstatisticoTurmaAtas
         End Function
 
         Public Shared Sub Delete(id As Integer, user As String, ip As String)
-            IdentDataConnection.DeleteByIdParam(Of RelatorioEstatisticoTurma)(id)
+            IdentDataConnection.DeleteByIdParam(Of IdentOrmModel.RelatorioEstatisticoTurma)(id)
         End Sub
     End Class
 

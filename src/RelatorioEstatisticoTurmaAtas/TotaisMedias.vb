@@ -68,7 +68,7 @@ Namespace RelatorioEstatisticoTurmaAtas
             Me.Quartil1 = notas.OrderBy(Function(x) x).LowerQuartile()
             Me.Quartil3 = notas.OrderBy(Function(x) x).UpperQuartile()
 
-            Dim disciplinasMoral As List(Of String) = Utils.NomeDisciplinasMoral()
+            Dim disciplinasMoral As List(Of String) = DW.Utils.NomeDisciplinasMoral()
             ' The mean leaves out the subjects named by Utils.NomeDisciplinasMoral.
             Me.MediaSemEMR = alunos.MediaNotasNumericasIgnoraDisciplinas(p, disciplinasMoral.ToArray)
         End Sub

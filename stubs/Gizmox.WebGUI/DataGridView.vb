@@ -73,10 +73,38 @@ Namespace Gizmox.WebGUI.Forms
 
         Public Shadows Event CellEndEdit As DataGridViewCellEventHandler
 
+        ''' <summary>A check box takes its new value at once, as the browser sent it with the click.</summary>
+        Protected Overrides Sub OnCurrentCellDirtyStateChanged(e As EventArgs)
+            MyBase.OnCurrentCellDirtyStateChanged(e)
+            If IsCurrentCellDirty AndAlso TypeOf CurrentCell Is System.Windows.Forms.DataGridViewCheckBoxCell Then
+                CommitEdit(System.Windows.Forms.DataGridViewDataErrorContexts.Commit)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The click reaches the handlers once the clicked cell holds its new value: a click on a check
+        ''' box is raised after the box has toggled.
+        ''' </summary>
         Protected Overrides Sub OnCellClick(e As System.Windows.Forms.DataGridViewCellEventArgs)
             MyBase.OnCellClick(e)
-            RaiseEvent CellClick(Me, New DataGridViewCellEventArgs(e.ColumnIndex, e.RowIndex))
+            If Not EhCaixa(e) Then RaiseEvent CellClick(Me, New DataGridViewCellEventArgs(e.ColumnIndex, e.RowIndex))
         End Sub
+
+        Protected Overrides Sub OnCellContentClick(e As System.Windows.Forms.DataGridViewCellEventArgs)
+            MyBase.OnCellContentClick(e)
+            If EhCaixa(e) Then
+                Dim args As New DataGridViewCellEventArgs(e.ColumnIndex, e.RowIndex)
+                BeginInvoke(New Action(Sub()
+                                           Dim caixa = Rows(args.RowIndex).Cells(args.ColumnIndex)
+                                           If Not Equals(caixa.Value, caixa.EditedFormattedValue) Then caixa.Value = caixa.EditedFormattedValue
+                                           RaiseEvent CellClick(Me, args)
+                                       End Sub))
+            End If
+        End Sub
+
+        Private Function EhCaixa(e As System.Windows.Forms.DataGridViewCellEventArgs) As Boolean
+            Return e.RowIndex >= 0 AndAlso e.ColumnIndex >= 0 AndAlso TypeOf Rows(e.RowIndex).Cells(e.ColumnIndex) Is System.Windows.Forms.DataGridViewCheckBoxCell
+        End Function
 
         Protected Overrides Sub OnCellDoubleClick(e As System.Windows.Forms.DataGridViewCellEventArgs)
             MyBase.OnCellDoubleClick(e)

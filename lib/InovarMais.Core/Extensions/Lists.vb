@@ -3,6 +3,7 @@ Namespace InovarMais.Core.Extensions.Collections
     Public Module Lists
 
         ''' <summary>The distinct keys that the selector gives for the items, in first-seen order.</summary>
+        <System.Runtime.CompilerServices.Extension>
         Public Function Distinct(Of T, TKey)(ByVal items As IEnumerable(Of T), ByVal selector As Func(Of T, TKey)) As IEnumerable(Of TKey)
             If items Is Nothing Then Return New List(Of TKey)
             Return items.Select(selector).Distinct().ToList()

@@ -6,6 +6,7 @@ Namespace InovarMais.Core.Extensions
     Public Module StringExtensions
 
         ''' <summary>First and last name of a full name, each word capitalised: "ANA MARIA SILVA" gives "Ana Silva".</summary>
+        <Extension>
         Public Function ReduzNomeEColocaPriLetraMaiuscula(ByVal nome As String) As String
             If String.IsNullOrWhiteSpace(nome) Then Return ""
             Dim pt As New CultureInfo("pt-PT")

@@ -108,6 +108,7 @@ Namespace InovarServices.EnsinoBasico
         <Description("Ensino Profissional")> Cursos_Profissionais = 6
         <Description("Ensino Profissional")> CursoProfissional = 6
         <Description("Ensino Profissional")> TurmasProfissional = 6
+        <Description("Ensino Profissional")> SecundarioProfissional = 6
         <Description("Ensino Profissional")> ProfissionalCursosProfissionais = 6
         <Description("Ensino Profissional")> Profissional_Secundario = 6
         <Description("Ensino Profissional")> Secundario_Profissional = 6

@@ -76,7 +76,7 @@ Namespace InovarServices.EnsinoBasico
 
         ''' <summary>The classes of which the teacher is class director (DT) in the school year.</summary>
         Public Function DaListaPKTurmasProfDT(pkProfessor As Integer, anoLectivo As Integer) As List(Of Integer)
-            Return Db.Ints("SELECT pk_turma FROM turma WHERE fk_directorturma = @p AND anolectivo = @a", "p", pkProfessor, "a", anoLectivo)
+            Return Db.Ints("SELECT pk_turma FROM turma WHERE fk_professordirectorturma = @p AND anolectivo = @a", "p", pkProfessor, "a", anoLectivo)
         End Function
 
         ''' <summary>The classes of which the teacher is course director (DC) in the school year.</summary>
@@ -85,7 +85,7 @@ Namespace InovarServices.EnsinoBasico
         End Function
 
         Public Function VerificaProfessorDirectorTurma(pkProfessor As Integer, pkAnoLectivo As Integer) As Boolean
-            Return Db.Int("SELECT count(*) FROM turma t JOIN anolectivo a ON a.ano = t.anolectivo AND a.fk_escola = t.fk_escola WHERE t.fk_directorturma = @p AND a.pk_anolectivo = @a", "p", pkProfessor, "a", pkAnoLectivo) > 0
+            Return Db.Int("SELECT count(*) FROM turma t JOIN anolectivo a ON a.ano = t.anolectivo AND a.fk_escola = t.fk_escola WHERE t.fk_professordirectorturma = @p AND a.pk_anolectivo = @a", "p", pkProfessor, "a", pkAnoLectivo) > 0
         End Function
 
         ''' <summary>The non-teaching activities (posts), by key.</summary>
@@ -106,7 +106,7 @@ Namespace InovarServices.EnsinoBasico
 
         ''' <summary>The teacher of key pkProfessor; Nothing when there is none.</summary>
         Public Shared Function GetProfessor(pkProfessor As Integer) As DTOProfessor
-            Dim dt = Db.Q("SELECT pk_professor, nome, nomereduzido, fk_utilizador, numerocontribuinte, numid FROM professor WHERE pk_professor = @p", "p", pkProfessor)
+            Dim dt = Db.Q("SELECT pk_professor, nome, nomereduzido, (SELECT min(l.fk_utilizador) FROM ligacaoutilizadorprofessor l WHERE l.fk_professor = professor.pk_professor) AS fk_utilizador, numerocontribuinte, numid FROM professor WHERE pk_professor = @p", "p", pkProfessor)
             If dt.Rows.Count = 0 Then Return Nothing
             Dim r = dt.Rows(0)
             Return New DTOProfessor With {.PK_Professor = Db.I(r, "pk_professor"), .Nome = Db.Str(r, "nome"), .NomeReduzido = Db.Str(r, "nomereduzido"), .FK_Utilizador = Db.I(r, "fk_utilizador"),
@@ -119,7 +119,7 @@ Namespace InovarServices.EnsinoBasico
 
         ''' <summary>The teacher linked to a user; 0 when the user is no teacher.</summary>
         Public Function DaPKProfessorPeloPKUtilizador(pkUtilizador As Integer) As Integer
-            Return Db.Int("SELECT pk_professor FROM professor WHERE fk_utilizador = @u", "u", pkUtilizador)
+            Return Db.Int("SELECT fk_professor FROM ligacaoutilizadorprofessor WHERE fk_utilizador = @u", "u", pkUtilizador)
         End Function
 
         ''' <summary>

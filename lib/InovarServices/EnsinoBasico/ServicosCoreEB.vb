@@ -219,7 +219,6 @@ Namespace InovarServices.EnsinoBasico
         ''' <summary>Removes the links between users and teachers of the teacher or of the user given (a 0 key is ignored).</summary>
         Public Sub ApagaLigacaoPeloUtilizadorOuProfessor(pkProfessor As Integer, pkUtilizador As Integer)
             Db.X("DELETE FROM ligacaoutilizadorprofessor WHERE (@p <> 0 AND fk_professor = @p) OR (@u <> 0 AND fk_utilizador = @u)", "p", pkProfessor, "u", pkUtilizador)
-            Db.X("UPDATE professor SET fk_utilizador = NULL WHERE (@p <> 0 AND pk_professor = @p) OR (@u <> 0 AND fk_utilizador = @u)", "p", pkProfessor, "u", pkUtilizador)
         End Sub
 
     End Class

@@ -6,9 +6,9 @@ Namespace InovarServices.EnsinoBasico
     Partial Public Class TurmaService
 
         Friend Const SelectTurmas As String =
-            "SELECT t.pk_turma, t.nome, t.fk_ano, t.anolectivo, t.fk_escola, t.fk_nivelensino, " &
-            "coalesce(a.nome, '') AS nomeano, coalesce(e.nome, '') AS nomeescola " &
-            "FROM turma t LEFT JOIN ano a ON a.pk_ano = t.fk_ano LEFT JOIN escola e ON e.pk_escola = t.fk_escola "
+            "SELECT t.pk_turma, t.designacao AS nome, t.fk_ano, t.anolectivo, t.fk_escola, t.fk_nivelensino, " &
+            "coalesce(a.designacao, '') AS nomeano, coalesce(e.nomeescola, '') AS nomeescola " &
+            "FROM turma t LEFT JOIN nomeanoescolar a ON a.pk_nomeanoescolar = t.fk_ano LEFT JOIN escola e ON e.pk_escola = t.fk_escola "
 
         Friend Shared Function ToDTO(r As DataRow) As DTOTurmas
             Return New DTOTurmas With {
@@ -32,7 +32,7 @@ Namespace InovarServices.EnsinoBasico
 
         ''' <summary>The classes of a school in a school year, by year and name.</summary>
         Public Function DaListaTurmas(idEscola As Integer, anoLectivo As Integer) As List(Of DTOTurmas)
-            Return Db.Q(SelectTurmas & "WHERE t.fk_escola = @e AND t.anolectivo = @a ORDER BY t.fk_ano, t.nome", "e", idEscola, "a", anoLectivo) _
+            Return Db.Q(SelectTurmas & "WHERE t.fk_escola = @e AND t.anolectivo = @a ORDER BY t.fk_ano, t.designacao", "e", idEscola, "a", anoLectivo) _
                 .Rows.Cast(Of DataRow)().Select(AddressOf ToDTO).ToList()
         End Function
 
@@ -92,7 +92,7 @@ Namespace InovarServices.EnsinoBasico
 
         ''' <summary>The name of the class director (DT) of a class; "" when it has none.</summary>
         Public Function DaNomeDT(pkTurma As Integer) As String
-            Dim o = Db.S("SELECT p.nome FROM turma t JOIN professor p ON p.pk_professor = t.fk_directorturma WHERE t.pk_turma = @t", "t", pkTurma)
+            Dim o = Db.S("SELECT p.nome FROM turma t JOIN professor p ON p.pk_professor = t.fk_professordirectorturma WHERE t.pk_turma = @t", "t", pkTurma)
             Return If(o Is Nothing, "", CStr(o))
         End Function
 
@@ -130,7 +130,7 @@ Namespace InovarServices.EnsinoBasico
         ''' <summary>Removes the links of a teacher (or of the teacher of a user) to classes.</summary>
         Public Sub ApagaLigacaoPeloUtilizadorOuProfessor(pkProfessor As Integer, pkUtilizador As Integer)
             If pkProfessor = 0 AndAlso pkUtilizador <> 0 Then
-                pkProfessor = Db.Int("SELECT pk_professor FROM professor WHERE fk_utilizador = @u", "u", pkUtilizador)
+                pkProfessor = Db.Int("SELECT fk_professor FROM ligacaoutilizadorprofessor WHERE fk_utilizador = @u", "u", pkUtilizador)
             End If
             If pkProfessor = 0 Then Return
             Db.X("DELETE FROM ligacaoprofessorturma WHERE fk_professor = @p", "p", pkProfessor)
@@ -204,7 +204,7 @@ Namespace InovarServices.EnsinoBasico
 
         ''' <summary>Every enrolment of the student in a course, with its class and situation.</summary>
         Public Function GetCursosDoAluno(pkAluno As Integer) As List(Of MatriculaAlunoCursoTurma)
-            Return Db.Q("SELECT m.pk_matricula, m.fk_situacaodamatricula, m.datasituacao, t.pk_turma, t.nome AS nometurma, t.anolectivo, t.fk_nivelensino, c.pk_curso, c.nome AS nomecurso " &
+            Return Db.Q("SELECT m.pk_matricula, m.fk_situacaodamatricula, m.datasituacao, t.pk_turma, t.designacao AS nometurma, t.anolectivo, t.fk_nivelensino, c.pk_curso, c.nome AS nomecurso " &
                         "FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma JOIN curso c ON c.pk_curso = t.fk_curso " &
                         "WHERE m.fk_aluno = @a ORDER BY t.anolectivo, c.nome", "a", pkAluno) _
                 .Rows.Cast(Of DataRow)().Select(Function(r) New MatriculaAlunoCursoTurma With {

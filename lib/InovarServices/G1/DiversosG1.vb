@@ -233,45 +233,6 @@ Namespace InovarServices.GLOBAL_
 
 End Namespace
 
-Namespace InovarServices.Angola
-
-    ''' <summary>Which annotation of Angolan schools is asked.</summary>
-    Public Enum AverbAngola
-        ''' <summary>By the average of the term's grades (média por período).</summary>
-        MPPT = 1
-        ''' <summary>After the evaluation: whether the student passes the year.</summary>
-        AverbamentoAposavaliacao = 2
-    End Enum
-
-    ''' <summary>The annotation of a student of an Angolan school.</summary>
-    Public Enum AverbamentoAngola
-        <Description("")> SemAvaliacao = 0
-        <Description("Apto")> Apto = 1
-        <Description("Não Apto")> NaoApto = 2
-        <Description("Transita")> Transita = 3
-        <Description("Não Transita")> NaoTransita = 4
-    End Enum
-
-    ''' <summary>
-    ''' The annotations of Angolan schools (0-20 scale): by average, apt when the average of
-    ''' the term's grades is at least 10; after the evaluation, passes with at most two grades
-    ''' below 10.
-    ''' </summary>
-    Partial Public Class CalculoDeAverbamentosAngola
-
-        Public Function GetAverbamento(pkMatricula As Integer, pkTurma As Integer, periodo As Integer, tipo As AverbAngola) As AverbamentoAngola
-            Dim notas = EnsinoBasico.Impressao.PautaG1.Notas(0, periodo, 0, False, pkMatricula).Values _
-                .Select(Function(n) n.Replace(",", ".")).Where(Function(n) IsNumeric(n)) _
-                .Select(Function(n) Double.Parse(n, Globalization.CultureInfo.InvariantCulture)).ToList()
-            If notas.Count = 0 Then Return AverbamentoAngola.SemAvaliacao
-            If tipo = AverbAngola.MPPT Then Return If(notas.Average() >= 10, AverbamentoAngola.Apto, AverbamentoAngola.NaoApto)
-            Return If(notas.Where(Function(n) n < 10).Count() <= 2, AverbamentoAngola.Transita, AverbamentoAngola.NaoTransita)
-        End Function
-
-    End Class
-
-End Namespace
-
 Namespace InovarServices.EnsinoBasico
 
     Partial Public Class ApoiosService

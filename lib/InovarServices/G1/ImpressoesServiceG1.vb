@@ -412,8 +412,8 @@ Namespace InovarServices.EnsinoBasico
             lista.Columns.Add("SextaAse", GetType(String))
             For Each r As DataRow In lista.Rows
                 For ix = 0 To dias.Length - 1
-                    ' week days are numbered 2 (Monday) to 6 (Friday) in the timetable
-                    Dim h = horario.Rows.Cast(Of DataRow)().FirstOrDefault(Function(x) Db.I(x, "dia") = ix + 2)
+                    ' week days are numbered 1 (Monday) to 7 (Sunday) in the timetable
+                    Dim h = horario.Rows.Cast(Of DataRow)().FirstOrDefault(Function(x) Db.I(x, "dia") = ix + 1)
                     r(dias(ix) & "Entrada") = If(h Is Nothing, "", Db.Str(h, "entrada"))
                     r(dias(ix) & "Saida") = If(h Is Nothing, "", Db.Str(h, "saida"))
                 Next

@@ -180,6 +180,15 @@ Namespace InovarServices.EnsinoBasico.Impressao
         ''' levels chosen: Aluno, Turma, Disciplina and the grades of the terms up to the one
         ''' chosen, with the year's absences; Nothing when no student has records.
         ''' </summary>
+        ''' <summary>The record of the students (see PrintSeTemRegistos), without a signature; with only its header when no student has records.</summary>
+        Public Function Print(idsAlunos As List(Of Integer), input As Input) As Telerik.Reporting.Report
+            Dim rpt = PrintSeTemRegistos(idsAlunos, input, "")
+            If rpt IsNot Nothing Then Return rpt
+            rpt = RelatorioG1.Novo(input.IdRelatorio, "Registo Biográfico")
+            RelatorioG1.Campo(rpt, "Ano letivo", input.AnoLetivo & "/" & (input.AnoLetivo + 1))
+            Return rpt
+        End Function
+
         Public Function PrintSeTemRegistos(idsAlunos As List(Of Integer), input As Input, assinatura As String) As Telerik.Reporting.Report
             Dim niveis = If(input.NiveisEnsino, New List(Of NivelEnsino)).Select(Function(n) CInt(n)).ToArray()
             Dim mats = QA("SELECT m.pk_matricula, m.fk_turma, coalesce(i.nome, '') AS nome, trim(coalesce(a.designacao, '') || ' ' || coalesce(t.designacao, '')) AS turma " &
@@ -592,7 +601,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
 
     ''' <summary>The grid of a weekly timetable.</summary>
     Friend Module HorarioG1
-        ''' <summary>Rows (dia 2..7, horainicio, horatermo, texto) to one row per time with the text of each week day.</summary>
+        ''' <summary>Rows (dia 1 = Monday .. 6 = Saturday, horainicio, horatermo, texto) to one row per time with the text of each week day.</summary>
         Friend Function Grelha(aulas As DataTable) As DataTable
             Dim dias = {"Disciplina_2feira", "Disciplina_3feira", "Disciplina_4feira", "Disciplina_5feira", "Disciplina_6feira", "Disciplina_Sabado"}
             Dim dt As New DataTable("Horario")
@@ -607,7 +616,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
                     r(c) = ""
                 Next
                 For Each a In tempo
-                    Dim ix = Db.I(a, "dia") - 2
+                    Dim ix = Db.I(a, "dia") - 1
                     If ix >= 0 AndAlso ix < dias.Length Then r(dias(ix)) = (CStr(r(dias(ix))) & If(CStr(r(dias(ix))) = "", "", " / ") & Db.Str(a, "texto")).Trim()
                 Next
                 dt.Rows.Add(r)

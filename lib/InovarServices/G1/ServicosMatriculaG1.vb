@@ -286,9 +286,9 @@ Namespace InovarServices.EnsinoBasico
             Return CursoDe(Db.Q("SELECT pk_curso, nome, codigo_interno, decretolei FROM curso WHERE pk_curso = @c", "c", pkCurso))
         End Function
 
-        ''' <summary>The course of a class; an empty one when it has none.</summary>
-        Public Function DaCursoDaTurma(pkTurma As Integer) As DTOCurso
-            Return CursoDe(Db.Q("SELECT c.pk_curso, c.nome, c.codigo_interno, c.decretolei FROM turma t JOIN curso c ON c.pk_curso = t.fk_curso WHERE t.pk_turma = @t", "t", pkTurma))
+        ''' <summary>The course of a class, with the school years it spans for the class; an empty one when it has none.</summary>
+        Public Function DaCursoDaTurma(pkTurma As Integer) As DALDTOs.DTOCursoTurma
+            Return DALDTOs.DTOCursoTurma.DaCursoDaTurma(pkTurma)
         End Function
 
         Public Function DaNomeCursoDaTurma(pkTurma As Integer) As String

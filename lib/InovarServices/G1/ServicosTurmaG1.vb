@@ -79,8 +79,8 @@ Namespace InovarServices.EnsinoBasico
         End Function
 
         ''' <summary>The class director of a class, with the weekday and time when he receives the guardians.</summary>
-        Public Function DaDadosDirectorTurma(pkTurma As Integer) As DTODadosDirectorTurma
-            Dim dto As New DTODadosDirectorTurma
+        Public Function DaDadosDirectorTurma(pkTurma As Integer) As DTODirectorTurma
+            Dim dto As New DTODirectorTurma
             Dim dt = Db.Q("SELECT p.pk_professor, coalesce(p.nome, '') AS nome, t.diaatendimento, coalesce(t.horaatendimento, '') AS horaatendimento " &
                           "FROM turma t LEFT JOIN professor p ON p.pk_professor = t.fk_professordirectorturma WHERE t.pk_turma = @t", "t", pkTurma)
             If dt.Rows.Count = 0 Then Return dto
@@ -88,7 +88,8 @@ Namespace InovarServices.EnsinoBasico
             dto.PK_Professor = Db.I(r, "pk_professor")
             dto.Nome = Db.Str(r, "nome")
             dto.DiaAtendimento = Db.I(r, "diaatendimento")
-            dto.DiaAtendimentoTexto = If(dto.DiaAtendimento = 0, "", GLOBAL_.UtilService.DaDiaSemana(dto.DiaAtendimento))
+            ' turma.diaatendimento counts 1 = Sunday, 2 = Monday ... 7 = Saturday
+            dto.DiaAtendimentoTexto = If(dto.DiaAtendimento = 0, "", GLOBAL_.UtilService.DaDiaSemana((dto.DiaAtendimento + 5) Mod 7 + 1))
             dto.HoraAtendimento = Db.Str(r, "horaatendimento")
             Return dto
         End Function
@@ -289,7 +290,7 @@ End Namespace
 Namespace InovarServices.DALDTOs
 
     ''' <summary>The class director of a class and when he receives the guardians.</summary>
-    Partial Public Class DTODadosDirectorTurma
+    Partial Public Class DTODirectorTurma
         Public Property PK_Professor As Integer
         Public Property Nome As String = ""
         Public Property DiaAtendimento As Integer

@@ -151,6 +151,11 @@ Namespace InovarServices.GLOBAL_
             Return If(abreviado, nome.Substring(0, 3), nome)
         End Function
 
+        ''' <summary>True for a date that is given and valid (see EData(Date)).</summary>
+        Public Function EData(data As Date?) As Boolean
+            Return data.HasValue AndAlso EData(data.Value)
+        End Function
+
         ''' <summary>The weekday numbered 1 (Monday) to 7 (Sunday), in Portuguese.</summary>
         Public Shared Function DaDiaSemana(diaSemana As Integer) As String
             If diaSemana < 1 OrElse diaSemana > 7 Then Return ""

@@ -164,18 +164,18 @@ Namespace InovarServices.EnsinoBasico
         End Function
 
         ''' <summary>
-        ''' The punctuality summaries between two dates (EB145), of one kind (0: all) and one teacher
+        ''' The punctuality summaries between two dates (EB145), of the kinds given (none: all) and one teacher
         ''' (0: all): Data, Hora, Professor, Turma, Disciplina, Tipo, Sumario.
         ''' </summary>
-        Public Function GetMapaEB145(dataInicio As Date, dataTermo As Date, pkTipoSumarioPontualidade As Integer, pkDocente As Integer) As DataTable
+        Public Function GetMapaEB145(dataInicio As Date, dataTermo As Date, pkTipoSumarioPontualidade As IEnumerable(Of Integer), pkDocente As Integer) As DataTable
             Return Db.Q("SELECT to_char(s.data, 'DD-MM-YYYY') AS ""Data"", coalesce(h.horainicio, '') || ' - ' || coalesce(h.horatermo, '') AS ""Hora"", coalesce(p.nome, '') AS ""Professor"", " &
                         "trim(coalesce(nullif(n.nomeabreviadoparaturma, ''), n.designacao, '') || ' ' || coalesce(t.designacao, '')) AS ""Turma"", coalesce(d.nomeextenso, '') AS ""Disciplina"", " &
                         "coalesce(tp.designacao, '') AS ""Tipo"", coalesce(s.texto, '') AS ""Sumario"" " &
                         "FROM sumario s JOIN horario h ON h.pk_horario = s.fk_horario JOIN tiposumariopontualidade tp ON tp.pk_tiposumariopontualidade = s.fk_tiposumariopontualidade " &
                         "LEFT JOIN professor p ON p.pk_professor = coalesce(s.fk_professor, h.fk_professor) LEFT JOIN turma t ON t.pk_turma = h.fk_turma " &
                         "LEFT JOIN nomeanoescolar n ON n.pk_nomeanoescolar = t.fk_ano LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina " &
-                        "WHERE s.data::date BETWEEN @i AND @f AND (@k = 0 OR s.fk_tiposumariopontualidade = @k) AND (@p = 0 OR coalesce(s.fk_professor, h.fk_professor) = @p) " &
-                        "ORDER BY s.data, h.horainicio, p.nome", "i", dataInicio.Date, "f", dataTermo.Date, "k", pkTipoSumarioPontualidade, "p", pkDocente)
+                        "WHERE s.data::date BETWEEN @i AND @f AND (cardinality(@k) = 0 OR s.fk_tiposumariopontualidade = ANY(@k)) AND (@p = 0 OR coalesce(s.fk_professor, h.fk_professor) = @p) " &
+                        "ORDER BY s.data, h.horainicio, p.nome", "i", dataInicio.Date, "f", dataTermo.Date, "k", Db.Arr(pkTipoSumarioPontualidade), "p", pkDocente)
         End Function
 
     End Class

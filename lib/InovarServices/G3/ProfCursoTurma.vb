@@ -297,13 +297,19 @@ Namespace InovarProfissionalDAL.DAL
             Return dt
         End Function
 
-        ''' <summary>The subjects common to the classes given (a course's three years), as "id#name" keys, by order.</summary>
+        ''' <summary>
+        ''' The subjects common to the classes given (a course's three years), by order, as keys
+        ''' "id#name#order#training component#curricular offer", the offer being the subject's in the first
+        ''' class of the list that has it.
+        ''' </summary>
         Public Function DaListaDisciplinasTurma3Anos(turmas As List(Of Integer), abreviado As Boolean) As List(Of String)
             Dim res As New List(Of String)
-            Dim ids = PArr(If(turmas, New List(Of Integer)).Where(Function(x) x > 0))
-            For Each r As DataRow In PQ("SELECT x.pk_disciplina, min(x.nomeextenso) AS nomeextenso, min(x.sigla) AS sigla, min(x.ordem) AS ordem FROM (" & SqlDisciplinasOferta & "WHERE oc.fk_turma = ANY(@t)) x " &
+            Dim ids = If(turmas, New List(Of Integer)).Where(Function(x) x > 0).ToArray()
+            For Each r As DataRow In PQ("SELECT x.pk_disciplina, min(x.nomeextenso) AS nomeextenso, min(x.sigla) AS sigla, min(x.ordem) AS ordem, min(x.componente) AS componente, " &
+                                       "(array_agg(x.pk_ofertacurricular ORDER BY array_position(@t, x.fk_turma), x.pk_ofertacurricular))[1] AS oferta " &
+                                       "FROM (" & SqlDisciplinasOferta & "WHERE oc.fk_turma = ANY(@t)) x " &
                                        "GROUP BY x.pk_disciplina ORDER BY 4, 2", "t", ids).Rows
-                res.Add(RI(r, "pk_disciplina") & "#" & If(abreviado, RS(r, "sigla"), RS(r, "nomeextenso")))
+                res.Add(RI(r, "pk_disciplina") & "#" & If(abreviado, RS(r, "sigla"), RS(r, "nomeextenso")) & "#" & RI(r, "ordem") & "#" & RS(r, "componente").Replace("#", " ") & "#" & RI(r, "oferta"))
             Next
             Return res
         End Function

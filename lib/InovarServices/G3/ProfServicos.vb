@@ -411,12 +411,12 @@ Namespace InovarProfissionalDAL.DAL
                 .Rows.Cast(Of DataRow)().Select(Function(r) RS(r, "ano") & "#" & RS(r, "designacao") & "#" & RI(r, "pk_turma")).ToList()
         End Function
 
-        ''' <summary>The student's residence (address, postal code, parish and county of residence), birthplace and nationality.</summary>
+        ''' <summary>The student's residence (address, postal code, parish and county of residence), birthplace (parish, county, district or country of birth, with its text) and nationality.</summary>
         Public Function Get_DadosMoradaNaturalidade(idAluno As Integer) As InovarServices.DALDTOs.DTOMoradaNaturalidadeAluno
             Dim dt = PQ("SELECT i.residencia, cp.cp4, cp.cp3, cp.localidade, f.freguesia, c.concelho, fr.freguesia AS freguesiaresidencia, cr.concelho AS concelhoresidencia, " &
-                        "n.descricao AS nacionalidade, np.pais FROM identaluno i LEFT JOIN nacionalidade np ON np.pk_nacionalidade = i.id_naturalidadepais " &
+                        "dn.distrito, n.descricao AS nacionalidade, np.pais FROM identaluno i LEFT JOIN nacionalidade np ON np.pk_nacionalidade = i.id_naturalidadepais " &
                         "LEFT JOIN codigopostal cp ON cp.pk_codigopostal = i.id_codigo_postal LEFT JOIN freguesias_misi f ON f.pk_freguesias_misi = i.id_naturalidade " &
-                        "LEFT JOIN concelhos_misi c ON c.codigo = substr(f.codigo, 1, 4) LEFT JOIN freguesias_misi fr ON fr.pk_freguesias_misi = i.id_freguesia_residencia " &
+                        "LEFT JOIN concelhos_misi c ON c.codigo = substr(f.codigo, 1, 4) LEFT JOIN distritos_misi dn ON dn.codigo = substr(f.codigo, 1, 2) LEFT JOIN freguesias_misi fr ON fr.pk_freguesias_misi = i.id_freguesia_residencia " &
                         "LEFT JOIN concelhos_misi cr ON cr.codigo = substr(fr.codigo, 1, 4) LEFT JOIN nacionalidade n ON n.pk_nacionalidade = i.id_nacionalidade WHERE i.pk_identaluno = @a", "a", idAluno)
             Dim dto As New InovarServices.DALDTOs.DTOMoradaNaturalidadeAluno
             If dt.Rows.Count = 0 Then Return dto
@@ -427,8 +427,8 @@ Namespace InovarProfissionalDAL.DAL
             dto.Freguesia = RS(r, "freguesiaresidencia")
             dto.Concelho = RS(r, "concelhoresidencia")
             Dim estrangeiro = RS(r, "freguesia") = "" AndAlso RS(r, "pais") <> ""
-            dto.Naturalidade = New InovarServices.DALDTOs.DTONaturalidadeAluno With {.Freguesia = RS(r, "freguesia"), .Concelho = RS(r, "concelho"),
-                .Estrangeiro = estrangeiro, .NaturalidadePais = RS(r, "pais"),
+            dto.Naturalidade = New InovarServices.DALDTOs.DTONaturalidadeAluno With {.Freguesia = RS(r, "freguesia"), .Concelho = RS(r, "concelho"), .Distrito = RS(r, "distrito"),
+                .Estrangeiro = estrangeiro, .NaturalidadePais = If(estrangeiro OrElse RS(r, "freguesia") = "", RS(r, "pais"), "Portugal"),
                 .Texto = If(estrangeiro, RS(r, "pais"), If(RS(r, "concelho") <> "", RS(r, "freguesia") & ", " & RS(r, "concelho"), RS(r, "freguesia")))}
             dto.Nacionalidade = RS(r, "nacionalidade")
             dto.Residencia = New InovarServices.DALDTOs.DTOResidenciaAluno With {.Morada = dto.Morada, .CodigoPostal = dto.CodigoPostal, .Localidade = dto.Localidade,

@@ -235,12 +235,12 @@ Namespace InovarProfissionalDAL.DAL
             Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
         End Function
 
-        ''' <summary>The start and end of the three terms of a school year: start 1, end 1, start 2, end 2, start 3, end 3 (Nothing when unset).</summary>
+        ''' <summary>The start and end of the three terms of a school year: start 1, end 1, start 2, end 2, start 3, end 3 (the empty date, Date.MinValue, when unset).</summary>
         Public Function GetDatasPeriodos(ano As Integer) As List(Of Date)
             Dim r = PeriodosAno(ano)
             Dim res As New List(Of Date)
             For Each c In {"p1datainicio", "p1datafim", "p2datainicio", "p2datafim", "p3datainicio", "p3datafim"}
-                res.Add(If(r Is Nothing, Nothing, If(RDN(r, c), Nothing)))
+                res.Add(If(r Is Nothing, Date.MinValue, RDN(r, c).GetValueOrDefault()))
             Next
             Return res
         End Function

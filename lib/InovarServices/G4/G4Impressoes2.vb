@@ -154,12 +154,31 @@ Namespace InovarProfissionalDAL.DAL
             Return dt
         End Function
 
-        ''' <summary>The items of the agenda of a course-direction meeting (minutes): Ponto, Descricao.</summary>
+        ''' <summary>
+        ''' A meeting's minutes: a course-direction meeting (actasdireccaocurso) when a class is given, a
+        ''' pedagogical-team meeting (equipapedagogicaacta) when idTurma is 0. With ordemTrabalhos, one row per
+        ''' agenda item; otherwise one row for the minutes themselves (none when the minutes are missing).
+        ''' Columns: Ponto, Descricao, NumeroPonto, DescricaoPonto (the item) and AssuntosDeliberacoes (the text
+        ''' of the minutes: matters discussed and decisions).
+        ''' </summary>
         Public Function ImprimirActas(idActa As Integer, ordemTrabalhos As Boolean, presencas As Boolean, deliberacoes As Boolean, anexos As Boolean, idTurma As Integer) As DataTable
-            Dim dt = NovaTabela("OrdemTrabalhos", "Ponto:Int32", "Descricao")
-            For Each r As DataRow In PQ("SELECT coalesce(numero, 0) AS numero, coalesce(descricao, '') AS descricao FROM actasdireccaocursoordemtrabalhos WHERE fk_acta = @a ORDER BY numero, pk_actasdireccaocursoordemtrabalhos",
-                                       "a", idActa).Rows
-                dt.Rows.Add(RI(r, "numero"), RS(r, "descricao"))
+            Dim dt = NovaTabela("OrdemTrabalhos", "Ponto:Int32", "Descricao", "NumeroPonto", "DescricaoPonto", "AssuntosDeliberacoes")
+            Dim acta = If(idTurma > 0,
+                PQ("SELECT coalesce(acta, '') AS acta FROM actasdireccaocurso WHERE pk_actasdireccaocurso = @a", "a", idActa),
+                PQ("SELECT coalesce(acta, '') AS acta FROM equipapedagogicaacta WHERE pk_equipapedagogicaacta = @a", "a", idActa))
+            If acta.Rows.Count = 0 Then Return dt
+            Dim texto = RS(acta.Rows(0), "acta")
+            If Not ordemTrabalhos Then
+                dt.Rows.Add(0, "", "", "", texto)
+                Return dt
+            End If
+            Dim pontos = If(idTurma > 0,
+                PQ("SELECT coalesce(numero, 0) AS numero, coalesce(descricao, '') AS descricao FROM actasdireccaocursoordemtrabalhos WHERE fk_acta = @a " &
+                   "ORDER BY numero, pk_actasdireccaocursoordemtrabalhos", "a", idActa),
+                PQ("SELECT coalesce(numero, 0) AS numero, coalesce(descricao, '') AS descricao FROM equipapedagogicaactaordemtrabalhos WHERE fk_equipapedagogicaacta = @a " &
+                   "ORDER BY numero, pk_equipapedagogicaactaordemtrabalhos", "a", idActa))
+            For Each r As DataRow In pontos.Rows
+                dt.Rows.Add(RI(r, "numero"), RS(r, "descricao"), CStr(RI(r, "numero")), RS(r, "descricao"), texto)
             Next
             Return dt
         End Function

@@ -5,14 +5,25 @@ Namespace InovarProfissionalDAL.DAL
     Partial Public Class ImpressoesService
 
         ''' <summary>
-        ''' The columns of the modular periodic grade sheet of a class, two entries per column
-        ''' ("PKDisciplina#Sigla#PKModulo#CodigoModulo#" and the same with the module's hours): for
-        ''' each subject of the list ("pk#sigla#component"), its modules (only those graded between the
-        ''' dates when soComNotas) and, when incluirDisciplina, the subject's final grade (module 0, "CF").
-        ''' The list given is cleared first.
+        ''' The columns of a class's periodic grade sheet. With porColuna (P014's sheet), one entry per column
+        ''' as the course sheets have them ("PKDisciplina#Sigla#PKModulo#CodigoModulo#hours", and a
+        ''' "#0#Flts#Flts#" absences column per subject when comFaltas); the 6th, 8th, 9th and 10th arguments
+        ''' are then comFaltas, incluirEquivalencias, modulosSemNotas and incluirFCT. Otherwise (P052's
+        ''' modular sheet) two entries per column ("PKDisciplina#Sigla#PKModulo#CodigoModulo#" and the same
+        ''' with the module's hours): for each subject of the list ("pk#sigla#component"), its modules (only
+        ''' those graded between the dates when soComNotas) and, when incluirDisciplina, the subject's final
+        ''' grade (module 0, "CF"). The list given is cleared first.
         ''' </summary>
         Public Function ImprimirPautaAvaliacaoPeriodicaListaNotas(disciplinas As List(Of String), lista As List(Of String), idTurma As Integer, dataInicio As Date, dataFim As Date, soComNotas As Boolean,
-                                                                  ordemNatural As Boolean, incluirDisciplina As Boolean, modulosFinaisNaoAvaliados As Boolean, soUFCD As Boolean, semUFCD As Boolean) As List(Of String)
+                                                                  ordemNatural As Boolean, incluirDisciplina As Boolean, modulosFinaisNaoAvaliados As Boolean, incluirFCT As Boolean, porColuna As Boolean) As List(Of String)
+            If porColuna Then
+                Dim colunas = ColunasPauta(disciplinas, {idTurma}, dataInicio, dataFim, If(soComNotas, {"Flts"}, Nothing), ordemNatural, incluirDisciplina,
+                                           modulosFinaisNaoAvaliados, incluirFCT, False)
+                If lista Is Nothing Then Return colunas
+                lista.Clear()
+                lista.AddRange(colunas)
+                Return lista
+            End If
             Dim res As New List(Of String)
             Dim notas = NotasModulos({idTurma}, 0, ordemNatural)
             For Each d In If(disciplinas, New List(Of String))
@@ -22,8 +33,6 @@ Namespace InovarProfissionalDAL.DAL
                 Dim modulos = notas.Rows.Cast(Of DataRow)().Where(Function(r) RI(r, "pk_disciplina") = idD).GroupBy(Function(r) RI(r, "pk_modulocurricular")).ToList()
                 For Each g In modulos
                     Dim m = g.First()
-                    If soUFCD AndAlso Not RB(m, "ufcd") Then Continue For
-                    If semUFCD AndAlso RB(m, "ufcd") Then Continue For
                     If soComNotas AndAlso Not g.Any(Function(r) RS(r, "nota") <> "" AndAlso NoPeriodo(r, dataInicio, dataFim)) Then Continue For
                     Dim codigo = If(RS(m, "codigo") <> "", RS(m, "codigo"), CStr(RI(m, "numero")))
                     res.Add(idD & "#" & sigla & "#" & g.Key & "#" & codigo & "#")

@@ -136,21 +136,21 @@ Namespace InovarProfissionalDAL.DAL
         ''' <summary>
         ''' The students of a class for the grading of the work placement (FCT): the placement grade
         ''' of each curricular year of the course (0 when none); the students given (all when empty);
-        ''' tipo 1 lists every student of the class, otherwise only those with a placement in it;
+        ''' of the school idEscola (classes without a school count as its own);
         ''' soComNota keeps those with some grade.
         ''' </summary>
-        Public Function DaListaAlunosParaAvaliacaoFCT(idTurma As Integer, tipo As Integer, alunos As List(Of Integer), soComNota As Boolean) As List(Of DTOAlunoParaAvaliacaoFCT)
+        Public Function DaListaAlunosParaAvaliacaoFCT(idTurma As Integer, idEscola As Integer, alunos As List(Of Integer), soComNota As Boolean) As List(Of DTOAlunoParaAvaliacaoFCT)
             Dim turmas = New TurmaService().DaLista3TurmasCurso(idTurma, 0)
             Dim sqlText = "SELECT m.fk_aluno, coalesce(i.numeroprocesso, 0) AS processo, coalesce(i.nome, '') AS nome, coalesce(m.numeroordemturma, 0) AS numordem, " &
                           "(SELECT f.nota FROM matriculaalunofct f WHERE f.fk_aluno = m.fk_aluno AND f.fk_turma = @t1 ORDER BY f.pk_matriculaalunofct DESC LIMIT 1) AS n1, " &
                           "(SELECT f.nota FROM matriculaalunofct f WHERE f.fk_aluno = m.fk_aluno AND f.fk_turma = @t2 ORDER BY f.pk_matriculaalunofct DESC LIMIT 1) AS n2, " &
                           "(SELECT f.nota FROM matriculaalunofct f WHERE f.fk_aluno = m.fk_aluno AND f.fk_turma = @t3 ORDER BY f.pk_matriculaalunofct DESC LIMIT 1) AS n3, " &
                           "(SELECT f.pk_matriculaalunofct FROM matriculaalunofct f WHERE f.fk_aluno = m.fk_aluno AND f.fk_turma = @t ORDER BY f.pk_matriculaalunofct DESC LIMIT 1) AS pkfct " &
-                          "FROM matricula m LEFT JOIN identaluno i ON i.pk_identaluno = m.fk_aluno WHERE m.fk_turma = @t AND (cardinality(@a) = 0 OR m.fk_aluno = ANY(@a)) ORDER BY m.numeroordemturma, i.nome"
-            Dim lista = PQ(sqlText, "t", idTurma, "t1", turmas(0), "t2", turmas(1), "t3", turmas(2), "a", PArr(alunos)).Rows.Cast(Of DataRow)().Select(Function(r) New DTOAlunoParaAvaliacaoFCT With {
+                          "FROM matricula m JOIN turma tt ON tt.pk_turma = m.fk_turma LEFT JOIN identaluno i ON i.pk_identaluno = m.fk_aluno WHERE m.fk_turma = @t AND (tt.fk_escola = @e OR tt.fk_escola IS NULL) " &
+                          "AND (cardinality(@a) = 0 OR m.fk_aluno = ANY(@a)) ORDER BY m.numeroordemturma, i.nome"
+            Dim lista = PQ(sqlText, "t", idTurma, "e", idEscola, "t1", turmas(0), "t2", turmas(1), "t3", turmas(2), "a", PArr(alunos)).Rows.Cast(Of DataRow)().Select(Function(r) New DTOAlunoParaAvaliacaoFCT With {
                 .PK_MatriculaAlunoFCT = RI(r, "pkfct"), .FK_Aluno = RI(r, "fk_aluno"), .Processo = RI(r, "processo"), .Nome = RS(r, "nome"), .NumOrdem = RI(r, "numordem"),
                 .Nota_1Ano = TurmaService.NotaNumero(RS(r, "n1")), .Nota_2Ano = TurmaService.NotaNumero(RS(r, "n2")), .Nota_3Ano = TurmaService.NotaNumero(RS(r, "n3"))}).ToList()
-            If tipo <> 1 Then lista = lista.Where(Function(x) x.PK_MatriculaAlunoFCT > 0).ToList()
             If soComNota Then lista = lista.Where(Function(x) x.Nota_1Ano > 0 OrElse x.Nota_2Ano > 0 OrElse x.Nota_3Ano > 0).ToList()
             Return lista
         End Function

@@ -50,7 +50,7 @@ Namespace InovarServices.GLOBAL_
         ''' <summary>The names of the class director and of the secretary of a class; Nothing when the class does not exist.</summary>
         Public Shared Function GetProfessorDTSecretarioByIdTurma(profissional As Boolean, idTurma As Integer) As DTODiretorTurmaSecretario
             Dim dt = Db.Q("SELECT coalesce(dt.nome, '') AS dtnome, coalesce(se.nome, '') AS secnome FROM turma t " &
-                          "LEFT JOIN professor dt ON dt.pk_professor = t.fk_directorturma LEFT JOIN professor se ON se.pk_professor = t.fk_secretario " &
+                          "LEFT JOIN professor dt ON dt.pk_professor = t.fk_professordirectorturma LEFT JOIN professor se ON se.pk_professor = t.fk_secretario " &
                           "WHERE t.pk_turma = @t", "t", idTurma)
             If dt.Rows.Count = 0 Then Return Nothing
             Return New DTODiretorTurmaSecretario With {.diretorTurmaNome = Db.Str(dt.Rows(0), "dtnome"), .secretarioNome = Db.Str(dt.Rows(0), "secnome")}
@@ -65,13 +65,13 @@ Namespace InovarServices.GLOBAL_
                                                     anoCurricular123 As Boolean, Optional incluirEFA As Boolean = False, Optional dataInicio As Date = Nothing, Optional dataFim As Date = Nothing,
                                                     Optional p15 As Boolean = False, Optional p16 As Boolean = False, Optional p17 As Boolean = False, Optional incluirRecorrente As Boolean = False) As List(Of DTOTurmas)
             If idProfessor = 0 AndAlso idUtilizador <> 0 Then
-                idProfessor = Db.Int("SELECT pk_professor FROM professor WHERE fk_utilizador = @u", "u", idUtilizador)
+                idProfessor = Db.Int("SELECT fk_professor FROM ligacaoutilizadorprofessor WHERE fk_utilizador = @u", "u", idUtilizador)
             End If
             Dim result As New List(Of DTOTurmas)
             If incluiRegulares Then
                 result.AddRange(Db.Q(EnsinoBasico.TurmaService.SelectTurmas &
-                                     "WHERE t.fk_escola = @e AND t.anolectivo = @a AND (@p = 0 OR t.fk_directorturma = @p OR t.fk_directorcurso = @p " &
-                                     "OR EXISTS (SELECT 1 FROM ligacaoprofessorturma l WHERE l.fk_turma = t.pk_turma AND l.fk_professor = @p)) ORDER BY t.fk_ano, t.nome",
+                                     "WHERE t.fk_escola = @e AND t.anolectivo = @a AND (@p = 0 OR t.fk_professordirectorturma = @p OR t.fk_directorcurso = @p " &
+                                     "OR EXISTS (SELECT 1 FROM ligacaoprofessorturma l WHERE l.fk_turma = t.pk_turma AND l.fk_professor = @p)) ORDER BY t.fk_ano, t.designacao",
                                      "e", idEscola, "a", anoLectivo, "p", idProfessor).Rows.Cast(Of DataRow)().Select(AddressOf EnsinoBasico.TurmaService.ToDTO))
             End If
             Return result

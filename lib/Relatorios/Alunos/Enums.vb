@@ -21,6 +21,7 @@ Namespace Relatorios.Alunos.Enums
         Pauta
         Processo
         Turma
+        NumTurma
     End Enum
 
     Public Enum Organizacao

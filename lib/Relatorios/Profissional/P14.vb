@@ -126,6 +126,7 @@ Namespace Relatorios.Profissional
             PautaPeriodicaProfissional
             PautaPeriodicaProfissionalComAverbamento
             SemAverbamento
+            Modificacao014i
         End Enum
     End Class
 

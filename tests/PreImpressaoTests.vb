@@ -1,0 +1,43 @@
+Imports System.Windows.Forms
+
+Public Class PreImpressaoTests
+
+    ''' <summary>Opens the options dialog for the option and hands its panels to the check, then closes it.</summary>
+    Private Shared Sub NoDialogo(opcao As PrePrint.Opcao, verifica As Action(Of Form, List(Of Control)), Optional acao As Action(Of PrePrintDTO) = Nothing)
+        AoAbrir(Function(f) TypeOf f Is JEscolhePreImpressaoOpcoes,
+                Sub(f)
+                    Dim paineis = Descendentes(f).OfType(Of Gizmox.WebGUI.Forms.UserControl)().Cast(Of Control)().ToList()
+                    verifica(f, paineis)
+                    If Not f.IsDisposed Then f.Close()
+                End Sub,
+                Sub() PrePrint.Open(If(acao, Sub(o)
+                                             End Sub), opcao))
+    End Sub
+
+    <Fact>
+    Public Sub Open_devolve_as_opcoes_do_painel_ComFaltas_desmarcado()
+        Arranque.CriaContexto()
+        Dim opcoes As PrePrintDTO = Nothing
+
+        NoDialogo(PrePrint.Opcao.ComFaltas,
+                  Sub(dialogo, paineis)
+                      Descendentes(paineis.OfType(Of PreImpressao_ComFaltas)().Single()).OfType(Of CheckBox)().Single().Checked = False
+                      Descendentes(dialogo).OfType(Of Button)().Single(Function(b) b.Name = "btnSave").PerformClick()
+                  End Sub, Sub(o) opcoes = o)
+
+        Assert.False(opcoes.ComFaltas)
+    End Sub
+
+    <Theory>
+    <InlineData(PrePrint.Opcao.LegendaFolhaSeparada, "PreImpressao_SimNao")>
+    <InlineData(PrePrint.Opcao.ComAnexos, "")>
+    Public Sub Open_mostra_o_painel_que_a_opcao_pede(opcao As PrePrint.Opcao, painel As String)
+        Arranque.CriaContexto()
+        Dim nomes As String = Nothing
+
+        NoDialogo(opcao, Sub(dialogo, paineis) nomes = String.Join(",", paineis.Select(Function(p) p.GetType().Name)))
+
+        Assert.Equal(painel, nomes)
+    End Sub
+
+End Class
