@@ -155,7 +155,7 @@ Public Class A02
         ' PDF output is merged into one document; DOC output is packed as .doc entries into one
         ' zip.
         If myData.Formato = DownloadContentType.PDF Then
-            _pdf = Me.JuntarVariosPDFsNumSo(myListPDF, False)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, myListPDF, False)
         Else
             'Compress the streams to byte array to send in one file 
             _pdf = Zip.CompressStreamsToByteArray(myListPDF, ".doc")

@@ -69,7 +69,7 @@ Public Class ASE_M
 
         ' The path is relative to the physical web root, and the file must exist there. The
         ' user receives it as "Ação Social Escolar.pdf".
-        SendFile(GetPhysicalWebPath(Me) + "MUNICIPIOS_UTIL/ACAO_SOCIAL_ESCOLAR_21_22.pdf", "Ação Social Escolar.pdf", DownloadContentType.Pdf)
+        SendFile(Utils.GetPhysicalWebPath(Me) + "MUNICIPIOS_UTIL/ACAO_SOCIAL_ESCOLAR_21_22.pdf", "Ação Social Escolar.pdf", DownloadContentType.Pdf)
         Me.Cursor = Cursors.Default
     End Sub
 

@@ -161,7 +161,7 @@ Public Class CEF002
         ' in the older layout or in Certificado Escolar mode, while the extension chosen in the
         ' dialog is kept.
         If tipo = DownloadContentType.PDF Then
-            _pdf = Me.JuntarVariosPDFsNumSo(listStream, False)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, listStream, False)
         ElseIf (modeloWordAPartir2022 AndAlso listStream.Count = 1) Then
             extensao = ".doc"
             _pdf = listStream.First.ToByteArray(8192)

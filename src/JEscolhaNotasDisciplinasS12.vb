@@ -12,7 +12,7 @@ Partial Public Class JEscolhaNotasDisciplinasS12
     ''' the order matching the call in btGravar_Click.
     ''' </summary>
     Public OnEscolheuOpcoes As Action(Of Boolean, Boolean, Boolean, Boolean, Boolean, String, String, Boolean, Boolean, String, Boolean, Boolean,
-                                             Entities.PrePrintDTO, Boolean, Boolean, Boolean)
+                                             PrePrintDTO, Boolean, Boolean, Boolean)
     Private _manualCheckChanging As Boolean = False
 
     Public Sub New()

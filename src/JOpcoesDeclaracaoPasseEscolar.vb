@@ -58,7 +58,7 @@ Public Class JOpcoesDeclaracaoPasseEscolar
 
         If e.ColumnIndex = colSelect.Index Then
             ' The reason combo can be edited only while the row is ticked.
-            DG(cmbMotivos.Index, e.RowIndex).ReadOnly = Not CBoolean(DG(colSelect.Index, e.RowIndex).Value)
+            DG(cmbMotivos.Index, e.RowIndex).ReadOnly = Not Utils.CBoolean(DG(colSelect.Index, e.RowIndex).Value)
             DG.Update()
         ElseIf e.ColumnIndex = cmbMotivos.Index Then
             PreencherOutroMotivo(e.RowIndex)
@@ -76,11 +76,11 @@ Public Class JOpcoesDeclaracaoPasseEscolar
     ''' happens.
     ''' </summary>
     Private Sub PreencherOutroMotivo(rowIndex As Integer)
-        If CBoolean(DG(colSelect.Index, rowIndex).Value) AndAlso
+        If Utils.CBoolean(DG(colSelect.Index, rowIndex).Value) AndAlso
          CInt(DG(cmbMotivos.Index, rowIndex).Value) = 5 Then
             Dim f As New JMotivo
-            f.PopulateForm(CString(DG(colOutroMotivo.Index, rowIndex).Value))
-            f.Gravou = Sub(x)
+            f.PopulateForm(Utils.CString(DG(colOutroMotivo.Index, rowIndex).Value))
+            AddHandler f.Gravou, Sub(x)
                            ' A null or empty answer keeps the text already in the cell.
                            If x IsNot Nothing AndAlso Not String.IsNullOrEmpty(x) Then
                                DG(colOutroMotivo.Index, rowIndex).Value = x

@@ -59,7 +59,7 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
     Public Sub New(allowTurma As Boolean)
         _fromMatriculas = allowTurma
 
-        Me.ButtonText = InovarServices.PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "S11")
+        Me.ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "S11")
         Me.ButtonToolTip = "Registo biográfico completo (Secundário)"
 
         Me.SetActionToPrintClick(AddressOf Print)

@@ -35,8 +35,14 @@ Public Class JanelaPrincipal
         Dim barras As New TabControl() With {.Dock = DockStyle.Fill}
         Dim regular As New TabPage("Regular")
         Dim profissional As New TabPage("Profissional")
-        _barraRegular.Dock = DockStyle.Fill
-        _barraProfissional.Dock = DockStyle.Fill
+        For Each barra In {_barraRegular, _barraProfissional}
+            ' The window gives the bar its whole page: the buttons wrap onto as many rows as they need.
+            barra.Dock = DockStyle.Fill
+            Dim painel = CType(CType(barra, System.Windows.Forms.Control).Controls("FlowLayoutPanel1"), FlowLayoutPanel)
+            painel.Dock = DockStyle.Fill
+            painel.WrapContents = True
+            painel.AutoScroll = True
+        Next
         regular.Controls.Add(_barraRegular)
         profissional.Controls.Add(_barraProfissional)
         barras.TabPages.Add(regular)

@@ -47,18 +47,46 @@ Namespace InovarServices
     Public Enum ClassesNotasTipoSucesso
         Insucesso = 0
         Sucesso = 1
+        ASSUCESSO = Sucesso
+        TODAS = 2
     End Enum
 
     Partial Public Class ClassesNotas
 
         ''' <summary>
-        ''' The grades of the success bands (the third band on) or of the failure bands (the first
-        ''' two), written one after the other with the separator given.
+        ''' The grades of the success bands (the third band on), of the failure bands (the first
+        ''' two) or of all bands (TODAS), written one after the other with the separator given.
         ''' </summary>
         Public Shared Function GetGamaAsStringBySucesso(tipo As ClassesNotasTipoSucesso, classes As IEnumerable(Of ClassesNotas), separador As String) As String
             If classes Is Nothing Then Return ""
-            Dim bandas = If(tipo = ClassesNotasTipoSucesso.Sucesso, classes.Skip(2), classes.Take(2))
+            Dim bandas = If(tipo = ClassesNotasTipoSucesso.TODAS, classes, If(tipo = ClassesNotasTipoSucesso.Sucesso, classes.Skip(2), classes.Take(2)))
             Return String.Join(separador, bandas.SelectMany(Function(c) c.Gama))
+        End Function
+
+        ''' <summary>The band's value on the grade scale (1 to 5 in basic education).</summary>
+        Public Property Valor As Integer
+        ''' <summary>True when the band's grades are positive.</summary>
+        Public Property Positiva As Boolean
+        Public Property TipoSucesso As ClassesNotasTipoSucesso
+
+        Public Sub New()
+        End Sub
+
+        ''' <summary>A band of the scale: its name, value, whether it is positive, its grades and whether it counts as success.</summary>
+        Public Sub New(nome As String, valor As Integer, positiva As Boolean, gama As List(Of String), tipoSucesso As ClassesNotasTipoSucesso)
+            Me.Nome = nome
+            Me.Descricao = nome
+            Me.Valor = valor
+            Me.Minimo = valor
+            Me.Maximo = valor
+            Me.Positiva = positiva
+            Me.Gama = If(gama, New List(Of String))
+            Me.TipoSucesso = tipoSucesso
+        End Sub
+
+        ''' <summary>Success or failure of a level of basic education (1 to 5): level 3 and above is success.</summary>
+        Public Shared Function TipoSucessoFromNotaBasico(valor As Integer) As ClassesNotasTipoSucesso
+            Return If(valor >= 3, ClassesNotasTipoSucesso.Sucesso, ClassesNotasTipoSucesso.Insucesso)
         End Function
 
     End Class

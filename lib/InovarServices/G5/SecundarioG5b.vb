@@ -75,3 +75,62 @@ Namespace InovarServices.EnsinoSecundario
     End Class
 
 End Namespace
+
+Namespace InovarServices.EnsinoSecundario
+
+    ''' <summary>The enrolments of secondary education.</summary>
+    Partial Public Class MatriculasService
+
+        ''' <summary>The pupils of a class numbered 1, 2, ... in the order of their numbers in it (those without one last, by name).</summary>
+        Public Function AcertaNumeracaoDaTurma(alunos As List(Of DTOAlunosTurma), pkTurma As Integer) As List(Of DTOAlunosTurma)
+            Dim l = If(alunos, New List(Of DTOAlunosTurma)).OrderBy(Function(a) If(a.NumeroOrdemTurma > 0, 0, 1)).ThenBy(Function(a) a.NumeroOrdemTurma).ThenBy(Function(a) a.NomeAluno).ToList()
+            For ix As Integer = 0 To l.Count - 1
+                l(ix).NumeroOrdemTurma = ix + 1
+            Next
+            Return l
+        End Function
+
+        ''' <summary>
+        ''' The subjects of an enrolment for the terms (termos) of the school year: the subjects of
+        ''' its class when "F" (attendance) is asked, those with no grade only when semNotas; the
+        ''' national exams of the phases asked ("1F", "2F", "3F"; a review "1R".."3R" counts as its
+        ''' phase), of the class's subjects only unless externos, marked as entrance exams when
+        ''' ingresso; removerCIFNegativas drops the subjects whose internal final grade is below 10.
+        ''' </summary>
+        Public Function DaListaDisciplinasAlunoTermos(pkMatricula As Integer, tipos As List(Of String), anoLectivo As Integer, externos As Boolean, semNotas As Boolean,
+                                                      ingresso As Boolean, removerCIFNegativas As Boolean) As List(Of DTODisciplinaImpressaoS6)
+            tipos = If(tipos, New List(Of String))
+            Dim res As New List(Of DTODisciplinaImpressaoS6)
+            Dim nomes As New HashSet(Of String)
+            Dim cifNegativa = Function(s As String) As Boolean
+                                  Dim v As Double
+                                  Return removerCIFNegativas AndAlso Double.TryParse(If(s, "").Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, v) AndAlso v < 10
+                              End Function
+            If tipos.Contains("F") Then
+                For Each r As DataRow In Db.Q("SELECT coalesce(d.nomeextenso, d.nome, '') AS nome, (SELECT av.nota FROM avaliacaodisciplina av WHERE av.fk_matricula = m.pk_matricula " &
+                                              "AND av.fk_disciplina = d.pk_disciplina ORDER BY av.periodo DESC LIMIT 1) AS nota FROM matricula m JOIN ofertacurricular oc ON oc.fk_turma = m.fk_turma " &
+                                              "JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina " &
+                                              "WHERE m.pk_matricula = @m ORDER BY mc.ordem, d.nomeextenso", "m", pkMatricula).Rows
+                    Dim nota = Db.Str(r, "nota").Trim()
+                    If nota = "" AndAlso Not semNotas Then Continue For
+                    If cifNegativa(nota) Then Continue For
+                    If nomes.Add(Db.Str(r, "nome")) Then res.Add(New DTODisciplinaImpressaoS6 With {.NomeExtenso = Db.Str(r, "nome"), .DisciplinaSelecionada = True})
+                Next
+            End If
+            Dim fases = tipos.Where(Function(t) t.Length = 2 AndAlso Char.IsDigit(t(0))).Select(Function(t) CInt(Char.GetNumericValue(t(0)))).Distinct().ToArray()
+            If fases.Length > 0 Then
+                For Each r As DataRow In Db.Q("SELECT coalesce(d.nomeextenso, d.nome, '') AS nome, coalesce(p.cf, '') AS cf FROM provaexame p JOIN disciplina d ON d.pk_disciplina = p.fk_disciplina " &
+                                              "JOIN matricula m ON m.pk_matricula = p.fk_matricula WHERE p.fk_matricula = @m AND (p.anolectivo IS NULL OR p.anolectivo = @a) " &
+                                              "AND coalesce(p.fase, 1) = ANY(@f) AND (@ext OR EXISTS (SELECT 1 FROM ofertacurricular oc JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular " &
+                                              "WHERE oc.fk_turma = m.fk_turma AND mc.fk_disciplina = p.fk_disciplina)) ORDER BY p.fase, d.nomeextenso",
+                                              "m", pkMatricula, "a", anoLectivo, "f", fases, "ext", externos).Rows
+                    If cifNegativa(Db.Str(r, "cf")) Then Continue For
+                    If nomes.Add(Db.Str(r, "nome")) Then res.Add(New DTODisciplinaImpressaoS6 With {.NomeExtenso = Db.Str(r, "nome"), .Ingresso = ingresso, .DisciplinaSelecionada = True})
+                Next
+            End If
+            Return res
+        End Function
+
+    End Class
+
+End Namespace
