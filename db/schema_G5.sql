@@ -56,3 +56,7 @@ ALTER TABLE matrizcurricular ADD COLUMN IF NOT EXISTS ensinoarticulado boolean D
 CREATE TABLE IF NOT EXISTS cursoceftipo (fk_nivel integer PRIMARY KEY, tipo varchar(100));
 ALTER TABLE curso ADD COLUMN IF NOT EXISTS areaformacao varchar(300);
 ALTER TABLE curso ADD COLUMN IF NOT EXISTS cef boolean DEFAULT false;
+ALTER TABLE matrizcurricular ADD COLUMN IF NOT EXISTS componente varchar(200), ADD COLUMN IF NOT EXISTS cargahorariasemanal numeric;
+ALTER TABLE matricula ADD COLUMN IF NOT EXISTS fk_anonaturma integer;
+ALTER TABLE matricula ADD COLUMN IF NOT EXISTS observacoes varchar, ADD COLUMN IF NOT EXISTS escoladestino varchar(300);
+ALTER TABLE propostaavaliacao ADD COLUMN IF NOT EXISTS notacriterio varchar(20);

@@ -258,7 +258,7 @@ Public Class CEF003
 
         If tipo = DownloadContentType.PDF Then
 
-            _pdf = JuntarVariosPDFsNumSo(Me, pdfs, False)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, pdfs, False)
 
         ElseIf tipo = DownloadContentType.WORD Then
 

@@ -165,7 +165,7 @@ Public Class CEF003P
         _pdfs.RemoveAll(Function(pdf As IO.Stream) pdf Is Nothing)
 
         If tipo = DownloadContentType.PDF Then
-            _pdf = JuntarVariosPDFsNumSo(Me, _pdfs, False)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, _pdfs, False)
         ElseIf tipo = DownloadContentType.WORD Then
             ' Only the 2022 Word model with exactly one certificate returns a bare .doc. Any other
             ' Word case is zipped, including a single certificate, and every entry is named .doc.

@@ -502,9 +502,9 @@ Public Class CRViewModelDataWareHousingTurmaBase
         Dim parente = If(porEncarregado, ParenteHabilitacao.EncarregadoEducacao, If(porMae, ParenteHabilitacao.Mae, ParenteHabilitacao.Pai))
         Dim habilitacoes = alunosAno.Union(alunosTurma).HabilitacoesDe(parente)
 
-        For Each habilitacao In habilitacoes.Values.OrderBy(Function(x) x.Item2).ThenBy(Function(x) x.Item1).Select(Function(x) x.Item1).Distinct()
+        For Each hab As String In habilitacoes.Values.OrderBy(Function(x) x.Item2).ThenBy(Function(x) x.Item1).Select(Function(x) x.Item1).Distinct()
 
-            Dim h = habilitacao
+            Dim h = hab
             Dim alunosTurmaComHabilitacao = alunosTurma.Where(Function(x) habilitacoes.ContainsKey(x.Id) AndAlso habilitacoes(x.Id).Item1 = h).ToList()
             Dim alunosAnoComHabilitacao = alunosAno.Where(Function(x) habilitacoes.ContainsKey(x.Id) AndAlso habilitacoes(x.Id).Item1 = h).ToList()
 

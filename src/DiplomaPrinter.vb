@@ -58,7 +58,7 @@ Public Class DiplomaPrinter
     ''' The birth date is logged as the personal data disclosed.
     ''' </summary>
     Private Sub SaveRGPDLog(fkAluno As Integer, ip As String, modulo As String, vista As String, entUtilizador As MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade)
-        Dim entAluno = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(New List(Of Integer) From {fkAluno})
+        Dim entAluno = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(New List(Of Integer) From {fkAluno}).FirstOrDefault
         If entAluno IsNot Nothing Then
             Dim log = RGPD_Helper.BuildLog(ip, vista, entAluno, New List(Of String) From {"Data de nascimento"}, entUtilizador)
             RGPD_Helper.SaveRGPDLog(log)

@@ -239,7 +239,7 @@ Public Class EB012
             "Foto do aluno"
             }
 
-        RGPD_SaveLog({InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList())}.ToList(), camposAcedidos)
+        RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos.ToList()), camposAcedidos)
 
     End Sub
 

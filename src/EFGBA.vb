@@ -601,6 +601,18 @@ Namespace Vars
             Return GetManager.DTPodeEditarSintesesDocentes()
         End Function
 
+        Public Shared Function EscolaProfissionalIxtalor() As Boolean
+            Return GetManager.EscolaProfissionalIxtalor()
+        End Function
+
+        Public Shared Function EvlaLor() As Boolean
+            Return GetManager.EvlaLor()
+        End Function
+
+        Public Shared Function IsIPTL() As Boolean
+            Return GetManager.IsIPTL()
+        End Function
+
         Public Shared Function IsMELVAREN() As Boolean
             Return GetManager.IsMELVAREN()
         End Function

@@ -71,7 +71,7 @@ Public Class RGPD_Helper
     ''' All ids are resolved to one data-subject entity, not one per student.
     ''' </summary>
     Public Shared Function BuildLog_Alunos(ip As String, vista As String, idsAlunos As List(Of Integer), entUtilizador As RGPD_LOG_Entidade) As RGPD_Log
-        Return BuildLog(ip:=ip, vista:=vista, titularDados:=InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunos), entUtilizador:=entUtilizador)
+        Return BuildLog(ip:=ip, vista:=vista, titularDados:=InovarServices.RGPD_Helper.GetEntidadeUnicaFromAlunos(idsAlunos), entUtilizador:=entUtilizador)
     End Function
 
     Public Shared Function BuildLog_Aluno(ip As String, vista As String, aluno As DALIDENT.IdentAluno, entUtilizador As RGPD_LOG_Entidade) As RGPD_Log

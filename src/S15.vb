@@ -265,8 +265,8 @@ Public Class S15
         Dim Ts As New TurmaServiceNovoLayout
         Dim niveisEnsino As Generic.Dictionary(Of NivelEnsino, Boolean) = Ts.VerificaAnoTurmaPelaTurma(Me._FK_Turma)
         Dim nomeCiclo = Ts.DaNivelEnsinoTurma(pkTurma)
-        Dim curso = (New CurriculosService).DaCursoDaTurma(pkTurma)
-        Dim nomePeriodo = GetNomePeriodoSemestreOuNormal(pkTurma, periodo)
+        Dim curso = (New InovarServices.EnsinoBasico.CurriculosService).DaCursoDaTurma(pkTurma)
+        Dim nomePeriodo = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(pkTurma, periodo)
         Dim momento = Semestres.MomentosAvaliacaoHelper.GetLastMomento(pkTurma)
         Dim datainicioperiodo, dataTermoPeriodo As Date, Momento_ As String = "3.ºP"
         Dim it As DataTable = New DataTable
@@ -277,7 +277,7 @@ Public Class S15
         If Vars.SingularCases.EscolaUsaSemestres(_anoLectivoInteiro) AndAlso momento IsNot Nothing Then
             it = New Semestres.Relatorios.S15().Imprimir(pkTurma, pkMatricula, _utilizaSumarios, _comAlineas, True)
             periodo = momento.Id
-            nomePeriodo = GetNomeMomento(momento.Id)
+            nomePeriodo = SemestresReportsHelper.GetNomeMomento(momento.Id)
             Momento_ = momento.DesignacaoCurta
             datainicioperiodo = momento.Inicio
             dataTermoPeriodo = momento.Fim
@@ -285,7 +285,7 @@ Public Class S15
             Dim aux = BuildDatasPeriodos(periodo, listaDatasPeriodos, True)
             datainicioperiodo = aux.DataInicio
             dataTermoPeriodo = aux.DataTermo
-            it = New ImpressoesService().ImprimirMapa015(pkTurma, pkMatricula, periodo, _utilizaSumarios, _comAlineas, True)
+            it = New EnsinoSecundario.ImpressoesService().ImprimirMapa015(pkTurma, pkMatricula, periodo, _utilizaSumarios, _comAlineas, True)
         End If
 
         ConsultaService.GetAvaliacaoParaReports(it, pkAluno, _anoLectivoInteiro, periodo,
@@ -295,7 +295,7 @@ Public Class S15
                                                 "Avaliacao_Qualitativa",
                                                 "F_Justificadas", "F_InJustificadas", "F_Total")
 
-        Dim TurmaService_ As New TurmaService
+        Dim TurmaService_ As New InovarServices.EnsinoBasico.TurmaService
         Dim utilService As New GLOBAL_.UtilService
         Dim Transita As String = ""
         Dim Imprimir3Logotipos As Boolean = False

@@ -126,7 +126,7 @@ Public Class S15Ex
                 MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
                 Exit Sub
             End If
-            Call New JEscolhe_Periodo_TodosAlunos_PDFouDOC_ComAnulacoes(False) With {.SelecionouOpcoes = AddressOf Imprime}.ShowDialog()
+            Dim dlg As New JEscolhe_Periodo_TodosAlunos_PDFouDOC_ComAnulacoes(False) : AddHandler dlg.SelecionouOpcoes, AddressOf Imprime : dlg.ShowDialog()
         End If
 
     End Sub

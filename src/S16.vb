@@ -273,14 +273,14 @@ Public Class S16
             nomePeriodoSemestre = SemestresReportsHelper.GetNomeMomento(lastMomento.Id)
             momento = lastMomento.DesignacaoCurta
         Else
-            dt = New ImpressoesService().ImprimirMapa016(pkMatricula, periodo, pkTurma, _utilizaSumarios, True, _comAlinea)
+            dt = New EnsinoSecundario.ImpressoesService().ImprimirMapa016(pkMatricula, periodo, pkTurma, _utilizaSumarios, True, _comAlinea)
         End If
 
         ' Left empty when the enrolment has no assessment row for this class.
         Dim transita = ""
-        Dim avaliacaoMatriculaTurma = DB.Select().From(AvaliacaoMatriculaTurma.Schema) _
-                .Where(AvaliacaoMatriculaTurma.Columns.Fk_Matricula).IsEqualTo(pkMatricula) _
-                .And(AvaliacaoMatriculaTurma.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteSingle(Of AvaliacaoMatriculaTurma)()
+        Dim avaliacaoMatriculaTurma = InovarDal.DALENSINOBASICO.DB.Select().From(InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma.Schema) _
+                .Where(InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Matricula).IsEqualTo(pkMatricula) _
+                .And(InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteSingle(Of InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma)()
 
         If avaliacaoMatriculaTurma IsNot Nothing Then
             transita = New AvaliacaoMatricula(avaliacaoMatriculaTurma.Fk_AvaliacaoMatricula).Avaliacao
@@ -559,14 +559,14 @@ Public Class S16Ex
             momento = lastMomento.DesignacaoCurta
         Else
             ' _comAnulados comes from the ComAnulacoes option, which is False on the e-mail path.
-            dt = New ImpressoesService().ImprimirMapa016Ex(pkMatricula, periodo, pkTurma, utilizaSumarios, _comAnulados, True)
+            dt = New EnsinoSecundario.ImpressoesService().ImprimirMapa016Ex(pkMatricula, periodo, pkTurma, utilizaSumarios, _comAnulados, True)
         End If
 
 
         Dim transita = ""
-        Dim avaliacaoMatriculaTurma = DB.Select().From(AvaliacaoMatriculaTurma.Schema) _
-                .Where(AvaliacaoMatriculaTurma.Columns.Fk_Matricula).IsEqualTo(pkMatricula) _
-                .And(AvaliacaoMatriculaTurma.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteSingle(Of AvaliacaoMatriculaTurma)()
+        Dim avaliacaoMatriculaTurma = InovarDal.DALENSINOBASICO.DB.Select().From(InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma.Schema) _
+                .Where(InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Matricula).IsEqualTo(pkMatricula) _
+                .And(InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma.Columns.Fk_Turma).IsEqualTo(pkTurma).ExecuteSingle(Of InovarDal.DALENSINOBASICO.AvaliacaoMatriculaTurma)()
 
         If avaliacaoMatriculaTurma IsNot Nothing Then
             transita = New AvaliacaoMatricula(avaliacaoMatriculaTurma.Fk_AvaliacaoMatricula).Avaliacao

@@ -79,14 +79,12 @@ Namespace InovarServices
             Return source.GetEnumerator().MoveNext()
         End Function
 
-        ''' <summary>The address of the user's machine for a screen of the program.</summary>
-        <System.Runtime.CompilerServices.Extension>
+        ''' <summary>The address of the user's machine for a screen of the program (called through the module: the control extension is Core's).</summary>
         Public Function GetCallerIP(c As Gizmox.WebGUI.Forms.Control) As String
             Return InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(c)
         End Function
 
-        ''' <summary>The identity-card number held in a citizen-card number.</summary>
-        <System.Runtime.CompilerServices.Extension>
+        ''' <summary>The identity-card number held in a citizen-card number (called through the module).</summary>
         Public Function TryGetBIFromCC(text As String) As String
             Return InovarMais.Core.Extensions.StringExtMore.TryGetBIFromCC(text)
         End Function

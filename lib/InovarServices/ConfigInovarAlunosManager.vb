@@ -341,6 +341,18 @@ Namespace InovarServices
         Public Function Zenvolia() As Boolean
             Return Tem("Zenvolia")
         End Function
+        Public Function EscolaProfissionalIxtalor() As Boolean
+            Return Tem("EscolaProfissionalIxtalor")
+        End Function
+
+        Public Function EvlaLor() As Boolean
+            Return Tem("EvlaLor")
+        End Function
+
+        Public Function IsIPTL() As Boolean
+            Return Tem("IsIPTL")
+        End Function
+
     End Class
 
 End Namespace

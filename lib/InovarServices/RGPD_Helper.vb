@@ -122,13 +122,17 @@ Namespace InovarServices
             Return ent
         End Function
 
+        ''' <summary>The students given, one data subject each.</summary>
+        Public Shared Function GetEntidadeFromAlunos(idsAlunos As List(Of Integer)) As List(Of RGPD_LOG_Entidade)
+            Return Db.Q(SelectAluno & "WHERE pk_identaluno = ANY(@ids) ORDER BY nome", "ids", Db.Arr(idsAlunos)).Rows.Cast(Of DataRow)().Select(AddressOf EntidadeAluno).ToList()
+        End Function
+
         ''' <summary>The students given, as one data subject: names, tax numbers and process numbers joined.</summary>
-        Public Shared Function GetEntidadeFromAlunos(idsAlunos As List(Of Integer)) As RGPD_LOG_Entidade
-            Dim ids = Db.Arr(idsAlunos)
-            Dim rows = Db.Q(SelectAluno & "WHERE pk_identaluno = ANY(@ids) ORDER BY nome", "ids", ids).Rows.Cast(Of DataRow)().Select(AddressOf EntidadeAluno).ToList()
+        Public Shared Function GetEntidadeUnicaFromAlunos(idsAlunos As List(Of Integer)) As RGPD_LOG_Entidade
+            Dim rows = GetEntidadeFromAlunos(idsAlunos)
             Dim junta = Function(f As Func(Of RGPD_LOG_Entidade, String)) String.Join("; ", rows.Select(f).Where(Function(x) Not String.IsNullOrEmpty(x)))
             Return New RGPD_LOG_Entidade(junta(Function(e) e.Nome), junta(Function(e) e.Nif), junta(Function(e) e.Identificacao), junta(Function(e) e.Email),
-                                         junta(Function(e) e.Telefone), junta(Function(e) e.Morada), If(ids.Length = 1, ids(0), 0), "", "", RGPD_TipoEntidade.Aluno)
+                                         junta(Function(e) e.Telefone), junta(Function(e) e.Morada), If(idsAlunos.Count = 1, idsAlunos(0), 0), "", "", RGPD_TipoEntidade.Aluno)
         End Function
 
         Public Shared Function BuildEntidadeFromAluno(aluno As InovarDal.DALIDENT.IdentAluno) As RGPD_LOG_Entidade

@@ -289,7 +289,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
         Friend Sub Regista(ip As String, modulo As String, vista As String, entUtilizador As RGPD_LOG_Entidade, idsAlunos As IEnumerable(Of Integer), detalhes As IEnumerable(Of String))
             Dim ids = idsAlunos.Where(Function(x) x > 0).Distinct().ToList()
             If ids.Count = 0 Then Return
-            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(ip, modulo, vista, entUtilizador, New List(Of RGPD_LOG_Entidade) From {RGPD_Helper.GetEntidadeFromAlunos(ids)}, detalhes.ToList()))
+            RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(ip, modulo, vista, entUtilizador, RGPD_Helper.GetEntidadeFromAlunos(ids), detalhes.ToList()))
         End Sub
 
     End Module

@@ -74,7 +74,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
             Dim rpt As New Telerik.Reporting.Report With {.Name = If(String.IsNullOrEmpty(id), "EB200", id), .DocumentName = titulo, .DataSource = dt}
             rpt.ReportParameters("AnoLetivo").Value = anoLetivo
             If alunos.Count > 0 Then
-                RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(ip, modulo, vista, entUtilizador, New List(Of RGPD_LOG_Entidade) From {RGPD_Helper.GetEntidadeFromAlunos(alunos)},
+                RGPD_Helper.SaveRGPDLog(RGPD_Helper.BuildLog(ip, modulo, vista, entUtilizador, RGPD_Helper.GetEntidadeFromAlunos(alunos),
                                                              New List(Of String) From {"Vacinas"}))
             End If
             Return rpt

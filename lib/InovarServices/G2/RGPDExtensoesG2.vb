@@ -5,9 +5,9 @@ Namespace InovarServices
 
     Public Module RGPDExtensoesG2
 
-        ''' <summary>The students of the keys given, as one data subject (see RGPD_Helper.GetEntidadeFromAlunos).</summary>
+        ''' <summary>The students of the keys given, one data subject each (see RGPD_Helper.GetEntidadeFromAlunos).</summary>
         <Extension>
-        Public Function GetEntidadeFromAlunos(idsAlunos As List(Of Integer)) As RGPD_LOG_Entidade
+        Public Function GetEntidadeFromAlunos(idsAlunos As List(Of Integer)) As List(Of RGPD_LOG_Entidade)
             Return RGPD_Helper.GetEntidadeFromAlunos(idsAlunos)
         End Function
 

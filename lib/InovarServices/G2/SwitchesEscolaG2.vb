@@ -15,10 +15,6 @@ Namespace InovarServices
             Return Tem("ColegioSaoJoaoSyvadex")
         End Function
 
-        Public Function EscolaProfissionalIxtalor() As Boolean
-            Return Tem("EscolaProfissionalIxtalor")
-        End Function
-
     End Class
 
 End Namespace

@@ -17,13 +17,13 @@ Namespace InovarServices.Angola
         <Description("Transita")> Passa = 3
         <Description("Transita")> Aprovado = 3
         <Description("Transita")> PROMOVIDO_CAP = 3
-        <Description("Transita")> Apto = 3
+        <Description("Apto")> Apto = 5
         <Description("Transita")> b = 3
         <Description("Não Transita")> NaoTransita = 4
         <Description("Não Transita")> RETIDO_CAP = 4
         <Description("Não Transita")> SemTransição = 4
         <Description("Não Transita")> SemTransición = 4
-        <Description("Não Transita")> NaoApto = 4
+        <Description("Não Apto")> NaoApto = 6
         <Description("Não Transita")> c = 4
         <Description("Não Transita")> RendimentoInsuficiente = 4
         <Description("Não Transita")> OutraReprovacao = 4
@@ -149,7 +149,7 @@ Namespace InovarServices.Angola
             If Not fimDoAno Then Return AverbAngola.Nenhum
             Dim notas = AvaliacaoPorAlunoBase.NotasNumericas(pkMatricula, termo)
             If notas.Count = 0 Then Return AverbAngola.Nenhum
-            If tipo = AverbAngola.MPPT Then Return If(notas.Average() >= 10, AverbAngola.Transita, AverbAngola.NaoTransita)
+            If tipo = AverbAngola.MPPT Then Return If(notas.Average() >= 10, AverbAngola.Apto, AverbAngola.NaoApto)
             Return If(notas.Where(Function(n) n < 10).Count() <= 2, AverbAngola.Transita, AverbAngola.NaoTransita)
         End Function
 

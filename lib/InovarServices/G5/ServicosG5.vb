@@ -272,3 +272,88 @@ Namespace InovarServices.EnsinoBasico
     End Class
 
 End Namespace
+
+Namespace InovarServices.DALDTOs
+
+    ''' <summary>A pupil's enrolment of a school year that ended with a transfer: its key (0 when none), the school he went to and the date.</summary>
+    Partial Public Class DTOMatriculaMovida
+        Public Property PK_MatriculaTransferida As Integer
+        Public Property NomeEscola As String = ""
+        Public Property DataSituacao As Date
+    End Class
+
+End Namespace
+
+Namespace InovarServices.EnsinoBasico
+
+    Partial Public Class MatriculasNovoLayoutService
+
+        ''' <summary>The observations written in the enrolments given, in their order, joined by "; ".</summary>
+        Public Function DaObservacoesMatricula(idsMatriculas As List(Of Integer)) As String
+            Dim ids = If(idsMatriculas, New List(Of Integer))
+            Dim obs = Db.Q("SELECT pk_matricula, trim(observacoes) AS observacoes FROM matricula WHERE pk_matricula = ANY(@m) AND coalesce(trim(observacoes), '') <> ''", "m", Db.Arr(ids)) _
+                .Rows.Cast(Of DataRow)().ToDictionary(Function(r) Db.I(r, "pk_matricula"), Function(r) Db.Str(r, "observacoes"))
+            Return String.Join("; ", ids.Distinct().Where(Function(i) obs.ContainsKey(i)).Select(Function(i) obs(i)))
+        End Function
+
+        ''' <summary>The pupil's latest enrolment of the school year whose situation is a transfer (situacaodamatricula 3 or described as such), with the destination school.</summary>
+        Public Function DaSituacaoAlunoSeTransferido(pkAluno As Integer, anoLectivo As Integer) As DTOMatriculaMovida
+            Dim dto As New DTOMatriculaMovida
+            Dim dt = Db.Q("SELECT m.pk_matricula, coalesce(m.escoladestino, '') AS escola, m.datasituacao FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma " &
+                          "LEFT JOIN situacaodamatricula s ON s.pk_situacaodamatricula = m.fk_situacaodamatricula WHERE m.fk_aluno = @a AND t.anolectivo = @y " &
+                          "AND (m.fk_situacaodamatricula = 3 OR s.descricao ILIKE 'transf%') ORDER BY m.pk_matricula DESC LIMIT 1", "a", pkAluno, "y", anoLectivo)
+            If dt.Rows.Count = 0 Then Return dto
+            dto.PK_MatriculaTransferida = Db.I(dt.Rows(0), "pk_matricula") : dto.NomeEscola = Db.Str(dt.Rows(0), "escola") : dto.DataSituacao = Db.D(dt.Rows(0), "datasituacao")
+            Return dto
+        End Function
+
+    End Class
+
+End Namespace
+
+Namespace InovarServices.EnsinoBasico
+
+    Partial Public Class ImpressoesService
+
+        ''' <summary>
+        ''' The lessons planned and given (A02) of each subject of a class in a term (aulasturma):
+        ''' Disciplina, Professor (the teachers linked to the class and subject), AulasPrevistas,
+        ''' AulasDadas and Diferenca, in the matrix's order.
+        ''' </summary>
+        Public Function ImprimeMapaA02(anoLectivo As Integer, pkTurma As Integer, periodo As Integer) As DataTable
+            Return AulasA02(pkTurma, periodo)
+        End Function
+
+        Friend Shared Function AulasA02(pkTurma As Integer, periodo As Integer) As DataTable
+            Dim dt = Db.Q("SELECT coalesce(d.nomeextenso, d.nome, '') AS ""Disciplina"", coalesce((SELECT string_agg(DISTINCT p.nome, ', ') FROM ligacaoprofessorturma l " &
+                          "JOIN professor p ON p.pk_professor = l.fk_professor WHERE l.fk_turma = oc.fk_turma AND l.fk_disciplina = mc.fk_disciplina), '') AS ""Professor"", " &
+                          "coalesce((SELECT sum(a.previstas) FROM aulasturma a WHERE a.fk_turma = oc.fk_turma AND a.fk_disciplina = mc.fk_disciplina AND a.periodo = @p), 0)::int AS ""AulasPrevistas"", " &
+                          "coalesce((SELECT sum(a.dadas) FROM aulasturma a WHERE a.fk_turma = oc.fk_turma AND a.fk_disciplina = mc.fk_disciplina AND a.periodo = @p), 0)::int AS ""AulasDadas"" " &
+                          "FROM ofertacurricular oc JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina " &
+                          "WHERE oc.fk_turma = @t ORDER BY mc.ordem, d.nomeextenso", "t", pkTurma, "p", periodo)
+            dt.TableName = "A02"
+            dt.Columns.Add("Diferenca", GetType(Integer))
+            For Each r As DataRow In dt.Rows
+                r("Diferenca") = CInt(r("AulasDadas")) - CInt(r("AulasPrevistas"))
+            Next
+            Return dt
+        End Function
+
+    End Class
+
+End Namespace
+
+Namespace InovarServices.Semestres
+
+    ''' <summary>The lessons planned and given of a class in an evaluation moment of its organisation of the year (A02 for schools with semesters).</summary>
+    Public NotInheritable Class AO2
+
+        ''' <summary>As ImprimeMapaA02, for the classic term of the moment (its own term when the moment is one).</summary>
+        Public Shared Function GetDados(anoLectivo As Integer, pkTurma As Integer, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo) As DataTable
+            Dim p = If(momento Is Nothing, 1, If(momento.PeriodoClassico > 0, momento.PeriodoClassico, momento.Id))
+            Return EnsinoBasico.ImpressoesService.AulasA02(pkTurma, p)
+        End Function
+
+    End Class
+
+End Namespace
