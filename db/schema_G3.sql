@@ -137,3 +137,6 @@ ALTER TABLE distritos_misi ADD COLUMN IF NOT EXISTS codigo varchar(10);
 -- Absences of the professional students in the sessions of non-teaching activities (tipo: FD, FI, FJ, FM).
 CREATE TABLE IF NOT EXISTS alunofaltaactividadenaolectiva (pk_alunofaltaactividadenaolectiva serial PRIMARY KEY, fk_sumarioactividadenaolectiva integer,
     fk_matricula integer, fk_aluno integer, tipo varchar(5));
+-- The company record of the FCT training contract (P023): registered name, legal representative and postal code
+ALTER TABLE profissional.empresa ADD COLUMN IF NOT EXISTS designacaosocial varchar(300), ADD COLUMN IF NOT EXISTS representanteempresa varchar(300),
+    ADD COLUMN IF NOT EXISTS cargorepresentante varchar(200), ADD COLUMN IF NOT EXISTS fk_codigopostal integer;

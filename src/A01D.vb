@@ -99,7 +99,7 @@ Public Class A01D
         _usaSemestres = EnsinoBasico.Vars.SingularCases.EscolaUsaSemestres(session.AnoLectivo.Inteiro)
 
         'dão as 2 opções possíveis para o form PrePrint.
-        PrePrint.Open(AddressOf Imprime, {CInt(IIf(_usaSemestres, PrePrint.Opcao.Momentos, PrePrint.Opcao.Periodo)), PrePrint.Opcao.PDF_DOC_Excel, PrePrint.Opcao.NomeAlunoAbreviado})
+        PrePrint.Open(AddressOf Imprime, {If(_usaSemestres, PrePrint.Opcao.Momentos, PrePrint.Opcao.Periodo), PrePrint.Opcao.PDF_DOC_Excel, PrePrint.Opcao.NomeAlunoAbreviado})
     End Sub
 
     Private _usaSemestres As Boolean

@@ -103,7 +103,7 @@ Public Class A02
         ' again.
         _naoImprimiuParaTurmas1Ciclo = False
 
-        PrePrint.Open(AddressOf Imprime, {CInt(If(_usaSemestres, PrePrint.Opcao.Momentos, PrePrint.Opcao.Periodo)), PrePrint.Opcao.PDF_DOC})
+        PrePrint.Open(AddressOf Imprime, {If(_usaSemestres, PrePrint.Opcao.Momentos, PrePrint.Opcao.Periodo), PrePrint.Opcao.PDF_DOC})
     End Sub
     Private Sub Imprime(data As PrePrintDTO)
         Me.Cursor = Cursors.WaitCursor

@@ -325,7 +325,7 @@ Public Class AO_22
         If idMatricula > 0 Then
             If Not m.IsNew Then
                 ' EscalaoAse may come back as DBNull. In that case the empty default is kept.
-                If m.EscalaoAse IsNot DBNull.Value Then
+                If CObj(m.EscalaoAse) IsNot DBNull.Value Then
 
                     EscalaoAse = m.EscalaoAse
                 End If

@@ -11,7 +11,7 @@ Public Class ASE_M
     Private _send As Boolean = True
     Private _pdf As Byte()
 
-    Public ReadOnly Property PDF() As Byte() Implements IAmExportPDFButton.PDF
+    Public ReadOnly Property PDF() As Byte() Implements IAmReportButton.PDF
         Get
             Return _pdf
         End Get
@@ -30,7 +30,7 @@ Public Class ASE_M
         End Get
     End Property
 
-    Public Shadows Sub Print(send As Boolean)
+    Public Shadows Sub Print(send As Boolean) Implements IAmReportButton.Print
         Me._send = send
         Me.Print()
     End Sub

@@ -548,7 +548,7 @@ Public Class P108
         End If
 
         Dim camposRGPD As List(Of String) = {"Morada", "Telefone", "Telemóvel"}.ToList()
-        Dim listaEntidade As List(Of RGPD.RGPD_LOG_Entidade) = RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
+        Dim listaEntidade As List(Of RGPD.RGPD_LOG_Entidade) = InovarServices.RGPD_Helper.GetEntidadeFromAlunos(LFKAlunos)
 
         Dim RGPD_Logs As List(Of RGPD.RGPD_Log) = New List(Of RGPD.RGPD_Log)
         Dim Acao As String = String.Format("{0}-{1}", NomeReduzidoRelatorio, NomeExtensoRelatorio)

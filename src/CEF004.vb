@@ -122,7 +122,7 @@ Public Class CEF004
     ''' <summary>
     ''' Every flag starts False so that only student data is declared as needed.
     ''' </summary>
-    Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData, IHaveDadosSensiveis.NeededData
+    Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim res = New Dictionary(Of ReportDataNeeded, Boolean)
             For Each item As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))

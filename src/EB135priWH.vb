@@ -117,7 +117,7 @@ Public Class EB135priWH
         ' own FK_Ano. The session list itself is left unchanged.
         For Each st In sh.Report.ListaTurmasRelatorioFinalDePeriodoTurma
             Dim lniveis = InovarServices.EnsinoBasico.MatriculaService.DaNiveisDaTurma(st.PK_Turma)
-            For Each year In lniveis
+            For Each year As Integer In lniveis
                 Dim val = st.DeepClone
                 val.FK_Ano = year
                 lListaDasTurmas.Add(val)
@@ -147,7 +147,7 @@ Public Class EB135priWH
         Dim lTurmas = New List(Of DTOTurmas)
         For Each st In lListaDasTurmas
             Dim lniveis = InovarServices.EnsinoBasico.MatriculaService.DaNiveisDaTurma(st.PK_Turma)
-            For Each year In lniveis
+            For Each year As Integer In lniveis
                 Dim val = st.DeepClone
                 val.FK_Ano = year
                 lTurmas.Add(val)

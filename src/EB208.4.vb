@@ -73,7 +73,7 @@ Partial Public Class EB208
 
         End If
 
-        For Each disciplina In listaDeDisciplinasDaTurma
+        For Each disciplina As InovarServices.DALDTOs.DTODisciplina In listaDeDisciplinasDaTurma
             Dim d = New Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados()
 
             Dim criterios As List(Of Dados.Criterio)

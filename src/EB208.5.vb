@@ -68,7 +68,7 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
         Dim result As New List(Of Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados)
 
         ' *ORGANIZAÇÃO
-        Dim Organizacao As New Organizacao
+        Dim Organizacao As New Relatorios.Alunos.Enums.Organizacao
         Organizacao = Relatorios.Alunos.Enums.Organizacao.Disciplina_Modulo
 
         '*CRITERIOS AVALIAÇÃO TODOS

@@ -162,7 +162,7 @@ Public Class EB221
         ShowWarningMessage()
         Dim dto As New DTOReport
         dto.PrePrintConfis = prePrint
-        Dim t1 = New ASyncTask(300, "", Nothing).Run(
+        Call New ASyncTask(300, "", Nothing).Run(
             Sub()
                 PrintMany(idsAlunos, dto, False)
             End Sub,
@@ -182,7 +182,7 @@ Public Class EB221
         SetDadosRGPD()
 
         Dim fundoSocialLogo = New ImagensService().DaLogotipoFundoSocialRelatoriosByte(1)
-        For Each id In idsAlunos
+        For Each id As Integer In idsAlunos
             AddPageReportPorAluno(id, dto, showErrors, fundoSocialLogo)
         Next
     End Sub

@@ -129,7 +129,7 @@ Public Class EB063 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
         End If
 
         ' LOCALIDADE & CODIGO POSTAL
-        Dim CP As DTOCodigoPostal = U.DaDadosCodigoPostal(U.TryGetValue(IdentAluno.Id_Codigo_Postal, ""))
+        Dim CP As DALDTOs.DTOCodigoPostal = U.DaDadosCodigoPostal(U.TryGetValue(IdentAluno.Id_Codigo_Postal, ""))
         ' Builds "CP4-CP3 Localidade", e.g. CP4 "1234" and CP3 "567" give "1234-567 " followed
         ' by the locality.
         strLocalidadeAluno = CP.CP4

@@ -68,13 +68,13 @@ Public Class P019
 
 
 #Region "Code for Mobile"
-    Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio, IHaveDadosSensiveis.NomeExtensoRelatorio
+    Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
             Return ButtonToolTip
         End Get
     End Property
 
-    Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio, IHaveDadosSensiveis.NomeReduzidoRelatorio
+    Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
             Return ButtonText
         End Get

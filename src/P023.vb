@@ -61,7 +61,7 @@ Public Class P023
     ''' Every ReportDataNeeded value is mapped to False, so this report asks for no preloaded data.
     ''' The dictionary is rebuilt on each read.
     ''' </summary>
-    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData, IHaveDadosSensiveis.NeededData
+    Public ReadOnly Property NeededData As System.Collections.Generic.Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim d As New Dictionary(Of ReportDataNeeded, Boolean)
             For Each _d As ReportDataNeeded In System.Enum.GetValues(GetType(ReportDataNeeded))
@@ -71,7 +71,7 @@ Public Class P023
         End Get
     End Property
 
-    Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino, IHaveDadosSensiveis.NiveisEnsino
+    Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
             Return {NivelEnsino.Profissional}
         End Get
@@ -80,7 +80,7 @@ Public Class P023
     ''' <summary>
     ''' Relatorios_Profissional
     ''' </summary>
-    Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio, IHaveDadosSensiveis.NomeExtensoRelatorio
+    Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
             Return ButtonToolTip
         End Get
@@ -89,7 +89,7 @@ Public Class P023
     ''' <summary>
     ''' Relatorio_Profissional
     ''' </summary>
-    Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio, IHaveDadosSensiveis.NomeReduzidoRelatorio
+    Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
             Return ButtonText
         End Get

@@ -126,7 +126,7 @@ Public Class P032
         End Get
     End Property
 
-    Public ReadOnly Property PDF() As Byte() Implements IAmReportButton.PDF, IHaveDadosSensiveis.PDF
+    Public ReadOnly Property PDF() As Byte() Implements IAmReportButton.PDF
         Get
             Return _pdf
         End Get
@@ -338,7 +338,7 @@ Public Class P032
                     ' example, 14.5 gives {"14","5"} and prints as "14.5 (… vírgula …)" with
                     ' each part read in words. A whole grade such as 15 gives one part, and
                     ' the number is read in words as a whole.
-                    If InStr(habil.MediaCurso_DecLei139.ToString, ",", 1) Then
+                    If InStr(habil.MediaCurso_DecLei139.ToString, ",", CompareMethod.Text) Then
                         array = Split(habil.MediaCurso_DecLei139, ",")
                     Else
                         array = Split(habil.MediaCurso_DecLei139, ".")
@@ -359,7 +359,7 @@ Public Class P032
                     End If
                     ' Same formatting as the DL139 grade. With 13.25 the decimal part "25" is
                     ' read as a whole number.
-                    If InStr(habil.MediaCurso.ToString, ",", 1) Then
+                    If InStr(habil.MediaCurso.ToString, ",", CompareMethod.Text) Then
                         array = Split(habil.MediaCurso, ",")
                     Else
                         array = Split(habil.MediaCurso, ".")

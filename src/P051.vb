@@ -83,7 +83,7 @@ Public Class P051
         End Get
     End Property
     Private _pdf As Byte()
-    Public ReadOnly Property PDF As Byte() Implements IAmReportButton.PDF, IHaveDadosSensiveis.PDF
+    Public ReadOnly Property PDF As Byte() Implements IAmReportButton.PDF
         Get
             Return _pdf
         End Get

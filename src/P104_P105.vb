@@ -22,7 +22,7 @@ Imports Gizmox.WebGUI.Forms
 'P105 == Cronograma
 
 Public Class P104
-    Inherits Reporting.ButtonReport_Profissional
+    Inherits ButtonReport_Profissional
     Implements IAmReportButton
 
 #Region " CTORS "
@@ -45,7 +45,7 @@ Public Class P104
     ''' True sends the file to the browser; False publishes it on the bus for printing. Defaults
     ''' to True.
     ''' </summary>
-    Public Sub Print(ByVal send As Boolean)
+    Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
     End Sub
@@ -367,7 +367,7 @@ End Class
 
 
 Public Class P105
-    Inherits Reporting.ButtonReport_Profissional_Telerik
+    Inherits ButtonReport_Profissional_Telerik
 
     Implements IAmReportButton
 
@@ -387,7 +387,7 @@ Public Class P105
     ''' <param name="send"></param>
     ''' <remarks></remarks>
     Private _send As Boolean = True
-    Public Sub Print(ByVal send As Boolean)
+    Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
     End Sub

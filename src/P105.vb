@@ -117,7 +117,7 @@ Public Class P105A : Inherits ButtonReport_Profissional_Telerik
         ' Each subject gets its own table and page. Pages build up through AddPage and are
         ' published once after the loop.
         For Each cd In lista
-            Dim dt = DaDTBase()
+            Dim dt = P105.DaDTBase()
 
             For Each cm In cd.Lista_Modulos
                 ' "--" marks a module with no time left after its end date. Otherwise the
@@ -269,7 +269,7 @@ Public Class P105B : Inherits ButtonReport_Profissional_Telerik
         Cursor = Cursors.WaitCursor
 
         ' One table is shared by all subjects, unlike P105A, which builds a table per subject.
-        Dim dt = DaDTBase()
+        Dim dt = P105.DaDTBase()
         For Each cd In lista
             Dim aposFim As String = "--"
             ' Shows the largest remaining count among modules with time left after their end date,

@@ -200,7 +200,7 @@ Public Class S01Gaia : Inherits ButtonTelerik : Implements IAmReportButton, IHav
 
         ' The codes in this list choose "PAT" over "PAA" as the project label and, together with
         ' artistic courses, set Tecnologico.
-        Dim eCientifico As Boolean = UiExtensions.IsIn(habSec.CodigoInternoCurso, {204, 205, 206, 207, 208, 209, 210, 211, 212, 213,
+        Dim eCientifico As Boolean = UiExtensions.IsIn(CInt(habSec.CodigoInternoCurso), {204, 205, 206, 207, 208, 209, 210, 211, 212, 213,
                                       479, 488, 489, 490, 491, 492, 493, 494, 495, 496,
                                       497, 498, 499, 500, 623, 624, 629, 659})
 

@@ -479,7 +479,7 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
                                       })
 
         Dim idsAlunosU = idsAlunos.Distinct.ToList  ' certificar que nao ha ids repetidos
-        Me.RGPD_SaveLog(RGPD_Helper.GetEntidadeFromAlunos(idsAlunosU), a)
+        Me.RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadeFromAlunos(idsAlunosU), a)
     End Sub
 
 #End Region

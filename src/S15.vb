@@ -378,7 +378,7 @@ Public Class S15
     End Sub
 
     Private Sub SaveRGPDLog(encEdus As Generic.IEnumerable(Of DTOEncEducacao))
-        RGPD_SaveLog(RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Encarregado),
+        RGPD_SaveLog(InovarServices.RGPD_Helper.GetEntidadesFromEncEdus(encEdus, InovarMais.Core.Shared.BdItem.Encarregado),
                      {"Morada"}.ToList)
     End Sub
 

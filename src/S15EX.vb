@@ -112,7 +112,7 @@ Public Class S15Ex
         _telefoneEscola = _myApp.Escola.Telefone
         _faxEscola = _myApp.Escola.Fax
         _emailEscola = _myApp.Escola.Email
-        SetDadosRGPD(GetEntidadeUtilizador)
+        SetDadosRGPD(RGPD_Helper.GetEntidadeUtilizador)
 
         Dim usaSumarios = SessionHelper.GetFromSession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(_mysession.Report.FK_Turma)
 

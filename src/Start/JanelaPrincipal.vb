@@ -64,8 +64,22 @@ Public Class JanelaPrincipal
         AddHandler _vigia.Created, Sub(s, e) _estado.Text = "Ficheiro escrito: " & e.FullPath
         AddHandler _vigia.Changed, Sub(s, e) _estado.Text = "Ficheiro escrito: " & e.FullPath
 
+        AddHandler Hosts.AspPageBox.PaginaPedida, AddressOf ServePagina
+
         _turmas.Populate(AddressOf EscolheuTurmas, False, False)
         PreencheBarras()
+    End Sub
+
+    ''' <summary>
+    ''' The host's pages: the preview page showed the file that the session holds for preview; the
+    ''' start writes it to the download folder instead.
+    ''' </summary>
+    Private Sub ServePagina(sender As Object, e As EventArgs)
+        Dim caixa = CType(sender, Hosts.AspPageBox)
+        Dim sessao = SessionHelper.GetFromSession()
+        If caixa.Path IsNot Nothing AndAlso caixa.Path.EndsWith("ShowPDF.aspx") AndAlso sessao.FilePreview IsNot Nothing Then
+            IO.File.WriteAllBytes(IO.Path.Combine(PastaDownloads(), IO.Path.GetFileName(sessao.FileNamePreview)), sessao.FilePreview)
+        End If
     End Sub
 
     Public Shared Function PastaDownloads() As String

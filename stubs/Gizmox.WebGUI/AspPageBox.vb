@@ -54,8 +54,21 @@ Namespace Gizmox.WebGUI.Forms.Hosts
             Return New Gizmox.WebGUI.Forms.Control.ControlCollection(Me)
         End Function
 
-        ''' <summary>The path of the page the box shows; kept as given.</summary>
+        ''' <summary>Raised when the box asks for its page, as the browser asked the web server: the host serves it.</summary>
+        Public Shared Event PaginaPedida As EventHandler
+
+        Private mstrPath As String
+
+        ''' <summary>The page the box shows; setting it asks the host for the page.</summary>
         Public Property Path As String
+            Get
+                Return mstrPath
+            End Get
+            Set(value As String)
+                mstrPath = value
+                RaiseEvent PaginaPedida(Me, EventArgs.Empty)
+            End Set
+        End Property
 
         Private Property Control_Text As String Implements Gizmox.WebGUI.Forms.Control.Text
             Get

@@ -84,6 +84,7 @@ Namespace InovarMais.Core.Shared
         DoProfissional = Profissional
         ProfissionalGeral = Profissional
         ProfissionalSec = Profissional
+        InovarSisoPlus = Profissional
         Alunos = 3
         LandaRia = Alunos
         Secundario = 4

@@ -55,10 +55,9 @@ Namespace InovarServices.EnsinoBasico
             Return dt
         End Function
 
-        ''' <summary>The photograph of a student (imagem.foto), Nothing when he has none.</summary>
-        Public Function ImprimirFotoAluno(pkAluno As Integer) As Byte()
-            Dim o = Db.S("SELECT foto FROM imagem WHERE fk_aluno = @a AND foto IS NOT NULL ORDER BY pk_imagem DESC LIMIT 1", "a", pkAluno)
-            Return If(o Is Nothing, Nothing, DirectCast(o, Byte()))
+        ''' <summary>The photograph of a student (imagem.foto, column Foto): one row, none when he has none.</summary>
+        Public Function ImprimirFotoAluno(pkAluno As Integer) As DataTable
+            Return Db.Q("SELECT foto AS ""Foto"" FROM imagem WHERE fk_aluno = @a AND foto IS NOT NULL ORDER BY pk_imagem DESC LIMIT 1", "a", pkAluno)
         End Function
 
         ''' <summary>

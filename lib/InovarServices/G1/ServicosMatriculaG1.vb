@@ -301,11 +301,11 @@ Namespace InovarServices.EnsinoBasico
         End Function
 
         ''' <summary>The course of each class given: {key of the course, name of the course}; classes without a course are left out.</summary>
-        Public Function DaIDNomeCursoPelasTurmas(pksTurma As List(Of Integer)) As Dictionary(Of Integer, Object())
-            Dim dc As New Dictionary(Of Integer, Object())
+        Public Function DaIDNomeCursoPelasTurmas(pksTurma As List(Of Integer)) As Dictionary(Of Integer, String())
+            Dim dc As New Dictionary(Of Integer, String())
             For Each r As DataRow In Db.Q("SELECT t.pk_turma, c.pk_curso, coalesce(c.nome, '') AS nome FROM turma t JOIN curso c ON c.pk_curso = t.fk_curso WHERE t.pk_turma = ANY(@t)",
                                           "t", Db.Arr(pksTurma)).Rows
-                dc(Db.I(r, "pk_turma")) = New Object() {Db.I(r, "pk_curso"), Db.Str(r, "nome")}
+                dc(Db.I(r, "pk_turma")) = New String() {CStr(Db.I(r, "pk_curso")), Db.Str(r, "nome")}
             Next
             Return dc
         End Function

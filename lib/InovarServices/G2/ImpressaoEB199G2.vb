@@ -22,6 +22,8 @@ Namespace InovarServices.EnsinoBasico.Impressao
             Public Property OrdenarAlfabeticamente As Boolean
             Public Property NumPautaProcesso As Boolean
             Public Property Aplicacao As AppItem = AppItem.EnsinoBasico
+            ''' <summary>The pupils by their short names (first and last word).</summary>
+            Public Property NomeReduzidoAlunos As Boolean
         End Class
 
         ''' <summary>The contents of the minutes.</summary>
@@ -102,7 +104,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
             alunos.Columns.Add("Presente", GetType(String))
             alunos.Columns.Add("Observacoes", GetType(String))
             For Each a In f.ListaAlunos
-                alunos.Rows.Add(a.NumeroOrdemTurma, a.NomeAluno, a.NomeEncarregadoEducacao, If(a.Presente, "Sim", "Não"), a.Observacoes)
+                alunos.Rows.Add(a.NumeroOrdemTurma, If(opcoes.NomeReduzidoAlunos, (New InovarProfissionalDAL.DAL.UtilService).DaNomeReduzido(a.NomeAluno), a.NomeAluno), a.NomeEncarregadoEducacao, If(a.Presente, "Sim", "Não"), a.Observacoes)
             Next
             rpt.DataSource = alunos
             If f.ListaOrdemTrabalho.Count > 0 Then

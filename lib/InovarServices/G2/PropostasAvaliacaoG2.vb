@@ -28,7 +28,7 @@ Namespace InovarServices.EnsinoBasico
         Private Shared Function Propostas(pkTurma As Integer, idsOfertaTurno As List(Of Integer), pkDisciplina As Integer, intercalar As Boolean) As List(Of DTOAlunoPropostaAvaliacao)
             Dim turnos = Db.Arr(If(idsOfertaTurno, New List(Of Integer)))
             Return Db.Q("SELECT DISTINCT ON (m.pk_matricula) m.pk_matricula, m.fk_aluno, coalesce(a.numeroprocesso, 0) AS processo, coalesce(m.numeroordemturma, 0) AS numero, coalesce(a.nome, '') AS nome, " &
-                        "coalesce(m.fk_situacaodamatricula, 0) AS fk_situacao, coalesce(sm.descricao, '') AS situacaomatricula, coalesce(sl.descricao, '') AS situacao, " &
+                        "coalesce(m.fk_situacaodamatricula, 0) AS fk_situacao, coalesce(sm.descricao, '') AS situacaomatricula, coalesce(sl.descricao, '') AS situacao, coalesce(lm.fk_situacaomatricula, 0) AS fk_situacaodisciplina, " &
                         "coalesce((SELECT p.nota FROM propostaavaliacao p WHERE p.fk_matricula = m.pk_matricula AND p.fk_disciplina = @d AND p.periodo = 1 AND coalesce(p.intercalar, false) = @i ORDER BY p.pk_propostaavaliacao DESC LIMIT 1), '') AS p1, " &
                         "coalesce((SELECT p.nota FROM propostaavaliacao p WHERE p.fk_matricula = m.pk_matricula AND p.fk_disciplina = @d AND p.periodo = 2 AND coalesce(p.intercalar, false) = @i ORDER BY p.pk_propostaavaliacao DESC LIMIT 1), '') AS p2, " &
                         "coalesce((SELECT p.nota FROM propostaavaliacao p WHERE p.fk_matricula = m.pk_matricula AND p.fk_disciplina = @d AND p.periodo = 3 AND coalesce(p.intercalar, false) = @i ORDER BY p.pk_propostaavaliacao DESC LIMIT 1), '') AS p3 " &
@@ -47,6 +47,7 @@ Namespace InovarServices.EnsinoBasico
                     .FK_SituacaoDaMatricula = Db.I(r, "fk_situacao"),
                     .SituacaoDaMatricula = Db.Str(r, "situacaomatricula"),
                     .Situacao = Db.Str(r, "situacao"),
+                    .FK_SituacaoDisciplina = Db.I(r, "fk_situacaodisciplina"), .PK_Disciplina = pkDisciplina,
                     .NotaProposta1Periodo = Db.Str(r, "p1"),
                     .NotaProposta2Periodo = Db.Str(r, "p2"),
                     .NotaProposta3Periodo = Db.Str(r, "p3")}).OrderBy(Function(x) x.NumeroOrdem).ToList()

@@ -218,6 +218,16 @@ Namespace InovarServices.GLOBAL_
             Return dt.Rows.Cast(Of DataRow)().ToDictionary(Function(r) Db.I(r, "pk_sala"), Function(r) Db.Str(r, "abreviatura"))
         End Function
 
+        ''' <summary>All the rooms by key, with their short name, by name; with linhaVazia first an empty entry (key 0) for "no room".</summary>
+        Public Shared Function HashSalasSimples(linhaVazia As Boolean) As Dictionary(Of Integer, String)
+            Dim r As New Dictionary(Of Integer, String)
+            If linhaVazia Then r.Add(0, "")
+            For Each kv In HashSalasSimples().OrderBy(Function(x) x.Value)
+                r(kv.Key) = kv.Value
+            Next
+            Return r
+        End Function
+
     End Class
 
 End Namespace

@@ -33,13 +33,13 @@ Namespace InovarServices.EnsinoBasico
     Partial Public Class MatriculasNovoLayoutService
 
         ''' <summary>The pupil's enrolments in CEF classes (level CEF), with the date each concluded (the situation's date when Concluída), latest first.</summary>
-        Public Function DaListaPKMatriculasCEFEDataConclusaoDoAluno(pkAluno As Integer) As List(Of DTOMatriculaCEFConclusao)
+        Public Function DaListaPKMatriculasCEFEDataConclusaoDoAluno(pkAluno As Integer) As List(Of DTODadosMatriculaAlunoCEFParaImpressao)
             Return Db.Q("SELECT m.pk_matricula, CASE WHEN coalesce(m.fk_situacaodamatricula, 0) = 4 OR coalesce(m.transitaextenso, '') ILIKE 'conclu%' " &
                         "THEN coalesce(to_char(coalesce(m.datasituacaodamatricula, m.datasituacao), 'DD-MM-YYYY'), '') ELSE '' END AS dataconclusao " &
                         "FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma LEFT JOIN nomeanoescolar n ON n.pk_nomeanoescolar = coalesce(m.fk_anonaturma, t.fk_ano) " &
                         "LEFT JOIN curso c ON c.pk_curso = t.fk_curso WHERE m.fk_aluno = @a AND coalesce(c.fk_nivelensino, t.fk_nivelensino, n.fk_nivelensino) = @n " &
                         "ORDER BY t.anolectivo DESC, m.pk_matricula DESC", "a", pkAluno, "n", CInt(NivelEnsino.CEF)) _
-                .Rows.Cast(Of DataRow)().Select(Function(r) New DTOMatriculaCEFConclusao With {.PK_Matricula = Db.I(r, "pk_matricula"), .DataConclusao = Db.Str(r, "dataconclusao")}).ToList()
+                .Rows.Cast(Of DataRow)().Select(Function(r) New DTODadosMatriculaAlunoCEFParaImpressao With {.PK_Matricula = Db.I(r, "pk_matricula"), .DataConclusao = Db.Str(r, "dataconclusao")}).ToList()
         End Function
 
     End Class

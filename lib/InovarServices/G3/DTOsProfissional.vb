@@ -108,7 +108,13 @@ Namespace InovarProfissionalDAL.DALDTOs
         Public Property Ano2Texto As String
         Public Property Ano3Texto As String
         Public Property NomeCurso As String
-        Public Property ShowEnum As String
+        ''' <summary>The course and its years, as "Course (2021/2024)".</summary>
+        Public Property NomeCursoInicioFim As String
+
+        ''' <summary>What a course list shows (the tipo argument of PreencheCursosDisponiveis): Turma lists every offer with its classes, whatever its years.</summary>
+        Public Enum ShowEnum
+            Turma = 2
+        End Enum
     End Class
 
     ''' <summary>A professional class.</summary>

@@ -97,7 +97,7 @@ Namespace InovarProfissionalDAL.DAL
             Return PreencheCursosDisponiveisDataTable(anoLectivo, idEscola, tipo, anoCurricular123).Rows.Cast(Of DataRow)().Select(Function(r) New DTOCursosOferecidos With {
                 .PK_Turma1 = RI(r, "PK_Turma1"), .PK_Turma2 = RI(r, "PK_Turma2"), .PK_Turma3 = RI(r, "PK_Turma3"),
                 .Ano1Texto = RS(r, "Ano1Texto"), .Ano2Texto = RS(r, "Ano2Texto"), .Ano3Texto = RS(r, "Ano3Texto"),
-                .NomeCurso = RS(r, "NomeCurso"), .ShowEnum = RS(r, "ShowEnum")}).ToList()
+                .NomeCurso = RS(r, "NomeCurso"), .NomeCursoInicioFim = RS(r, "ShowEnum")}).ToList()
         End Function
 
         ''' <summary>

@@ -33,13 +33,14 @@ Namespace InovarServices.GLOBAL_
             Return If(abreviatura, nome.Substring(0, 3), nome)
         End Function
 
-        ''' <summary>The months of a school year, September to August: columns PK_Mes and Mes.</summary>
+        ''' <summary>The months of a school year, September to August: columns PK_Mes, Mes and MesReduzido ("set", "out", ...).</summary>
         Public Function DaTabelaMesesLectivos() As DataTable
             Dim dt As New DataTable()
             dt.Columns.Add("PK_Mes", GetType(Integer))
             dt.Columns.Add("Mes", GetType(String))
+            dt.Columns.Add("MesReduzido", GetType(String))
             For Each m In {9, 10, 11, 12, 1, 2, 3, 4, 5, 6, 7, 8}
-                dt.Rows.Add(m, DaNomeMes(m))
+                dt.Rows.Add(m, DaNomeMes(m), DaNomeMes(m, True).ToLowerInvariant())
             Next
             Return dt
         End Function

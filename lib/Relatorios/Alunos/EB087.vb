@@ -36,7 +36,22 @@ Namespace Relatorios.Alunos
             Public Property Turma As String
         End Class
 
+        ''' <summary>One student's row: the columns of ImpressoesService.ImprimirMapa087.</summary>
         Public Class Formula
+            Public Property Numero As Integer
+            Public Property Nome As String
+            Public Property setm As Double
+            Public Property out As Double
+            Public Property nov As Double
+            Public Property dez As Double
+            Public Property jan As Double
+            Public Property fev As Double
+            Public Property mar As Double
+            Public Property abr As Double
+            Public Property mai As Double
+            Public Property jun As Double
+            Public Property jul As Double
+            Public Property Total As Double
         End Class
     End Class
 

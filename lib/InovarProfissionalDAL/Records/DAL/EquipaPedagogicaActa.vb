@@ -148,11 +148,11 @@ Namespace InovarProfissionalDAL.DAL
             End Get
         End Property
 
-        Public Property Numero As Integer
+        Public Property Numero As Integer?
             Get
-                Return GetColumnValue(Of Integer)(Columns.Numero)
+                Return GetColumnValue(Of Integer?)(Columns.Numero)
             End Get
-            Set(value As Integer)
+            Set(value As Integer?)
                 SetColumnValue(Columns.Numero, value)
             End Set
         End Property

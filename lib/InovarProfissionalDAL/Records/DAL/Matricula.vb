@@ -121,11 +121,11 @@ Namespace InovarProfissionalDAL.DAL
             End Get
         End Property
 
-        Public Property EscalaoAse As Integer
+        Public Property EscalaoAse As Object
             Get
-                Return GetColumnValue(Of Integer)(Columns.EscalaoAse)
+                Return GetColumnValue(Columns.EscalaoAse)
             End Get
-            Set(value As Integer)
+            Set(value As Object)
                 SetColumnValue(Columns.EscalaoAse, value)
             End Set
         End Property

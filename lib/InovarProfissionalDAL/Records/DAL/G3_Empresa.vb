@@ -1,0 +1,150 @@
+' Record class of the table Empresa (generated from the table's columns that the program uses).
+Imports SubSonic
+
+Namespace InovarProfissionalDAL.DAL
+    <Serializable>
+    Public Partial Class Empresa
+        Inherits ActiveRecord(Of Empresa)
+
+        Private Shared _schema As TableSchema.Table
+
+        Public Sub New()
+            MarkNew()
+        End Sub
+
+        Public Sub New(keyID As Object)
+            LoadByKey(keyID)
+        End Sub
+
+        Public Sub New(columnName As String, columnValue As Object)
+            LoadByParam(columnName, columnValue)
+        End Sub
+
+        Public Shared ReadOnly Property Schema As TableSchema.Table
+            Get
+                If _schema Is Nothing Then
+                    Dim t As New TableSchema.Table("Empresa", "Profissional")
+                    t.AddColumn("Pk_Empresa", DbType.Int32, True, True)
+                    t.AddColumn("DesignacaoSocial", DbType.String)
+                    t.AddColumn("Morada", DbType.String)
+                    t.AddColumn("Fk_CodigoPostal", DbType.Int32)
+                    t.AddColumn("RepresentanteEmpresa", DbType.String)
+                    t.AddColumn("CargoRepresentante", DbType.String)
+                    _schema = t
+                End If
+                Return _schema
+            End Get
+        End Property
+
+        Public Overrides Function GetSchema() As TableSchema.Table
+            Return Schema
+        End Function
+
+        Public Property Pk_Empresa As Integer
+            Get
+                Return GetColumnValue(Of Integer)(Columns.Pk_Empresa)
+            End Get
+            Set(value As Integer)
+                SetColumnValue(Columns.Pk_Empresa, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property Pk_EmpresaColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Pk_Empresa")
+            End Get
+        End Property
+
+        Public Property DesignacaoSocial As String
+            Get
+                Return GetColumnValue(Of String)(Columns.DesignacaoSocial)
+            End Get
+            Set(value As String)
+                SetColumnValue(Columns.DesignacaoSocial, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property DesignacaoSocialColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("DesignacaoSocial")
+            End Get
+        End Property
+
+        Public Property Morada As String
+            Get
+                Return GetColumnValue(Of String)(Columns.Morada)
+            End Get
+            Set(value As String)
+                SetColumnValue(Columns.Morada, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property MoradaColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Morada")
+            End Get
+        End Property
+
+        Public Property Fk_CodigoPostal As Integer
+            Get
+                Return GetColumnValue(Of Integer)(Columns.Fk_CodigoPostal)
+            End Get
+            Set(value As Integer)
+                SetColumnValue(Columns.Fk_CodigoPostal, value)
+            End Set
+        End Property
+
+        Public ReadOnly Property Fk_CodigoPostalHasValue As Boolean
+            Get
+                Return HasColumnValue(Columns.Fk_CodigoPostal)
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property Fk_CodigoPostalColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("Fk_CodigoPostal")
+            End Get
+        End Property
+
+        Public Property RepresentanteEmpresa As String
+            Get
+                Return GetColumnValue(Of String)(Columns.RepresentanteEmpresa)
+            End Get
+            Set(value As String)
+                SetColumnValue(Columns.RepresentanteEmpresa, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property RepresentanteEmpresaColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("RepresentanteEmpresa")
+            End Get
+        End Property
+
+        Public Property CargoRepresentante As String
+            Get
+                Return GetColumnValue(Of String)(Columns.CargoRepresentante)
+            End Get
+            Set(value As String)
+                SetColumnValue(Columns.CargoRepresentante, value)
+            End Set
+        End Property
+
+        Public Shared ReadOnly Property CargoRepresentanteColumn As TableSchema.TableColumn
+            Get
+                Return Schema.GetColumn("CargoRepresentante")
+            End Get
+        End Property
+
+        Public NotInheritable Class Columns
+            Public Const Pk_Empresa As String = "Pk_Empresa"
+            Public Const DesignacaoSocial As String = "DesignacaoSocial"
+            Public Const Morada As String = "Morada"
+            Public Const Fk_CodigoPostal As String = "Fk_CodigoPostal"
+            Public Const RepresentanteEmpresa As String = "RepresentanteEmpresa"
+            Public Const CargoRepresentante As String = "CargoRepresentante"
+        End Class
+
+    End Class
+
+End Namespace
