@@ -181,7 +181,7 @@ Partial Public Class CEF001
             ' Birth date is the only personal field recorded in the log.
             Dim campos As List(Of String) = {"Data de nascimento"}.ToList
             ' Distinct keeps repeated students out of the log.
-            Dim log = BuildLog(_ip, _vista, GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), campos, _entUtilizador)
+            Dim log = RGPD_Helper.BuildLog(_ip, _vista, GetEntidadeFromAlunos(idsAlunos.Distinct.ToList), campos, _entUtilizador)
             RGPD_Helper.SaveRGPDLog(log)
         End If
     End Sub

@@ -32,7 +32,7 @@ Public Class EB111_T
     ''' Nothing until a print completes.
     ''' </summary>
     Private _pdf As Byte()
-    Public ReadOnly Property [PDF] As Byte()
+    Public ReadOnly Property [PDF] As Byte() Implements IAmReportButton.PDF
         Get
             Return _pdf
         End Get
@@ -85,7 +85,7 @@ Public Class EB111_T
         Dim jSelecao As New JEscolhe_SeparaActaReuniao
         ' Printing continues only when the dialog raises SelecionouOpcoes; closing it without
         ' choosing prints nothing.
-        AddHandler jSelecao.SelecionouOpcoes, AddressOf PrePrint
+        jSelecao.SelecionouOpcoes = Sub(a, b, c, d, e, f, g, h, i) PrePrint(a, b, c, d, e, f, g)
 
         'carregar as turmas
         Dim lPKTurma As List(Of Integer) = (From c In (New EquipaPedagogicaActasTurmaCollection).Where(EquipaPedagogicaActasTurma.Columns.Fk_EquipaPedagogicaActas, ReportingHelper.PK_EquipaPedagogicaActa).Load() Select c.Fk_Turma).ToList

@@ -532,7 +532,7 @@ Public Class EB113
     End Sub
 
     Private Sub FinishPrint(param As DTOReport)
-        _pdf = Me.Publish(_send, param)
+        _pdf = Me.Publish(_send, param.PrePrintConfis)
     End Sub
 
     ''' <summary>

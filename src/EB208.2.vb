@@ -47,7 +47,7 @@ Partial Public Class EB208
         ' The type stays at its default unless the school uses semesters, in which case the
         ' organisation is looked up as JardimInfancia.
         Dim tipoOrganizacao As InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao = Nothing
-        If EscolaUsaSemestres(packet.AnoLetivo) Then
+        If SingularCases.EscolaUsaSemestres(packet.AnoLetivo) Then
             tipoOrganizacao = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.JardimInfancia
         End If
 
@@ -64,7 +64,7 @@ Partial Public Class EB208
         ' This stays 0 when the school does not use semesters or the class has no semester
         ' configuration. The V2 criteria are then requested with organisation 0.
         Dim idOrganizacao As Integer = 0
-        If EscolaUsaSemestres(packet.AnoLetivo) Then
+        If SingularCases.EscolaUsaSemestres(packet.AnoLetivo) Then
             Dim configSemestres = CType(New InovarServices.DadosExtraTurmaService(), InovarServices.IDadosExtraTurmaService).Get(Of ConfigTurmaAvaliacaoSemestres)(packet.IdTurma)
             If configSemestres IsNot Nothing Then
                 idOrganizacao = configSemestres.IdOrganizacao
@@ -101,11 +101,11 @@ Partial Public Class EB208
             ' all are requested. Grouping by IDDisciplina means every list holds at least one
             ' item, so the .First calls below always find one.
             If packet.TodasDisciplinasModulos Then
-                disciplinasComCriterios = criteriosTuple.Where(Function(x) x.IDPeriodoLetivo = packet.IdPeriodo).GroupBy(Function(x) x.IDDisciplina) _
+                disciplinasComCriterios = criteriosTuple.Where(Function(x) x.IDPeriodoLetivo = packet.AnoLetivoPeriodoAtivo).GroupBy(Function(x) x.IDDisciplina) _
                 .ToDictionary(Function(x) x.Key,
                               Function(y) y.ToList)
             Else
-                disciplinasComCriterios = criteriosTuple.Where(Function(x) x.IDPeriodoLetivo = packet.IdPeriodo AndAlso x.IDModulo = packet.IdModulo).GroupBy(Function(x) x.IDDisciplina) _
+                disciplinasComCriterios = criteriosTuple.Where(Function(x) x.IDPeriodoLetivo = packet.AnoLetivoPeriodoAtivo AndAlso x.IDModulo = packet.IdModulo).GroupBy(Function(x) x.IDDisciplina) _
                 .ToDictionary(Function(x) x.Key,
                               Function(y) y.ToList)
             End If
@@ -211,7 +211,7 @@ Partial Public Class EB208
                                     ' The total covers all criteria of this domain, so every
                                     ' row of the domain repeats it. For example, weights 20
                                     ' and 15 show as "(35.00%)" on both rows.
-                                    Dim porcentagem As Double = criteriosDoDominio.Sum(Function(x) x.PesoDoPeriodo)
+                                    Dim porcentagem As Double = criteriosDoDominio.Sum(Function(x) x.Peso)
 
                                     If periodos.Contains(1) Then
                                         criteriodto.Peso1 = itemCrit.PesoDoPeriodo(1)
@@ -290,7 +290,7 @@ Partial Public Class EB208
                                 ' A module whose criteria all belong to other periods still
                                 ' passes the check above and gets a row with an empty criteria
                                 ' list.
-                                Dim dominiosDaDisciplina = criteriosDaDisciplina.FindAll(Function(x) x.IDPeriodoLetivo = packet.IdPeriodo).ToList
+                                Dim dominiosDaDisciplina = criteriosDaDisciplina.FindAll(Function(x) x.IDPeriodoLetivo = packet.AnoLetivoPeriodoAtivo).ToList
 
                                 For Each itemDominioCriterio In dominiosDaDisciplina
                                     Dim dominio = itemDominioCriterio
@@ -347,11 +347,11 @@ Partial Public Class EB208
             Dim anos As New List(Of Integer)
 
             If packet.TodasDisciplinasModulos Then
-                disciplinasComCriterios = criteriosDeAvaliacaoPorSemestre.Where(Function(x) x.IDPeriodoLetivo = packet.IdPeriodo).GroupBy(Function(x) x.IDDisciplina) _
+                disciplinasComCriterios = criteriosDeAvaliacaoPorSemestre.Where(Function(x) x.IDPeriodoLetivo = packet.AnoLetivoPeriodoAtivo).GroupBy(Function(x) x.IDDisciplina) _
                 .ToDictionary(Function(x) x.Key,
                               Function(y) y.ToList)
             Else
-                disciplinasComCriterios = criteriosDeAvaliacaoPorSemestre.Where(Function(x) x.IDPeriodoLetivo = packet.IdPeriodo AndAlso x.IDModulo = packet.IdModulo).GroupBy(Function(x) x.IDDisciplina) _
+                disciplinasComCriterios = criteriosDeAvaliacaoPorSemestre.Where(Function(x) x.IDPeriodoLetivo = packet.AnoLetivoPeriodoAtivo AndAlso x.IDModulo = packet.IdModulo).GroupBy(Function(x) x.IDDisciplina) _
                 .ToDictionary(Function(x) x.Key,
                               Function(y) y.ToList)
             End If

@@ -149,7 +149,7 @@ Public Class EB209a
 
   End Sub
   Private Sub SendReport()
-    _pdf = Publish(_send, _tipo)
+    _pdf = Publish(_send, _tipo, "")
   End Sub
 
 #Region "DRY"

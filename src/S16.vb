@@ -245,7 +245,7 @@ Public Class S16
 
         ' The published bytes are kept for the PDF property, which is Nothing until a run
         ' completes.
-        _pdf = Publish(_send, _tipo, _extensao, _folhaEmBrancoSeparar, False)
+        _pdf = Publish(_send, _tipo, _extensao, , _folhaEmBrancoSeparar)
     End Sub
 
     Private Sub ImprimeMapa(pkAluno As Integer, pkMatricula As Integer, pkTurma As Integer, tipo As DownloadContentType,
@@ -535,7 +535,7 @@ Public Class S16Ex
         ' Only e-mail runs reach this with _showWarning False.
         If Not _showWarning Then HideWarningMessage()
 
-        _pdf = Publish(_send, _tipo, _extensao, _folhaEmBrancoSeparar, False)
+        _pdf = Publish(_send, _tipo, _extensao, , _folhaEmBrancoSeparar)
     End Sub
 
     Private Sub ImprimeMapa(pkAluno As Integer, pkMatricula As Integer, pkTurma As Integer, tipo As DownloadContentType,

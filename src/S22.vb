@@ -34,7 +34,7 @@ Public Class S22
     Public ReadOnly Property NeededData() As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
             Dim chaves As New Dictionary(Of ReportDataNeeded, Boolean)
-            For Each val In [Enum].GetValues(GetType(ReportDataNeeded))
+            For Each val As Object In [Enum].GetValues(GetType(ReportDataNeeded))
                 chaves(CType(val, ReportDataNeeded)) = False
             Next
 
@@ -377,22 +377,22 @@ Public Class S22
         ' Nothing is logged when no student produced a page, for example an empty class or a
         ' student with no record rows.
         If idAlunoIdMatricula.HasItems Then
-            Dim dadosSensiveisGerado As New Dictionary(Of RGPD_Helper.TipoEntidadeRGPD, List(Of String))
-            dadosSensiveisGerado(RGPD_Helper.TipoEntidadeRGPD.Aluno) = {"Data nascimento", "Doc. Ident"}.ToList
+            Dim dadosSensiveisGerado As New Dictionary(Of InovarServices.RGPD_Helper.TipoEntidadeRGPD, List(Of String))
+            dadosSensiveisGerado(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno) = {"Data nascimento", "Doc. Ident"}.ToList
             ' The photo counts as logged personal data only when it was actually requested for
             ' the print.
             If comFoto Then
-                dadosSensiveisGerado(RGPD_Helper.TipoEntidadeRGPD.Aluno).Add("Foto do aluno")
+                dadosSensiveisGerado(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Aluno).Add("Foto do aluno")
             End If
 
-            dadosSensiveisGerado(RGPD_Helper.TipoEntidadeRGPD.EncarregadoEducacao) = {"Morada", "Contactos"}.ToList
+            dadosSensiveisGerado(InovarServices.RGPD_Helper.TipoEntidadeRGPD.EncarregadoEducacao) = {"Morada", "Contactos"}.ToList
 
-            RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula,
+            InovarServices.RGPD_Helper.SaveRGPDLogAlunosMatriculas(idAlunoIdMatricula,
                                             True,
-                                            dadosSensiveisGerado.ContainsKey(RGPD_Helper.TipoEntidadeRGPD.Utilizador),
+                                            dadosSensiveisGerado.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.Utilizador),
                                             False,
                                             False,
-                                            dadosSensiveisGerado.ContainsKey(RGPD_Helper.TipoEntidadeRGPD.EncarregadoEducacao),
+                                            dadosSensiveisGerado.ContainsKey(InovarServices.RGPD_Helper.TipoEntidadeRGPD.EncarregadoEducacao),
                                             idAlunoIdMatricula.Any(Function(x) x.IsEncEduProprio),
                                             _ip,
                                             "InovarAlunos",

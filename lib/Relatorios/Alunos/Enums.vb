@@ -36,6 +36,8 @@ Namespace Relatorios.Alunos.Enums
         Semestres
         Trimestral
         Trimestre
+        JardimInfancia
+        EscolaBasica
     End Enum
 
 End Namespace
