@@ -122,3 +122,4 @@ ALTER TABLE configuracao ADD COLUMN IF NOT EXISTS fk_escola integer;
 
 -- The switches that set one school apart (InovarServices.ConfigInovarAlunosManager).
 CREATE TABLE IF NOT EXISTS configinovaralunos (nif varchar(20) NOT NULL, chave varchar(100) NOT NULL, anoinicial integer, PRIMARY KEY (nif, chave));
+ALTER TABLE avaliacaomodulovocacional ADD COLUMN IF NOT EXISTS fk_situacao integer DEFAULT 1;
