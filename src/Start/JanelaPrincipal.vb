@@ -86,11 +86,23 @@ Public Class JanelaPrincipal
         Return IO.Path.GetFullPath(ConfigurationManager.AppSettings("PastaDownloads"))
     End Function
 
-    ''' <summary>A new instance of every report button of the build (the bars dispose the ones they held).</summary>
+    ''' <summary>The name of the professional bar: its buttons are made for it, and the school's list of reports not to print is kept by it.</summary>
+    Public Const NomeBarraProfissional As String = "Impressões"
+
+    ''' <summary>
+    ''' A new instance of every report button of the build (the bars dispose the ones they held); the
+    ''' professional buttons are made for the menu (bar) that holds them.
+    ''' </summary>
     Public Shared Function BotoesDoBuild() As List(Of IAmReportButton)
-        Return GetType(JanelaPrincipal).Assembly.GetTypes().
-            Where(Function(t) GetType(IAmReportButton).IsAssignableFrom(t) AndAlso t.IsClass AndAlso Not t.IsAbstract AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing).
-            Select(Function(t) CType(Activator.CreateInstance(t), IAmReportButton)).ToList()
+        Dim botoes As New List(Of IAmReportButton)
+        For Each t In GetType(JanelaPrincipal).Assembly.GetTypes().Where(Function(x) GetType(IAmReportButton).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract)
+            If t.GetConstructor(Type.EmptyTypes) IsNot Nothing Then
+                botoes.Add(CType(Activator.CreateInstance(t), IAmReportButton))
+            ElseIf t.GetConstructor({GetType(String)}) IsNot Nothing Then
+                botoes.Add(CType(Activator.CreateInstance(t, NomeBarraProfissional), IAmReportButton))
+            End If
+        Next
+        Return botoes
     End Function
 
     Private Shared Function EProfissional(botao As IAmReportButton) As Boolean
@@ -100,7 +112,7 @@ Public Class JanelaPrincipal
     Private Sub PreencheBarras()
         Dim botoes = BotoesDoBuild()
         _barraRegular.PopulateForm(botoes.Where(Function(b) Not EProfissional(b)), CodigoMenu)
-        _barraProfissional.PopulateForm(botoes.Where(AddressOf EProfissional), CodigoMenu, Nothing, ModalidadeDeEnsino.Profissional)
+        _barraProfissional.PopulateForm(botoes.Where(AddressOf EProfissional), CodigoMenu, Nothing, ModalidadeDeEnsino.Profissional, NomeBarraProfissional)
     End Sub
 
     Private Sub EscolheuTurmas(turmas As List(Of DTOTurmas))
