@@ -7,6 +7,28 @@ Imports InovarMais.Core.Shared
 ''' <summary>Setup lines the tests share: rows in the database and the dialogs that the code opens.</summary>
 Public Module Contexto
 
+    Private _fornecedores As Boolean
+
+    ''' <summary>
+    ''' The start's context (Arranque.CriaContexto) and the module's loading. Outside a web server Mono's System.Web
+    ''' reads the membership and role settings from the running program's file, here the test host's: the providers
+    ''' are made once from the tests' settings file, as the program gets them from its own.
+    ''' </summary>
+    Public Sub Prepara()
+        Arranque.CriaContexto()
+        If Not _fornecedores Then
+            _fornecedores = True
+            Dim membros = CType(Configuration.ConfigurationManager.GetSection("system.web/membership"), Web.Configuration.MembershipSection)
+            Dim colecao As New Web.Security.MembershipProviderCollection()
+            Web.Configuration.ProvidersHelper.InstantiateProviders(membros.Providers, colecao, GetType(Web.Security.MembershipProvider))
+            Dim tipo = GetType(Web.Security.Membership)
+            tipo.GetField("providers", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, colecao)
+            tipo.GetField("provider", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, colecao(membros.DefaultProvider))
+            GetType(Web.Security.Roles).GetField("config", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, Configuration.ConfigurationManager.GetSection("system.web/roleManager"))
+        End If
+        ApplicationHelper.GetFromApplication()
+    End Sub
+
     ''' <summary>Runs a command on the database; the values are the parameters @p0, @p1, ...</summary>
     Public Sub Executa(comando As String, ParamArray valores As Object())
         InovarMais.Core.SQL.X(BdItem.Inovar, comando, valores.Select(Function(v, i) InovarMais.Core.SQL.Parameter("p" & i, v)).ToArray())

@@ -20,8 +20,9 @@ Public Module Arranque
         SessionStateUtility.AddHttpSessionStateToContext(ctx, sessao)
         sistemaConfiguracao?.SetValue(Nothing, configuracao)
         ' The membership and role providers read their settings once, as at the host's start.
+        Dim membros = Security.Membership.Provider
         If Security.Roles.Enabled Then
-            Dim fornecedores = {Security.Membership.Provider, Security.Roles.Provider}
+            Dim papeis = Security.Roles.Provider
         End If
         HttpContext.Current = ctx
     End Sub

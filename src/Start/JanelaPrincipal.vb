@@ -96,8 +96,12 @@ Public Class JanelaPrincipal
     Public Shared Function BotoesDoBuild() As List(Of IAmReportButton)
         Dim botoes As New List(Of IAmReportButton)
         For Each t In GetType(JanelaPrincipal).Assembly.GetTypes().Where(Function(x) GetType(IAmReportButton).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract)
-            If t.GetConstructor(Type.EmptyTypes) IsNot Nothing Then
-                botoes.Add(CType(Activator.CreateInstance(t), IAmReportButton))
+            Dim opcional = t.GetConstructors().FirstOrDefault(Function(c) c.GetParameters().All(Function(p) p.IsOptional))
+            If opcional IsNot Nothing Then
+                botoes.Add(CType(opcional.Invoke(opcional.GetParameters().Select(Function(p) p.DefaultValue).ToArray()), IAmReportButton))
+            ElseIf t.GetConstructor({GetType(Boolean)}) IsNot Nothing Then
+                ' A button that the host made in one of two modes is made in the plain one.
+                botoes.Add(CType(Activator.CreateInstance(t, False), IAmReportButton))
             ElseIf t.GetConstructor({GetType(String)}) IsNot Nothing Then
                 botoes.Add(CType(Activator.CreateInstance(t, NomeBarraProfissional), IAmReportButton))
             End If
