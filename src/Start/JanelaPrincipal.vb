@@ -90,23 +90,23 @@ Public Class JanelaPrincipal
     Public Const NomeBarraProfissional As String = "Impressões"
 
     ''' <summary>
-    ''' A new instance of every report button of the build (the bars dispose the ones they held); the
-    ''' professional buttons are made for the menu (bar) that holds them.
+    ''' A new instance of every report button of the build (the bars dispose the ones they held), made
+    ''' as the host made it for its bar; a button that another screen makes with its own data is not.
     ''' </summary>
     Public Shared Function BotoesDoBuild() As List(Of IAmReportButton)
-        Dim botoes As New List(Of IAmReportButton)
-        For Each t In GetType(JanelaPrincipal).Assembly.GetTypes().Where(Function(x) GetType(IAmReportButton).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract)
-            Dim opcional = t.GetConstructors().FirstOrDefault(Function(c) c.GetParameters().All(Function(p) p.IsOptional))
-            If opcional IsNot Nothing Then
-                botoes.Add(CType(opcional.Invoke(opcional.GetParameters().Select(Function(p) p.DefaultValue).ToArray()), IAmReportButton))
-            ElseIf t.GetConstructor({GetType(Boolean)}) IsNot Nothing Then
-                ' A button that the host made in one of two modes is made in the plain one.
-                botoes.Add(CType(Activator.CreateInstance(t, False), IAmReportButton))
-            ElseIf t.GetConstructor({GetType(String)}) IsNot Nothing Then
-                botoes.Add(CType(Activator.CreateInstance(t, NomeBarraProfissional), IAmReportButton))
-            End If
-        Next
-        Return botoes
+        Return GetType(JanelaPrincipal).Assembly.GetTypes().Where(Function(x) GetType(IAmReportButton).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract).
+            Select(AddressOf NovoBotao).Where(Function(b) b IsNot Nothing).ToList()
+    End Function
+
+    ''' <summary>
+    ''' The button through its simplest constructor whose values the bar knows: the menu (bar) that holds
+    ''' it for a text, the plain mode (False) for a switch, the default for an optional value.
+    ''' </summary>
+    Public Shared Function NovoBotao(t As Type) As IAmReportButton
+        Dim conhecido = Function(p As Reflection.ParameterInfo) p.IsOptional OrElse p.ParameterType Is GetType(String) OrElse p.ParameterType Is GetType(Boolean)
+        Dim construtor = t.GetConstructors().Where(Function(c) c.GetParameters().All(conhecido)).OrderBy(Function(c) c.GetParameters().Count(Function(p) Not p.IsOptional)).FirstOrDefault()
+        If construtor Is Nothing Then Return Nothing
+        Return CType(construtor.Invoke(construtor.GetParameters().Select(Function(p) If(p.IsOptional, p.DefaultValue, If(p.ParameterType Is GetType(String), CObj(NomeBarraProfissional), False))).ToArray()), IAmReportButton)
     End Function
 
     Private Shared Function EProfissional(botao As IAmReportButton) As Boolean

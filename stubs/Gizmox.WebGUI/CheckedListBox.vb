@@ -15,6 +15,19 @@ Namespace Gizmox.WebGUI.Forms
 
         Public Property BorderWidth As BorderWidth
 
+        Private menmSelectionMode As SelectionMode = SelectionMode.One
+
+        ''' <summary>Kept as given: the web list lets several rows be selected, where Windows Forms' checked list refuses it.</summary>
+        Public Shadows Property SelectionMode As SelectionMode
+            Get
+                Return menmSelectionMode
+            End Get
+            Set(value As SelectionMode)
+                menmSelectionMode = value
+                If value = SelectionMode.One Then MyBase.SelectionMode = System.Windows.Forms.SelectionMode.One
+            End Set
+        End Property
+
         Public Shadows Property BorderStyle As BorderStyle
             Get
                 Return menmBorderStyle
