@@ -135,4 +135,14 @@ Public Class BarraImpressoesTests
                  End Sub)
     End Sub
 
+    ''' <summary>The start makes each button as the host did for its bar, and leaves those that other screens make with their data.</summary>
+    <Fact>
+    Public Sub O_arranque_faz_cada_botao_com_os_valores_que_a_barra_conhece()
+        Dim botoes = JanelaPrincipal.BotoesDoBuild()
+
+        Assert.Contains(botoes, Function(b) TypeOf b Is EB014)
+        Assert.Contains(botoes, Function(b) TypeOf b Is P002)
+        Assert.DoesNotContain(botoes, Function(b) TypeOf b Is MLC)
+    End Sub
+
 End Class
