@@ -371,7 +371,7 @@ Public Class EB222
                 dtLogo.Rows(0)("POPH") = New ImagensService().DaLogotipoFundoSocialRelatoriosByte(1)
             End If
 
-            Dim dtLogoLine As DataTable = RedimensionaLogosCrystal(rpt, dtLogo, 1.45, 4.6)
+            Dim dtLogoLine As DataTable = RedimensionaLogosCrystal(rpt, dtLogo, 1.45, 4.6, 0, 0)
 
             ' Table indexes must match the order of tables in the report layout: 0 is logos, 1 is
             ' the QR code.

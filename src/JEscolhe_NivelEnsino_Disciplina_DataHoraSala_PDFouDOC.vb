@@ -56,7 +56,7 @@ Public Class JEscolhe_NivelEnsino_Disciplina_DataHoraSala_PDFouDOC
     End Sub
 
     Private Sub PreencheNivelEnsino()
-        Dim _Session = Helper.SessionHelper.GetFromSession
+        Dim _Session = SessionHelper.GetFromSession
 
         Dim listNiveisEnsino As List(Of NivelEnsino) = _
             {NivelEnsino.CICLO_2, _
@@ -124,7 +124,7 @@ Public Class JEscolhe_NivelEnsino_Disciplina_DataHoraSala_PDFouDOC
         dt.Columns.Add("Codigo", GetType(Integer))
         dt.AcceptChanges()
 
-        Dim AnoLectivo As Integer = Helper.SessionHelper.GetFromSession.AnoLectivo.Inteiro
+        Dim AnoLectivo As Integer = SessionHelper.GetFromSession.AnoLectivo.Inteiro
 
         Dim dic = ProvasEquivFreq.ProvasEquivFreqService.DaDisciplinasOficiaisDoNivel(pkNivel, AnoLectivo, False)
         Dim dicExt = ProvasEquivFreq.ProvasEquivFreqService.DaDisciplinasOficiaisDoNivel(pkNivel, AnoLectivo, True)
@@ -172,7 +172,7 @@ Public Class JEscolhe_NivelEnsino_Disciplina_DataHoraSala_PDFouDOC
     ''' Returns True when any listed condition holds, using the key as the message.
     ''' </summary>
     Private Function BadDataOn() As Boolean
-        Dim _Session = Helper.SessionHelper.GetFromSession
+        Dim _Session = SessionHelper.GetFromSession
         Dim dic = New Dictionary(Of String, Boolean)
 
         dic("Não selecionou o nível de ensino.") = _

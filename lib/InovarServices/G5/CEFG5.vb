@@ -462,6 +462,7 @@ Namespace InovarServices.EnsinoBasico.Habilitacao
                 res.PasseJovemCertificado = Db.B(r, "passejovemcertificado") : res.PasseJovemDiploma = Db.B(r, "passejovemdiploma")
                 res.LinkCertificado = Db.Str(r, "linkcertificado") : res.LinkDiploma = Db.Str(r, "linkdiploma")
                 res.CertificadoDiplomaDL54 = Db.B(r, "certificadodiplomadl54") : res.AreasExperienciasDesenvolvidasPIT = Db.Str(r, "areaexperienciasdesenvolvidaspit")
+                res.DataDiploma = If(v("datadiploma") Is Nothing, "", CDate(v("datadiploma")).ToString("dd-MM-yyyy"))
             End If
             res.Disciplinas = Db.Q("SELECT d.pk_disciplina, coalesce(d.nomeextenso, d.nome, '') AS nome, coalesce(mc.componente, '') AS categoria, " &
                                    "coalesce(mc.cargahorariasemanal, 0)::int AS carga, coalesce(mc.ordem, 0) AS ordem, coalesce((SELECT av.nota FROM avaliacaodisciplina av " &

@@ -90,6 +90,10 @@ Namespace InovarServices.EnsinoSecundario
 
     End Class
 
+End Namespace
+
+Namespace InovarServices
+
     ''' <summary>The grade intervals of the statistics of the sheets (table intervalonotasestatistica), by level.</summary>
     Public NotInheritable Class IntervalosNotasEstatisticaService
         Private Sub New()

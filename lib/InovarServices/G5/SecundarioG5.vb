@@ -133,11 +133,11 @@ Namespace InovarServices.EnsinoSecundario
         End Function
 
         ''' <summary>The qualitative grades of a school and level (active only unless todas), by order.</summary>
-        Public Function DaListaNotasQualitativasAvaliacao(idEscola As Integer, idNivelEnsino As Integer, todas As Boolean) As List(Of DTONotaQualitativa)
+        Public Function DaListaNotasQualitativasAvaliacao(idEscola As Integer, idNivelEnsino As Integer, todas As Boolean) As List(Of DTOTipoAvaliacao)
             Return Db.Q("SELECT pk_tipoavaliacao, coalesce(valor, '') AS valor, coalesce(descricao, '') AS descricao, coalesce(activo, true) AS activo, coalesce(ordem, 0) AS ordem, " &
                         "coalesce(positiva, false) AS positiva FROM tipoavaliacao WHERE (fk_escola = @e OR fk_escola IS NULL) AND (fk_nivelensino = @n OR fk_nivelensino IS NULL) " &
                         "AND (@todas OR coalesce(activo, true)) ORDER BY ordem, valor", "e", idEscola, "n", idNivelEnsino, "todas", todas) _
-                .Rows.Cast(Of DataRow)().Select(Function(r) New DTONotaQualitativa With {.PK_TipoAvaliacao = Db.I(r, "pk_tipoavaliacao"), .Valor = Db.Str(r, "valor"),
+                .Rows.Cast(Of DataRow)().Select(Function(r) New DTOTipoAvaliacao With {.PK_TipoAvaliacao = Db.I(r, "pk_tipoavaliacao"), .Valor = Db.Str(r, "valor"),
                     .Descricao = Db.Str(r, "descricao"), .Activo = Db.B(r, "activo"), .Ordem = Db.I(r, "ordem"), .NotaPositiva = Db.B(r, "positiva")}).ToList()
         End Function
 
@@ -146,7 +146,6 @@ Namespace InovarServices.EnsinoSecundario
     ''' <summary>A grade of the qualitative scale, and whether it counts as positive.</summary>
     Partial Public Class DTONotaQualitativa
         Inherits DTOTipoAvaliacao
-        Public Property NotaPositiva As Boolean
     End Class
 
 End Namespace

@@ -1,6 +1,19 @@
-' Layout family Relatorios.Alunos.EB205_PlanoTurma: the report view and the data types its callers fill.
+' Layout Relatorios.Alunos.EB205_PlanoTurma: the report view and the data types its callers fill.
 
-Namespace Relatorios.Alunos.EB205_PlanoTurma
+Namespace Relatorios.Alunos
+
+    Public Class EB205_PlanoTurma
+        Inherits Telerik.Reporting.Report
+
+        Public Sub New()
+            Name = "EB205_PlanoTurma"
+            DocumentName = "EB205_PlanoTurma"
+        End Sub
+
+        Public Sub New(dadosEB205 As Global.Relatorios.Alunos.EB205_PlanoTurma.Construtor)
+            Me.New()
+            Global.Relatorios.Conteudo.Recebe(Me, "dadosEB205", dadosEB205)
+        End Sub
 
     Public Class Construtor
 
@@ -9,6 +22,7 @@ Namespace Relatorios.Alunos.EB205_PlanoTurma
         Public Property MencaoDT As String
         Public Property NomeDaEscola As Object
         Public Property NomeDaTurma As Object
+    End Class
     End Class
 
 End Namespace

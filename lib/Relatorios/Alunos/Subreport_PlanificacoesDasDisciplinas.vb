@@ -17,7 +17,7 @@ Namespace Relatorios.Alunos
         End Sub
 
         Public Sub SetToReport(d As System.Collections.Generic.List(Of Global.Relatorios.Alunos.EB207_PlanificacaoDasDisciplinas.Dados))
-            Global.Relatorios.Conteudo.Recebe(Me, "d", d)
+            Global.Relatorios.Conteudo.Recebe(Me, "d", Global.Relatorios.Alunos.EB207_PlanificacaoDasDisciplinas.Linhas(d))
         End Sub
     End Class
 
