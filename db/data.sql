@@ -20,6 +20,8 @@ INSERT INTO anolectivo (pk_anolectivo, fk_escola, ano, anolectivo, activo, perio
 VALUES (1, 1, 2026, '2026/2027', TRUE, 1, TRUE, '2026-09-14', '2026-12-18', '2027-01-04', '2027-03-26', '2027-04-12', '2027-06-30');
 INSERT INTO profissional.escola (pk_escola, nomeimpressao, morada, nif, localidadeimpressao) VALUES (1, 'Escola Básica', 'Rua da Escola', '500000000', 'Lisboa');
 INSERT INTO profissional.configuracao (fk_escola) VALUES (1);
+-- The school runs professional courses: the module loads their settings.
+INSERT INTO subsistema (codigo, ativo) VALUES ('PROFISSIONAL', TRUE);
 INSERT INTO profissional.anolectivo (pk_anolectivo, ano, anolectivo, activo, periodoactivo, disponivelparaconsulta,
     p1datainicio, p1datafim, p2datainicio, p2datafim, p3datainicio, p3datafim)
 VALUES (1, 2026, '2026/2027', TRUE, 1, TRUE, '2026-09-14', '2026-12-18', '2027-01-04', '2027-03-26', '2027-04-12', '2027-06-30');

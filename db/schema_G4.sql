@@ -58,3 +58,5 @@ CREATE TABLE IF NOT EXISTS profissional.processodisciplinar (pk_processodiscipli
     descricao text, medida varchar(300), datamedida timestamp, estado varchar(100));
 -- The planned dates of a module of a subject offer
 ALTER TABLE profissional.distribuicaomodulo ADD COLUMN IF NOT EXISTS datainicio timestamp, ADD COLUMN IF NOT EXISTS datafim timestamp;
+-- The ministry code of a school, read by the professional school's loading (EscolaService.DaCodigoEscolaMISI)
+ALTER TABLE profissional.escolasmisi ADD COLUMN IF NOT EXISTS codigo varchar(50);
