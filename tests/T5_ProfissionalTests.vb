@@ -1,0 +1,243 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' The professional reports (P001-P050, P068-P070): made as the start makes them for the professional bar, they print
+''' the rows of the session's professional class and year that the fixture and each test put in the database.
+''' </summary>
+Public Class T5_ProfissionalTests
+    Implements IDisposable
+
+    Private ReadOnly _turma As New AlunoNaTurma()
+    Private Const Nome As String = AlunoNaTurma.Nome, Id As Integer = AlunoNaTurma.Id
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _curso Then LimpaCurso()
+        _turma.Dispose()
+    End Sub
+
+    ''' <summary>The button as the start makes it for the professional bar (or with its menu flags off, when it takes them).</summary>
+    Public Shared Function Botao(tipo As Type) As IAmReportButton
+        Dim barra = JanelaPrincipal.NomeBarraProfissional
+        If tipo.GetConstructor({GetType(String)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, barra), IAmReportButton)
+        If tipo.GetConstructor({GetType(String), GetType(Boolean)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, barra, False), IAmReportButton)
+        If tipo.GetConstructor({GetType(Boolean), GetType(String), GetType(Boolean)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, False, barra, False), IAmReportButton)
+        If tipo.GetConstructor({GetType(Boolean), GetType(String)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, False, barra), IAmReportButton)
+        Return CType(Activator.CreateInstance(tipo, barra, tipo.Name), IAmReportButton)
+    End Function
+
+    ''' <summary>
+    ''' The text of the file the button prints (to the bus, or to the downloads folder) with its dialog (of the type)
+    ''' answered by its print button; a print made in the background is waited for. Any other
+    ''' window that opens (a warning) is closed, its text kept for the failure.
+    ''' </summary>
+    ''' <summary>Seconds a print is waited for.</summary>
+    Public Shared Espera As Integer = 30
+
+    Public Shared Function Imprime(botao As IAmReportButton, dialogo As Type) As String
+        Dim impresso As New Impresso()
+        Dim pasta = InovarMais.Core.Web.Downloads.DownloadFolder()
+        For Each f In IO.Directory.GetFiles(pasta)
+            IO.File.Delete(f)
+        Next
+        Dim avisos As New List(Of String)
+        Dim falha As Exception = Nothing
+        Dim vistas As New HashSet(Of Form)
+        InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
+        Using relogio As New Timer With {.Interval = 50}
+            AddHandler relogio.Tick,
+                Sub()
+                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not vistas.Contains(x)).ToList()
+                        vistas.Add(f)
+                        If dialogo IsNot Nothing AndAlso dialogo.IsInstanceOfType(f) Then
+                            ' Clicked from the dialog's own loop, so that the timer goes on closing what the click opens.
+                            Dim contexto = Web.HttpContext.Current
+                            f.BeginInvoke(New Action(
+                                Sub()
+                                    Web.HttpContext.Current = contexto
+                                    Try
+                                        Descendentes(f).OfType(Of Button)().First(Function(b) {"BtImprimir", "btnSave", "btOk", "btnOK"}.Contains(b.Name)).PerformClick()
+                                    Catch ex As Exception
+                                        falha = ex
+                                        f.Close()
+                                    End Try
+                                End Sub))
+                        Else
+                            avisos.Add(f.GetType().Name & ": " & String.Join(" ", Descendentes(f).OfType(Of TextBoxBase)().Select(Function(x) x.Text)))
+                            f.Close()
+                        End If
+                    Next
+                End Sub
+            relogio.Start()
+            Try
+                botao.Print(False)
+                Dim cronometro = Stopwatch.StartNew()
+                While impresso.Ficheiro Is Nothing AndAlso IO.Directory.GetFiles(pasta).Length = 0 AndAlso cronometro.Elapsed.TotalSeconds < Espera
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+            Finally
+                InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
+            End Try
+        End Using
+        If falha IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(falha).Throw()
+        Dim ficheiro = IO.Directory.GetFiles(pasta).FirstOrDefault()
+        If ficheiro IsNot Nothing Then
+            Try
+                Return TextoDoFicheiro(IO.File.ReadAllBytes(ficheiro))
+            Finally
+                IO.File.Delete(ficheiro)
+            End Try
+        End If
+        Assert.True(impresso.Ficheiro IsNot Nothing, "Nothing printed; windows: " & String.Join(" | ", avisos))
+        Return TextoDoFicheiro(impresso.Ficheiro)
+    End Function
+
+    ''' <summary>A PDF's text, a zip's (workbook, archive) parts joined, or any other file's bytes as text.</summary>
+    Public Shared Function TextoDoFicheiro(conteudo As Byte()) As String
+        If conteudo.Length > 4 AndAlso Text.Encoding.ASCII.GetString(conteudo, 0, 4) = "%PDF" Then Return Impresso.TextoDoPdf(conteudo)
+        If conteudo.Length > 2 AndAlso conteudo(0) = AscW("P"c) AndAlso conteudo(1) = AscW("K"c) Then
+            Using zip As New IO.Compression.ZipArchive(New IO.MemoryStream(conteudo))
+                Return String.Concat(zip.Entries.Select(Function(e)
+                                                            Using ms As New IO.MemoryStream()
+                                                                e.Open().CopyTo(ms)
+                                                                Return TextoDoFicheiro(ms.ToArray())
+                                                            End Using
+                                                        End Function))
+            End Using
+        End If
+        Return Text.Encoding.UTF8.GetString(conteudo)
+    End Function
+
+    Private Const Disciplina As String = "Programação Quitéria", Modulo As String = "Algoritmia Quitéria"
+    Private _curso As Boolean
+
+    ''' <summary>
+    ''' The class's course as the course screen leaves it: one subject of one training component with one module,
+    ''' offered to the class, and the class in the session's course slots.
+    ''' </summary>
+    Private Sub Curso()
+        _curso = True
+        ApagaCurso()
+        Executa("INSERT INTO profissional.curso (pk_curso, designacao) VALUES (95001, 'Curso Técnico T5')")
+        Executa("UPDATE profissional.turma SET fk_curso = 95001, anocurricular = 1 WHERE pk_turma = @p0", Id)
+        Executa("INSERT INTO profissional.componenteformacao (pk_componenteformacao, descricao, ordem) VALUES (95001, 'Técnica', 3)")
+        Executa("INSERT INTO profissional.disciplina (pk_disciplina, nomeextenso, sigla) VALUES (95001, @p0, 'PQ')", Disciplina)
+        Executa("INSERT INTO profissional.matrizcurricular (pk_matrizcurricular, fk_componenteformacao, fk_disciplina, fk_curso, ordem, cargahoraria) VALUES (95001, 95001, 95001, 95001, 1, 100)")
+        Executa("INSERT INTO profissional.distribuicaocurricular (pk_distribuicaocurricular, ano, fk_matrizcurricular, cargahoraria) VALUES (95001, 1, 95001, 100)")
+        Executa("INSERT INTO profissional.ofertacurricular (pk_ofertacurricular, fk_distribuicaocurricular, fk_turma) VALUES (95001, 95001, @p0)", Id)
+        Executa("INSERT INTO profissional.ofertaturno (pk_ofertaturno, fk_ofertacurricular, designacao) VALUES (95001, 95001, 'Turno')")
+        Executa("INSERT INTO profissional.modulocurricular (pk_modulocurricular, codigo, designacao, fk_distribuicaocurricular, numero, cargahoraria) VALUES (95001, 'M1', @p0, 95001, 1, 30)", Modulo)
+        Executa("INSERT INTO profissional.distribuicaomodulo (pk_distribuicaomodulo, fk_modulocurricular, fk_ofertacurricular, ordem) VALUES (95001, 95001, 95001, 1)")
+        Dim sessao = SessionHelper.GetFromSession()
+        With sessao.ReportProfissional
+            .Cursos_IDTurma1 = Id
+            .Cursos_AnoLectivo1 = sessao.AnoLectivoProfissional.AnoLectivoTexto
+            .Cursos_AnoLectivo2 = ""
+            .Cursos_AnoLectivo3 = ""
+        End With
+        sessao.Report.FK_Disciplina = 95001
+        sessao.Report.FK_MatrizCurricular = 95001
+        sessao.Report.Reporting_Nome_Disciplina = Disciplina
+        ' The minutes of a lesson time per year, as the module's loading builds them for a school with its settings saved.
+        Dim app = ApplicationHelper.GetFromApplication()
+        _minutos = app.Config_profissional.ValorFormulaParaMinutosTempoLetivo
+        app.Config_profissional.ValorFormulaParaMinutosTempoLetivo = New InovarProfissionalDAL.DAL.UtilService().ConstroiValorFormulaParaMinutosTempoLectivo(app.Escola.ID, app.Escola_Profissional.CodigoMISI)
+    End Sub
+
+    Private _minutos As Dictionary(Of Integer, Double)
+
+    Private Shared Sub ApagaCurso()
+        For Each t In {"distribuicaomodulo", "modulocurricular", "ofertaturno", "ofertacurricular", "distribuicaocurricular", "matrizcurricular", "disciplina", "componenteformacao", "curso"}
+            Executa($"DELETE FROM profissional.{t} WHERE pk_{t} = 95001")
+        Next
+    End Sub
+
+    Private Sub LimpaCurso()
+        ApagaCurso()
+        Dim sessao = SessionHelper.GetFromSession()
+        With sessao.ReportProfissional
+            .Cursos_IDTurma1 = 0
+            .Cursos_AnoLectivo1 = Nothing
+            .Cursos_AnoLectivo2 = Nothing
+            .Cursos_AnoLectivo3 = Nothing
+        End With
+        sessao.Report.FK_Disciplina = 0
+        sessao.Report.FK_MatrizCurricular = 0
+        sessao.Report.Reporting_Nome_Disciplina = Nothing
+        ApplicationHelper.GetFromApplication().Config_profissional.ValorFormulaParaMinutosTempoLetivo = _minutos
+    End Sub
+
+    <Theory>
+    <InlineData(GetType(P008), GetType(JEscolherDadosP008), Disciplina)>
+    <InlineData(GetType(P042), GetType(JEscolherDadosP042), Nome)>
+    Public Sub Botao_imprime_o_curso_da_turma(tipo As Type, dialogo As Type, esperado As String)
+        Curso()
+        Assert.Contains(esperado, Imprime(Botao(tipo), dialogo))
+    End Sub
+
+    ''' <summary>The maps of the year's classes: the class the fixture made is printed under its name.</summary>
+    <Theory>
+    <InlineData(GetType(P029), Nothing)>
+    <InlineData(GetType(P034), GetType(JEscolherDadosP034))>
+    Public Sub Botao_imprime_a_turma_do_ano(tipo As Type, dialogo As Type)
+        Executa("UPDATE profissional.turma SET designacao = 'TP Quitéria' WHERE pk_turma = @p0", Id)
+        Assert.Contains("TP Quitéria", Imprime(Botao(tipo), dialogo))
+    End Sub
+
+    <Theory>
+    <InlineData(GetType(P010))>
+    <InlineData(GetType(P011))>
+    Public Sub Botao_imprime_os_dados_dos_alunos_da_turma(tipo As Type)
+        Assert.Contains(Nome, Impresso.TextoDe(Botao(tipo)))
+    End Sub
+
+    <Fact>
+    Public Sub P015_descarrega_a_certidao_do_aluno()
+        Assert.Contains(Nome, Impresso.TextoDescarregado(Botao(GetType(P015)), "Certidao_Concluido.pdf"))
+    End Sub
+
+    <Theory>
+    <InlineData(GetType(P004), GetType(JEscolherDadosP004))>
+    <InlineData(GetType(P020), GetType(JEscolherDadosP020))>
+    Public Sub Botao_imprime_o_aluno_da_turma_com_as_opcoes_do_dialogo(tipo As Type, dialogo As Type)
+        Assert.Contains(Nome, Imprime(Botao(tipo), dialogo))
+    End Sub
+
+    ''' <summary>The text of the message box (any title) that the action shows, closed at once.</summary>
+    Public Shared Function Aviso(acao As Action) As String
+        Dim texto As String = Nothing
+        AoAbrir(Function(f) f.GetType().Name = "MyOwnMessageBox",
+                Sub(f)
+                    texto = Descendentes(f).OfType(Of TextBox)().First().Text
+                    f.Close()
+                End Sub, acao)
+        Return texto
+    End Function
+
+    ''' <summary>What each report checks before it opens its dialog or prints.</summary>
+    <Theory>
+    <InlineData(GetType(P002), "Não indicou o módulo")>
+    <InlineData(GetType(P003c), "Não indicou a disciplina")>
+    <InlineData(GetType(P014), "Não foi definido o início/termo dos períodos da turma")>
+    <InlineData(GetType(P045), "Não seleccionou o cargo")>
+    <InlineData(GetType(P046), "Não existem dados para imprimir")>
+    Public Sub Botao_sem_a_escolha_que_precisa_avisa(tipo As Type, texto As String)
+        Dim b = Botao(tipo)
+        Assert.StartsWith(texto, Aviso(Sub() b.Print(False)))
+    End Sub
+
+    <Fact>
+    Public Sub P015_sem_aluno_escolhido_avisa()
+        SessionHelper.GetFromSession().Report.FK_Aluno = 0
+        Dim b = Botao(GetType(P015))
+        Assert.StartsWith("Não existe nenhum aluno para Imprimir", Aviso(Sub() b.Print(False)))
+    End Sub
+
+    <Fact>
+    Public Sub P011_turma_sem_alunos_avisa()
+        Executa("DELETE FROM profissional.matricula WHERE pk_matricula = @p0", Id)
+        Dim b = Botao(GetType(P011))
+        Assert.StartsWith("Não existem dados para imprimir", Aviso(Sub() b.Print(False)))
+    End Sub
+
+End Class
