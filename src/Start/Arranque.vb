@@ -25,6 +25,8 @@ Public Module Arranque
             Dim papeis = Security.Roles.Provider
         End If
         HttpContext.Current = ctx
+        ' The fonts that the host's Windows gave PDFsharp, for the files the module draws itself.
+        Telerik.Reporting.Processing.DocumentWriter.EnsureFontResolver()
     End Sub
 
     ''' <summary>Signs in the user that the settings name, as the host did (it checked the password).</summary>

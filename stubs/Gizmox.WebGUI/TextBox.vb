@@ -8,6 +8,11 @@ Namespace Gizmox.WebGUI.Forms
 
         Private menmBorderStyle As BorderStyle
 
+        ''' <summary>The framework's text boxes take a transparent background.</summary>
+        Public Sub New()
+            SetStyle(System.Windows.Forms.ControlStyles.SupportsTransparentBackColor, True)
+        End Sub
+
         ''' <summary>Name of the client-side template; kept as given.</summary>
         Public Property CustomTemplate As String
 

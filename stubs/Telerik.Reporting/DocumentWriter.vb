@@ -77,7 +77,8 @@ Namespace Telerik.Reporting.Processing
             End Function
         End Class
 
-        Private Shared Sub EnsureFontResolver()
+        ''' <summary>PDFsharp finds no fonts of its own under Mono: it reads the DejaVu files (the start calls it too).</summary>
+        Public Shared Sub EnsureFontResolver()
             SyncLock FontLock
                 If GlobalFontSettings.FontResolver Is Nothing Then
                     GlobalFontSettings.FontResolver = New DejaVuFontResolver()

@@ -52,7 +52,8 @@ Namespace InovarServices.EnsinoBasico.Impressao
         ''' Turma, Cargo, Professor.
         ''' </summary>
         Public Function Imprime(p As Input) As Telerik.Reporting.Report
-            Dim regulares = If(p.FK_Turmas IsNot Nothing AndAlso p.FK_Turmas.ContainsKey(AppItem.EnsinoBasico), p.FK_Turmas(AppItem.EnsinoBasico), New List(Of Integer))
+            ' Any key but the professional one holds regular classes (the button's default key is its own application's).
+            Dim regulares = If(p.FK_Turmas Is Nothing, New List(Of Integer), p.FK_Turmas.Where(Function(k) k.Key <> AppItem.Profissional).SelectMany(Function(k) k.Value).ToList())
             Dim profissionais = If(p.UsaProfissional AndAlso p.FK_Turmas IsNot Nothing AndAlso p.FK_Turmas.ContainsKey(AppItem.Profissional), p.FK_Turmas(AppItem.Profissional), New List(Of Integer))
             Dim dt = Db.Q("SELECT turma AS ""Turma"", cargo AS ""Cargo"", professor AS ""Professor"" FROM (" &
                           "SELECT trim(coalesce(nullif(n.nomeabreviadoparaturma, ''), n.designacao, '') || ' ' || coalesce(t.designacao, '')) AS turma, 'Diretor(a) de Turma' AS cargo, coalesce(pr.nome, '') AS professor, 0 AS o " &

@@ -26,6 +26,11 @@ Namespace Relatorios.Alunos
         End Class
 
         Public Class Formula
+
+            Public Property Turma As String
+            Public Property DirectorTurma As String
+            Public Property DiaSemana As String
+            Public Property Hora As String
         End Class
     End Class
 

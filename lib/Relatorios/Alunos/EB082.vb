@@ -30,6 +30,13 @@ Namespace Relatorios.Alunos
         End Class
 
         Public Class Formula
+
+            Public Property Numero As Integer
+            Public Property NomeAluno As String
+            Public Property Turma As String
+            Public Property Aulas As Integer
+            Public Property Faltas As Integer
+            Public Property Assistidas As Integer
         End Class
     End Class
 

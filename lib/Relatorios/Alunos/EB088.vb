@@ -60,6 +60,34 @@ Namespace Relatorios.Alunos
         End Class
 
         Public Class Formula
+
+            Public Property Processo As Integer
+            Public Property NumeroProcesso As Integer
+            Public Property Nome As String
+            Public Property PrimeiroDia As Double
+            Public Property SegundoDia As Double
+            Public Property TerceiroDia As Double
+            Public Property QuartoDia As Double
+            Public Property QuintoDia As Double
+            Public Property SextoDia As Double
+            Public Property SetimoDia As Double
+            Public Property OitavoDia As Double
+            Public Property NonoDia As Double
+            Public Property DecimoDia As Double
+            Public Property DecimoPrimeiroDia As Double
+            Public Property DecimoSegundoDia As Double
+            Public Property DecimoTerceiroDia As Double
+            Public Property DecimoQuartoDia As Double
+            Public Property DecimoQuintoDia As Double
+            Public Property DecimoSextoDia As Double
+            Public Property DecimoSetimoDia As Double
+            Public Property DecimoOitavoDia As Double
+            Public Property DecimoNonoDia As Double
+            Public Property VigesimoDia As Double
+            Public Property VigesimoPrimeiroDia As Double
+            Public Property VigesimoSegundoDia As Double
+            Public Property VigesimoTerceiroDia As Double
+            Public Property Total As Double
         End Class
     End Class
 

@@ -26,6 +26,13 @@ Namespace Relatorios.Alunos
         End Class
 
         Public Class Formula
+
+            Public Property Turma As String
+            Public Property NumeroAlunos As Integer
+            Public Property FaltasJustificadas As Integer
+            Public Property FaltasInjustificadas As Integer
+            Public Property TotalFaltas As Integer
+            Public Property MediaPorAluno As Double
         End Class
     End Class
 

@@ -23,6 +23,17 @@ Namespace Relatorios.Alunos.EB092
     End Class
 
     Public Class Formula
+
+        Public Property Numero As Integer
+        Public Property Nome As String
+        Public Property Mes1 As Double
+        Public Property Mes2 As Double
+        Public Property Mes3 As Double
+        Public Property Mes4 As Double
+        Public Property Mes5 As Double
+        Public Property Mes6 As Double
+        Public Property Mes7 As Double
+        Public Property Total As Double
     End Class
 
     Public Class Relatorio

@@ -16,7 +16,10 @@ Namespace Relatorios.Alunos.EB109
         Public Property TipoConvocatoria As String
         Public Property Turma As String
 
+        ''' <summary>A point of the agenda: its number and text.</summary>
         Public Class Dados
+            Public Property NumeroPonto As String
+            Public Property DescricaoPonto As String
         End Class
     End Class
 

@@ -1,0 +1,171 @@
+Imports System.Windows.Forms
+Imports InovarMais.Core.Bus
+
+''' <summary>The report buttons of the first list (EB003 to EB050), each through its own print path.</summary>
+Public Class T1_BotoesTests
+    Implements IDisposable
+
+    Private ReadOnly _turma As New AlunoNaTurma()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _turma.Dispose()
+    End Sub
+
+    ''' <summary>Makes the button as the start does.</summary>
+    Private Shared Function Botao(tipo As Type) As IAmReportButton
+        Dim opcional = tipo.GetConstructors().FirstOrDefault(Function(c) c.GetParameters().All(Function(p) p.IsOptional))
+        If opcional IsNot Nothing Then Return CType(opcional.Invoke(opcional.GetParameters().Select(Function(p) p.DefaultValue).ToArray()), IAmReportButton)
+        If tipo.GetConstructor({GetType(Boolean)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, New Object() {False}), IAmReportButton)
+        Return CType(Activator.CreateInstance(tipo, JanelaPrincipal.NomeBarraProfissional), IAmReportButton)
+    End Function
+
+    ''' <summary>
+    ''' Clicks the button (Print(False)) and answers the windows it opens: the options dialog is filled by the
+    ''' choice and printed; any other window (warning, error) is read and closed. Returns the printed file's text
+    ''' (Nothing when none), and the windows' texts in avisos.
+    ''' </summary>
+    Private Shared Function Imprime(botao As IAmReportButton, ByRef avisos As String, Optional escolhe As Action(Of Form) = Nothing) As String
+        Dim impresso As New Impresso()
+        Dim textos As New List(Of String)
+        Dim tratadas As New HashSet(Of Form)
+        Dim voltas = 0
+        Using relogio As New Timer With {.Interval = 50}
+            AddHandler relogio.Tick,
+                Sub()
+                    voltas += 1
+                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not tratadas.Contains(x)).ToList()
+                        tratadas.Add(f)
+                        If Descendentes(f).OfType(Of Button)().Any(Function(b) b.Name = "btnSave") Then
+                            ' Clicked from a timer of its own: a warning that the click opens finds this one free.
+                            Dim clique As New Timer With {.Interval = 10}
+                            AddHandler clique.Tick, Sub()
+                                                        clique.Stop()
+                                                        Try
+                                                        ' The 1st term, where the dialog asks for one.
+                                                        For Each r In Descendentes(f).OfType(Of RadioButton)().Where(Function(x) x.Name = "rbt1Periodo")
+                                                            r.Checked = True
+                                                        Next
+                                                        If escolhe IsNot Nothing Then escolhe(f)
+                                                        Descendentes(f).OfType(Of Button)().Single(Function(b) b.Name = "btnSave").PerformClick()
+                                                        Catch ex As Exception
+                                                            textos.Add(ex.ToString())
+                                                        End Try
+                                                        If Not f.IsDisposed AndAlso f.Visible Then f.Close()
+                                                    End Sub
+                            clique.Start()
+                        Else
+                            textos.Add(f.GetType().Name & ": " & String.Join(" ", Descendentes(f).Where(Function(c) TypeOf c Is TextBox OrElse TypeOf c Is Label).Select(Function(c) c.Text)))
+                            f.Close()
+                        End If
+                    Next
+                    If voltas > 400 Then Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(x) x.Close())
+                End Sub
+            relogio.Start()
+            MessageBus.Instance.Register(impresso)
+            Try
+                botao.Print(False)
+                ' Work that the code runs in the background ends on the UI thread: wait for the file.
+                Dim ate = Now.AddSeconds(20)
+                While impresso.Ficheiro Is Nothing AndAlso botao.PDF Is Nothing AndAlso Now < ate AndAlso (textos.Count = 0 OrElse Application.OpenForms.Count > 0)
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                End While
+            Finally
+                MessageBus.Instance.Unregister(impresso)
+            End Try
+        End Using
+        avisos = String.Join(" | ", textos)
+        Dim ficheiro = If(impresso.Ficheiro, botao.PDF)
+        If ficheiro Is Nothing Then Return Nothing
+        Return If(ficheiro.Length > 4 AndAlso Text.Encoding.ASCII.GetString(ficheiro, 0, 4) = "%PDF", Impresso.TextoDoPdf(ficheiro), Text.Encoding.UTF8.GetString(ficheiro))
+    End Function
+
+    ''' <summary>Asserts that the button, made as the start does, prints a file with the text.</summary>
+    Private Shared Sub ImprimeCom(tipo As Type, texto As String, Optional escolhe As Action(Of Form) = Nothing)
+        Dim avisos As String = Nothing
+        Dim impresso = If(Imprime(Botao(tipo), avisos, escolhe), "(sem ficheiro)")
+        Assert.True(impresso.Contains(texto), $"{tipo.Name}: {Left(impresso, 300)} / {Left(avisos, 1500)}")
+    End Sub
+
+    ''' <summary>The options dialog answered with its defaults (1st term), the file holds the class's student.</summary>
+    <Theory>
+    <InlineData(GetType(EB003))>
+    <InlineData(GetType(EB003F))>
+    <InlineData(GetType(EB003b))>
+    <InlineData(GetType(EB004))>
+    <InlineData(GetType(EB004b))>
+    <InlineData(GetType(EB005))>
+    <InlineData(GetType(EB007))>
+    <InlineData(GetType(EB008))>
+    <InlineData(GetType(EB008a))>
+    <InlineData(GetType(EB014))>
+    <InlineData(GetType(EB021))>
+    <InlineData(GetType(EB021S))>
+    <InlineData(GetType(EB022))>
+    Public Sub Botao_com_opcoes_imprime_o_aluno(tipo As Type)
+        ImprimeCom(tipo, AlunoNaTurma.Nome)
+    End Sub
+
+    ''' <summary>The class sheets (pautas) read the class's course.</summary>
+    <Theory>
+    <InlineData(GetType(EB030))>
+    <InlineData(GetType(EB030a))>
+    Public Sub Pauta_do_curso_da_turma_imprime_o_aluno(tipo As Type)
+        Executa("INSERT INTO curso (pk_curso, nome) VALUES (91000, 'Curso T1')")
+        Executa("UPDATE turma SET fk_curso = 91000 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Try
+            ImprimeCom(tipo, AlunoNaTurma.Nome)
+        Finally
+            Executa("UPDATE turma SET fk_curso = NULL WHERE pk_turma = @p0", AlunoNaTurma.Id)
+            Executa("DELETE FROM curso WHERE pk_curso = 91000")
+        End Try
+    End Sub
+
+    ''' <summary>Without a class chosen, the class reports warn and print nothing.</summary>
+    <Theory>
+    <InlineData(GetType(EB003))>
+    <InlineData(GetType(EB003F))>
+    Public Sub Sem_turma_avisa_que_nao_selecionou_a_turma(tipo As Type)
+        SessionHelper.GetFromSession().Report.FK_Turma = 0
+        Dim avisos As String = Nothing
+        Assert.Null(Imprime(Botao(tipo), avisos))
+        Assert.Contains("turma", avisos, StringComparison.OrdinalIgnoreCase)
+    End Sub
+
+    ''' <summary>The reports refuse, with the reason, a student of another level or cycle and a missing subject or teacher.</summary>
+    <Theory>
+    <InlineData(GetType(EB017), "do 4º ao 8º ano")>
+    <InlineData(GetType(EB017M), "préscolar e ensino básico até ao 8º ano")>
+    <InlineData(GetType(EB017b), "Programa de Oportunidade")>
+    <InlineData(GetType(EB029), "não concluiu o 3º Ciclo")>
+    <InlineData(GetType(EB03D), "não tem habilitações para o 9º ano")>
+    <InlineData(GetType(EB032), "Não selecionou a Disciplina")>
+    <InlineData(GetType(EB033), "Não selecionou o(a) docente")>
+    <InlineData(GetType(EB038), "Não seleccionou o docente")>
+    Public Sub Relatorio_sem_o_que_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
+        Dim avisos As String = Nothing
+        Assert.Null(Imprime(Botao(tipo), avisos))
+        Assert.Contains(aviso, avisos)
+    End Sub
+
+    ''' <summary>With no rows for the selection (no grades, absences or summaries), the reports say so and print nothing.</summary>
+    <Theory>
+    <InlineData(GetType(EB012))>
+    <InlineData(GetType(EB015))>
+    <InlineData(GetType(EB028D))>
+    <InlineData(GetType(EB031))>
+    <InlineData(GetType(EB031a))>
+    <InlineData(GetType(EB031b))>
+    <InlineData(GetType(EB031c))>
+    <InlineData(GetType(EB031d))>
+    <InlineData(GetType(EB035))>
+    <InlineData(GetType(EB039))>
+    <InlineData(GetType(EB050))>
+    Public Sub Sem_registos_avisa_e_nao_imprime(tipo As Type)
+        Dim avisos As String = Nothing
+        ' Every level of teaching, where the dialog asks for them.
+        Assert.Null(Imprime(Botao(tipo), avisos, Sub(f) Descendentes(f).OfType(Of CheckBox)().Where(Function(c) c.Name = "chkAll").ToList().ForEach(Sub(c) c.Checked = True)))
+        Assert.Matches("Não existem (registos|dados) para imprimir", avisos)
+    End Sub
+
+End Class
