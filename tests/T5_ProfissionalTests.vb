@@ -33,7 +33,7 @@ Public Class T5_ProfissionalTests
     ''' <summary>Seconds a print is waited for.</summary>
     Public Shared Espera As Integer = 30
 
-    Public Shared Function Imprime(botao As IAmReportButton, dialogo As Type) As String
+    Public Shared Function Imprime(botao As IAmReportButton, dialogo As Type, Optional preenche As Action(Of Form) = Nothing) As String
         Dim impresso As New Impresso()
         Dim pasta = InovarMais.Core.Web.Downloads.DownloadFolder()
         For Each f In IO.Directory.GetFiles(pasta)
@@ -42,10 +42,19 @@ Public Class T5_ProfissionalTests
         Dim avisos As New List(Of String)
         Dim falha As Exception = Nothing
         Dim vistas As New HashSet(Of Form)
+        Dim cronometro = Stopwatch.StartNew()
         InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
         Using relogio As New Timer With {.Interval = 50}
             AddHandler relogio.Tick,
                 Sub()
+                    If cronometro.Elapsed.TotalSeconds > Espera Then
+                        ' A dialog still open (its print refused) would hold the test: closed, the windows tell why.
+                        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+                            avisos.Add("aberta: " & f.GetType().Name)
+                            f.Close()
+                        Next
+                        Return
+                    End If
                     For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not vistas.Contains(x)).ToList()
                         vistas.Add(f)
                         If dialogo IsNot Nothing AndAlso dialogo.IsInstanceOfType(f) Then
@@ -55,7 +64,10 @@ Public Class T5_ProfissionalTests
                                 Sub()
                                     Web.HttpContext.Current = contexto
                                     Try
-                                        Descendentes(f).OfType(Of Button)().First(Function(b) {"BtImprimir", "btnSave", "btOk", "btnOK"}.Contains(b.Name)).PerformClick()
+                                        If preenche IsNot Nothing Then preenche(f)
+                                        Dim imprimir = Descendentes(f).OfType(Of Button)().FirstOrDefault(Function(b) {"BtImprimir", "btnSave", "btOk", "btnOK"}.Contains(b.Name))
+                                        ' A dialog with no print button prints on the choice ticked in preenche.
+                                        If Not f.IsDisposed AndAlso f.Visible AndAlso imprimir IsNot Nothing AndAlso imprimir.Visible Then imprimir.PerformClick()
                                     Catch ex As Exception
                                         falha = ex
                                         f.Close()
@@ -70,7 +82,6 @@ Public Class T5_ProfissionalTests
             relogio.Start()
             Try
                 botao.Print(False)
-                Dim cronometro = Stopwatch.StartNew()
                 While impresso.Ficheiro Is Nothing AndAlso IO.Directory.GetFiles(pasta).Length = 0 AndAlso cronometro.Elapsed.TotalSeconds < Espera
                     Application.DoEvents()
                     Threading.Thread.Sleep(20)
@@ -161,6 +172,15 @@ Public Class T5_ProfissionalTests
             .Cursos_AnoLectivo2 = Nothing
             .Cursos_AnoLectivo3 = Nothing
         End With
+        With sessao.AnoLectivoProfissional
+            .ID = 0
+            .AnoLectivoInicio1Periodo = Nothing
+            .AnoLectivoFim1Periodo = Nothing
+            .AnoLectivoInicio2Periodo = Nothing
+            .AnoLectivoFim2Periodo = Nothing
+            .AnoLectivoInicio3Periodo = Nothing
+            .AnoLectivoFim3Periodo = Nothing
+        End With
         sessao.Report.FK_Disciplina = 0
         sessao.Report.FK_MatrizCurricular = 0
         sessao.Report.Reporting_Nome_Disciplina = Nothing
@@ -238,6 +258,53 @@ Public Class T5_ProfissionalTests
         Executa("DELETE FROM profissional.matricula WHERE pk_matricula = @p0", Id)
         Dim b = Botao(GetType(P011))
         Assert.StartsWith("Não existem dados para imprimir", Aviso(Sub() b.Print(False)))
+    End Sub
+
+    <Theory>
+    <InlineData(GetType(P009), GetType(JEscolherDadosP009), Nome)>
+    <InlineData(GetType(P036), GetType(JEscolherDadosP036), Nome)>
+    <InlineData(GetType(P036b), GetType(JEscolherDadosP036), Nome)>
+    <InlineData(GetType(P016), GetType(JEscolherDadosP016), "NomeTurma: TP")>
+    Public Sub Botao_imprime_o_curso_da_turma_com_o_dialogo_respondido(tipo As Type, dialogo As Type, esperado As String)
+        Curso()
+        Assert.Contains(esperado, Imprime(Botao(tipo), dialogo))
+    End Sub
+
+    ''' <summary>Dialogs that print on the choice ticked (the selected subject, the selected student).</summary>
+    <Theory>
+    <InlineData(GetType(P005), GetType(JEscolherDisciplina_Todas_SeleccionadaProfissional), "CkDisciplinaSeleccionada")>
+    <InlineData(GetType(P035), GetType(JEscolherAluno_Todos_SeleccionadoProfissional), "CkbAlunoSeleccionado")>
+    Public Sub Dialogo_imprime_a_escolha_marcada(tipo As Type, dialogo As Type, escolha As String)
+        Curso()
+        Assert.Contains(Modulo, Imprime(Botao(tipo), dialogo, Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = escolha).Checked = True))
+    End Sub
+
+    ''' <summary>The dialog answered with its defaults refuses (or finds nothing) and says why; the dialog stays open for the user.</summary>
+    <Theory>
+    <InlineData(GetType(P013), GetType(JEscolherDadosP013ComDisciplinas), "Não indicou o tipo de impressão")>
+    <InlineData(GetType(P013DT), GetType(JEscolherDadosP013), "Não indicou o tipo de impressão")>
+    <InlineData(GetType(P014b), GetType(JEscolherDadosP014b), "Não indicou o tipo de faltas")>
+    <InlineData(GetType(P014c), GetType(JEscolherDadosP014c), "Não indicou o tipo de faltas")>
+    <InlineData(GetType(P018), GetType(JListaAlunosTurmaProfissional), "Não existem alunos para imprimir")>
+    <InlineData(GetType(P030), GetType(JEscolherDadosP030), "Não existem alunos para imprimir")>
+    <InlineData(GetType(P031), GetType(JEscolherDadosP031), "Não existem alunos para imprimir")>
+    <InlineData(GetType(P012), GetType(JEscolherDadosP012), "Não indicou o mês")>
+    <InlineData(GetType(P023), GetType(JEscolherDadosP023), "Não indicou o aluno que pretende imprimir")>
+    <InlineData(GetType(P028), GetType(JEscolherIntervaloDatasProfissional), "Não existem registos para imprimir")>
+    <InlineData(GetType(P048), GetType(JEscolherDadosP048), "Não existem dados para imprimir")>
+    Public Sub Dialogo_com_as_escolhas_por_omissao_avisa(tipo As Type, dialogo As Type, texto As String)
+        Curso()
+        ' The school year's periods, as the module's loading puts them in the session (the date pickers start at them).
+        Vars.Variaveis.CarregaAnoLectivoProfissional()
+        Espera = 3
+        Try
+            Imprime(Botao(tipo), dialogo)
+            Assert.Fail("printed")
+        Catch ex As Xunit.Sdk.TrueException
+            Assert.Contains(texto, ex.Message)
+        Finally
+            Espera = 30
+        End Try
     End Sub
 
 End Class

@@ -50,6 +50,7 @@ Public Class T6_ProfissionalTests
         Executa("DELETE FROM professor WHERE pk_professor = @p0", Id)
         Executa("DELETE FROM profissional.processodisciplinar WHERE pk_processodisciplinar = @p0", Id)
         Executa("DELETE FROM profissional.matriculaalunopap WHERE pk_matriculaalunopap = @p0", Id)
+        Executa("DELETE FROM profissional.horario WHERE pk_horario = @p0", Id)
     End Sub
 
     ''' <summary>The button as the start makes it for the professional bar (a mode flag False, other options their defaults).</summary>
@@ -205,6 +206,13 @@ Public Class T6_ProfissionalTests
     <InlineData(GetType(P112), "JEscolherDadosP112", "Não indicou nenhuma Disciplina.")>
     Public Sub Botao_com_dialogo_sem_registos_avisa(botao As Type, dialogo As String, aviso As String)
         Assert.StartsWith("sem ficheiro: " & aviso, ImprimeComDialogo(Cria(botao), dialogo, "nenhum.pdf"))
+    End Sub
+
+    ''' <summary>P077b's week (the dialog's default: this week) shows the class's Monday lesson of the timetable.</summary>
+    <Fact>
+    Public Sub P077b_imprime_o_horario_da_semana_da_turma()
+        Executa("INSERT INTO profissional.horario (pk_horario, fk_turma, dia, horainicio, horatermo, disciplina) VALUES (@p0, @p1, 1, '08:30', '09:20', 'Horta Semanal Teste')", Id, AlunoNaTurma.Id)
+        Assert.Contains("Horta Semanal Teste", ImprimeComDialogo(Cria(GetType(P077b)), "JEscolherIntervaloDatasProfissional", "P077b.pdf"))
     End Sub
 
 End Class

@@ -26,6 +26,12 @@ Public Class T8Tests
     ''' parts), Nothing when none; the windows' texts in avisos.
     ''' </summary>
     Private Shared Function Imprime(botao As IAmReportButton, ByRef avisos As String, Optional escolhe As Action(Of Form) = Nothing, Optional trata As Func(Of Form, Boolean) = Nothing) As String
+        ' A file that an earlier test's background print still hands on is delivered before this one listens.
+        Dim calma = Now.AddSeconds(1)
+        While Now < calma
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
         Dim impresso As New Impresso()
         Dim textos As New List(Of String)
         Dim tratadas As New HashSet(Of Form)
@@ -90,6 +96,65 @@ Public Class T8Tests
     <InlineData(GetType(EB198))>
     Public Sub Botao_imprime_o_aluno_da_turma(tipo As Type)
         ImprimeCom(tipo, AlunoNaTurma.Nome)
+    End Sub
+
+    ''' <summary>
+    ''' A class of the 5th year in the data warehouse of the fixture's year, with the fixture's student graded 4
+    ''' in one subject in the first period, the period's dates and the grade bands of the basic (1 to 5) and secondary (0 to 20) scales; the rows go at the end.
+    ''' </summary>
+    Private Shared Sub ComArmazem(acao As Action)
+        Dim limpa = Sub()
+                        Executa("DELETE FROM dw_nota WHERE id_matricula = 98001")
+                        Executa("DELETE FROM dw_matricula WHERE id = 98001")
+                        Executa("DELETE FROM dw_aluno WHERE id = 98001")
+                        Executa("DELETE FROM dw_turma_disciplina WHERE id_turma = '98001'")
+                        Executa("DELETE FROM dw_turma WHERE id = '98001'")
+                        Executa("DELETE FROM dw_correspondencia_notas WHERE id BETWEEN 98001 AND 98010")
+                        Executa("DELETE FROM dw_periodo WHERE ano_letivo = @p0 AND periodo = 1 AND data_inicio = @p1", AlunoNaTurma.Ano, New Date(AlunoNaTurma.Ano, 9, 1))
+                    End Sub
+        limpa()
+        Try
+            Executa("INSERT INTO dw_periodo (ano_letivo, tipo_organizacao, periodo, data_inicio, data_fim) VALUES (@p0, 0, 1, @p1, @p2)", AlunoNaTurma.Ano, New Date(AlunoNaTurma.Ano, 9, 1), New Date(AlunoNaTurma.Ano, 12, 20))
+            For n = 1 To 5
+                Executa("INSERT INTO dw_correspondencia_notas (escala, id, ordem, minimo, maximo, descricao) VALUES ('BASICO', @p0, @p1, @p1, @p1, @p2)", 98000 + n, n, "Nivel " & n)
+            Next
+            Dim minimos = {0, 5, 10, 14, 17}, maximos = {4, 9, 13, 16, 20}
+            For i = 0 To 4
+                Executa("INSERT INTO dw_correspondencia_notas (escala, id, ordem, minimo, maximo, descricao) VALUES ('SECUNDARIO', @p0, @p1, @p2, @p3, @p4)", 98006 + i, i + 1, minimos(i), maximos(i), minimos(i) & " - " & maximos(i))
+            Next
+            Executa("INSERT INTO dw_turma (id, ano_letivo, nome, id_ano, tipo_ensino) VALUES ('98001', @p0, 'T8A', 5, 0)", AlunoNaTurma.Ano)
+            Executa("INSERT INTO dw_turma_disciplina (id_turma, nome, sigla, ordem) VALUES ('98001', 'Fisica T8X', 'FT8', 1)")
+            Executa("INSERT INTO dw_aluno (id, numero, nome, sexo) VALUES (98001, '98001', @p0, 'F')", AlunoNaTurma.Nome)
+            Executa("INSERT INTO dw_matricula (id, id_aluno, id_turma, id_ano, data_inicio) VALUES (98001, 98001, '98001', 5, @p0)", New Date(AlunoNaTurma.Ano, 9, 1))
+            Executa("INSERT INTO dw_nota (id_matricula, disciplina, sigla, periodo, valor) VALUES (98001, 'Fisica T8X', 'FT8', 1, '4')")
+            acao()
+        Finally
+            limpa()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EB135bDHW_imprime_as_notas_do_ano_escolhido()
+        Dim sessao = SessionHelper.GetFromSession()
+        Dim antes = sessao.Report.IDAnoEscolarRelatorioTurmas
+        sessao.Report.IDAnoEscolarRelatorioTurmas = 5
+        Try
+            ComArmazem(Sub() ImprimeCom(GetType(EB135bDHW), "Fisica T8X",
+                                        Sub(f) Descendentes(f).OfType(Of RadioButton)().First(Function(r) r.Name = "rbt1Periodo").Checked = True))
+        Finally
+            sessao.Report.IDAnoEscolarRelatorioTurmas = antes
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EB135dWH_imprime_as_notas_da_disciplina_escolhida()
+        ComArmazem(Sub() ImprimeCom(GetType(EB135dWH), "5º Fisica T8X",
+                                    Sub(f)
+                                        Dim lista = Descendentes(f).OfType(Of ListBox)().First(Function(l) l.Name = "lbDisciplinasDoGrupo")
+                                        lista.Items.Add("Fisica T8X")
+                                        lista.SetSelected(lista.Items.Count - 1, True)
+                                        Descendentes(f).OfType(Of DataGridView)().First(Function(g) g.Name = "dg").Rows(0).Cells(0).Value = True
+                                    End Sub))
     End Sub
 
 End Class

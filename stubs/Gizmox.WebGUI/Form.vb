@@ -21,6 +21,35 @@ Namespace Gizmox.WebGUI.Forms
         ''' <summary>Timers the framework ran for the form on the client; kept as given.</summary>
         Public Property RegisteredTimers As Timer()
 
+        Private menmModal As Boolean
+        Private menmDisposePendente As Boolean
+
+        ''' <summary>
+        ''' Shows the form until it closes. Under Mono a form that disposes itself in its own click handler and then
+        ''' opens another dialog keeps its modal loop running for good: while shown, its disposing waits for the loop's end.
+        ''' </summary>
+        Public Overloads Function ShowDialog() As System.Windows.Forms.DialogResult
+            Return ShowDialog(Nothing)
+        End Function
+
+        Public Overloads Function ShowDialog(owner As System.Windows.Forms.IWin32Window) As System.Windows.Forms.DialogResult
+            menmModal = True
+            Try
+                Return MyBase.ShowDialog(owner)
+            Finally
+                menmModal = False
+                If menmDisposePendente Then Dispose()
+            End Try
+        End Function
+
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing AndAlso menmModal Then
+                menmDisposePendente = True
+                Return
+            End If
+            MyBase.Dispose(disposing)
+        End Sub
+
         ''' <summary>Shows the form as a popup over the current window, until it closes.</summary>
         Public Sub ShowPopup()
             ShowDialog()

@@ -21,6 +21,11 @@ Namespace Relatorios.Alunos.EB106
         Public Property Lista As Object
 
         Public Class Dados
+            Public Property NumeroOrdem As Integer
+            Public Property Processo As Integer
+            Public Property Nome As String
+            Public Property DataNascimento As String
+            Public Property Idade As Integer
         End Class
     End Class
 

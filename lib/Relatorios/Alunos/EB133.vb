@@ -3,6 +3,10 @@
 Namespace Relatorios.Alunos.EB133
 
     Public Class Formula
+        Public Property Numero As Integer
+        Public Property Processo As Integer
+        Public Property Nome As String
+        Public Property Resultado As String
     End Class
 
     Public Class Relatorio
