@@ -11,14 +11,6 @@ Public Class T1_BotoesTests
         _turma.Dispose()
     End Sub
 
-    ''' <summary>Makes the button as the start does.</summary>
-    Private Shared Function Botao(tipo As Type) As IAmReportButton
-        Dim opcional = tipo.GetConstructors().FirstOrDefault(Function(c) c.GetParameters().All(Function(p) p.IsOptional))
-        If opcional IsNot Nothing Then Return CType(opcional.Invoke(opcional.GetParameters().Select(Function(p) p.DefaultValue).ToArray()), IAmReportButton)
-        If tipo.GetConstructor({GetType(Boolean)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, New Object() {False}), IAmReportButton)
-        Return CType(Activator.CreateInstance(tipo, JanelaPrincipal.NomeBarraProfissional), IAmReportButton)
-    End Function
-
     ''' <summary>
     ''' Clicks the button (Print(False)) and answers the windows it opens: the options dialog is filled by the
     ''' choice and printed; any other window (warning, error) is read and closed. Returns the printed file's text
@@ -83,7 +75,7 @@ Public Class T1_BotoesTests
     ''' <summary>Asserts that the button, made as the start does, prints a file with the text.</summary>
     Private Shared Sub ImprimeCom(tipo As Type, texto As String, Optional escolhe As Action(Of Form) = Nothing)
         Dim avisos As String = Nothing
-        Dim impresso = If(Imprime(Botao(tipo), avisos, escolhe), "(sem ficheiro)")
+        Dim impresso = If(Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe), "(sem ficheiro)")
         Assert.True(impresso.Contains(texto), $"{tipo.Name}: {Left(impresso, 300)} / {Left(avisos, 1500)}")
     End Sub
 
@@ -128,7 +120,7 @@ Public Class T1_BotoesTests
     Public Sub Sem_turma_avisa_que_nao_selecionou_a_turma(tipo As Type)
         SessionHelper.GetFromSession().Report.FK_Turma = 0
         Dim avisos As String = Nothing
-        Assert.Null(Imprime(Botao(tipo), avisos))
+        Assert.Null(Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
         Assert.Contains("turma", avisos, StringComparison.OrdinalIgnoreCase)
     End Sub
 
@@ -142,9 +134,15 @@ Public Class T1_BotoesTests
     <InlineData(GetType(EB032), "Não selecionou a Disciplina")>
     <InlineData(GetType(EB033), "Não selecionou o(a) docente")>
     <InlineData(GetType(EB038), "Não seleccionou o docente")>
+    <InlineData(GetType(EB003a), "a data intercalar do período não está definida")>
+    <InlineData(GetType(EB003c), "a data intercalar do período não está definida")>
+    <InlineData(GetType(EB03DAcores), "não tem data de conclusão do 3º ciclo")>
+    <InlineData(GetType(EB03DAcoresOp), "não tem data de conclusão preenchida")>
+    <InlineData(GetType(EB031e), "Não selecionou a escola")>
+    <InlineData(GetType(EB031f), "Não selecionou a escola")>
     Public Sub Relatorio_sem_o_que_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
         Dim avisos As String = Nothing
-        Assert.Null(Imprime(Botao(tipo), avisos))
+        Assert.Null(Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
         Assert.Contains(aviso, avisos)
     End Sub
 
@@ -152,8 +150,10 @@ Public Class T1_BotoesTests
     <Theory>
     <InlineData(GetType(EB012))>
     <InlineData(GetType(EB015))>
+    <InlineData(GetType(EB028))>
     <InlineData(GetType(EB028D))>
     <InlineData(GetType(EB031))>
+    <InlineData(GetType(EB031_Ex))>
     <InlineData(GetType(EB031a))>
     <InlineData(GetType(EB031b))>
     <InlineData(GetType(EB031c))>
@@ -164,8 +164,19 @@ Public Class T1_BotoesTests
     Public Sub Sem_registos_avisa_e_nao_imprime(tipo As Type)
         Dim avisos As String = Nothing
         ' Every level of teaching, where the dialog asks for them.
-        Assert.Null(Imprime(Botao(tipo), avisos, Sub(f) Descendentes(f).OfType(Of CheckBox)().Where(Function(c) c.Name = "chkAll").ToList().ForEach(Sub(c) c.Checked = True)))
+        Assert.Null(Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, Sub(f) Descendentes(f).OfType(Of CheckBox)().Where(Function(c) c.Name = "chkAll").ToList().ForEach(Sub(c) c.Checked = True)))
         Assert.Matches("Não existem (registos|dados) para imprimir", avisos)
+    End Sub
+
+    ''' <summary>The class lists and absence sheets, with the full name chosen in the dialog, hold the class's student.</summary>
+    <Theory>
+    <InlineData(GetType(EB009))>
+    <InlineData(GetType(EB009b))>
+    <InlineData(GetType(EB009c))>
+    <InlineData(GetType(EB013))>
+    <InlineData(GetType(EB013b))>
+    Public Sub Com_nome_completo_imprime_o_aluno(tipo As Type)
+        ImprimeCom(tipo, AlunoNaTurma.Nome, Sub(f) Descendentes(f).OfType(Of RadioButton)().Where(Function(r) r.Name = "rbtnNao" OrElse r.Name = "rbtnCompleto").ToList().ForEach(Sub(r) r.Checked = True))
     End Sub
 
 End Class

@@ -28,14 +28,6 @@ Public Class T4_Botoes
         Executa($"INSERT INTO {tabela} ({colunas}) VALUES ({String.Join(", ", valores.Select(Function(v, i) "@p" & i))})", valores)
     End Sub
 
-    ''' <summary>The button as the start makes it (JanelaPrincipal.BotoesDoBuild).</summary>
-    Friend Shared Function Botao(tipo As Type) As IAmReportButton
-        Dim opcional = tipo.GetConstructors().FirstOrDefault(Function(c) c.GetParameters().All(Function(p) p.IsOptional))
-        If opcional IsNot Nothing Then Return CType(opcional.Invoke(opcional.GetParameters().Select(Function(p) p.DefaultValue).ToArray()), IAmReportButton)
-        If tipo.GetConstructor({GetType(Boolean)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, New Object() {False}), IAmReportButton)
-        Return CType(Activator.CreateInstance(tipo, JanelaPrincipal.NomeBarraProfissional), IAmReportButton)
-    End Function
-
     ''' <summary>
     ''' The text of the file that the button prints without sending (handed to the bus, else its PDF property). Each window
     ''' that opens: the options dialog is answered (after the change) with its
@@ -109,7 +101,7 @@ Public Class T4_Botoes
     Public Sub EB174_imprime_as_faltas_dos_docentes_no_intervalo()
         Linha("professor", "pk_professor, nome", 94000, "Docente T4 Faltoso")
         Linha("faltaprofessor", "pk_faltaprofessor, fk_professor, data, horainicio", 94000, 94000, Today, "08:30")
-        Assert.Contains("Docente T4 Faltoso", Imprime(Botao(GetType(EB174))))
+        Assert.Contains("Docente T4 Faltoso", Imprime(JanelaPrincipal.NovoBotao(GetType(EB174))))
     End Sub
 
     <Theory>
@@ -122,7 +114,7 @@ Public Class T4_Botoes
     <InlineData(GetType(EB228))>
     <InlineData(GetType(EB231))>
     Public Sub Botao_imprime_o_aluno_da_turma(tipo As Type)
-        Assert.Contains(Nome, Imprime(Botao(tipo)))
+        Assert.Contains(Nome, Imprime(JanelaPrincipal.NovoBotao(tipo)))
     End Sub
 
     <Theory>
@@ -130,7 +122,7 @@ Public Class T4_Botoes
     <InlineData(GetType(EB201))>
     Public Sub Botao_de_vacinas_imprime_o_aluno_com_a_vacina_prescrita(tipo As Type)
         Linha("vacinaaluno", "pk_vacinaaluno, fk_aluno, vacina, data, dataproxima", 94000, Id, "Tétano T4", #1/10/2016#, #1/10/2026#)
-        Dim texto = Imprime(Botao(tipo))
+        Dim texto = Imprime(JanelaPrincipal.NovoBotao(tipo))
         Assert.Contains(Nome, texto)
         Assert.Contains("Tétano T4", texto)
     End Sub
@@ -139,7 +131,7 @@ Public Class T4_Botoes
     Public Sub EB197_imprime_o_diretor_da_turma()
         Linha("professor", "pk_professor, nome", 94000, "Diretora T4 Turma")
         Executa("UPDATE turma SET fk_professordirectorturma = 94000 WHERE pk_turma = @p0", Id)
-        Assert.Contains("Diretora T4 Turma", Imprime(Botao(GetType(EB197))))
+        Assert.Contains("Diretora T4 Turma", Imprime(JanelaPrincipal.NovoBotao(GetType(EB197))))
     End Sub
 
     ''' <summary>With no student chosen (nor enrolments) the buttons warn before their dialog opens.</summary>
@@ -152,7 +144,7 @@ Public Class T4_Botoes
         report.FK_Aluno = 0
         report.FK_Matricula = 0
         report.Matriculas.Clear()
-        Assert.Equal("Não selecionou o(a) aluno(a).", AvisoDe(Sub() Botao(tipo).Print(False)))
+        Assert.Equal("Não selecionou o(a) aluno(a).", AvisoDe(Sub() JanelaPrincipal.NovoBotao(tipo).Print(False)))
     End Sub
 
     ''' <summary>With no class chosen the buttons warn before their dialog opens.</summary>
@@ -162,7 +154,7 @@ Public Class T4_Botoes
     <InlineData(GetType(EB181))>
     Public Sub Botao_sem_turma_escolhida_avisa(tipo As Type)
         SessionHelper.GetFromSession().Report.Turmas.Clear()
-        Assert.Equal("Não selecionou a turma.", AvisoDe(Sub() Botao(tipo).Print(False)))
+        Assert.Equal("Não selecionou a turma.", AvisoDe(Sub() JanelaPrincipal.NovoBotao(tipo).Print(False)))
     End Sub
 
     <Fact>
@@ -170,13 +162,13 @@ Public Class T4_Botoes
         Linha("disciplina", "pk_disciplina, nomeextenso", 94000, "Astronomia T4")
         Linha("matrizcurricular", "pk_matrizcurricular, fk_disciplina, ordem", 94000, 94000, 1)
         Linha("ofertacurricular", "pk_ofertacurricular, fk_matrizcurricular, fk_turma", 94000, 94000, Id)
-        Assert.Contains("Astronomia T4", Imprime(Botao(GetType(EB178))))
+        Assert.Contains("Astronomia T4", Imprime(JanelaPrincipal.NovoBotao(GetType(EB178))))
     End Sub
 
     <Fact>
     Public Sub EB195_imprime_o_aluno_maior_de_idade()
         Executa("UPDATE identaluno SET nascimento = '2005-03-01' WHERE pk_identaluno = @p0", Id)
-        Assert.Contains(Nome, Imprime(Botao(GetType(EB195))))
+        Assert.Contains(Nome, Imprime(JanelaPrincipal.NovoBotao(GetType(EB195))))
     End Sub
 
     ''' <summary>EB171 prints the meeting blocks that the planning screen left in the session, with their classes.</summary>
@@ -185,7 +177,7 @@ Public Class T4_Botoes
         Dim bloco As New Relatorios.Alunos.EB171.Formula With {.NomeBloco = "Bloco T4", .Dia = "16-12-2026", .Hora = "18:00"}
         SessionHelper.GetFromSession().Report.Blocos.Add(Tuple.Create(bloco, New List(Of Relatorios.Alunos.EB171.TurmaEscola) From {New Relatorios.Alunos.EB171.TurmaEscola With {.Turma = "TT", .Escola = "Escola Básica"}}))
         Try
-            Assert.Contains("Bloco T4", Imprime(Botao(GetType(EB171))))
+            Assert.Contains("Bloco T4", Imprime(JanelaPrincipal.NovoBotao(GetType(EB171))))
         Finally
             SessionHelper.GetFromSession().Report.Blocos.Clear()
         End Try
@@ -194,7 +186,7 @@ Public Class T4_Botoes
     <Fact>
     Public Sub EB171_sem_blocos_avisa_que_nao_ha_registos()
         SessionHelper.GetFromSession().Report.Blocos.Clear()
-        Assert.Equal("Não existem registos para imprimir.", AvisoDe(Sub() Botao(GetType(EB171)).Print(False)))
+        Assert.Equal("Não existem registos para imprimir.", AvisoDe(Sub() JanelaPrincipal.NovoBotao(GetType(EB171)).Print(False)))
     End Sub
 
     ''' <summary>The notices print the meeting chosen in the session (EB214 the other meetings', EB215 the departments'): its agenda.</summary>
@@ -208,7 +200,7 @@ Public Class T4_Botoes
         ReportingHelper.IDAtaOutras = 94000
         ReportingHelper.IDAtaDepartamento = 94000
         Try
-            Assert.Contains("Ponto único T4", Imprime(Botao(tipo)))
+            Assert.Contains("Ponto único T4", Imprime(JanelaPrincipal.NovoBotao(tipo)))
         Finally
             ReportingHelper.IDAtaOutras = 0
             ReportingHelper.IDAtaDepartamento = 0
@@ -219,7 +211,17 @@ Public Class T4_Botoes
     <InlineData(GetType(EB214))>
     <InlineData(GetType(EB215))>
     Public Sub Botao_sem_convocatoria_escolhida_avisa(tipo As Type)
-        Assert.Equal("Não seleccionou a convocatória.", AvisoDe(Sub() Botao(tipo).Print(False)))
+        Assert.Equal("Não seleccionou a convocatória.", AvisoDe(Sub() JanelaPrincipal.NovoBotao(tipo).Print(False)))
+    End Sub
+
+    ''' <summary>The meetings' calendar prints the class's meeting (its day and hour) in the moment the dialog chose.</summary>
+    <Fact>
+    Public Sub EB176_imprime_a_reuniao_da_turma_no_momento_escolhido()
+        Linha("calendariomomento", "pk_calendariomomento, designacao, ordem", 94000, "Momento T4", 1)
+        Linha("calendarioreunioes", "pk_calendarioreunioes, fk_momento, fk_turma, data, horainicio", 94000, 94000, Id, #12/16/2026#, "18:30")
+        Dim texto = Imprime(JanelaPrincipal.NovoBotao(GetType(EB176)), Sub(f) Descendentes(f).OfType(Of ComboBox)().Single(Function(c) c.Name = "cbxMomentos").SelectedValue = 94000)
+        Assert.Contains("16/12/2026", texto)
+        Assert.Contains("18:30", texto)
     End Sub
 
 End Class

@@ -10,14 +10,6 @@ Public Class T7_BotoesG5
         _turma.Dispose()
     End Sub
 
-    ''' <summary>The button made as the start makes it (JanelaPrincipal.BotoesDoBuild).</summary>
-    Private Shared Function Botao(tipo As Type) As IAmReportButton
-        Dim opcional = tipo.GetConstructors().FirstOrDefault(Function(c) c.GetParameters().All(Function(p) p.IsOptional))
-        If opcional IsNot Nothing Then Return CType(opcional.Invoke(opcional.GetParameters().Select(Function(p) p.DefaultValue).ToArray()), IAmReportButton)
-        If tipo.GetConstructor({GetType(Boolean)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, New Object() {False}), IAmReportButton)
-        Return CType(Activator.CreateInstance(tipo, JanelaPrincipal.NomeBarraProfissional), IAmReportButton)
-    End Function
-
     ''' <summary>Answers the options dialog as a user does: the first choice of each group of options, then Print.</summary>
     Private Shared Function ComOpcoes(acao As Func(Of String)) As String
         Dim texto As String = Nothing
@@ -37,7 +29,7 @@ Public Class T7_BotoesG5
     <InlineData(GetType(AO_22))>
     <InlineData(GetType(AO_25))>
     Public Sub Botao_imprime_a_turma_com_o_aluno(tipo As Type)
-        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDe(Botao(tipo)))
+        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDe(JanelaPrincipal.NovoBotao(tipo)))
     End Sub
 
     <Theory>
@@ -45,7 +37,7 @@ Public Class T7_BotoesG5
     <InlineData(GetType(AO_02), "AO02.pdf")>
     <InlineData(GetType(AO_03), "AO03.pdf")>
     Public Sub Botao_descarrega_a_pauta_com_o_aluno(tipo As Type, ficheiro As String)
-        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDescarregado(Botao(tipo), ficheiro))
+        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDescarregado(JanelaPrincipal.NovoBotao(tipo), ficheiro))
     End Sub
 
     <Theory>
@@ -54,7 +46,7 @@ Public Class T7_BotoesG5
     <InlineData(GetType(S23))>
     <InlineData(GetType(S25))>
     Public Sub Botao_com_opcoes_imprime_a_pauta_com_o_aluno(tipo As Type)
-        Dim b = Botao(tipo)
+        Dim b = JanelaPrincipal.NovoBotao(tipo)
         Assert.Contains(AlunoNaTurma.Nome, ComOpcoes(Function() Impresso.TextoDe(b)))
     End Sub
 
@@ -68,7 +60,7 @@ Public Class T7_BotoesG5
     <InlineData(GetType(AO_28F_2025))>
     <InlineData(GetType(S03G))>
     Public Sub Botao_com_opcoes_imprime_a_ficha_do_aluno(tipo As Type)
-        Dim b = Botao(tipo)
+        Dim b = JanelaPrincipal.NovoBotao(tipo)
         Dim nome = New InovarServices.GLOBAL_.UtilService().ReduzNomeEColocaPriLetraMaiuscula(AlunoNaTurma.Nome)
         Assert.Contains(nome, ComOpcoes(Function() Impresso.TextoDe(b)))
     End Sub
@@ -85,7 +77,7 @@ Public Class T7_BotoesG5
     <InlineData(GetType(S10))>
     <InlineData(GetType(S16))>
     Public Sub Botao_com_opcoes_imprime_no_fim_da_tarefa_o_aluno(tipo As Type)
-        Dim b = Botao(tipo)
+        Dim b = JanelaPrincipal.NovoBotao(tipo)
         Dim impresso As New Impresso()
         InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
         Try
@@ -118,7 +110,7 @@ Public Class T7_BotoesG5
     <InlineData(GetType(CEF007), "Não existem registos para imprimir.")>
     <InlineData(GetType(S21), "Não existem registos para imprimir.")>
     Public Sub Botao_sem_registos_avisa(tipo As Type, aviso As String)
-        Dim b = Botao(tipo)
+        Dim b = JanelaPrincipal.NovoBotao(tipo)
         Assert.Equal(aviso, AvisoDe(Sub() b.Print(False)))
         Assert.Null(b.PDF)
     End Sub
@@ -129,8 +121,58 @@ Public Class T7_BotoesG5
     <InlineData(GetType(CEF010), "Não selecionou o(a) docente.")>
     <InlineData(GetType(CEF009), "Não selecionou o(a) aluno(a).")>
     Public Sub Botao_sem_a_selecao_avisa(tipo As Type, aviso As String)
-        Dim b = Botao(tipo)
+        Dim b = JanelaPrincipal.NovoBotao(tipo)
         Assert.Equal(aviso, AvisoDe(Sub() b.Print(False)))
+    End Sub
+
+    ''' <summary>Checks the first option of each group of the options dialog (the period: the first term).</summary>
+    Private Shared Sub Primeiras(f As Form)
+        For Each g In Descendentes(f).OfType(Of RadioButton)().GroupBy(Function(x) x.Parent)
+            If Not g.Any(Function(x) x.Checked) Then g.First().Checked = True
+        Next
+    End Sub
+
+    ''' <summary>The term's class sheets: the dialog asks for the term, the file lists the class's student.</summary>
+    <Theory>
+    <InlineData(GetType(AO_11))>
+    <InlineData(GetType(AO_11_2021))>
+    <InlineData(GetType(AO_11_2025))>
+    <InlineData(GetType(AO_16))>
+    <InlineData(GetType(AO_16CR))>
+    Public Sub Botao_com_periodo_imprime_a_pauta_com_o_aluno(tipo As Type)
+        Assert.Contains(AlunoNaTurma.Nome, T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(tipo), AddressOf Primeiras))
+    End Sub
+
+    ''' <summary>The class's profile counts the class's students: the fixture's one.</summary>
+    <Fact>
+    Public Sub CT3_imprime_a_caracterizacao_com_os_alunos_da_turma()
+        Assert.Contains("Alunos: 1", T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(CT3)), AddressOf Primeiras))
+    End Sub
+
+    ''' <summary>The interim assessment sheet of the student (shortened name), once the year sets the first term's interim date for the class's school.</summary>
+    <Fact>
+    Public Sub AO_14_imprime_a_avaliacao_intercalar_com_o_aluno()
+        Executa("UPDATE turma SET fk_escola = 1 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Executa("UPDATE anolectivo SET p1datafimintercalar = @p0 WHERE ano = @p1 AND p1datafimintercalar IS NULL", New Date(2026, 11, 6), AlunoNaTurma.Ano)
+        Try
+            Dim nome = New InovarServices.GLOBAL_.UtilService().ReduzNomeEColocaPriLetraMaiuscula(AlunoNaTurma.Nome)
+            Assert.Contains("NomeAluno: " & nome, T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_14)), AddressOf Primeiras))
+        Finally
+            Executa("UPDATE anolectivo SET p1datafimintercalar = NULL WHERE ano = @p0 AND p1datafimintercalar = @p1", AlunoNaTurma.Ano, New Date(2026, 11, 6))
+        End Try
+    End Sub
+
+    ''' <summary>The term's interim map: one page per subject offered to the class, with its students.</summary>
+    <Fact>
+    Public Sub AO_13_imprime_o_mapa_da_disciplina_com_o_aluno()
+        Executa("INSERT INTO ofertacurricular (pk_ofertacurricular, fk_turma) VALUES (@p0, @p0)", AlunoNaTurma.Id)
+        Executa("INSERT INTO ofertaturno (pk_ofertaturno, fk_ofertacurricular) VALUES (@p0, @p0)", AlunoNaTurma.Id)
+        Try
+            Assert.Contains(AlunoNaTurma.Nome, T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_13)), AddressOf Primeiras))
+        Finally
+            Executa("DELETE FROM ofertaturno WHERE pk_ofertaturno = @p0", AlunoNaTurma.Id)
+            Executa("DELETE FROM ofertacurricular WHERE pk_ofertacurricular = @p0", AlunoNaTurma.Id)
+        End Try
     End Sub
 
 End Class

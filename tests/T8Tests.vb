@@ -11,14 +11,6 @@ Public Class T8Tests
         _turma.Dispose()
     End Sub
 
-    ''' <summary>Makes the button as the start does.</summary>
-    Private Shared Function Botao(tipo As Type) As IAmReportButton
-        Dim opcional = tipo.GetConstructors().FirstOrDefault(Function(c) c.GetParameters().All(Function(p) p.IsOptional))
-        If opcional IsNot Nothing Then Return CType(opcional.Invoke(opcional.GetParameters().Select(Function(p) p.DefaultValue).ToArray()), IAmReportButton)
-        If tipo.GetConstructor({GetType(Boolean)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, False), IAmReportButton)
-        Return CType(Activator.CreateInstance(tipo, JanelaPrincipal.NomeBarraProfissional), IAmReportButton)
-    End Function
-
     ''' <summary>
     ''' Clicks the button (Print(False)) and answers the windows it opens: the options dialog is filled by the
     ''' choice and printed; another window goes to trata when given (which closes it), else is read and closed.
@@ -86,7 +78,7 @@ Public Class T8Tests
     ''' <summary>Asserts that the button, made as the start does, prints a file with the text.</summary>
     Private Shared Sub ImprimeCom(tipo As Type, texto As String, Optional escolhe As Action(Of Form) = Nothing, Optional trata As Func(Of Form, Boolean) = Nothing)
         Dim avisos As String = Nothing
-        Dim impresso = If(Imprime(Botao(tipo), avisos, escolhe, trata), "(sem ficheiro)")
+        Dim impresso = If(Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe, trata), "(sem ficheiro)")
         Assert.True(impresso.Contains(texto), $"{tipo.Name}: {Left(impresso, 300)} / {Left(avisos, 1500)}")
     End Sub
 
