@@ -25,19 +25,11 @@ Public Class T2_BotoesTests
     End Sub
 
     Private Shared Sub Limpa()
-        For Each t In {"faltaaluno pk_faltaaluno", "atividadeextra_aluno fk_atividadeextra", "atividadeextra pk_atividadeextra", "apoioindividualaluno pk_apoioindividualaluno", "faltaapoio fk_sumarioapoio", "sumarioapoio pk_sumarioapoio", "apoioindividual pk_apoioindividual", "professor pk_professor", "disciplina pk_disciplina"}
+        For Each t In {"faltaaluno pk_faltaaluno", "atividadeextra_aluno fk_atividadeextra", "atividadeextra pk_atividadeextra", "apoioindividualaluno pk_apoioindividualaluno", "faltaapoio fk_sumarioapoio", "sumarioapoio pk_sumarioapoio", "apoioindividual pk_apoioindividual", "sumario pk_sumario", "horario pk_horario", "ligacaoprofessorturma fk_professor", "professor pk_professor", "disciplina pk_disciplina"}
             Dim partes = t.Split(" "c)
             Executa($"DELETE FROM {partes(0)} WHERE {partes(1)} BETWEEN 92000 AND 92999")
         Next
     End Sub
-
-    ''' <summary>The button made as the start makes it (JanelaPrincipal.BotoesDoBuild).</summary>
-    Private Shared Function Botao(tipo As Type) As IAmReportButton
-        Dim opcional = tipo.GetConstructors().FirstOrDefault(Function(c) c.GetParameters().All(Function(p) p.IsOptional))
-        If opcional IsNot Nothing Then Return CType(opcional.Invoke(opcional.GetParameters().Select(Function(p) p.DefaultValue).ToArray()), IAmReportButton)
-        If tipo.GetConstructor({GetType(Boolean)}) IsNot Nothing Then Return CType(Activator.CreateInstance(tipo, False), IAmReportButton)
-        Return CType(Activator.CreateInstance(tipo, JanelaPrincipal.NomeBarraProfissional), IAmReportButton)
-    End Function
 
     ''' <summary>
     ''' Prints without sending and returns the text of the file handed to the bus. Each dialog that opens gets the
@@ -159,7 +151,7 @@ Public Class T2_BotoesTests
         SumarioDeApoioComFalta()
         EscolheGrupoDeApoio()
 
-        Assert.Contains(AlunoNaTurma.Nome, Imprime(Botao(tipo)))
+        Assert.Contains(AlunoNaTurma.Nome, Imprime(JanelaPrincipal.NovoBotao(tipo)))
     End Sub
 
     <Theory>
@@ -168,7 +160,7 @@ Public Class T2_BotoesTests
     Public Sub Sumarios_de_apoio_de_todos_os_docentes_imprimem_a_falta_do_aluno(tipo As Type)
         SumarioDeApoioComFalta()
 
-        Dim texto = Imprime(Botao(tipo))
+        Dim texto = Imprime(JanelaPrincipal.NovoBotao(tipo))
 
         Assert.Contains(NomeProfessor, texto)
         Assert.Contains(AlunoNaTurma.Nome, texto)
@@ -188,7 +180,90 @@ Public Class T2_BotoesTests
     <InlineData(GetType(EB058e))>
     <InlineData(GetType(EB084))>
     Public Sub Lista_da_turma_imprime_o_aluno(tipo As Type)
-        Assert.Contains(AlunoNaTurma.Nome, Imprime(Botao(tipo), AddressOf NomeCompleto))
+        Assert.Contains(AlunoNaTurma.Nome, Imprime(JanelaPrincipal.NovoBotao(tipo), AddressOf NomeCompleto))
+    End Sub
+
+    <Theory>
+    <InlineData(GetType(EB087))>
+    <InlineData(GetType(EB056))>
+    <InlineData(GetType(EB056Ex))>
+    <InlineData(GetType(EB056b))>
+    <InlineData(GetType(EB056d))>
+    <InlineData(GetType(EB061))>
+    <InlineData(GetType(EB077))>
+    Public Sub Relatorio_do_aluno_imprime_o_seu_nome(tipo As Type)
+        Assert.Contains(AlunoNaTurma.Nome, Imprime(JanelaPrincipal.NovoBotao(tipo), AddressOf NomeCompleto))
+    End Sub
+
+    ''' <summary>The interim reports of the class: the school year has the interim end date of its terms set.</summary>
+    <Theory>
+    <InlineData(GetType(EB056a), "Quitéria Turma Teste")>
+    <InlineData(GetType(EB056c), "Quitéria Turma Teste")>
+    <InlineData(GetType(EB060a), "Quitéria Turma Teste")>
+    <InlineData(GetType(EB060C), "Quitéria Turma Teste")>
+    <InlineData(GetType(EB061a), "Quitéria Turma Teste")>
+    <InlineData(GetType(EB061Ex), "Quitéria Turma Teste")>
+    Public Sub Relatorio_intercalar_imprime_o_aluno(tipo As Type, nome As String)
+        Executa("UPDATE turma SET fk_escola = 1 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Executa("UPDATE anolectivo SET p1datafimintercalar = '2026-11-02', p2datafimintercalar = '2027-02-15', p3datafimintercalar = '2027-05-10' WHERE ano = @p0", AlunoNaTurma.Ano)
+        Try
+            Assert.Contains(nome, Imprime(JanelaPrincipal.NovoBotao(tipo), AddressOf NomeCompleto))
+        Finally
+            Executa("UPDATE anolectivo SET p1datafimintercalar = NULL, p2datafimintercalar = NULL, p3datafimintercalar = NULL WHERE ano = @p0", AlunoNaTurma.Ano)
+        End Try
+    End Sub
+
+    ''' <summary>A Tuesday lesson (day 2) of the teacher in the class, 10:00-10:50, with no summary written.</summary>
+    Private Shared Sub AulaDaTurma()
+        Executa("INSERT INTO professor (pk_professor, nome, fk_escola) VALUES (@p0, @p1, 1)", Professor, NomeProfessor)
+        Executa("INSERT INTO disciplina (pk_disciplina, nome, nomeextenso) VALUES (@p0, 'Aula T2', 'Aula T2')", Disciplina)
+        Executa("INSERT INTO horario (pk_horario, dia, fk_disciplina, fk_professor, fk_turma, horainicio, horatermo) VALUES (@p0, 2, @p1, @p2, @p3, '10:00', '10:50')", 92001, Disciplina, Professor, AlunoNaTurma.Id)
+    End Sub
+
+    ''' <summary>The summaries not written between the dates (EB096) or on the last date, a Tuesday (EB097): the teacher of the lesson.</summary>
+    <Theory>
+    <InlineData(GetType(EB096))>
+    <InlineData(GetType(EB097))>
+    Public Sub Sumarios_nao_elaborados_imprimem_o_docente(tipo As Type)
+        AulaDaTurma()
+
+        Assert.Contains(NomeProfessor, Imprime(JanelaPrincipal.NovoBotao(tipo)))
+    End Sub
+
+    ''' <summary>The summaries not written by the teacher of the class chosen in the dialog: his lesson.</summary>
+    <Fact>
+    Public Sub EB098_imprime_a_aula_do_docente_sem_sumario()
+        AulaDaTurma()
+        Executa("INSERT INTO ligacaoprofessorturma (fk_professor, fk_turma, fk_disciplina) VALUES (@p0, @p1, @p2)", Professor, AlunoNaTurma.Id, Disciplina)
+        Dim docente = Sub(f As Form)
+                          For Each c In Descendentes(f).OfType(Of ComboBox)().Where(Function(x) x.Name = "cmbDocente")
+                              c.SelectedValue = Professor
+                          Next
+                      End Sub
+
+        Assert.Contains("Aula T2", Imprime(JanelaPrincipal.NovoBotao(GetType(EB098)), docente))
+    End Sub
+
+    ''' <summary>The timetable of the teacher chosen in the session: his lesson in the class.</summary>
+    <Fact>
+    Public Sub EB067_Professor_imprime_a_aula_do_horario_do_docente()
+        AulaDaTurma()
+        Dim r = SessionHelper.GetFromSession().Report
+        r.FK_Professor = Professor : r.Nome_Professor = NomeProfessor
+
+        Assert.Contains("Aula T2", Imprime(JanelaPrincipal.NovoBotao(GetType(EB067_Professor))))
+    End Sub
+
+    ''' <summary>The hours taught in the class in the year: the teacher of the summary of 6 Oct 2026 (one lesson of 50 minutes).</summary>
+    <Fact>
+    Public Sub EB086_Telerik_imprime_as_horas_anuais_do_docente()
+        AulaDaTurma()
+        Executa("INSERT INTO sumario (pk_sumario, fk_horario, fk_professor, data, texto, numero) VALUES (@p0, @p0, @p1, '2026-10-06', 'Frações T2', 1)", 92001, Professor)
+
+        Dim texto = Imprime(JanelaPrincipal.NovoBotao(GetType(EB086_Telerik)))
+
+        Assert.Contains(NomeProfessor, texto)
+        Assert.Contains("0.83", texto)
     End Sub
 
     ''' <summary>The absence maps of the class print each student under the program's short name (first and last).</summary>
@@ -196,7 +271,7 @@ Public Class T2_BotoesTests
     <InlineData(GetType(EB079))>
     <InlineData(GetType(EB079A))>
     Public Sub Mapa_de_faltas_da_turma_imprime_o_aluno(tipo As Type)
-        Assert.Contains("Quitéria Teste", Imprime(Botao(tipo)))
+        Assert.Contains("Quitéria Teste", Imprime(JanelaPrincipal.NovoBotao(tipo)))
     End Sub
 
     ''' <summary>The report cards of the student, with the options' first answers: his extra activity of the year among the subjects.</summary>
@@ -208,7 +283,7 @@ Public Class T2_BotoesTests
         Executa("INSERT INTO atividadeextra (pk_atividadeextra, nome, anoletivo) VALUES (@p0, 'Xadrez T2', @p1)", 92001, AlunoNaTurma.Ano)
         Executa("INSERT INTO atividadeextra_aluno (fk_atividadeextra, fk_aluno) VALUES (@p0, @p1)", 92001, AlunoNaTurma.Id)
 
-        Dim texto = Imprime(Botao(tipo))
+        Dim texto = Imprime(JanelaPrincipal.NovoBotao(tipo))
 
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("Xadrez T2", texto)
@@ -223,7 +298,7 @@ Public Class T2_BotoesTests
                              Next
                          End Sub
 
-        Assert.Contains(AlunoNaTurma.Nome, Imprime(Botao(GetType(EB088)), trintaDias))
+        Assert.Contains(AlunoNaTurma.Nome, Imprime(JanelaPrincipal.NovoBotao(GetType(EB088)), trintaDias))
     End Sub
 
     ''' <summary>The student cards of the class hold the students whose enrolment is active (situation 1).</summary>
@@ -234,13 +309,13 @@ Public Class T2_BotoesTests
         Executa("UPDATE matricula SET fk_situacaodamatricula = 1 WHERE pk_matricula = @p0", AlunoNaTurma.Id)
 
         ' A card's narrow cell wraps the name: the student's process number (94017) identifies him.
-        Assert.Contains("94017", Imprime(Botao(tipo)))
+        Assert.Contains("94017", Imprime(JanelaPrincipal.NovoBotao(tipo)))
     End Sub
 
     ''' <summary>The hours attended per month in the half-year the dialog chose: the student's row.</summary>
     <Fact>
     Public Sub EB092_imprime_as_horas_mensais_do_aluno()
-        Assert.Contains(AlunoNaTurma.Nome, Imprime(Botao(GetType(EB092))))
+        Assert.Contains(AlunoNaTurma.Nome, Imprime(JanelaPrincipal.NovoBotao(GetType(EB092))))
     End Sub
 
     ''' <summary>The daily hours of the class in a month the dialog offers: the student's row.</summary>
@@ -252,7 +327,7 @@ Public Class T2_BotoesTests
                       NomeCompleto(f)
                   End Sub
 
-        Assert.Contains(AlunoNaTurma.Nome, Imprime(Botao(GetType(EB085)), mes))
+        Assert.Contains(AlunoNaTurma.Nome, Imprime(JanelaPrincipal.NovoBotao(GetType(EB085)), mes))
     End Sub
 
     ''' <summary>The absences of each class of the year between the dates: the class of the student with his 37 absent lessons.</summary>
@@ -260,7 +335,7 @@ Public Class T2_BotoesTests
     Public Sub EB089_imprime_as_faltas_da_turma_no_ano()
         Executa("INSERT INTO faltaaluno (pk_faltaaluno, fk_matricula, fk_disciplina, data, tempos, justificada) VALUES (@p0, @p1, 1, '2026-10-05', 37, false)", 92001, AlunoNaTurma.Id)
 
-        Dim texto = Imprime(Botao(GetType(EB089)))
+        Dim texto = Imprime(JanelaPrincipal.NovoBotao(GetType(EB089)))
 
         Assert.Contains("TT", texto)
         Assert.Contains("37", texto)
@@ -271,7 +346,7 @@ Public Class T2_BotoesTests
         Executa("INSERT INTO professor (pk_professor, nome, fk_escola) VALUES (@p0, @p1, 1)", Professor, NomeProfessor)
         Executa("UPDATE turma SET fk_escola = 1, fk_professordirectorturma = @p0, diaatendimento = 3, horaatendimento = '10:00' WHERE pk_turma = @p1", Professor, AlunoNaTurma.Id)
 
-        Dim texto = Imprime(Botao(GetType(EB076)))
+        Dim texto = Imprime(JanelaPrincipal.NovoBotao(GetType(EB076)))
 
         Assert.Contains(NomeProfessor, texto)
         Assert.Contains("Terça-feira", texto)
@@ -284,7 +359,7 @@ Public Class T2_BotoesTests
     <InlineData(GetType(EB082), "Não seleccionou o docente.")>
     <InlineData(GetType(EB058d), "O relatório só está disponível para o 3.º período.")>
     Public Sub Sem_a_selecao_que_o_relatorio_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        Dim relatorio = Botao(tipo)
+        Dim relatorio = JanelaPrincipal.NovoBotao(tipo)
 
         Assert.Contains(aviso, AvisoDe(Sub() relatorio.Print(False)))
         Assert.Null(relatorio.PDF)
@@ -298,7 +373,7 @@ Public Class T2_BotoesTests
         Dim r = SessionHelper.GetFromSession().Report
         r.FK_Turma = 0 : r.Turmas = New Dictionary(Of Integer, String)
 
-        Assert.Equal("Não selecionou a turma.", AvisoDe(Sub() Botao(tipo).Print(False)).Trim())
+        Assert.Equal("Não selecionou a turma.", AvisoDe(Sub() JanelaPrincipal.NovoBotao(tipo).Print(False)).Trim())
     End Sub
 
 End Class
