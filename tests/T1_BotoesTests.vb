@@ -16,7 +16,13 @@ Public Class T1_BotoesTests
     ''' choice and printed; any other window (warning, error) is read and closed. Returns the printed file's text
     ''' (Nothing when none), and the windows' texts in avisos.
     ''' </summary>
-    Private Shared Function Imprime(botao As IAmReportButton, ByRef avisos As String, Optional escolhe As Action(Of Form) = Nothing) As String
+    Friend Shared Function Imprime(botao As IAmReportButton, ByRef avisos As String, Optional escolhe As Action(Of Form) = Nothing) As String
+        ' A file that an earlier test's background print still hands on is delivered before this one listens.
+        Dim calma = Now.AddSeconds(1)
+        While Now < calma
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
         Dim impresso As New Impresso()
         Dim textos As New List(Of String)
         Dim tratadas As New HashSet(Of Form)
@@ -67,13 +73,22 @@ Public Class T1_BotoesTests
             End Try
         End Using
         avisos = String.Join(" | ", textos)
-        Dim ficheiro = If(impresso.Ficheiro, botao.PDF)
+        Return Texto(If(impresso.Ficheiro, botao.PDF))
+    End Function
+
+    Private Shared Function Texto(ficheiro As Byte()) As String
         If ficheiro Is Nothing Then Return Nothing
-        Return If(ficheiro.Length > 4 AndAlso Text.Encoding.ASCII.GetString(ficheiro, 0, 4) = "%PDF", Impresso.TextoDoPdf(ficheiro), Text.Encoding.UTF8.GetString(ficheiro))
+        If ficheiro.Length > 4 AndAlso Text.Encoding.ASCII.GetString(ficheiro, 0, 4) = "%PDF" Then Return Impresso.TextoDoPdf(ficheiro)
+        If ficheiro.Length > 2 AndAlso ficheiro(0) = AscW("P"c) AndAlso ficheiro(1) = AscW("K"c) Then
+            Using livro As New IO.Compression.ZipArchive(New IO.MemoryStream(ficheiro))
+                Return String.Concat(livro.Entries.Select(Function(e) New IO.StreamReader(e.Open()).ReadToEnd()))
+            End Using
+        End If
+        Return Text.Encoding.UTF8.GetString(ficheiro)
     End Function
 
     ''' <summary>Asserts that the button, made as the start does, prints a file with the text.</summary>
-    Private Shared Sub ImprimeCom(tipo As Type, texto As String, Optional escolhe As Action(Of Form) = Nothing)
+    Friend Shared Sub ImprimeCom(tipo As Type, texto As String, Optional escolhe As Action(Of Form) = Nothing)
         Dim avisos As String = Nothing
         Dim impresso = If(Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe), "(sem ficheiro)")
         Assert.True(impresso.Contains(texto), $"{tipo.Name}: {Left(impresso, 300)} / {Left(avisos, 1500)}")

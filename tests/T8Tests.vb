@@ -11,83 +11,12 @@ Public Class T8Tests
         _turma.Dispose()
     End Sub
 
-    ''' <summary>
-    ''' Clicks the button (Print(False)) and answers the windows it opens: the options dialog is filled by the
-    ''' choice and printed; another window goes to trata when given (which closes it), else is read and closed.
-    ''' Returns the printed file's text (a PDF read by pdftotext, a workbook or document by the text of its
-    ''' parts), Nothing when none; the windows' texts in avisos.
-    ''' </summary>
-    Private Shared Function Imprime(botao As IAmReportButton, ByRef avisos As String, Optional escolhe As Action(Of Form) = Nothing, Optional trata As Func(Of Form, Boolean) = Nothing) As String
-        ' A file that an earlier test's background print still hands on is delivered before this one listens.
-        Dim calma = Now.AddSeconds(1)
-        While Now < calma
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Dim impresso As New Impresso()
-        Dim textos As New List(Of String)
-        Dim tratadas As New HashSet(Of Form)
-        Dim voltas = 0
-        Using relogio As New Timer With {.Interval = 50}
-            AddHandler relogio.Tick,
-                Sub()
-                    voltas += 1
-                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not tratadas.Contains(x)).ToList()
-                        tratadas.Add(f)
-                        If TypeOf f Is JEscolhePreImpressaoOpcoes Then
-                            If escolhe IsNot Nothing Then escolhe(f)
-                            Descendentes(f).OfType(Of Button)().Single(Function(b) b.Name = "btnSave").PerformClick()
-                            If Not f.IsDisposed AndAlso f.Visible Then f.Close()
-                        ElseIf trata Is Nothing OrElse Not trata(f) Then
-                            textos.Add(f.GetType().Name & ": " & String.Join(" ", Descendentes(f).Where(Function(c) TypeOf c Is TextBox OrElse TypeOf c Is Label).Select(Function(c) c.Text)))
-                            f.Close()
-                        End If
-                    Next
-                    If voltas > 400 Then Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(x) x.Close())
-                End Sub
-            relogio.Start()
-            MessageBus.Instance.Register(impresso)
-            Try
-                botao.Print(False)
-                ' Work that the code runs in the background ends on the UI thread: wait for the file.
-                Dim ate = Now.AddSeconds(20)
-                While impresso.Ficheiro Is Nothing AndAlso botao.PDF Is Nothing AndAlso Now < ate
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                End While
-            Finally
-                MessageBus.Instance.Unregister(impresso)
-            End Try
-        End Using
-        avisos = String.Join(" | ", textos)
-        Return Texto(If(impresso.Ficheiro, botao.PDF))
-    End Function
-
-    ''' <summary>The text of a file: a PDF's by pdftotext, a zipped document's (xlsx, docx) from its parts, else its bytes.</summary>
-    Private Shared Function Texto(ficheiro As Byte()) As String
-        If ficheiro Is Nothing Then Return Nothing
-        If ficheiro.Length > 4 AndAlso Text.Encoding.ASCII.GetString(ficheiro, 0, 4) = "%PDF" Then Return Impresso.TextoDoPdf(ficheiro)
-        If ficheiro.Length > 2 AndAlso ficheiro(0) = AscW("P"c) AndAlso ficheiro(1) = AscW("K"c) Then
-            Using livro As New IO.Compression.ZipArchive(New IO.MemoryStream(ficheiro))
-                Return String.Concat(livro.Entries.Select(Function(e) New IO.StreamReader(e.Open()).ReadToEnd()))
-            End Using
-        End If
-        Return Text.Encoding.UTF8.GetString(ficheiro)
-    End Function
-
-    ''' <summary>Asserts that the button, made as the start does, prints a file with the text.</summary>
-    Private Shared Sub ImprimeCom(tipo As Type, texto As String, Optional escolhe As Action(Of Form) = Nothing, Optional trata As Func(Of Form, Boolean) = Nothing)
-        Dim avisos As String = Nothing
-        Dim impresso = If(Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe, trata), "(sem ficheiro)")
-        Assert.True(impresso.Contains(texto), $"{tipo.Name}: {Left(impresso, 300)} / {Left(avisos, 1500)}")
-    End Sub
-
     <Theory>
     <InlineData(GetType(EB203))>
     <InlineData(GetType(EB203b))>
     <InlineData(GetType(EB198))>
     Public Sub Botao_imprime_o_aluno_da_turma(tipo As Type)
-        ImprimeCom(tipo, AlunoNaTurma.Nome)
+        T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome)
     End Sub
 
     ''' <summary>
@@ -131,7 +60,7 @@ Public Class T8Tests
         Dim antes = sessao.Report.IDAnoEscolarRelatorioTurmas
         sessao.Report.IDAnoEscolarRelatorioTurmas = 5
         Try
-            ComArmazem(Sub() ImprimeCom(GetType(EB135bDHW), "Fisica T8X",
+            ComArmazem(Sub() T1_BotoesTests.ImprimeCom(GetType(EB135bDHW), "Fisica T8X",
                                         Sub(f) Descendentes(f).OfType(Of RadioButton)().First(Function(r) r.Name = "rbt1Periodo").Checked = True))
         Finally
             sessao.Report.IDAnoEscolarRelatorioTurmas = antes
@@ -140,7 +69,7 @@ Public Class T8Tests
 
     <Fact>
     Public Sub EB135dWH_imprime_as_notas_da_disciplina_escolhida()
-        ComArmazem(Sub() ImprimeCom(GetType(EB135dWH), "5º Fisica T8X",
+        ComArmazem(Sub() T1_BotoesTests.ImprimeCom(GetType(EB135dWH), "5º Fisica T8X",
                                     Sub(f)
                                         Dim lista = Descendentes(f).OfType(Of ListBox)().First(Function(l) l.Name = "lbDisciplinasDoGrupo")
                                         lista.Items.Add("Fisica T8X")
