@@ -263,7 +263,7 @@ Public Class T2_BotoesTests
         Dim texto = Imprime(JanelaPrincipal.NovoBotao(GetType(EB086_Telerik)))
 
         Assert.Contains(NomeProfessor, texto)
-        Assert.Contains("0.83", texto)
+        Assert.Contains("0,83", texto)
     End Sub
 
     ''' <summary>The absence maps of the class print each student under the program's short name (first and last).</summary>

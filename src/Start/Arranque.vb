@@ -25,6 +25,8 @@ Public Module Arranque
             Dim papeis = Security.Roles.Provider
         End If
         HttpContext.Current = ctx
+        ' The host's web site ran in Portuguese: the code writes and reads dates as dd-MM-yyyy.
+        Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.GetCultureInfo("pt-PT")
         ' The fonts that the host's Windows gave PDFsharp, for the files the module draws itself.
         Telerik.Reporting.Processing.DocumentWriter.EnsureFontResolver()
     End Sub
