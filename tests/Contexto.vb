@@ -65,10 +65,10 @@ Public Module Contexto
         If falha IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(falha).Throw()
     End Sub
 
-    ''' <summary>The text of the warning box (MyMsg.W) that the action shows, closed at once; Nothing when none opens.</summary>
+    ''' <summary>The text of the message box (MyMsg) that the action shows, closed at once; Nothing when none opens.</summary>
     Public Function AvisoDe(acao As Action) As String
         Dim texto As String = Nothing
-        AoAbrir(Function(f) f.Text = MyMsg.SUBJECT,
+        AoAbrir(Function(f) f.GetType().Name = "MyOwnMessageBox",
                 Sub(f)
                     texto = Descendentes(f).OfType(Of TextBox)().First().Text
                     f.Close()

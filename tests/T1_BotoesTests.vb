@@ -73,18 +73,8 @@ Public Class T1_BotoesTests
             End Try
         End Using
         avisos = String.Join(" | ", textos)
-        Return Texto(If(impresso.Ficheiro, botao.PDF))
-    End Function
-
-    Private Shared Function Texto(ficheiro As Byte()) As String
-        If ficheiro Is Nothing Then Return Nothing
-        If ficheiro.Length > 4 AndAlso Text.Encoding.ASCII.GetString(ficheiro, 0, 4) = "%PDF" Then Return Impresso.TextoDoPdf(ficheiro)
-        If ficheiro.Length > 2 AndAlso ficheiro(0) = AscW("P"c) AndAlso ficheiro(1) = AscW("K"c) Then
-            Using livro As New IO.Compression.ZipArchive(New IO.MemoryStream(ficheiro))
-                Return String.Concat(livro.Entries.Select(Function(e) New IO.StreamReader(e.Open()).ReadToEnd()))
-            End Using
-        End If
-        Return Text.Encoding.UTF8.GetString(ficheiro)
+        Dim ficheiro = If(impresso.Ficheiro, botao.PDF)
+        Return If(ficheiro Is Nothing, Nothing, T4_Botoes.Texto(ficheiro))
     End Function
 
     ''' <summary>Asserts that the button, made as the start does, prints a file with the text.</summary>

@@ -223,17 +223,6 @@ Public Class T5_ProfissionalTests
         Assert.Contains(Nome, Imprime(Botao(tipo), dialogo))
     End Sub
 
-    ''' <summary>The text of the message box (any title) that the action shows, closed at once.</summary>
-    Public Shared Function Aviso(acao As Action) As String
-        Dim texto As String = Nothing
-        AoAbrir(Function(f) f.GetType().Name = "MyOwnMessageBox",
-                Sub(f)
-                    texto = Descendentes(f).OfType(Of TextBox)().First().Text
-                    f.Close()
-                End Sub, acao)
-        Return texto
-    End Function
-
     ''' <summary>What each report checks before it opens its dialog or prints.</summary>
     <Theory>
     <InlineData(GetType(P002), "Não indicou o módulo")>
@@ -243,21 +232,21 @@ Public Class T5_ProfissionalTests
     <InlineData(GetType(P046), "Não existem dados para imprimir")>
     Public Sub Botao_sem_a_escolha_que_precisa_avisa(tipo As Type, texto As String)
         Dim b = Botao(tipo)
-        Assert.StartsWith(texto, Aviso(Sub() b.Print(False)))
+        Assert.StartsWith(texto, AvisoDe(Sub() b.Print(False)))
     End Sub
 
     <Fact>
     Public Sub P015_sem_aluno_escolhido_avisa()
         SessionHelper.GetFromSession().Report.FK_Aluno = 0
         Dim b = Botao(GetType(P015))
-        Assert.StartsWith("Não existe nenhum aluno para Imprimir", Aviso(Sub() b.Print(False)))
+        Assert.StartsWith("Não existe nenhum aluno para Imprimir", AvisoDe(Sub() b.Print(False)))
     End Sub
 
     <Fact>
     Public Sub P011_turma_sem_alunos_avisa()
         Executa("DELETE FROM profissional.matricula WHERE pk_matricula = @p0", Id)
         Dim b = Botao(GetType(P011))
-        Assert.StartsWith("Não existem dados para imprimir", Aviso(Sub() b.Print(False)))
+        Assert.StartsWith("Não existem dados para imprimir", AvisoDe(Sub() b.Print(False)))
     End Sub
 
     <Theory>

@@ -113,13 +113,7 @@ Public Class T6_ProfissionalTests
         InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
         Try
             Dim b = Cria(botao)
-            Dim texto As String = Nothing
-            AoAbrir(Function(f) f.GetType().Name = "MyOwnMessageBox",
-                    Sub(f)
-                        texto = Descendentes(f).OfType(Of TextBox)().First().Text
-                        f.Close()
-                    End Sub, Sub() b.Print(False))
-            Assert.Equal(aviso, texto)
+            Assert.Equal(aviso, AvisoDe(Sub() b.Print(False)))
         Finally
             InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
         End Try
