@@ -69,3 +69,5 @@ CREATE TABLE IF NOT EXISTS cedu_formularioquestionario (pk_formularioquestionari
 CREATE TABLE IF NOT EXISTS cedu_pergunta (id varchar(100) PRIMARY KEY, fk_formularioquestionario integer NOT NULL, seccao varchar(300), seccaoordem integer, ordem integer, texto text, tiporesposta integer, ativo boolean DEFAULT true);
 -- The situation of a vocational module assessment (1 = active; others are annulled/replaced assessments).
 -- avaliacaomodulovocacional is created in schema_services.sql, which loads later: the column is added there.
+-- The path and the qualification level of the CEF course of a level, as the CEF certificate (CEF003) names them.
+ALTER TABLE cursoceftipo ADD COLUMN IF NOT EXISTS percurso varchar(200), ADD COLUMN IF NOT EXISTS nivelqualificacao varchar(50);

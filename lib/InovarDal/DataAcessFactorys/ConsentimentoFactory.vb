@@ -1,5 +1,5 @@
 ' The consents that guardians (encarregados de educação) gave.
-Imports InovarDal.IdentOrmModel
+Imports InovarDal.Model
 
 Namespace InovarDal.DataAcessFactorys
 

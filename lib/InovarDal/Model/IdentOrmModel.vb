@@ -251,43 +251,6 @@ Namespace InovarDal.IdentOrmModel
         Public Property IdDocenteMediador As Integer
     End Class
 
-    ''' <summary>A consent that a guardian (encarregado de educação) gave.</summary>
-    <Serializable>
-    Public Class Consentimento
-        Public Property Id As Integer
-        Public Property IdEncarregadoEducacao As Integer
-        Public Property Tipo As Integer
-        Public Property CodigoConsentimento As String
-
-        ''' <summary>The consent codes given with their descriptions (table tipoconsentimento), in code order.</summary>
-        Public Shared Function Lista(codigos As List(Of String)) As List(Of CodigoDescricao)
-            Return CodigoDescricao.Ler("SELECT codigo, descricao FROM dbo.tipoconsentimento WHERE codigo = ANY(@c) ORDER BY codigo", "c", If(codigos, New List(Of String)).ToArray())
-        End Function
-    End Class
-
-    ''' <summary>A code of a legend and its description.</summary>
-    <Serializable>
-    Public Class CodigoDescricao
-        Public Property Id As String
-        Public Property Descricao As String
-
-        Friend Shared Function Ler(sql As String, ParamArray nameValues As Object()) As List(Of CodigoDescricao)
-            Return DalSql.Q(DalSql.Ident, sql, nameValues).Rows.Cast(Of DataRow)().
-                Select(Function(r) New CodigoDescricao With {.Id = DalSql.V(Of String)(r, "codigo"), .Descricao = DalSql.V(Of String)(r, "descricao")}).ToList()
-        End Function
-    End Class
-
-    ''' <summary>The frameworks (enquadramentos) a guardian can have, from table tipoenquadramento.</summary>
-    Public NotInheritable Class Enquadramento
-        Private Sub New()
-        End Sub
-
-        ''' <summary>Every framework code with its description, in code order.</summary>
-        Public Shared Function Lista() As List(Of CodigoDescricao)
-            Return CodigoDescricao.Ler("SELECT codigo, descricao FROM dbo.tipoenquadramento ORDER BY codigo")
-        End Function
-    End Class
-
     ''' <summary>An evaluation criterion (version 2): a sub-domain of a domain with its weights.</summary>
     <Serializable>
     Public Class CriteriosAvalV2

@@ -23,7 +23,7 @@ Namespace InovarMais.Core.Web
         ''' <summary>The id of the user session the panel belongs to.</summary>
         Public ReadOnly Property SessionId As String
             Get
-                Return Sessions.CurrentSessionId()
+                Return If(_sessionId, Sessions.CurrentSessionId())
             End Get
         End Property
 

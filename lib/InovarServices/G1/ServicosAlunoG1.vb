@@ -20,7 +20,6 @@ Namespace InovarServices.DALDTOs
     ''' </summary>
     Partial Public Class DTONaturalidadeAluno
         Public Property Freguesia As String = ""
-        Public Property Concelho As String = ""
         Public Property Distrito As String = ""
         Public Property Estrangeiro As Boolean
         Public Property NaturalidadePais As String = ""

@@ -107,18 +107,20 @@ Namespace InovarServices.EnsinoBasico
     Partial Public Class ImpressoesServiceNovoLayout
 
         ''' <summary>
-        ''' Whether a CEF pupil of a school year gets a certificate of his qualification: Item1 when
-        ''' his CEF qualification record exists and is complete; Item2 1 when it gives the
-        ''' qualification diploma (CEF005: it has the final average of each component), 2 when only
-        ''' the school certificate (CEF004).
+        ''' Whether a CEF pupil of a school year gets a certificate of habilitation (certidão) rather
+        ''' than the certificate of qualifications (CEF003): Item1 when he has a CEF qualification
+        ''' record that does not give him the qualification (not every component average, the ECT and
+        ''' the PAF at least 3); Item2 1 when the record has the final average of each component
+        ''' (CEF005), 2 when not (CEF004).
         ''' </summary>
         Public Function VerificaSeImprimeCertidaoEQual(pkAluno As Integer, fkAno As Integer) As Tuple(Of Boolean, Integer)
-            Dim dt = Db.Q("SELECT mediasociocultural, mediacientifica, mediatecnologica, ect FROM habilitacoes3ciclocef WHERE fk_aluno = @a ORDER BY pk_habilitacoes3ciclocef DESC LIMIT 1",
+            Dim dt = Db.Q("SELECT mediasociocultural, mediacientifica, mediatecnologica, ect, paf FROM habilitacoes3ciclocef WHERE fk_aluno = @a ORDER BY pk_habilitacoes3ciclocef DESC LIMIT 1",
                           "a", pkAluno)
             If dt.Rows.Count = 0 Then Return Tuple.Create(False, 0)
             Dim r = dt.Rows(0)
             Dim completo = {"mediasociocultural", "mediacientifica", "mediatecnologica", "ect"}.All(Function(c) Not IsDBNull(r(c)))
-            Return Tuple.Create(True, If(completo, 1, 2))
+            Dim qualificado = {"mediasociocultural", "mediacientifica", "mediatecnologica", "ect", "paf"}.All(Function(c) Not IsDBNull(r(c)) AndAlso CDbl(r(c)) >= 3)
+            Return Tuple.Create(Not qualificado, If(completo, 1, 2))
         End Function
 
     End Class
@@ -160,18 +162,18 @@ Namespace InovarServices.GLOBAL_
     Partial Public Class AlunoService
 
         ''' <summary>
-        ''' The pupil's path in the 2nd and 3rd cycles and in secondary education (every level is
+        ''' The pupil's path in the 1st, 2nd and 3rd cycles and in secondary education (every level is
         ''' present): the school years (turma.fk_ano) of his enrolments in classes of the level, and
         ''' whether one of those classes belongs to a CEF course (curso.cef).
         ''' </summary>
         Public Function VerificaPercursoAluno(pkAluno As Integer) As Dictionary(Of EnsinoBasico.NivelEnsino, DALDTOs.DTOVerificaPercurso)
             Dim res As New Dictionary(Of EnsinoBasico.NivelEnsino, DALDTOs.DTOVerificaPercurso)
-            For Each n In {EnsinoBasico.NivelEnsino.Segundo_Ciclo, EnsinoBasico.NivelEnsino.Terceiro_Ciclo, EnsinoBasico.NivelEnsino.Secundario}
+            For Each n In {EnsinoBasico.NivelEnsino.EB1, EnsinoBasico.NivelEnsino.Segundo_Ciclo, EnsinoBasico.NivelEnsino.Terceiro_Ciclo, EnsinoBasico.NivelEnsino.Secundario}
                 res(n) = New DALDTOs.DTOVerificaPercurso
             Next
             For Each r As DataRow In Db.Q("SELECT DISTINCT na.fk_nivelensino, t.fk_ano, coalesce(c.cef, false) AS cef FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma " &
                                           "JOIN nivelensinoano na ON na.fk_ano = t.fk_ano LEFT JOIN curso c ON c.pk_curso = t.fk_curso " &
-                                          "WHERE m.fk_aluno = @a AND na.fk_nivelensino IN (3, 4, 5) ORDER BY t.fk_ano", "a", pkAluno).Rows
+                                          "WHERE m.fk_aluno = @a AND na.fk_nivelensino IN (2, 3, 4, 5) ORDER BY t.fk_ano", "a", pkAluno).Rows
                 Dim p = res(CType(Db.I(r, "fk_nivelensino"), EnsinoBasico.NivelEnsino))
                 If Not p.FK_Anos.Contains(Db.I(r, "fk_ano")) Then p.FK_Anos.Add(Db.I(r, "fk_ano"))
                 p.IsCEF = p.IsCEF OrElse Db.B(r, "cef")

@@ -67,12 +67,14 @@ Namespace InovarProfissionalDAL.DALIMAGENS
             End Get
         End Property
 
-        Public Property ImagemX As String
+        ''' <summary>The picture's bytes (the column keeps them as base64 text); Nothing when there is none.</summary>
+        Public Property ImagemX As Byte()
             Get
-                Return GetColumnValue(Of String)(Columns.ImagemX)
+                Dim s = GetColumnValue(Of String)(Columns.ImagemX)
+                Return If(String.IsNullOrWhiteSpace(s), Nothing, Convert.FromBase64String(s))
             End Get
-            Set(value As String)
-                SetColumnValue(Columns.ImagemX, value)
+            Set(value As Byte())
+                SetColumnValue(Columns.ImagemX, If(value Is Nothing, Nothing, Convert.ToBase64String(value)))
             End Set
         End Property
 

@@ -1,0 +1,93 @@
+Imports System.Windows.Forms
+
+''' <summary>The last files brought into the build (CEF003, CAF_EnsinoBasico's P108 and P109): each button through its own print path.</summary>
+Public Class H8_BotoesTests
+    Implements IDisposable
+
+    Private ReadOnly _turma As New AlunoNaTurma()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _turma.Dispose()
+    End Sub
+
+    ''' <summary>A pupil of a CEF course whose qualification record gives him the qualification, his enrolment concluded: the certificate names him.</summary>
+    <Fact>
+    Public Sub CEF003_certifica_o_aluno_qualificado()
+        Executa("INSERT INTO curso (pk_curso, nome, fk_nivelensino, cef) VALUES (88000, 'Curso CEF H8', 7, true)")
+        Executa("INSERT INTO nivelensinoano (fk_ano, fk_nivelensino) VALUES (88000, 4), (88000, 149)")
+        Executa("UPDATE turma SET fk_curso = 88000, fk_ano = 88000 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Executa("UPDATE matricula SET fk_situacaodamatricula = 4, datasituacaodamatricula = '2026-06-30' WHERE pk_matricula = @p0", AlunoNaTurma.Id)
+        Executa("INSERT INTO habilitacoes3ciclocef (pk_habilitacoes3ciclocef, fk_aluno, mediasociocultural, mediacientifica, mediatecnologica, ect, paf) VALUES (88000, @p0, 4, 4, 4, 4, 4)", AlunoNaTurma.Id)
+        Try
+            Dim avisos As String = Nothing
+            Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(CEF003)), avisos)
+            Assert.True(texto IsNot Nothing, avisos)
+            Assert.Contains(AlunoNaTurma.Nome, texto)
+            Assert.Contains("Curso CEF H8", texto)
+        Finally
+            Executa("DELETE FROM habilitacoes3ciclocef WHERE pk_habilitacoes3ciclocef = 88000")
+            Executa("DELETE FROM nivelensinoano WHERE fk_ano = 88000")
+            Executa("UPDATE turma SET fk_curso = NULL, fk_ano = NULL WHERE pk_turma = @p0", AlunoNaTurma.Id)
+            Executa("DELETE FROM curso WHERE pk_curso = 88000")
+        End Try
+    End Sub
+
+    ''' <summary>The renewal form of the selected student, with the guardians' consents listed (every one of the code list, unticked).</summary>
+    <Fact>
+    Public Sub P108_imprime_a_renovacao_do_aluno_com_os_consentimentos()
+        Executa("INSERT INTO tipoconsentimento (codigo, descricao) VALUES ('H8C', 'Consentimento H8 Teste')")
+        Try
+            Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P108)), GetType(JEscolherDadosP056),
+                                                     Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "chkIncluirConsentimentosEE").Checked = True)
+            Assert.Contains(AlunoNaTurma.Nome, texto)
+            Assert.Contains("H8C - Consentimento H8 Teste", texto)
+        Finally
+            Executa("DELETE FROM tipoconsentimento WHERE codigo = 'H8C'")
+        End Try
+    End Sub
+
+    ''' <summary>The make-up season's exam calendar of every teacher names the teacher and the room of his exam.</summary>
+    <Fact>
+    Public Sub P109_imprime_o_calendario_das_provas_dos_docentes()
+        Executa("INSERT INTO professor (pk_professor, nome) VALUES (88000, 'Docente H8 Teste')")
+        Executa("INSERT INTO profissional.epocarecuperacao (pk_epocarecuperacao, anolectivo, designacao, activa) VALUES (88000, @p0, 'Época H8', true)", AlunoNaTurma.Ano)
+        Executa("INSERT INTO profissional.calendarioepocarecuperacao (pk_calendarioepocarecuperacao, fk_epocarecuperacao, dataprova, horaprova, salaprova, fk_professor) " &
+                "VALUES (88000, 88000, '2026-07-01', '10:00', 'Sala H8', 88000)")
+        Try
+            Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P109)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional),
+                                                     Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "CkbTodosAlunos").Checked = True)
+            Assert.Contains("Docente H8 Teste", texto)
+            Assert.Contains("Sala H8", texto)
+        Finally
+            Executa("DELETE FROM profissional.calendarioepocarecuperacao WHERE pk_calendarioepocarecuperacao = 88000")
+            Executa("DELETE FROM profissional.epocarecuperacao WHERE pk_epocarecuperacao = 88000")
+            Executa("DELETE FROM professor WHERE pk_professor = 88000")
+        End Try
+    End Sub
+
+    ''' <summary>The canteen server (its stand-in on this machine) has the student's ticket of the day, unused: the report names him.</summary>
+    <Fact>
+    Public Sub EB179_lista_o_aluno_com_senha_que_nao_almocou()
+        Dim config = ApplicationHelper.GetFromApplication().Config
+        Dim usava = config.EscolaUsaProgramaSige3, url = config.Sige3WebServiceURL
+        ' The dialog's day (today) falls in the session's school year.
+        Dim ano = SessionHelper.GetFromSession().AnoLectivo
+        Dim inicio = ano.Inicio1PGlobal, fim = ano.Fim3PGlobal
+        ano.Inicio1PGlobal = Date.Today.AddMonths(-3)
+        ano.Fim3PGlobal = Date.Today.AddMonths(6)
+        Using cantina As New Sige3Cantina.ServidorCantina()
+            cantina.Senhas.Add(New Sige3Cantina.Senha With {.Processo = 94017, .Data = Date.Today})
+            config.EscolaUsaProgramaSige3 = True
+            config.Sige3WebServiceURL = cantina.Url
+            Try
+                T1_BotoesTests.ImprimeCom(GetType(EB179), AlunoNaTurma.Nome)
+            Finally
+                config.EscolaUsaProgramaSige3 = usava
+                config.Sige3WebServiceURL = url
+                ano.Inicio1PGlobal = inicio
+                ano.Fim3PGlobal = fim
+            End Try
+        End Using
+    End Sub
+
+End Class
