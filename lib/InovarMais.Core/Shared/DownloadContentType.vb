@@ -4,7 +4,9 @@ Namespace InovarMais.Core.Shared
     ''' What kind of file a finished report is, as handed to the host for download.
     ''' </summary>
     Public Enum DownloadContentType
-        PDF = 0
+        ' The numbers are the ones the callers pass as bare values: 4 with ".pdf" (EB138, EB142; EB221 and
+        ' EB222 test Formato = 4 as "IsPDF") and 0 with ".xlsx" (Classes_PaginaXIV).
+        PDF = 4
         Word = 1
         Doc = Word
         WordForWindows = Word
@@ -14,7 +16,7 @@ Namespace InovarMais.Core.Shared
         Excel5 = Excel
         ExcelBinary = Excel
         Zip = 3
-        xlsx = 4
+        xlsx = 0
         ExcelOPENXML = xlsx
         Docx = 5
         WordOPENXML = Docx

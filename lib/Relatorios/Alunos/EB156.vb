@@ -23,6 +23,10 @@ Namespace Relatorios.Alunos.EB156
     Public Class Formula
 
         Public Property Disciplina As Object
+        ' The rows come from a table (ToTypedList): the module, its grade and the subject's absences are printed too.
+        Public Property Modulo As Object
+        Public Property Nota As Object
+        Public Property Faltas As Object
         Public Property ListaDados As System.Collections.Generic.List(Of Global.Relatorios.Alunos.EB156.Formula.Parametros) = New System.Collections.Generic.List(Of Global.Relatorios.Alunos.EB156.Formula.Parametros)
         Public Property ListaSintase As System.Collections.Generic.List(Of Global.Relatorios.Alunos.EB156.Formula.Sintaxe) = New System.Collections.Generic.List(Of Global.Relatorios.Alunos.EB156.Formula.Sintaxe)
 
