@@ -414,6 +414,7 @@ CREATE TABLE IF NOT EXISTS dbo.horario (
     horainicio varchar,
     horatermo varchar,
     listaalunos varchar,
+    listaturmas varchar,
     numeroturno integer
 );
 

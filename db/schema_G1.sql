@@ -148,3 +148,6 @@ CREATE TABLE IF NOT EXISTS atividadeextra_aluno (fk_atividadeextra integer NOT N
 CREATE TABLE IF NOT EXISTS atividadeextra_avaliacao (fk_atividadeextra integer NOT NULL, fk_aluno integer NOT NULL, periodo integer NOT NULL,
     sintesedescritiva text, avaliacaoqualitativa varchar(100), PRIMARY KEY (fk_atividadeextra, fk_aluno, periodo));
 CREATE TABLE IF NOT EXISTS atividadeextra_falta (fk_atividadeextra integer NOT NULL, fk_aluno integer NOT NULL, data date NOT NULL, justificada boolean DEFAULT false);
+
+-- The guardian of an enrolment who represents the parents of the class (EB062 prints him and his contact).
+ALTER TABLE matricula ADD COLUMN IF NOT EXISTS representantepais boolean DEFAULT false;

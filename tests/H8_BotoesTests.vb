@@ -90,4 +90,32 @@ Public Class H8_BotoesTests
         End Using
     End Sub
 
+    ''' <summary>A pupil of a CEF course, his enrolment concluded, graded in a subject of his class: the term (CEF001) and the certificate with grades (CEF003N) name him, the subject and the grade.</summary>
+    <Theory>
+    <InlineData(GetType(CEF001))>
+    <InlineData(GetType(CEF003N))>
+    Public Sub CEF_imprime_o_aluno_com_as_notas_do_curso(tipo As Type)
+        Executa("INSERT INTO curso (pk_curso, nome, fk_nivelensino, cef) VALUES (88500, 'Curso CEF H8B', 7, true)")
+        Executa("UPDATE turma SET fk_curso = 88500 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Executa("UPDATE matricula SET fk_situacaodamatricula = 4, datasituacaodamatricula = '2026-06-30' WHERE pk_matricula = @p0", AlunoNaTurma.Id)
+        Executa("INSERT INTO disciplina (pk_disciplina, nome) VALUES (88500, 'Disciplina H8B')")
+        Executa("INSERT INTO matrizcurricular (pk_matrizcurricular, fk_disciplina, componente) VALUES (88500, 88500, 'Sociocultural')")
+        Executa("INSERT INTO ofertacurricular (pk_ofertacurricular, fk_matrizcurricular, fk_turma) VALUES (88500, 88500, @p0)", AlunoNaTurma.Id)
+        Executa("INSERT INTO avaliacaodisciplina (pk_avaliacaodisciplina, fk_matricula, fk_disciplina, periodo, nota) VALUES (88500, @p0, 88500, 3, '4')", AlunoNaTurma.Id)
+        Try
+            Dim avisos As String = Nothing
+            Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos)
+            Assert.True(texto IsNot Nothing, avisos)
+            Assert.Contains(AlunoNaTurma.Nome, texto)
+            Assert.Matches("Disciplina H8B.*4", texto.Replace(vbLf, " "))
+        Finally
+            Executa("DELETE FROM avaliacaodisciplina WHERE pk_avaliacaodisciplina = 88500")
+            Executa("DELETE FROM ofertacurricular WHERE pk_ofertacurricular = 88500")
+            Executa("DELETE FROM matrizcurricular WHERE pk_matrizcurricular = 88500")
+            Executa("DELETE FROM disciplina WHERE pk_disciplina = 88500")
+            Executa("UPDATE turma SET fk_curso = NULL WHERE pk_turma = @p0", AlunoNaTurma.Id)
+            Executa("DELETE FROM curso WHERE pk_curso = 88500")
+        End Try
+    End Sub
+
 End Class

@@ -135,6 +135,8 @@ Namespace Telerik.Reporting.Processing
         Public Shared Function CellText(value As Object) As String
             If value Is Nothing OrElse TypeOf value Is DBNull Then Return ""
             If TypeOf value Is Byte() OrElse TypeOf value Is IO.Stream OrElse TypeOf value Is System.Drawing.Image Then Return ""
+            ' A list in a cell (a field typed Object holding the lines) shows its items.
+            If TypeOf value Is IEnumerable AndAlso Not TypeOf value Is String Then Return String.Join("; ", DirectCast(value, IEnumerable).Cast(Of Object)().Select(AddressOf CellText))
             Return Convert.ToString(value)
         End Function
 

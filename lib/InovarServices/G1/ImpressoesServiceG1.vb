@@ -180,7 +180,8 @@ Namespace InovarServices.EnsinoBasico
                             "VigesimoQuarto", "VigesimoQuinto", "VigesimoSexto", "VigesimoSetimo", "VigesimoOitavo", "VigesimoNono", "Trigesimo", "TrigesimoPrimeiro"}
             Dim lista = dias.Where(Function(d) comSabado OrElse d.DayOfWeek <> DayOfWeek.Saturday).OrderBy(Function(d) d).ToList()
             Dim dt As New DataTable("EB085")
-            dt.Columns.Add("Processo", GetType(Integer)) : dt.Columns.Add("NumeroProcesso", GetType(Integer)) : dt.Columns.Add("Nome", GetType(String))
+            ' The name also as NomeAluno, the column the monthly map (EB218) reads, as in the professional hours map.
+            dt.Columns.Add("Processo", GetType(Integer)) : dt.Columns.Add("NumeroProcesso", GetType(Integer)) : dt.Columns.Add("Nome", GetType(String)) : dt.Columns.Add("NomeAluno", GetType(String))
             For n = 0 To Math.Min(lista.Count, ordinais.Length) - 1
                 dt.Columns.Add(ordinais(n) & "Dia", GetType(Double))
             Next
@@ -194,7 +195,7 @@ Namespace InovarServices.EnsinoBasico
             For Each a As DataRow In Impressao.PautaG1.Alunos(pkTurma, Date.MaxValue, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
                 Dim mat = Db.I(a, "pk_matricula")
                 Dim r = dt.NewRow()
-                r("Processo") = Db.I(a, "numero") : r("NumeroProcesso") = Db.I(a, "processo") : r("Nome") = Db.Str(a, "nome")
+                r("Processo") = Db.I(a, "numero") : r("NumeroProcesso") = Db.I(a, "processo") : r("Nome") = Db.Str(a, "nome") : r("NomeAluno") = r("Nome")
                 Dim total = 0.0
                 For n = 0 To Math.Min(lista.Count, ordinais.Length) - 1
                     Dim dia = lista(n)
@@ -334,7 +335,11 @@ Namespace InovarServices.EnsinoBasico
         ''' <summary>
         ''' Disciplina, Nota (the 3rd-term grade, also written out in NotaExtenso), Ano and
         ''' AnoLectivo for the subjects of the student's last enrolment in a cycle (the level
-        ''' whose years are named "n.º Ciclo": 2nd cycle = years 5-6, 3rd = 7-9).
+        ''' whose years are named "n.º Ciclo": 2nd cycle = years 5-6, 3rd = 7-9), each row with the
+        ''' student's path in the cycle: FezNivelEnsinoTodo (enrolled in every year of the cycle),
+        ''' AnoLectivoConclusao (school year of that last enrolment), Matriculado (it is active or
+        ''' concluded), PIEF (an enrolment of the cycle in the PIEF path) and AnoLectivo5Ano ..
+        ''' AnoLectivo9Ano (the school year in which that year was concluded, 0 when not).
         ''' </summary>
         Private Function NotasFinaisDoCiclo(pkAluno As Integer, ciclo As Integer, soComNotas As Boolean) As DataTable
             Dim anos = If(ciclo = 2, New Integer() {5, 6}, New Integer() {7, 8, 9})
@@ -347,8 +352,24 @@ Namespace InovarServices.EnsinoBasico
                 dt.Columns.Add(c, GetType(String))
             Next
             dt.Columns.Add("AnoLectivo", GetType(Integer))
+            For Each c In {"FezNivelEnsinoTodo", "Matriculado", "PIEF"}
+                dt.Columns.Add(c, GetType(Boolean))
+            Next
+            dt.Columns.Add("AnoLectivoConclusao", GetType(Integer))
+            For Each a In anos
+                dt.Columns.Add("AnoLectivo" & a & "Ano", GetType(Integer))
+            Next
             If m.Rows.Count = 0 Then Return dt
             Dim mr = m.Rows(0)
+            Dim percurso = QA("SELECT substring(a.designacao FROM '^[0-9]+')::int AS ano, max(t.anolectivo) FILTER (WHERE m.fk_situacaodamatricula = @c) AS concluido, " &
+                                "bool_or(coalesce(m.alunopief, false)) AS pief FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma " &
+                                "JOIN nomeanoescolar a ON a.pk_nomeanoescolar = coalesce(m.fk_anonaturma, t.fk_ano) " &
+                                "WHERE m.fk_aluno = @a AND substring(a.designacao FROM '^[0-9]+')::int = ANY(@anos) GROUP BY 1",
+                                "a", pkAluno, "anos", anos, "c", CInt(SituacaoMatricula.Concluido)).Rows.Cast(Of DataRow)().ToList()
+            Dim situacao = Db.Int("SELECT coalesce(fk_situacaodamatricula, 0) FROM matricula WHERE pk_matricula = @m", "m", Db.I(mr, "pk_matricula"))
+            Dim todo = anos.All(Function(a) percurso.Any(Function(r) Db.I(r, "ano") = a))
+            Dim pief = percurso.Any(Function(r) Db.B(r, "pief"))
+            Dim concluidos = anos.Select(Function(a) percurso.Where(Function(r) Db.I(r, "ano") = a).Select(Function(r) Db.I(r, "concluido")).DefaultIfEmpty(0).First()).Cast(Of Object)().ToArray()
             Dim extenso = {"Zero", "Um", "Dois", "Três", "Quatro", "Cinco"}
             Dim notas = Impressao.PautaG1.Notas(0, 3, 0, False, Db.I(mr, "pk_matricula"))
             For Each d As DataRow In QA("SELECT d.pk_disciplina, coalesce(d.nomeextenso, '') AS nome FROM ofertacurricular oc JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular " &
@@ -357,7 +378,8 @@ Namespace InovarServices.EnsinoBasico
                 Dim nota = If(notas.ContainsKey(k), notas(k), "")
                 If soComNotas AndAlso nota = "" Then Continue For
                 Dim v As Integer
-                dt.Rows.Add(Db.Str(d, "nome"), nota, If(Integer.TryParse(nota, v) AndAlso v >= 0 AndAlso v <= 5, extenso(v), nota), Db.Str(mr, "ano"), Db.I(mr, "anolectivo"))
+                dt.Rows.Add(New Object() {Db.Str(d, "nome"), nota, If(Integer.TryParse(nota, v) AndAlso v >= 0 AndAlso v <= 5, extenso(v), nota), Db.Str(mr, "ano"), Db.I(mr, "anolectivo"),
+                             todo, situacao = SituacaoMatricula.Ativo OrElse situacao = SituacaoMatricula.Concluido, pief, Db.I(mr, "anolectivo")}.Concat(concluidos).ToArray())
             Next
             Return dt
         End Function
@@ -377,15 +399,19 @@ Namespace InovarServices.EnsinoBasico
         End Function
 
         ''' <summary>
-        ''' The guardians of the students of a class (EB061 Ex): Numero, NomeAluno,
-        ''' Fk_EncarregadoEducacao, EncarregadoEducacao, Telefone, Telemovel, Email, Morada.
+        ''' The guardians of the students of a class (EB062): Numero, Nº processo, NomeAluno,
+        ''' Fk_EncarregadoEducacao, EncarregadoEducacao, Telefone, Telemovel, E-mail, Morada; a guardian
+        ''' who represents the class's parents (matricula.representantepais) has his name in
+        ''' RepresentanteDosPais and his phone (mobile first) in ContactoEE, empty for the others.
         ''' </summary>
         Public Function ImprimirRelacaoEncarregadosEducacao(pkTurma As Integer, ordenarAlfabeticamente As Boolean, numPautaTurmaProcesso As Boolean) As DataTable
-            Return QA("SELECT CASE WHEN @np THEN coalesce(i.numeroprocesso, 0) ELSE coalesce(m.numeroordemturma, 0) END AS ""Numero"", coalesce(i.nome, '') AS ""NomeAluno"", " &
+            Return QA("SELECT CASE WHEN @np THEN coalesce(i.numeroprocesso, 0) ELSE coalesce(m.numeroordemturma, 0) END AS ""Numero"", coalesce(i.numeroprocesso, 0) AS ""Nº processo"", coalesce(i.nome, '') AS ""NomeAluno"", " &
                         "coalesce(e.pk_encarregadoeducacao, 0) AS ""Fk_EncarregadoEducacao"", coalesce(e.nome, '') AS ""EncarregadoEducacao"", coalesce(e.telefone, '') AS ""Telefone"", " &
-                        "coalesce(e.telemovel, '') AS ""Telemovel"", coalesce(e.email, '') AS ""Email"", coalesce(e.residencia, '') AS ""Morada"" " &
+                        "coalesce(e.telemovel, '') AS ""Telemovel"", coalesce(e.email, '') AS ""E-mail"", coalesce(e.residencia, '') AS ""Morada"", " &
+                        "CASE WHEN coalesce(m.representantepais, false) THEN coalesce(e.nome, '') ELSE '' END AS ""RepresentanteDosPais"", " &
+                        "CASE WHEN coalesce(m.representantepais, false) THEN coalesce(nullif(e.telemovel, ''), e.telefone, '') ELSE '' END AS ""ContactoEE"" " &
                         "FROM matricula m LEFT JOIN identaluno i ON i.pk_identaluno = m.fk_aluno LEFT JOIN encarregadoeducacao e ON e.pk_encarregadoeducacao = m.fk_encarregadoeducacao " &
-                        "WHERE m.fk_turma = @t ORDER BY CASE WHEN @al THEN i.nome END, 1, 2", "t", pkTurma, "np", numPautaTurmaProcesso, "al", ordenarAlfabeticamente)
+                        "WHERE m.fk_turma = @t ORDER BY CASE WHEN @al THEN i.nome END, 1, 3", "t", pkTurma, "np", numPautaTurmaProcesso, "al", ordenarAlfabeticamente)
         End Function
 
         ''' <summary>

@@ -33,15 +33,9 @@ Namespace InovarServices.EnsinoBasico.Impressao
             Return Math.Max(0, n)
         End Function
 
-        ''' <summary>
-        ''' The students of a class: FK_Aluno, FK_Matricula, PK_Matricula, NumMatricula,
-        ''' NMatricula, Numero, Processo, NumeroProcesso, Nome, NomeAluno, Ano, AnoLetivo,
-        ''' DataNascimento, Idade, Sexo, Situacao, ASE, NEE, Repetente, PrimeiraMatricula,
-        ''' EncarregadoEducacao, Telefone, EMR, PLNM, Observacoes.
-        ''' </summary>
-        Friend Function Lista(pkTurma As Integer, anoLetivo As Integer, numProcesso As Boolean, dia As Integer, nomeAbreviado As Boolean,
-                              Optional ordem As SortBy = SortBy.AlunoPelaPauta, Optional incluiSaidos As Boolean = True) As DataTable
-            Dim src = Db.Q("SELECT m.fk_aluno, m.pk_matricula, coalesce(m.numeroordemturma, 0) AS numeroturma, coalesce(i.numeroprocesso, 0) AS processo, coalesce(i.nome, '') AS nome, " &
+        ''' <summary>The students of a class of the regular school (matricula, turma).</summary>
+        Private Const ListaRegular As String =
+                           "SELECT m.fk_aluno, m.pk_matricula, coalesce(m.numeroordemturma, 0) AS numeroturma, coalesce(i.numeroprocesso, 0) AS processo, coalesce(i.nome, '') AS nome, " &
                            "coalesce(an.designacao, '') AS ano, i.nascimento, coalesce(i.sexo, '') AS sexo, coalesce(m.fk_situacaodamatricula, 0) AS fk_situacao, coalesce(s.descricao, '') AS situacao, " &
                            "coalesce(m.escalaoase, 0) AS ase, coalesce(m.alunocomnee, false) AS nee, coalesce(e.nome, '') AS ee, coalesce(nullif(e.telemovel, ''), e.telefone, '') AS telefone, " &
                            "coalesce(m.observacoes, '') AS observacoes, t.anolectivo, " &
@@ -57,8 +51,35 @@ Namespace InovarServices.EnsinoBasico.Impressao
                            "FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma LEFT JOIN identaluno i ON i.pk_identaluno = m.fk_aluno " &
                            "LEFT JOIN nomeanoescolar an ON an.pk_nomeanoescolar = coalesce(m.fk_anonaturma, t.fk_ano) LEFT JOIN situacaomatricula s ON s.pk_situacaomatricula = m.fk_situacaodamatricula " &
                            "LEFT JOIN encarregadoeducacao e ON e.pk_encarregadoeducacao = m.fk_encarregadoeducacao WHERE m.fk_turma = @t " &
-                           "ORDER BY CASE WHEN @o = 2 THEN i.nome END, CASE WHEN @o = 1 OR @np THEN i.numeroprocesso ELSE m.numeroordemturma END, i.nome",
-                           "t", pkTurma, "o", CInt(ordem), "np", numProcesso)
+                           "ORDER BY CASE WHEN @o = 2 THEN i.nome END, CASE WHEN @o = 1 OR @np THEN i.numeroprocesso ELSE m.numeroordemturma END, i.nome"
+
+        ''' <summary>
+        ''' The students of a class of the professional courses (profissional.matricula, profissional.turma): the
+        ''' same columns; the year is the class's, and no subject choices (EMR, PLNM) nor notes are kept there.
+        ''' </summary>
+        Private Const ListaProfissional As String =
+            "SELECT m.fk_aluno, m.pk_matricula, coalesce(m.numeroordemturma, 0) AS numeroturma, coalesce(i.numeroprocesso, 0) AS processo, coalesce(i.nome, '') AS nome, " &
+            "coalesce(an.designacao, '') AS ano, i.nascimento, coalesce(i.sexo, '') AS sexo, coalesce(m.fk_situacaodamatricula, 0) AS fk_situacao, coalesce(s.descricao, '') AS situacao, " &
+            "coalesce(m.escalaoase, 0) AS ase, coalesce(m.alunocomnee, false) AS nee, coalesce(e.nome, m.encarregadoeducacao, '') AS ee, coalesce(nullif(e.telemovel, ''), e.telefone, '') AS telefone, " &
+            "'' AS observacoes, t.anolectivo, " &
+            "EXISTS (SELECT 1 FROM profissional.matricula m2 JOIN profissional.turma t2 ON t2.pk_turma = m2.fk_turma WHERE m2.fk_aluno = m.fk_aluno AND t2.anolectivo < t.anolectivo " &
+            "AND t2.fk_ano = t.fk_ano) AS repetente, " &
+            "NOT EXISTS (SELECT 1 FROM profissional.matricula m3 JOIN profissional.turma t3 ON t3.pk_turma = m3.fk_turma WHERE m3.fk_aluno = m.fk_aluno AND t3.anolectivo < t.anolectivo) AS primeira, " &
+            "false AS emr, false AS plnm " &
+            "FROM profissional.matricula m JOIN profissional.turma t ON t.pk_turma = m.fk_turma LEFT JOIN identaluno i ON i.pk_identaluno = m.fk_aluno " &
+            "LEFT JOIN nomeanoescolar an ON an.pk_nomeanoescolar = t.fk_ano LEFT JOIN situacaomatricula s ON s.pk_situacaomatricula = m.fk_situacaodamatricula " &
+            "LEFT JOIN encarregadoeducacao e ON e.pk_encarregadoeducacao = m.fk_encarregadoeducacao WHERE m.fk_turma = @t " &
+            "ORDER BY CASE WHEN @o = 2 THEN i.nome END, CASE WHEN @o = 1 OR @np THEN i.numeroprocesso ELSE m.numeroordemturma END, i.nome"
+
+        ''' <summary>
+        ''' The students of a class: FK_Aluno, FK_Matricula, PK_Matricula, NumMatricula,
+        ''' NMatricula, Numero, Processo, NumeroProcesso, Nome, NomeAluno, Ano, AnoLetivo,
+        ''' DataNascimento, Idade, Sexo, Situacao, ASE, NEE, Repetente, PrimeiraMatricula,
+        ''' EncarregadoEducacao, Telefone, EMR, PLNM, Observacoes; profissional reads a class of the professional courses.
+        ''' </summary>
+        Friend Function Lista(pkTurma As Integer, anoLetivo As Integer, numProcesso As Boolean, dia As Integer, nomeAbreviado As Boolean,
+                              Optional ordem As SortBy = SortBy.AlunoPelaPauta, Optional incluiSaidos As Boolean = True, Optional profissional As Boolean = False) As DataTable
+            Dim src = Db.Q(If(profissional, ListaProfissional, ListaRegular), "t", pkTurma, "o", CInt(ordem), "np", numProcesso)
             Dim dt As New DataTable("ListaTurma")
             For Each c In {"FK_Aluno", "FK_Matricula", "PK_Matricula", "NumMatricula", "Numero", "Processo", "NumeroProcesso", "Idade", "ASE"}
                 dt.Columns.Add(c, GetType(Integer))
@@ -152,16 +173,13 @@ Namespace InovarServices.EnsinoBasico.Impressao
 
     ''' <summary>Class list with the ages (EB058, EB058F).</summary>
     Partial Public Class EB058
-        ''' <summary>The list; comSaidos keeps the students who left; soRepetentes keeps only those repeating the year.</summary>
+        ''' <summary>
+        ''' The list; profissional reads a class of the professional courses (EB058F passes True for those, False for
+        ''' the regular classes); comSaidos keeps the students who left (transferred or annulled).
+        ''' </summary>
         Public Function Listar(pkTurma As Integer, anoLetivo As Integer, numPautaTurmaProcesso As Boolean, dia As Integer, nomeAbreviado As Boolean,
-                               Optional comSaidos As Boolean = True, Optional soRepetentes As Boolean = False) As DataTable
-            Dim dt = ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado, SortBy.AlunoPelaPauta, comSaidos)
-            If soRepetentes Then
-                For Each r In dt.Rows.Cast(Of DataRow)().Where(Function(x) Not CBool(x("Repetente"))).ToList()
-                    dt.Rows.Remove(r)
-                Next
-            End If
-            Return dt
+                               Optional profissional As Boolean = False, Optional comSaidos As Boolean = True) As DataTable
+            Return ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado, SortBy.AlunoPelaPauta, comSaidos, profissional)
         End Function
     End Class
 

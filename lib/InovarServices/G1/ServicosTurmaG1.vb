@@ -220,7 +220,9 @@ Namespace InovarServices.EnsinoBasico
             Return dt.Rows.Cast(Of DataRow)().Select(Function(r) New DTODisciplinasTurma With {
                 .FK_Disciplina = Db.I(r, "pk_disciplina"),
                 .FK_OfertaCurricular = Db.I(r, "pk_ofertacurricular"),
+                .PK_Disciplina = Db.I(r, "pk_disciplina"),
                 .Nome = Db.Str(r, "nomeextenso"),
+                .Disciplina = Db.Str(r, "nomeextenso"),
                 .Abreviatura = If(Db.Str(r, "nomereduzido") <> "", Db.Str(r, "nomereduzido"), Db.Str(r, "nomeextenso")),
                 .Fk_GrupoOpcaoDisciplinar = Db.I(r, "fk_grupoopcaodisciplinar"),
                 .EnsinoArticulado = Db.B(r, "ensinoarticulado"),

@@ -71,6 +71,11 @@ Namespace InovarServices.EnsinoBasico
             Return String.Join("/", anos) & " " & DaDesignacaoTurma(pkTurma)
         End Function
 
+        ''' <summary>The class with its short year name in front, joined by separador ("5.º" + " " + "A").</summary>
+        Public Function DaNomeTurmaComAno(pkTurma As Integer, separador As String) As String
+            Return DaNomeTurmaComAno(pkTurma, separador, "")
+        End Function
+
         ''' <summary>The class with its short year name in front, joined by separador and followed by sufixo ("5.º" + " " + "A").</summary>
         Public Function DaNomeTurmaComAno(pkTurma As Integer, separador As String, sufixo As String) As String
             Dim dt = Db.Q("SELECT coalesce(t.designacao, '') AS designacao, coalesce(nullif(a.nomeabreviadoparaturma, ''), a.designacao, '') AS ano FROM turma t " &

@@ -19,12 +19,14 @@ Namespace InovarServices
     Partial Public Class ClassesNotas
 
         ''' <summary>
-        ''' The qualitative bands of the first cycle: Insuficiente (I), an empty second band (so that,
-        ''' as in the numeric scales, the first two bands are the negative ones), Suficiente (S),
-        ''' Bom (B) and Muito Bom (MB).
+        ''' The qualitative bands of the first cycle: Insuficiente (I), a second band with no grade of
+        ''' its own (so that, as in the numeric scales, the first two bands are the negative ones; its
+        ''' range holds the placeholder "####" that no student gets, as the program's own 1st-cycle
+        ''' scale of EB047 does, so that every band has a first and last grade), Suficiente (S), Bom (B)
+        ''' and Muito Bom (MB).
         ''' </summary>
         Public Shared Function GetNotasPrimeiroCiclo() As List(Of ClassesNotas)
-            Dim bandas = {Tuple.Create("Insuficiente", "I"), Tuple.Create("", ""), Tuple.Create("Suficiente", "S"), Tuple.Create("Bom", "B"), Tuple.Create("Muito Bom", "MB")}
+            Dim bandas = {Tuple.Create("Insuficiente", "I"), Tuple.Create("", "####"), Tuple.Create("Suficiente", "S"), Tuple.Create("Bom", "B"), Tuple.Create("Muito Bom", "MB")}
             Dim l As New List(Of ClassesNotas)
             For k = 0 To bandas.Length - 1
                 Dim c As New ClassesNotas With {.Id = k + 1, .Ordem = k + 1, .Minimo = k + 1, .Maximo = k + 1, .Nome = bandas(k).Item1, .Descricao = bandas(k).Item1}

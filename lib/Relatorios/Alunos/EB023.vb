@@ -9,6 +9,14 @@ Namespace Relatorios.Alunos.EB023
     End Class
 
     Public Class Formula
+
+        Public Property Ano As String
+        Public Property Turma As String
+        Public Property DirectorTurma As String
+        Public Property NumeroAlunos As Integer
+        Public Property NumeroAlunosActivos As Integer
+        Public Property Rapazes As Integer
+        Public Property Raparigas As Integer
     End Class
 
     Public Class Relatorio

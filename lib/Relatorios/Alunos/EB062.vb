@@ -30,6 +30,15 @@ Namespace Relatorios.Alunos
         End Class
 
         Public Class Formula
+
+            Public Property Numero As Integer
+            Public Property NProcesso As Integer
+            Public Property NomeAluno As String
+            Public Property EncarregadoEducacao As String
+            Public Property Telefone As String
+            Public Property Telemovel As String
+            Public Property Email As String
+            Public Property Morada As String
         End Class
     End Class
 

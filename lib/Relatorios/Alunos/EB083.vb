@@ -28,6 +28,12 @@ Namespace Relatorios.Alunos
         End Class
 
         Public Class Formula
+
+            Public Property Disciplina As String
+            Public Property Docente As String
+            Public Property Aulas As Integer
+            Public Property Tempos As Integer
+            Public Property Horas As Double
         End Class
     End Class
 

@@ -22,6 +22,10 @@ Namespace Relatorios.Alunos.EB112b
         Public Property TipoIdent As Object
 
         Public Class Clausula
+
+            Public Property Numero As Integer
+            Public Property Clausula As String
+            Public Property Texto As String
         End Class
     End Class
 

@@ -2,7 +2,15 @@
 
 Namespace Relatorios.Alunos.EB121
 
-    Public Class Formula
+    Partial Public Class Formula
+
+        Public Property Data As String
+        Public Property Hora As String
+        Public Property Sumario As String
+        Public Property Presente As Boolean
+        Public Property Disciplina As String
+        Public Property Professor As String
+        Public Property Grupo As String
     End Class
 
     Public Class Relatorio

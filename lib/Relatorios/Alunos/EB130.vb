@@ -3,6 +3,18 @@
 Namespace Relatorios.Alunos.EB130
 
     Public Class Formula
+
+        Public Property DesignacaoSocial As String
+        Public Property NIF As String
+        Public Property Morada As String
+        Public Property CodigoPostal As String
+        Public Property Localidade As String
+        Public Property Telefone As String
+        Public Property Email As String
+        Public Property Representante As String
+        Public Property CargoRepresentante As String
+        Public Property AreaActividade As String
+        Public Property Monitores As String
     End Class
 
     Public Class Relatorio
