@@ -116,6 +116,8 @@ CREATE TABLE IF NOT EXISTS concelhos_misi (pk_concelhos_misi serial PRIMARY KEY)
 ALTER TABLE concelhos_misi ADD COLUMN IF NOT EXISTS concelho varchar(200), ADD COLUMN IF NOT EXISTS codigo varchar(10);
 CREATE TABLE IF NOT EXISTS z_tipoidentificacao (pk_z_tipoidentificacao serial PRIMARY KEY);
 ALTER TABLE z_tipoidentificacao ADD COLUMN IF NOT EXISTS abreviatura varchar(20), ADD COLUMN IF NOT EXISTS designacao varchar(200);
+-- The types of identity document that the reports name by key (1 BI, 2 cedula, 3 passport).
+INSERT INTO z_tipoidentificacao (pk_z_tipoidentificacao, abreviatura, designacao) VALUES (1, 'BI', 'Bilhete de Identidade'), (2, 'CP', 'Cédula Pessoal'), (3, 'PASS', 'Passaporte') ON CONFLICT DO NOTHING;
 CREATE TABLE IF NOT EXISTS codigopostal (pk_codigopostal serial PRIMARY KEY, cp4 varchar(4), cp3 varchar(3), localidade varchar(200));
 CREATE TABLE IF NOT EXISTS nacionalidade (pk_nacionalidade serial PRIMARY KEY, descricao varchar(200), pais varchar(200));
 CREATE TABLE IF NOT EXISTS botaoimpressao (nomecompleto varchar(300) PRIMARY KEY, certificacao varchar(300));

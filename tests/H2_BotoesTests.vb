@@ -300,7 +300,7 @@ Public Class H2_BotoesTests
 
     <Fact>
     Public Sub EB199_imprime_a_ata_da_reuniao_com_os_encarregados_da_turma()
-        Linha("reuniaoencarregadoeducacao", "pk_reuniaoencarregadoeducacao", "aplicacao, fk_turma, data, numeroata, textoata, local", Id, 1, AlunoNaTurma.Id, New Date(2026, 10, 14, 18, 0, 0), 3, "Eleição do representante H2", "Sala 4")
+        Linha("reuniaoencarregadoeducacao", "pk_reuniaoencarregadoeducacao", "aplicacao, fk_turma, data, numeroata, textoata, local", Id, 2, AlunoNaTurma.Id, New Date(2026, 10, 14, 18, 0, 0), 3, "Eleição do representante H2", "Sala 4")
         ReportingHelper.PK_ReuniaoEncarregadoEducacao = Id
         _limpezaSessao.Add(Sub() ReportingHelper.PK_ReuniaoEncarregadoEducacao = 0)
 
@@ -452,7 +452,7 @@ Public Class H2_BotoesTests
         Executa("UPDATE turma SET fk_ano = 13 WHERE pk_turma = @p0", AlunoNaTurma.Id)
         Linha("professor", "pk_professor", "nome, activo", Id, "Professora H2", True)
         Linha("calendariomomento", "pk_calendariomomento", "designacao, ordem", Id, "Reuniões intercalares H2", 1)
-        Linha("calendarioreunioes", "pk_calendarioreunioes", "fk_momento, fk_turma, aplicacao, data, horainicio, horatermo, fk_professorpresidente", Id, Id, AlunoNaTurma.Id, 1, New Date(2026, 10, 21), "17:30", "18:30", Id)
+        Linha("calendarioreunioes", "pk_calendarioreunioes", "fk_momento, fk_turma, aplicacao, data, horainicio, horatermo, fk_professorpresidente", Id, Id, AlunoNaTurma.Id, 2, New Date(2026, 10, 21), "17:30", "18:30", Id)
 
         Dim impresso = Texto(GetType(EB177), Sub(f) Escolhe(f, "cbxMomentos", Id))
 

@@ -99,14 +99,16 @@ Public Class JanelaPrincipal
     End Function
 
     ''' <summary>
-    ''' The button through its simplest constructor whose values the bar knows: the menu (bar) that holds
-    ''' it for a text, the plain mode (False) for a switch, the default for an optional value.
+    ''' The button through its fullest constructor whose values the bar knows: the menu (bar) that holds
+    ''' it for a text, the plain mode (False) for a switch, the regular school for an application, the
+    ''' default for an optional value (a bare constructor may leave what the others set, as EB229's).
     ''' </summary>
     Public Shared Function NovoBotao(t As Type) As IAmReportButton
-        Dim conhecido = Function(p As Reflection.ParameterInfo) p.IsOptional OrElse p.ParameterType Is GetType(String) OrElse p.ParameterType Is GetType(Boolean)
-        Dim construtor = t.GetConstructors().Where(Function(c) c.GetParameters().All(conhecido)).OrderBy(Function(c) c.GetParameters().Count(Function(p) Not p.IsOptional)).FirstOrDefault()
+        Dim conhecido = Function(p As Reflection.ParameterInfo) p.IsOptional OrElse {GetType(String), GetType(Boolean), GetType(AppItem)}.Contains(p.ParameterType)
+        Dim construtor = t.GetConstructors().Where(Function(c) c.GetParameters().All(conhecido)).OrderByDescending(Function(c) c.GetParameters().Length).FirstOrDefault()
         If construtor Is Nothing Then Return Nothing
-        Return CType(construtor.Invoke(construtor.GetParameters().Select(Function(p) If(p.IsOptional, p.DefaultValue, If(p.ParameterType Is GetType(String), CObj(NomeBarraProfissional), False))).ToArray()), IAmReportButton)
+        Return CType(construtor.Invoke(construtor.GetParameters().Select(Function(p) If(p.IsOptional, p.DefaultValue, If(p.ParameterType Is GetType(String), CObj(NomeBarraProfissional),
+                                                                                         If(p.ParameterType Is GetType(AppItem), CObj(AppItem.EnsinoBasico), False)))).ToArray()), IAmReportButton)
     End Function
 
     Private Shared Function EProfissional(botao As IAmReportButton) As Boolean

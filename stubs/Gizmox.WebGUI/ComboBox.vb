@@ -68,6 +68,12 @@ Namespace Gizmox.WebGUI.Forms
 
         Public Property AllowDrag As Boolean
 
+        ''' <summary>The text of an item; no item (none selected) has an empty text, which Mono's twin does not give.</summary>
+        Public Shadows Function GetItemText(item As Object) As String
+            If item Is Nothing Then Return ""
+            Return MyBase.GetItemText(item)
+        End Function
+
         Private Property Control_Text As String Implements Gizmox.WebGUI.Forms.Control.Text
             Get
                 Return Me.Text

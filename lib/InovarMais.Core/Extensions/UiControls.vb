@@ -206,11 +206,13 @@ Namespace InovarMais.Core.Extensions
             Return e Is Nothing OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse e.RowIndex >= dg.Rows.Count
         End Function
 
-        ''' <summary>The last row of the grid; Nothing when it has none.</summary>
+        ''' <summary>The last row of the grid (the last one added, not the blank row for a new entry); Nothing when it has none.</summary>
         <Extension>
         Public Function LastRow(ByVal dg As DataGridView) As DataGridViewRow
-            If dg Is Nothing OrElse dg.Rows.Count = 0 Then Return Nothing
-            Return dg.Rows(dg.Rows.Count - 1)
+            If dg Is Nothing Then Return Nothing
+            Dim n = dg.Rows.Count - If(dg.AllowUserToAddRows AndAlso dg.Rows.Count > 0 AndAlso dg.Rows(dg.Rows.Count - 1).IsNewRow, 1, 0)
+            If n = 0 Then Return Nothing
+            Return dg.Rows(n - 1)
         End Function
 
         ''' <summary>Empties the grid: unbinds it and removes its rows.</summary>

@@ -71,14 +71,16 @@ Namespace InovarMais.Core.Shared
 
     ''' <summary>The applications (school systems) a record or a setting belongs to.</summary>
     Public Enum AppItem
-        EnsinoBasico = 1
+        ' The numbers the callers compare with: 1 is the professional courses (EB229, EB230,
+        ' DatasAnoLetivoTurmasHelper), 2 the regular school (EB008, EB224).
+        EnsinoBasico = 2
         Regular = EnsinoBasico
         ENSINO_BASICO = EnsinoBasico
         Basico = EnsinoBasico
         EB2_3 = EnsinoBasico
         INOVAR__Mais = EnsinoBasico
         Galmelio = EnsinoBasico
-        Profissional = 2
+        Profissional = 1
         InovarProfissional = Profissional
         EnsinoProfissional = Profissional
         ProfissionalAppItem = Profissional

@@ -47,6 +47,12 @@ Namespace InovarMais.Core.Web
                 Return
             End If
 
+            ' Mono's WindowsFormsSynchronizationContext posts to the thread that first made one, not
+            ' necessarily this one: the follow-up goes back through a control made on this thread.
+            Dim back As New System.Windows.Forms.Control()
+            back.CreateControl()
+            Dim post = Sub(d As Action) back.BeginInvoke(d)
+
             Dim context As HttpContext = HttpContext.Current
             Dim culture As CultureInfo = Thread.CurrentThread.CurrentCulture
             Dim finished As New ManualResetEvent(False)
@@ -63,14 +69,15 @@ Namespace InovarMais.Core.Web
                         failure = ex
                     End Try
                     finished.Set()
-                    ui.Post(Sub(state)
-                                HttpContext.Current = context
-                                If failure IsNot Nothing Then
-                                    ShowMessage(failure.ToString())
-                                ElseIf followUp IsNot Nothing Then
-                                    followUp()
-                                End If
-                            End Sub, Nothing)
+                    post(Sub()
+                             HttpContext.Current = context
+                             back.Dispose()
+                             If failure IsNot Nothing Then
+                                 ShowMessage(failure.ToString())
+                             ElseIf followUp IsNot Nothing Then
+                                 followUp()
+                             End If
+                         End Sub)
                 End Sub)
             worker.IsBackground = True
             worker.CurrentUICulture = _UICulture
@@ -79,7 +86,7 @@ Namespace InovarMais.Core.Web
             If _TimeOutSeconds > 0 Then
                 ThreadPool.RegisterWaitForSingleObject(finished,
                     Sub(state, timedOut)
-                        If timedOut Then ui.Post(Sub(s) ShowMessage(TimeOutText()), Nothing)
+                        If timedOut AndAlso Not back.IsDisposed Then post(Sub() ShowMessage(TimeOutText()))
                     End Sub, Nothing, TimeSpan.FromSeconds(_TimeOutSeconds), True)
             End If
         End Sub

@@ -170,12 +170,18 @@ Namespace InovarServices.GLOBAL_
         End Function
 
         ''' <summary>
-        ''' The student's enrolments in a school year, each as "year#class#class key#enrolment
-        ''' key", in enrolment order.
+        ''' The student's enrolments in a school year, in enrolment order, each as "year#class#class
+        ''' key#number in the class#level#enrolment key#situation#situation date#year key#ASE step
+        ''' letter#passed (True/False)#course class (True/False)".
         ''' </summary>
         Public Function DaAnoTurmaAluno(pkAluno As Integer, anoLectivo As Integer) As List(Of String)
-            Return Db.Q(SelectAnoTurma & "WHERE m.fk_aluno = @a AND t.anolectivo = @y ORDER BY m.datamatricula NULLS FIRST, m.pk_matricula", "a", pkAluno, "y", anoLectivo) _
-                .Rows.Cast(Of DataRow)().Select(Function(r) String.Join("#", Db.Str(r, "anonaturma"), Db.Str(r, "turma"), Db.I(r, "fk_turma").ToString(), Db.I(r, "pk_matricula").ToString())).ToList()
+            Return Db.Q(SelectAnoTurma.Replace(" t.anolectivo ", " t.anolectivo, coalesce(t.fk_curso, 0) AS fk_curso, (coalesce(m.transitaextenso, '') ILIKE 'transit%' " &
+                "OR coalesce(m.transitaextenso, '') ILIKE 'aprovad%' OR coalesce(m.transitaextenso, '') ILIKE 'conclu%') AS passou ") & "WHERE m.fk_aluno = @a AND t.anolectivo = @y ORDER BY m.datamatricula NULLS FIRST, m.pk_matricula", "a", pkAluno, "y", anoLectivo) _
+                .Rows.Cast(Of DataRow)().Select(Function(r) String.Join("#", Db.Str(r, "anonaturma"), Db.Str(r, "turma"), Db.I(r, "fk_turma").ToString(), Db.I(r, "numeroordem").ToString(),
+                    Db.Str(r, "nivel"), Db.I(r, "pk_matricula").ToString(), Db.I(r, "fk_situacao").ToString(),
+                    If(Db.DN(r, "datasituacaodamatricula").HasValue, Db.DN(r, "datasituacaodamatricula").Value.ToString("dd/MM/yyyy"), ""),
+                    Db.I(r, "fk_anonaturma").ToString(), If(Db.I(r, "escalao") > 0, ChrW(AscW("A"c) + Db.I(r, "escalao") - 1).ToString(), ""),
+                    Db.B(r, "passou").ToString(), (Db.I(r, "fk_curso") > 0).ToString())).ToList()
         End Function
 
         ''' <summary>The latest school year (calendar year) in which the student was enrolled; 0 when never.</summary>

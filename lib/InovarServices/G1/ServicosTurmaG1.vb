@@ -219,10 +219,10 @@ Namespace InovarServices.EnsinoBasico
                           "t", pkTurma, "ea", comEnsinoArticulado)
             Return dt.Rows.Cast(Of DataRow)().Select(Function(r) New DTODisciplinasTurma With {
                 .FK_Disciplina = Db.I(r, "pk_disciplina"),
-                .FK_OfertaCurricular = Db.I(r, "pk_ofertacurricular"),
                 .PK_Disciplina = Db.I(r, "pk_disciplina"),
-                .Nome = Db.Str(r, "nomeextenso"),
                 .Disciplina = Db.Str(r, "nomeextenso"),
+                .FK_OfertaCurricular = Db.I(r, "pk_ofertacurricular"),
+                .Nome = Db.Str(r, "nomeextenso"),
                 .Abreviatura = If(Db.Str(r, "nomereduzido") <> "", Db.Str(r, "nomereduzido"), Db.Str(r, "nomeextenso")),
                 .Fk_GrupoOpcaoDisciplinar = Db.I(r, "fk_grupoopcaodisciplinar"),
                 .EnsinoArticulado = Db.B(r, "ensinoarticulado"),

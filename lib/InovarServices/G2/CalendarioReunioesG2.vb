@@ -37,10 +37,10 @@ Namespace InovarServices.EnsinoBasico
 
         ''' <summary>The meetings scheduled for an evaluation moment, by date and start time.</summary>
         Public Function GetListTurmasComCalendario(idMomento As Integer) As List(Of DALDTOs.DTOCalendarioDeReunioes)
-            Return Db.Q("SELECT pk_calendarioreunioes, coalesce(fk_momento, 0) AS fk_momento, fk_turma, coalesce(aplicacao, 1) AS aplicacao, data, coalesce(horainicio, '') AS horainicio, " &
+            Return Db.Q("SELECT pk_calendarioreunioes, coalesce(fk_momento, 0) AS fk_momento, fk_turma, coalesce(aplicacao, 2) AS aplicacao, data, coalesce(horainicio, '') AS horainicio, " &
                         "coalesce(horatermo, '') AS horatermo, coalesce(fk_sala, 0) AS fk_sala, coalesce(fk_professorpresidente, 0) AS fk_professorpresidente, " &
                         "coalesce(fk_professorsecretario, 0) AS fk_professorsecretario FROM calendarioreunioes " &
-                        "WHERE fk_momento = @m AND (@p OR coalesce(aplicacao, 1) <> @ap) ORDER BY data, horainicio", "m", idMomento, "p", _temProfissional, "ap", CInt(AppItem.Profissional)) _
+                        "WHERE fk_momento = @m AND (@p OR coalesce(aplicacao, 2) <> @ap) ORDER BY data, horainicio", "m", idMomento, "p", _temProfissional, "ap", CInt(AppItem.Profissional)) _
                 .Rows.Cast(Of DataRow)().Select(Function(r)
                                                      Dim regular = Db.I(r, "aplicacao") <> CInt(AppItem.Profissional)
                                                      Return New DALDTOs.DTOCalendarioDeReunioes With {

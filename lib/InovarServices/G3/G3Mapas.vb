@@ -235,7 +235,8 @@ Namespace InovarProfissionalDAL.DAL
                                                       numeroProcesso As Boolean, alfabetica As Boolean, idComponenteFormacao As Integer, calculaHoras As Boolean,
                                                       incluirRecuperadas As Boolean, removerNotasZero As Boolean, semEquivalencias As Boolean, horas3AnosCurso As Boolean,
                                                       codigoMISI As String, porHoraInicioFim As Boolean, escondeReprovado As Boolean) As DataTable
-            Dim dt = NovaTabela("AvaliacaoModulos", "Numero:Int32", "Nome", "Modulo", "Nota", "DataNota", "DataNotaHistorico", "HorasDadas:Double", "HorasFaltas:Double")
+            Dim dt = NovaTabela("AvaliacaoModulos", "Numero:Int32", "Nome", "Modulo", "Nota", "DataNota", "DataNotaHistorico", "HorasDadas:Double", "HorasFaltas:Double",
+                                "NumProcesso:Int32", "Classificacao", "ClassificacaoNumero", "Aprovado", "IdLinhaMatriculaModulo:Int32")
             Dim turmas = If(horas3AnosCurso, TurmasCurso(idTurma), New List(Of Integer) From {idTurma})
             Dim minutos = MinutosTurma(idTurma)
             Dim dadas As New Dictionary(Of Integer, Double)
@@ -251,7 +252,7 @@ Namespace InovarProfissionalDAL.DAL
                     faltas(RI(r, "fk_aluno") & "_" & RI(r, "modulo")) = RD(r, "h")
                 Next
             End If
-            Dim notas = PQ("SELECT m.fk_aluno, mo.pk_modulocurricular, mo.codigo, mo.numero, mo.designacao, lmm.nota, lmm.datanota, lmm.equivalencia, " &
+            Dim notas = PQ("SELECT m.fk_aluno, lmm.pk_linhamatriculamodulo, mo.pk_modulocurricular, mo.codigo, mo.numero, mo.designacao, lmm.nota, lmm.datanota, lmm.equivalencia, " &
                            "(SELECT string_agg(to_char(h.datanota, 'DD-MM-YYYY'), ', ' ORDER BY h.datanota) FROM linhamatriculamodulohistorico h WHERE h.fk_linhamatriculamodulo = lmm.pk_linhamatriculamodulo) AS historico " &
                            SqlNotas & "WHERE m.fk_turma = ANY(@t) AND x.pk_disciplina = @d AND (@m = 0 OR mo.pk_modulocurricular = @m) ORDER BY mo.numero, mo.codigo",
                            "t", turmas.ToArray(), "d", idDisciplina, "m", idModulo)
@@ -266,8 +267,11 @@ Namespace InovarProfissionalDAL.DAL
                     If dn.HasValue AndAlso (dn.Value.Date < inicio.Date OrElse dn.Value.Date > fim.Date) Then nota = ""
                     Dim idM = RI(n, "pk_modulocurricular")
                     Dim k = idA & "_" & idM
+                    ' The grade as a whole number ("0" when there is none) and whether it passes (10 and over).
+                    Dim numero = If(nota = "", 0, CInt(Math.Round(TurmaService.NotaNumero(nota), MidpointRounding.AwayFromZero)))
                     dt.Rows.Add(If(numeroProcesso, RI(a, "numeroprocesso"), RI(a, "numeroordemturma")), RS(a, "nome"), NomeModulo(n), nota, If(nota = "", "", Data(dn)), RS(n, "historico"),
-                                If(dadas.ContainsKey(idM), Math.Round(dadas(idM), 2), 0), If(faltas.ContainsKey(k), Math.Round(faltas(k), 2), 0))
+                                If(dadas.ContainsKey(idM), Math.Round(dadas(idM), 2), 0), If(faltas.ContainsKey(k), Math.Round(faltas(k), 2), 0),
+                                RI(a, "numeroprocesso"), nota, CStr(numero), If(nota = "", "", If(numero >= 10, "Aprovado", "Não aprovado")), RI(n, "pk_linhamatriculamodulo"))
                 Next
             Next
             Return dt

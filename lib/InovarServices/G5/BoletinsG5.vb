@@ -160,7 +160,7 @@ Namespace InovarServices.EnsinoSecundario
 
         ''' <summary>The terms (termos) of a class: per pupil, by number, the term book and sheet of his secondary qualification.</summary>
         Public Function ImprimeS019(idTurma As Integer) As DataTable
-            Dim dt = Db.Q("SELECT coalesce(m.numero, 0) AS ""Numero"", coalesce(i.numeroprocesso, 0) AS ""Processo"", coalesce(i.nome, '') AS ""Nome"", " &
+            Dim dt = Db.Q("SELECT m.fk_aluno AS ""FK_Aluno"", coalesce(m.numero, 0) AS ""Numero"", coalesce(i.numeroprocesso, 0) AS ""Processo"", coalesce(i.nome, '') AS ""Nome"", " &
                           "coalesce(h.livro, '') AS ""Livro"", coalesce(h.folha, '') AS ""Folha"" FROM matricula m JOIN identaluno i ON i.pk_identaluno = m.fk_aluno " &
                           "LEFT JOIN habilitacoessecundario h ON h.fk_aluno = m.fk_aluno AND coalesce(h.activo, true) WHERE m.fk_turma = @t ORDER BY coalesce(m.numero, 0), i.nome",
                           "t", idTurma)

@@ -48,9 +48,9 @@ Namespace InovarServices.EnsinoSecundario
         ''' <summary>
         ''' The certificate of the exams for access (S06): one row per subject chosen (Prova), with the
         ''' pupil's name, process number and parents, the course, the final average and the date of
-        ''' the enrolment's school year.
+        ''' the enrolment's school year (its text, "2026/27").
         ''' </summary>
-        Public Function ImprimirMapa006(pkMatricula As Integer, fkAnoNaTurma As Integer, anoLectivo As Integer, disciplinas As List(Of DTODisciplinaImpressaoS6)) As DataTable
+        Public Function ImprimirMapa006(pkMatricula As Integer, fkAnoNaTurma As Integer, anoLectivo As String, disciplinas As List(Of DTODisciplinaImpressaoS6)) As DataTable
             Dim dt As New DataTable("Mapa006")
             For Each c In {"Prova", "NomeAluno", "NumProcessAluno", "NomePai", "NomeMae", "Curso", "MediaFinalCurso", "data"}
                 dt.Columns.Add(c, GetType(String))
@@ -61,7 +61,7 @@ Namespace InovarServices.EnsinoSecundario
                           "LEFT JOIN turma t ON t.pk_turma = m.fk_turma LEFT JOIN curso c ON c.pk_curso = t.fk_curso WHERE m.pk_matricula = @m", "m", pkMatricula)
             If al.Rows.Count = 0 Then Return dt
             Dim a = al.Rows(0)
-            Dim fim = Db.S("SELECT p3datafim FROM anolectivo WHERE ano = @a ORDER BY pk_anolectivo LIMIT 1", "a", anoLectivo)
+            Dim fim = Db.S("SELECT p3datafim FROM anolectivo WHERE ano = @a ORDER BY pk_anolectivo LIMIT 1", "a", CInt(Val(Left(If(anoLectivo, ""), 4))))
             Dim data = If(fim Is Nothing OrElse IsDBNull(fim), Date.Today, CDate(fim)).ToString("dd-MM-yyyy")
             For Each disc In If(disciplinas, New List(Of DTODisciplinaImpressaoS6)).Where(Function(x) x.DisciplinaSelecionada)
                 Dim r = dt.NewRow()
