@@ -11,10 +11,13 @@ Namespace InovarProfissionalDAL.DAL
             "LEFT JOIN professor p ON p.pk_professor = ps.fk_professor LEFT JOIN distribuicaomodulo dm ON dm.pk_distribuicaomodulo = ps.fk_distribuicaomodulo " &
             "LEFT JOIN modulocurricular mo ON mo.pk_modulocurricular = dm.fk_modulocurricular "
 
-        ''' <summary>Hours of a lesson: from its start and end (with @hif and both given), else its lesson times times @min minutes.</summary>
+        ''' <summary>
+        ''' Hours of a lesson: from its start and end (with @hif and both given), else its lesson times times @min: the minutes
+        ''' of a lesson time, or the hours of one (at most 1.5) as the module's formula per year gives them.
+        ''' </summary>
         Public Const SqlHorasSumario As String =
             "(CASE WHEN @hif AND ps.horainicio ~ '^[0-9]{1,2}:[0-9]{2}$' AND ps.horafim ~ '^[0-9]{1,2}:[0-9]{2}$' " &
-            "THEN extract(epoch FROM (ps.horafim::time - ps.horainicio::time)) / 3600.0 ELSE coalesce(ps.numerotempos, 1) * @min / 60.0 END)"
+            "THEN extract(epoch FROM (ps.horafim::time - ps.horainicio::time)) / 3600.0 ELSE coalesce(ps.numerotempos, 1) * (CASE WHEN @min::float8 <= 1.5 THEN @min::float8 * 60 ELSE @min::float8 END) / 60.0 END)"
 
         ''' <summary>Absences (ttf: one lesson time each) with the lesson (ps), the student's enrolment (m) and subject offer (x); tf the type.</summary>
         Public Const SqlFaltas As String =
@@ -236,7 +239,7 @@ Namespace InovarProfissionalDAL.DAL
                                                       incluirRecuperadas As Boolean, removerNotasZero As Boolean, semEquivalencias As Boolean, horas3AnosCurso As Boolean,
                                                       codigoMISI As String, porHoraInicioFim As Boolean, escondeReprovado As Boolean) As DataTable
             Dim dt = NovaTabela("AvaliacaoModulos", "Numero:Int32", "Nome", "Modulo", "Nota", "DataNota", "DataNotaHistorico", "HorasDadas:Double", "HorasFaltas:Double",
-                                "NumProcesso:Int32", "Classificacao", "ClassificacaoNumero", "Aprovado", "IdLinhaMatriculaModulo:Int32")
+                                "NumProcesso:Int32", "Classificacao", "ClassificacaoNumero:Double", "Aprovado", "NotaObs", "IdLinhaMatriculaModulo:Int32")
             Dim turmas = If(horas3AnosCurso, TurmasCurso(idTurma), New List(Of Integer) From {idTurma})
             Dim minutos = MinutosTurma(idTurma)
             Dim dadas As New Dictionary(Of Integer, Double)
@@ -267,11 +270,14 @@ Namespace InovarProfissionalDAL.DAL
                     If dn.HasValue AndAlso (dn.Value.Date < inicio.Date OrElse dn.Value.Date > fim.Date) Then nota = ""
                     Dim idM = RI(n, "pk_modulocurricular")
                     Dim k = idA & "_" & idM
-                    ' The grade as a whole number ("0" when there is none) and whether it passes (10 and over).
-                    Dim numero = If(nota = "", 0, CInt(Math.Round(TurmaService.NotaNumero(nota), MidpointRounding.AwayFromZero)))
+                    ' A grade that is no number (a note such as "NA") is the row's note; a number is its classification
+                    ' (0 when there is none) and passes at 9.5.
+                    Dim numero As Double
+                    Dim eNumero = Double.TryParse(nota.Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, numero)
                     dt.Rows.Add(If(numeroProcesso, RI(a, "numeroprocesso"), RI(a, "numeroordemturma")), RS(a, "nome"), NomeModulo(n), nota, If(nota = "", "", Data(dn)), RS(n, "historico"),
                                 If(dadas.ContainsKey(idM), Math.Round(dadas(idM), 2), 0), If(faltas.ContainsKey(k), Math.Round(faltas(k), 2), 0),
-                                RI(a, "numeroprocesso"), nota, CStr(numero), If(nota = "", "", If(numero >= 10, "Aprovado", "Não aprovado")), RI(n, "pk_linhamatriculamodulo"))
+                                RI(a, "numeroprocesso"), nota, If(eNumero, numero, 0), If(eNumero, If(numero >= 9.5, "Aprovado", "Não aprovado"), ""),
+                                If(nota <> "" AndAlso Not eNumero, nota, ""), RI(n, "pk_linhamatriculamodulo"))
                 Next
             Next
             Return dt

@@ -130,10 +130,11 @@ Namespace InovarProfissionalDAL.DAL
                            "LEFT JOIN anocurricular an ON an.pk_anocurricular = t.fk_ano WHERE m.fk_turma = ANY(@t) AND coalesce(lmm.nota, '') <> ''", "t", lt.ToArray())
             Dim media = Function(lista As IEnumerable(Of DataRow)) As String
                             Dim l = lista.Where(Function(r) TurmaService.NotaNumero(RS(r, "nota")) >= 9.5).ToList()
-                            If l.Count = 0 Then Return ""
+                            ' Every value is a number (the report parses each with the invariant culture): 0 where there is no average.
+                            If l.Count = 0 Then Return "0"
                             Dim v = If(mediaPorModulos, l.Average(Function(r) TurmaService.NotaNumero(RS(r, "nota"))),
                                        l.GroupBy(Function(r) RI(r, "pk_disciplina")).Average(Function(g) g.Average(Function(r) TurmaService.NotaNumero(RS(r, "nota")))))
-                            Return v.ToString("0.0")
+                            Return v.ToString("0.0", Globalization.CultureInfo.InvariantCulture)
                         End Function
             For Each a As DataRow In AlunosPauta(idTurma, False).Rows
                 Dim idA = RI(a, "fk_aluno")
@@ -148,7 +149,7 @@ Namespace InovarProfissionalDAL.DAL
                         row(prefixos(c) & n) = media(daComp.Where(Function(r) RI(r, "ano") = ano))
                     Next
                     Dim todos = daComp.All(Function(r) TurmaService.NotaNumero(RS(r, "nota")) >= 9.5)
-                    row(prefixos(c) & 4) = If(mostraSempreMediaGlobal OrElse todos, media(daComp), "")
+                    row(prefixos(c) & 4) = If(mostraSempreMediaGlobal OrElse todos, media(daComp), "0")
                 Next
                 dt.Rows.Add(row)
             Next

@@ -47,12 +47,21 @@ Namespace InovarProfissionalDAL.DAL
             Return dt
         End Function
 
-        ''' <summary>
-        ''' The hours of the subjects given of a class against the planned ones (P041):
-        ''' Disciplina, HorasPrevistas, HorasDadas, Diferenca, Percentagem.
-        ''' </summary>
-        Public Function ImprimirMapa041(idTurma As Integer, disciplinas As List(Of Integer), ordemNatural As Boolean, minutosTempo As Double, porHoraInicioFim As Boolean) As DataTable
-            Return HorasPrevistasDadas({idTurma}, PArr(disciplinas), Nothing, Nothing, minutosTempo, porHoraInicioFim, False)
+        ''' <summary>The absences (not made up) of the class's enrolments given, per student and module, in lesson times and hours (P041).</summary>
+        Public Function ImprimirMapa041(idTurma As Integer, matriculas As List(Of Integer), ordemNatural As Boolean, minutosTempo As Double, porHoraInicioFim As Boolean) As DataTable
+            Dim dt = NovaTabela("FaltasAlunoModulo", "NumOrdem:Int32", "Processo:Int32", "Nome", "Disciplina", "Modulo", "Tempos:Int32", "Horas:Double")
+            ' One lesson time each, in hours: by the absence's (or lesson's) start and end when the lessons are summarised so, else by the minutes of a time.
+            Dim horas = "(CASE WHEN @hif AND coalesce(ttf.horainicio, ps.horainicio, '') ~ '^[0-9]{1,2}:[0-9]{2}$' AND coalesce(ttf.horatermo, ps.horafim, '') ~ '^[0-9]{1,2}:[0-9]{2}$' " &
+                        "THEN extract(epoch FROM (coalesce(ttf.horatermo, ps.horafim)::time - coalesce(ttf.horainicio, ps.horainicio)::time)) / 3600.0 " &
+                        "ELSE (CASE WHEN @min::float8 <= 1.5 THEN @min::float8 * 60 ELSE @min::float8 END) / 60.0 END)"
+            For Each r As DataRow In PQ("SELECT coalesce(m.numeroordemturma, 0) AS numeroordemturma, coalesce(i.numeroprocesso, 0) AS numeroprocesso, coalesce(i.nome, '') AS nome, x.nomeextenso, " &
+                                       "mo.codigo, mo.numero, mo.designacao, count(*) AS tempos, sum(" & horas & ") AS horas " & SqlFaltas & "LEFT JOIN identaluno i ON i.pk_identaluno = m.fk_aluno " &
+                                       "WHERE m.fk_turma = @t AND m.pk_matricula = ANY(@m) AND NOT coalesce(ttf.recuperada, FALSE) " &
+                                       "GROUP BY 1, 2, 3, 4, x.ordem, mo.codigo, mo.numero, mo.designacao, dm.ordem ORDER BY 1, 3, x.ordem, 4, " & If(ordemNatural, "mo.numero, mo.codigo", "dm.ordem, mo.numero"),
+                                       "t", idTurma, "m", PArr(matriculas), "hif", porHoraInicioFim, "min", minutosTempo).Rows
+                dt.Rows.Add(RI(r, "numeroordemturma"), RI(r, "numeroprocesso"), RS(r, "nome"), RS(r, "nomeextenso"), NomeModulo(r), RI(r, "tempos"), Math.Round(RD(r, "horas"), 2))
+            Next
+            Return dt
         End Function
 
         ''' <summary>The hours given against the planned ones of every class of the school in a school year between two dates (P043): Turma, Disciplina, HorasPrevistas, HorasDadas, Diferenca, Percentagem.</summary>
@@ -66,7 +75,7 @@ Namespace InovarProfissionalDAL.DAL
                         NovaTabela("HorasPrevistasDadas", "Disciplina", "HorasPrevistas:Double", "HorasDadas:Double", "Diferenca:Double", "Percentagem:Double"))
             Dim dadas As New Dictionary(Of String, Double)
             For Each r As DataRow In PQ("SELECT ps.fk_turma, x.pk_disciplina, sum(" & SqlHorasSumario & ") AS h " & SqlSumarios &
-                                       "WHERE ps.fk_turma = ANY(@t) AND (@de::timestamp IS NULL OR ps.datasumario >= @de) AND (@ate::timestamp IS NULL OR ps.datasumario < @ate::date + 1) GROUP BY 1, 2",
+                                       "WHERE ps.fk_turma = ANY(@t) AND (@de::timestamp IS NULL OR ps.datasumario >= @de::date) AND (@ate::timestamp IS NULL OR ps.datasumario < @ate::date + 1) GROUP BY 1, 2",
                                        "t", turmas, "de", If(dataDe.HasValue, CObj(dataDe.Value), Nothing), "ate", If(dataAte.HasValue, CObj(dataAte.Value), Nothing), "hif", porHoraInicioFim, "min", minutosTempo).Rows
                 dadas(RI(r, "fk_turma") & "_" & RI(r, "pk_disciplina")) = RD(r, "h")
             Next
