@@ -152,16 +152,16 @@ Namespace InovarProfissionalDAL.DAL
         ''' <summary>
         ''' The subjects of a student over the course of the class (all students with idAluno 0):
         ''' PK_LinhaMatricula, PK_OfertaCurricular, PK_Disciplina, NomeExtenso, NomeAbreviado,
-        ''' FK_ComponenteFormacao, ComponenteFormacao, Ano, Nota (average of the module grades).
+        ''' FK_ComponenteFormacao, ComponenteFormacao, Ano, Nota (average of the module grades), ClassificacaoFinal (the same as a number, 0 for none).
         ''' </summary>
         Public Function DaListaDisciplinasHabilitacoesDataTable(idTurma As Integer, idAluno As Integer, idEscola As Integer, codigoMISI As String, idsAgrupados As String) As DataTable
             Dim dt = NovaTabela("DisciplinasHabilitacoes", "PK_LinhaMatricula:Int32", "PK_OfertaCurricular:Int32", "PK_Disciplina:Int32", "NomeExtenso", "NomeAbreviado",
-                                "FK_ComponenteFormacao:Int32", "ComponenteFormacao", "Ano:Int32", "Nota")
+                                "FK_ComponenteFormacao:Int32", "ComponenteFormacao", "Ano:Int32", "Nota", "ClassificacaoFinal:Int32")
             Dim vistos As New HashSet(Of Integer)
             For Each r As DataRow In DisciplinasAluno(idTurma, idAluno, idsAgrupados).Rows
                 If idAluno = 0 AndAlso Not vistos.Add(RI(r, "pk_disciplina")) Then Continue For
                 dt.Rows.Add(RI(r, "pk_linhamatricula"), RI(r, "pk_ofertacurricular"), RI(r, "pk_disciplina"), RS(r, "nomeextenso"), RS(r, "sigla"),
-                            RI(r, "fk_componenteformacao"), RS(r, "componente"), RI(r, "ano"), If(IsDBNull(r("nota")), "", CStr(CInt(r("nota")))))
+                            RI(r, "fk_componenteformacao"), RS(r, "componente"), RI(r, "ano"), If(IsDBNull(r("nota")), "", CStr(CInt(r("nota")))), If(IsDBNull(r("nota")), 0, CInt(r("nota"))))
             Next
             Return dt
         End Function

@@ -177,14 +177,14 @@ Namespace InovarProfissionalDAL.DAL
 
         ''' <summary>
         ''' The classification sheet of a class: (0) Numero, Nome, Disciplina1..12 (abbreviations,
-        ''' the same in every row), Nota1..12, FCT, PAP, MediaFinal, Averbamento, Faltas (up to the date given); (1) the grades of the
+        ''' the same in every row), CF1..12 (final grades, named as the map reads them), FCT, PAP_CF, CFC (course average), Averbamento, Faltas (up to the date given); (1) the grades of the
         ''' training units (UFCD modules): Numero, Nome, Disciplina, Modulo, Nota.
         ''' </summary>
         Public Function ImprimirMapa110_V2(idEscola As Integer, idTurma As Integer, dataFimFaltas As Date, porNumeroOrdem As Boolean, alfabetica As Boolean, mediaDecLei139 As Boolean,
                                            verificarAverbamento As Boolean, codigoMISI As String, incluirUFCD As Boolean) As List(Of DataTable)
             Dim cols As New List(Of String) From {"Numero:Int32", "Nome"}
-            For n = 1 To 12 : cols.Add("Disciplina" & n) : cols.Add("Nota" & n) : Next
-            cols.AddRange({"FCT", "PAP", "MediaFinal", "Averbamento", "Faltas:Double"})
+            For n = 1 To 12 : cols.Add("Disciplina" & n) : cols.Add("CF" & n) : Next
+            cols.AddRange({"FCT", "PAP_CF", "CFC", "Averbamento", "Faltas:Double"})
             Dim dt = NovaTabela("Mapa110", cols.ToArray())
             Dim ufcd = NovaTabela("Mapa110UFCD", "Numero:Int32", "Nome", "Disciplina", "Modulo", "Nota")
             Dim turmas = New TurmaService().DaLista3TurmasCurso(idTurma, idEscola).Where(Function(t) t > 0).ToList()
@@ -203,22 +203,22 @@ Namespace InovarProfissionalDAL.DAL
                 Dim finais As New List(Of Double)
                 For n = 1 To 12
                     If n > disciplinas.Count Then
-                        row("Disciplina" & n) = "" : row("Nota" & n) = ""
+                        row("Disciplina" & n) = "" : row("CF" & n) = ""
                         Continue For
                     End If
                     Dim idD = RI(disciplinas(n - 1), "pk_disciplina")
                     row("Disciplina" & n) = If(RS(disciplinas(n - 1), "sigla") <> "", RS(disciplinas(n - 1), "sigla"), RS(disciplinas(n - 1), "nomeextenso"))
                     Dim nf = NotaFinalDisciplina(notas.Rows.Cast(Of DataRow)().Where(Function(r) RI(r, "fk_aluno") = idA AndAlso RI(r, "pk_disciplina") = idD))
-                    row("Nota" & n) = nf
+                    row("CF" & n) = nf
                     If nf <> "" Then finais.Add(CDbl(nf))
                 Next
                 Dim f = fct.FirstOrDefault(Function(x) x.FK_Aluno = idA)
                 Dim notaFct = If(f Is Nothing, 0, {f.Nota_1Ano, f.Nota_2Ano, f.Nota_3Ano}.Where(Function(x) x > 0).DefaultIfEmpty(0).Average())
                 Dim pap = hab.DaNotaPAPAlunoTurma(idA, idTurma)
                 row("FCT") = If(notaFct > 0, CStr(Math.Round(notaFct, MidpointRounding.AwayFromZero)), "")
-                row("PAP") = If(pap > 0, CStr(pap), "")
+                row("PAP_CF") = If(pap > 0, CStr(pap), "")
                 Dim media = ImpressoesService.MediaCurso(finais, notaFct, pap, mediaDecLei139)
-                row("MediaFinal") = If(media > 0, media.ToString("0.0"), "")
+                row("CFC") = If(media > 0, media.ToString("0.0"), "")
                 row("Faltas") = faltas.Rows.Cast(Of DataRow)().Where(Function(x) RI(x, "fk_aluno") = idA).Sum(Function(x) RD(x, "ft"))
                 row("Averbamento") = If(verificarAverbamento, um.Get_Sigla_TextoAverbamentoAluno(RI(a, "pk_matricula")).Item1, "")
                 dt.Rows.Add(row)
