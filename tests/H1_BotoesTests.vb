@@ -444,4 +444,27 @@ Public Class H1_BotoesTests
         Assert.Contains("Não selecionou a turma", avisos)
     End Sub
 
+    ''' <summary>The guardians' meetings list: the meeting's block of the class, with its subject, teacher and times, one page per subject and class.</summary>
+    <Fact>
+    Public Sub EB138_imprime_os_blocos_da_reuniao_com_os_encarregados()
+        Const r As Integer = 81501
+        Executa("INSERT INTO professor (pk_professor, nome, fk_escola) VALUES (@p0, 'Professora Reunião H1', 1)", r)
+        Executa("INSERT INTO disciplina (pk_disciplina, nome, nomeextenso, nomereduzido) VALUES (@p0, @p1, @p1, 'CRH1')", r, "Ciências Reunião H1")
+        Executa("INSERT INTO reuniaoencarregadoeducacao (pk_reuniaoencarregadoeducacao, aplicacao, fk_turma, data) VALUES (@p0, 2, @p1, @p2)", r, AlunoNaTurma.Id, #10/21/2026#)
+        Executa("INSERT INTO reuniaoencarregadoeducacaobloco (pk_reuniaoencarregadoeducacaobloco, fk_reuniaoencarregadoeducacao, fk_turma, fk_disciplina, fk_professor, data, horainicio, horatermo) " &
+                "VALUES (@p0, @p0, @p1, @p0, @p0, @p2, '18:30', '18:45')", r, AlunoNaTurma.Id, #10/21/2026#)
+        ReportingHelper.PK_ReuniaoEncarregadoEducacao = r
+        Try
+            Dim avisos As String = Nothing
+            Dim impresso = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB138)), avisos)
+
+            Assert.True(impresso IsNot Nothing, avisos)
+            For Each texto In {"Professora Reunião H1", "Ciências Reunião H1", "21-10-2026", "18:30"}
+                Assert.Contains(texto, impresso)
+            Next
+        Finally
+            ReportingHelper.PK_ReuniaoEncarregadoEducacao = 0
+        End Try
+    End Sub
+
 End Class

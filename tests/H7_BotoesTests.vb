@@ -375,6 +375,32 @@ Public Class H7_BotoesTests
         Assert.Contains(aviso, avisos)
     End Sub
 
+    ''' <summary>The concluded CEF course ending in the situation Certificado Escolar: the diploma of school certification names the student.</summary>
+    <Fact>
+    Public Sub CEF002E_com_certificado_escolar_imprime_o_aluno()
+        CursoCEF()
+        Executa("UPDATE matricula SET transitaextenso = @p0 WHERE pk_matricula = @p1", "Certificado Escolar", AlunoNaTurma.Id)
+        T1_BotoesTests.ImprimeCom(GetType(CEF002E), AlunoNaTurma.Nome)
+    End Sub
+
+    ''' <summary>A technological UFCD of the concluded CEF course capitalised with 14, printed as PDF: the partial certificate names the student and lists the module.</summary>
+    <Fact>
+    Public Sub CEF003P_com_ufcd_capitalizada_imprime_o_aluno()
+        CursoCEF()
+        Executa("UPDATE matrizcurricular SET componente = @p0 WHERE pk_matrizcurricular = 87000", "Tecnológica")
+        Linha("modulomatrizcurricular", "pk_modulomatrizcurricular, fk_curso, fk_matrizcurricular, numero, designacao", 87500, 87000, 87000, 1, "UFCD Soldadura H7")
+        Linha("avaliacaomodulovocacional", "pk_avaliacaomodulovocacional, fk_modulomatrizcurricular, fk_matricula, data, nota", 87500, 87500, AlunoNaTurma.Id, New Date(2027, 6, 20), "14")
+        Linha("ofertaturno", "pk_ofertaturno, fk_ofertacurricular", 87500, 87000)
+        Linha("linhamatricula", "pk_linhamatricula, fk_matricula, fk_ofertaturno", 87500, AlunoNaTurma.Id, 87500)
+        ' The class's year is also of the specific technological course (2013), whose certificate lists the modules.
+        Executa("INSERT INTO nivelensinoano (fk_ano, fk_nivelensino) VALUES (87000, @p0)", CInt(InovarServices.EnsinoBasico.NivelEnsino.CursoEspecificoEducTecnologico2013))
+        Dim avisos As String = Nothing
+        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(CEF003P)), avisos, Sub(f) Controlo(Of RadioButton)(f, "rbtPDF").Checked = True)
+        Assert.True(texto IsNot Nothing, avisos)
+        Assert.Contains(AlunoNaTurma.Nome, texto)
+        Assert.Contains("1 - UFCD Soldadura H7", texto)
+    End Sub
+
     ''' <summary>The student's secondary record (registo biográfico): his 10th year (year key 14) in the class, with the subject's grade.</summary>
     <Theory>
     <InlineData(GetType(S09))>

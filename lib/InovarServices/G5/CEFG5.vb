@@ -527,13 +527,17 @@ Namespace InovarServices.EnsinoBasico
         ''' The subjects of a CEF enrolment for the 2022 certificates: Pk_Disciplina, Componente
         ''' (training component), Disciplina, Modulo (empty: the subject as a whole), CampoExtra1
         ''' (weekly workload, "--" when none), Classificacao (final grade, else the last term's) and
-        ''' Ordem. The school year and course given narrow nothing the enrolment does not already fix.
+        ''' Ordem, and Fk_LinhaMatricula (the pupil's enrolment line in the subject, whose modules the
+        ''' partial certificate lists; 0 when none). The school year and course given narrow nothing the
+        ''' enrolment does not already fix.
         ''' </summary>
         Public Function ImprimeMapaCEF003E_2022(pkMatricula As Integer, Optional anoLectivo As Integer = 0, Optional pkCurso As Integer = 0) As DataTable
             Dim dt = Db.Q("SELECT d.pk_disciplina AS ""Pk_Disciplina"", coalesce(mc.componente, '') AS ""Componente"", coalesce(d.nomeextenso, d.nome, '') AS ""Disciplina"", " &
                           "'' AS ""Modulo"", CASE WHEN coalesce(mc.cargahorariasemanal, 0) = 0 THEN '--' ELSE mc.cargahorariasemanal::text END AS ""CampoExtra1"", " &
                           "coalesce((SELECT av.nota FROM avaliacaodisciplina av WHERE av.fk_matricula = m.pk_matricula AND av.fk_disciplina = d.pk_disciplina " &
-                          "ORDER BY av.periodo DESC LIMIT 1), '') AS ""Classificacao"", coalesce(mc.ordem, 0) AS ""Ordem"" FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma " &
+                          "ORDER BY av.periodo DESC LIMIT 1), '') AS ""Classificacao"", coalesce(mc.ordem, 0) AS ""Ordem"", " &
+                          "coalesce((SELECT lm.pk_linhamatricula FROM linhamatricula lm JOIN ofertaturno ot ON ot.pk_ofertaturno = lm.fk_ofertaturno WHERE lm.fk_matricula = m.pk_matricula " &
+                          "AND ot.fk_ofertacurricular = oc.pk_ofertacurricular ORDER BY lm.pk_linhamatricula DESC LIMIT 1), 0) AS ""Fk_LinhaMatricula"" FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma " &
                           "JOIN ofertacurricular oc ON oc.fk_turma = t.pk_turma JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular " &
                           "JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina WHERE m.pk_matricula = @m AND (@a = 0 OR t.anolectivo = @a) AND (@c = 0 OR t.fk_curso = @c) " &
                           "ORDER BY mc.ordem, d.nomeextenso", "m", pkMatricula, "a", anoLectivo, "c", pkCurso)
