@@ -216,4 +216,91 @@ Public Class H6_BotoesTests
         Assert.StartsWith(aviso, AvisoDe(Sub() b.Print(False)))
     End Sub
 
+    ''' <summary>ComNotaDeHoje with a two-period lesson of the course's module given today by a teacher; the rows go at the end.</summary>
+    Private Shared Sub ComAulaDeHoje(acao As Action)
+        Dim limpa = Sub()
+                        Executa("DELETE FROM profissional.professorsumario WHERE pk_professorsumario = 86002")
+                        Executa("DELETE FROM professor WHERE pk_professor = 86002")
+                    End Sub
+        ComNotaDeHoje(Sub()
+                          limpa()
+                          Try
+                              Executa("INSERT INTO professor (pk_professor, nome) VALUES (86002, 'Gervásio Formador H6')")
+                              Executa("INSERT INTO profissional.professorsumario (pk_professorsumario, datasumario, fk_distribuicaomodulo, fk_ofertaturno, fk_turma, fk_professor, numerotempos, sumario, numerolicao, horainicio, horafim) " &
+                                      "VALUES (86002, @p0, 86001, 86001, @p1, 86002, 2, 'Sumário H6', 1, '08:30', '10:00')", Date.Today, AlunoNaTurma.Id)
+                              acao()
+                          Finally
+                              limpa()
+                          End Try
+                      End Sub)
+    End Sub
+
+    ''' <summary>The format dialog answered by ticking PDF (which prints at once).</summary>
+    Private Shared ReadOnly EmPdf As Action(Of Form) = Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "CkbPDF").Checked = True
+
+    ''' <summary>P102's attendance control (PDF): the subject's teacher with the lesson given this term.</summary>
+    <Fact>
+    Public Sub P102_imprime_o_formador_com_as_aulas_do_periodo()
+        ComAulaDeHoje(Sub()
+                          Dim texto = Imprime(GetType(P102), "JEscolherTipoRelatorioProfissional", EmPdf)
+                          Assert.Contains("Programação H6", texto)
+                          Assert.Contains("Gervásio Formador H6", texto)
+                      End Sub)
+    End Sub
+
+    ''' <summary>P120's list of the year's classes (PDF): the fixture's class with its course.</summary>
+    <Fact>
+    Public Sub P120_lista_a_turma_com_o_seu_curso()
+        ComNotaDeHoje(Sub() Assert.Contains("Curso Técnico H6", Imprime(GetType(P120), "JEscolherTipoRelatorioProfissional", EmPdf)))
+    End Sub
+
+    ''' <summary>P116's execution map, the class in the course's first slot (as the course screen leaves the three years): the student's periods of the subject.</summary>
+    <Fact>
+    Public Sub P116_imprime_os_tempos_do_aluno_na_disciplina()
+        Dim sessao = SessionHelper.GetFromSession()
+        Dim rp = sessao.ReportProfissional
+        Dim antes = Tuple.Create(rp.Cursos_IDTurma1, rp.Cursos_AnoLectivo1, rp.Cursos_AnoLectivo2, rp.Cursos_AnoLectivo3)
+        Dim ano = sessao.AnoLectivoProfissional.AnoLectivoInteiro
+        rp.Cursos_IDTurma1 = AlunoNaTurma.Id
+        rp.Cursos_AnoLectivo1 = ano & "/" & (ano + 1)
+        rp.Cursos_AnoLectivo2 = (ano + 1) & "/" & (ano + 2)
+        rp.Cursos_AnoLectivo3 = (ano + 2) & "/" & (ano + 3)
+        Try
+            ComAulaDeHoje(Sub()
+                              Dim texto = Imprime(GetType(P116), "JEscolherIntervaloDatasProfissional")
+                              Assert.Contains("Programação H6", texto)
+                              Assert.Matches("Quit(é|\\u233\?)ria\s+Turma\s+Teste", texto)
+                          End Sub)
+        Finally
+            rp.Cursos_IDTurma1 = antes.Item1
+            rp.Cursos_AnoLectivo1 = antes.Item2
+            rp.Cursos_AnoLectivo2 = antes.Item3
+            rp.Cursos_AnoLectivo3 = antes.Item4
+        End Try
+    End Sub
+
+    ''' <summary>P121, with the course chosen in its dialog: the active make-up season's exam of the course's module with its teacher.</summary>
+    <Fact>
+    Public Sub P121_imprime_a_prova_do_curso_escolhido()
+        Dim limpa = Sub()
+                        Executa("DELETE FROM profissional.calendarioepocarecuperacao WHERE pk_calendarioepocarecuperacao = 86001")
+                        Executa("DELETE FROM profissional.provarecuperacao WHERE pk_provarecuperacao = 86001")
+                        Executa("DELETE FROM profissional.epocarecuperacao WHERE pk_epocarecuperacao = 86001")
+                    End Sub
+        ComAulaDeHoje(Sub()
+                          limpa()
+                          Try
+                              Executa("INSERT INTO profissional.epocarecuperacao (pk_epocarecuperacao, anolectivo, designacao, activa) VALUES (86001, @p0, 'Época H6', TRUE)", AlunoNaTurma.Ano)
+                              Executa("INSERT INTO profissional.provarecuperacao (pk_provarecuperacao, fk_epocarecuperacao, fk_linhamatriculamodulo, fk_professor) VALUES (86001, 86001, 86001, 86002)")
+                              Executa("INSERT INTO profissional.calendarioepocarecuperacao (pk_calendarioepocarecuperacao, fk_epocarecuperacao, fk_disciplina, fk_modulo, dataprova, horaprova, salaprova, fk_professor) " &
+                                      "VALUES (86001, 86001, 86001, 86001, @p0, '10:00', 'Sala H6', 86002)", Date.Today)
+                              Dim texto = Imprime(GetType(P121), "JEscolherDadosP121", Sub(f) Descendentes(f).OfType(Of ComboBox)().First(Function(c) c.Name = "cmbCurso").SelectedValue = 86001)
+                              Assert.Contains("Algoritmia H6", texto)
+                              Assert.Contains("Gervásio Formador H6", texto)
+                          Finally
+                              limpa()
+                          End Try
+                      End Sub)
+    End Sub
+
 End Class
