@@ -36,38 +36,8 @@ Namespace PlanoDeTurma
                                                                                If(profissional, Caracterizacao.Helpers.TipoDeEnsino.Profissional, Caracterizacao.Helpers.TipoDeEnsino.PorDefinir), _idQuestionario)
                 respostasAlunos.AddRange(processos.Select(Function(p) respostas.GetCaraterizacaoAluno(p)))
             Next
-            Dim dt As New DataTable(idRelatorio)
-            dt.Columns.Add("Categoria", GetType(String))
-            dt.Columns.Add("Pergunta", GetType(String))
-            dt.Columns.Add("Resposta", GetType(String))
-            dt.Columns.Add("Alunos", GetType(Integer))
-            dt.Columns.Add("Percentagem", GetType(String))
-            For Each p In perguntas
-                Dim contagem As New Dictionary(Of String, Integer)
-                For Each aluno In respostasAlunos
-                    Dim v As String = Nothing
-                    Dim texto = If(aluno.TryGetValue(p.Propriadade, v), v, "")
-                    Dim valores As IEnumerable(Of String) = {texto}
-                    If Caracterizacao.Helpers.Utils.EJson(texto) AndAlso texto.Trim().StartsWith("[") Then valores = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of String))(texto)
-                    For Each resp In valores.Select(Function(x) If(String.IsNullOrWhiteSpace(x), "Sem resposta", x.Trim()))
-                        contagem(resp) = If(contagem.ContainsKey(resp), contagem(resp), 0) + 1
-                    Next
-                Next
-                For Each c In contagem.OrderByDescending(Function(x) x.Value).ThenBy(Function(x) x.Key)
-                    dt.Rows.Add(p.Categoria, p.Legenda, c.Key, c.Value, If(respostasAlunos.Count = 0, "0%", Math.Round(100.0 * c.Value / respostasAlunos.Count, 1).ToString("0.#") & "%"))
-                Next
-            Next
-            Dim rpt As New Report()
-            rpt.Name = idRelatorio
-            rpt.DocumentName = "Caracterização das turmas " & nomeTurmas
-            rpt.ReportParameters.Add("IDRelatorio", ReportParameterType.String, idRelatorio)
-            rpt.ReportParameters.Add("AnoLetivo", ReportParameterType.String, anoLetivo)
-            rpt.ReportParameters.Add("Turma", ReportParameterType.String, nomeTurmas)
-            rpt.ReportParameters.Add("Questionario", ReportParameterType.String, If(questionario Is Nothing, "", questionario.Nome))
-            rpt.ReportParameters.Add("Alunos", ReportParameterType.Integer, respostasAlunos.Count)
-            rpt.ReportParameters.Add("FinanciadaPOPH", ReportParameterType.Boolean, turmaFinanciadaPoph)
-            rpt.DataSource = dt
-            Return rpt
+            Return GraficosCaracterizacaoService.Relatorio(idRelatorio, anoLetivo, "Caracterização das turmas " & nomeTurmas, nomeTurmas, questionario, perguntas,
+                                                           respostasAlunos, turmaFinanciadaPoph)
         End Function
 
     End Class

@@ -33,6 +33,13 @@ Namespace PlanoDeTurma
                                questionario.Perguntas.Where(Function(p) p.Ativo).OrderBy(Function(p) p.OrdemDaCategoria).ThenBy(Function(p) p.Ordem).ToList())
             Dim respostas As New Caracterizacao.ViewLogic.CaraterizacaoTurma(SQL.GetConnectionString(BdItem.Dinamica), Nothing, Nothing, Nothing, Nothing, processos, ano,
                                                                            If(profissional, Caracterizacao.Helpers.TipoDeEnsino.Profissional, Caracterizacao.Helpers.TipoDeEnsino.PorDefinir), idQuestionario)
+            Return Relatorio(idRelatorio, anoLetivo, "Caracterização da turma " & nomeTurma, nomeTurma, questionario, perguntas,
+                             processos.Select(Function(p) respostas.GetCaraterizacaoAluno(p)).ToList(), turmaFinanciadaPoph)
+        End Function
+
+        ''' <summary>The report of the students' answers: each answer given to each question, how many gave it and the share.</summary>
+        Friend Shared Function Relatorio(idRelatorio As String, anoLetivo As String, documento As String, nomeTurmas As String, questionario As Caracterizacao.Config.Questionario,
+                                         perguntas As List(Of Caracterizacao.Config.Pergunta), respostasAlunos As List(Of Dictionary(Of String, String)), turmaFinanciadaPoph As Boolean) As Report
             Dim dt As New DataTable(idRelatorio)
             dt.Columns.Add("Categoria", GetType(String))
             dt.Columns.Add("Pergunta", GetType(String))
@@ -41,9 +48,9 @@ Namespace PlanoDeTurma
             dt.Columns.Add("Percentagem", GetType(String))
             For Each p In perguntas
                 Dim contagem As New Dictionary(Of String, Integer)
-                For Each proc In processos
+                For Each aluno In respostasAlunos
                     Dim v As String = Nothing
-                    Dim texto = If(respostas.GetCaraterizacaoAluno(proc).TryGetValue(p.Propriadade, v), v, "")
+                    Dim texto = If(aluno.TryGetValue(p.Propriadade, v), v, "")
                     Dim valores As IEnumerable(Of String) = {texto}
                     If Caracterizacao.Helpers.Utils.EJson(texto) AndAlso texto.Trim().StartsWith("[") Then valores = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of String))(texto)
                     For Each resp In valores.Select(Function(x) If(String.IsNullOrWhiteSpace(x), "Sem resposta", x.Trim()))
@@ -51,17 +58,17 @@ Namespace PlanoDeTurma
                     Next
                 Next
                 For Each c In contagem.OrderByDescending(Function(x) x.Value).ThenBy(Function(x) x.Key)
-                    dt.Rows.Add(p.Categoria, p.Legenda, c.Key, c.Value, If(processos.Count = 0, "0%", Math.Round(100.0 * c.Value / processos.Count, 1).ToString("0.#") & "%"))
+                    dt.Rows.Add(p.Categoria, p.Legenda, c.Key, c.Value, If(respostasAlunos.Count = 0, "0%", Math.Round(100.0 * c.Value / respostasAlunos.Count, 1).ToString("0.#") & "%"))
                 Next
             Next
             Dim rpt As New Report()
             rpt.Name = idRelatorio
-            rpt.DocumentName = "Caracterização da turma " & nomeTurma
+            rpt.DocumentName = documento
             rpt.ReportParameters.Add("IDRelatorio", ReportParameterType.String, idRelatorio)
             rpt.ReportParameters.Add("AnoLetivo", ReportParameterType.String, anoLetivo)
-            rpt.ReportParameters.Add("Turma", ReportParameterType.String, nomeTurma)
+            rpt.ReportParameters.Add("Turma", ReportParameterType.String, nomeTurmas)
             rpt.ReportParameters.Add("Questionario", ReportParameterType.String, If(questionario Is Nothing, "", questionario.Nome))
-            rpt.ReportParameters.Add("Alunos", ReportParameterType.Integer, processos.Count)
+            rpt.ReportParameters.Add("Alunos", ReportParameterType.Integer, respostasAlunos.Count)
             rpt.ReportParameters.Add("FinanciadaPOPH", ReportParameterType.Boolean, turmaFinanciadaPoph)
             rpt.DataSource = dt
             Return rpt
