@@ -393,6 +393,7 @@ Public Class H1_BotoesTests
     <InlineData(GetType(EB121), "Não selecionou o(a) aluno(a)")>
     <InlineData(GetType(EB013a), "a data intercalar do período não está definida")>
     <InlineData(GetType(EB079i), "a data intercalar do período não está definida")>
+    <InlineData(GetType(EB054), "Não selecionou o(a) docente.")>
     Public Sub Sem_o_que_o_relatorio_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
         Dim avisos As String = Nothing
 
