@@ -394,7 +394,7 @@ Public Class AO_27a_2021
             AutorizaCurso9classesMESCIES30042021 = True
         End If
 
-        Dim report = New Relatorios(NomeReduzidoRelatorio, dto.MySession.AnoLectivo.Texto, servicoTurma.DaNomeAnoTurma(dto.PK_Turma), servicoEscola.DaNomeEscolaPelaTurma(dto.PK_Turma),
+        Dim report = New AN27_2021(NomeReduzidoRelatorio, dto.MySession.AnoLectivo.Texto, servicoTurma.DaNomeAnoTurma(dto.PK_Turma), servicoEscola.DaNomeEscolaPelaTurma(dto.PK_Turma),
                                          servicoTurma.DaDesignacaoTurma(dto.PK_Turma), infoRodape, f.DT,
                                          f.TituloDocente, f.NomeOrgaoGestao, f.EscondeDiretor, f.EscondeDT, "", String.Join("; ", legenda), observacaoTurma, "PAUTA DE AVALIAÇÃO", AutorizaCurso9classesMESCIES30042021)
         report.AddRows(lista)
@@ -430,7 +430,7 @@ Public Class AO_27b_2021
             AutorizaCurso9classesMESCIES30042021 = True
         End If
 
-        Dim report = New Relatorios(NomeReduzidoRelatorio, dto.MySession.AnoLectivo.Texto, servicoTurma.DaNomeAnoTurma(dto.PK_Turma),
+        Dim report = New AN27_2021(NomeReduzidoRelatorio, dto.MySession.AnoLectivo.Texto, servicoTurma.DaNomeAnoTurma(dto.PK_Turma),
                                          servicoEscola.DaNomeEscolaPelaTurma(dto.PK_Turma),
                                          servicoTurma.DaDesignacaoTurma(dto.PK_Turma), infoRodape, f.DT, f.TituloDocente, f.NomeOrgaoGestao, f.EscondeDiretor, f.EscondeDT, "",
                                          String.Join("; ", legenda), observacaoTurma, "PAUTA DE AVALIAÇÃO", AutorizaCurso9classesMESCIES30042021)

@@ -36,14 +36,14 @@ Namespace InovarServices.EnsinoBasico.Impressao
     Friend Module BoletimG1
 
         Friend Function Imprime(input As InputBoletimG1, ip As String, modulo As String, vista As String, ent As RGPD_LOG_Entidade, Optional questionarios As Boolean = False,
-                                Optional anoLetivo As Integer = 0, Optional comRespostas As Boolean = False) As Byte()
+                                Optional anoLetivo As Integer = 0, Optional comRespostas As Boolean = False, Optional ensinoArticulado As Boolean = False) As Byte()
             Dim ids = If(input.AlunosId, New List(Of Integer))
             Dim dados = QA("SELECT m.pk_matricula, m.fk_aluno, coalesce(i.nome, '') AS nome, i.nascimento, coalesce(i.sexo, '') AS sexo, coalesce(i.numeroprocesso, 0) AS processo, " &
                              "coalesce(i.cedula, i.bi::text, i.passaporte, '') AS documento, coalesce(i.nfiscal::text, '') AS nif, coalesce(i.residencia, '') AS morada, " &
                              "coalesce(i.telefone1, '') AS telefone, coalesce(i.telemovel, '') AS telemovel, coalesce(i.email, '') AS email, coalesce(i.pai, '') AS pai, coalesce(i.mae, '') AS mae, " &
                              "coalesce(i.telemovel_pai, '') AS telpai, coalesce(i.telemovel_mae, '') AS telmae, coalesce(e.pk_encarregadoeducacao, 0) AS fk_ee, coalesce(e.nome, '') AS ee, " &
                              "coalesce(e.residencia, '') AS moradaee, coalesce(nullif(e.telemovel, ''), e.telefone, '') AS telee, coalesce(e.email, '') AS emailee, coalesce(e.codigoenquadramento, '') AS enquadramento, " &
-                             "trim(coalesce(a.designacao, '') || ' ' || coalesce(t.designacao, '')) AS turma, t.anolectivo, coalesce(m.autorizasair, false) AS autorizasair, coalesce(m.observacoes, '') AS observacoes " &
+                             "trim(coalesce(a.designacao, '') || ' ' || coalesce(t.designacao, '')) AS turma, t.anolectivo, coalesce(m.autorizasair, false) AS autorizasair, coalesce(m.observacoes, '') AS observacoes, coalesce(m.ensinoarticulado, false) AS ensinoarticulado " &
                              "FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma LEFT JOIN identaluno i ON i.pk_identaluno = m.fk_aluno " &
                              "LEFT JOIN nomeanoescolar a ON a.pk_nomeanoescolar = coalesce(m.fk_anonaturma, t.fk_ano) LEFT JOIN encarregadoeducacao e ON e.pk_encarregadoeducacao = m.fk_encarregadoeducacao " &
                              "WHERE (cardinality(@ids) > 0 AND (m.pk_matricula = ANY(@ids) OR (m.fk_aluno = ANY(@ids) AND m.fk_turma = @t))) OR (cardinality(@ids) = 0 AND m.fk_turma = @t) " &
@@ -79,6 +79,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
                 add("Contacto do encarregado de educação", Db.Str(r, "telee")) : add("Email do encarregado de educação", Db.Str(r, "emailee"))
                 If input.MostraEnquadramento Then add("Enquadramento", Db.Str(r, "enquadramento"))
                 If input.MostraMoral Then add("Educação Moral e Religiosa", TemDisciplina(Db.I(r, "pk_matricula"), "EMR"))
+                If ensinoArticulado Then add("Ensino articulado", If(Db.B(r, "ensinoarticulado"), "Sim", "Não"))
                 If input.MostraAutorizacaoSaida Then
                     add("Autoriza a saída da escola", If(Db.B(r, "autorizasair"), "Sim", "Não"))
                     For Each o In {Tuple.Create(input.MostraAutorizacaoSaida_Acompanhado, "Acompanhado"), Tuple.Create(input.MostraAutorizacaoSaida_Furos, "Nos tempos sem aulas"),
@@ -136,6 +137,18 @@ Namespace InovarServices.EnsinoBasico.Impressao
 
         Public Function Print(input As Input, ip As String, modulo As String, vista As String, entUtilizador As RGPD_LOG_Entidade) As Byte()
             Return BoletimG1.Imprime(input, ip, modulo, vista, entUtilizador)
+        End Function
+    End Class
+
+    ''' <summary>Enrolment renewal form of the 9th year, the CEF and the vocational courses of the 3rd cycle (EB100), with the articulated teaching when asked.</summary>
+    Partial Public Class EB100
+        Partial Public Class Input
+            Inherits InputBoletimG1
+            Public Property MostraEnsinoArticulado As Boolean
+        End Class
+
+        Public Function Print(input As Input, ip As String, modulo As String, vista As String, entUtilizador As RGPD_LOG_Entidade) As Byte()
+            Return BoletimG1.Imprime(input, ip, modulo, vista, entUtilizador, ensinoArticulado:=input.MostraEnsinoArticulado)
         End Function
     End Class
 
