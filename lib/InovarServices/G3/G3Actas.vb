@@ -4,8 +4,8 @@ Namespace InovarServices.Profissional
     Partial Public Class P50eP50b
 
         ''' <summary>
-        ''' The members of the pedagogical team of a minute: the teachers of the subjects (those
-        ''' of lIdDisciplinas when given) of the minute's classes, with the chair and the
+        ''' The members of the pedagogical team of a minute: the teachers of the subjects chosen
+        ''' (lIdDisciplinas, the dialog's ticked ones) of the minute's classes, with the chair and the
         ''' secretary first when comCargos: Professor (the short name with nomeReduzido),
         ''' Disciplina, Funcao.
         ''' </summary>
@@ -22,7 +22,7 @@ Namespace InovarServices.Profissional
             For Each r As DataRow In InovarProfissionalDAL.DAL.G3Db.PQ("SELECT DISTINCT " & nome & " AS professor, x.nomeextenso, x.ordem FROM professorsumario ps JOIN ofertaturno ot ON ot.pk_ofertaturno = ps.fk_ofertaturno " &
                                                                       "JOIN (" & InovarProfissionalDAL.DAL.G3Db.SqlDisciplinasOferta & ") x ON x.pk_ofertacurricular = ot.fk_ofertacurricular JOIN professor p ON p.pk_professor = ps.fk_professor " &
                                                                       "WHERE ps.fk_turma IN (SELECT fk_turma FROM equipapedagogicaactasturma WHERE fk_equipapedagogicaactas = @a) " &
-                                                                      "AND (cardinality(@d::int[]) = 0 OR x.pk_disciplina = ANY(@d)) ORDER BY x.ordem, 2, 1",
+                                                                      "AND x.pk_disciplina = ANY(@d) ORDER BY x.ordem, 2, 1",
                                                                       "a", idActa, "d", InovarProfissionalDAL.DAL.G3Db.PArr(lIdDisciplinas)).Rows
                 dt.Rows.Add(InovarProfissionalDAL.DAL.G3Db.RS(r, "professor"), InovarProfissionalDAL.DAL.G3Db.RS(r, "nomeextenso"), "Docente")
             Next

@@ -58,16 +58,18 @@ Namespace InovarProfissionalDAL.DAL
         End Function
 
         ''' <summary>
-        ''' The teachers of a class with the subjects they teach and the hours summed up (lessons
-        ''' times the length of a lesson in hours): PKProfessor, Nome, Disciplina, Horas, Telefone, Email.
+        ''' The teachers of a class with the subjects they teach and the hours summed up (lesson
+        ''' times times the length of one, horasPorTempo: its minutes, or its hours when at most 1.5,
+        ''' as the module's formula per year gives them): PKProfessor, Nome, Disciplina, Horas, Telefone, Email.
         ''' </summary>
         Public Function ImprimirRelacaoProfessoresTurma(idTurma As Integer, horasPorTempo As Double) As DataTable
-            Dim dt = NovaTabela("ProfessoresTurma", "PKProfessor:Int32", "Nome", "Disciplina", "Horas:Double")
-            For Each r As DataRow In PQ("SELECT p.pk_professor, coalesce(p.nome, '') AS nome, coalesce(x.nomeextenso, '') AS disciplina, sum(coalesce(ps.numerotempos, 1)) AS tempos " &
+            Dim dt = NovaTabela("ProfessoresTurma", "PKProfessor:Int32", "Nome", "Disciplina", "Horas:Double", "Telefone", "Email")
+            For Each r As DataRow In PQ("SELECT p.pk_professor, coalesce(p.nome, '') AS nome, coalesce(x.nomeextenso, '') AS disciplina, sum(coalesce(ps.numerotempos, 1)) AS tempos, " &
+                                       "coalesce(p.telefone, '') AS telefone, coalesce(p.email, '') AS email " &
                                        "FROM professorsumario ps JOIN professor p ON p.pk_professor = ps.fk_professor JOIN ofertaturno ot ON ot.pk_ofertaturno = ps.fk_ofertaturno " &
                                        "JOIN (" & SqlDisciplinasOferta & ") x ON x.pk_ofertacurricular = ot.fk_ofertacurricular WHERE ps.fk_turma = @t " &
-                                       "GROUP BY p.pk_professor, p.nome, x.nomeextenso, x.ordem ORDER BY x.ordem, 2", "t", idTurma).Rows
-                dt.Rows.Add(RI(r, "pk_professor"), RS(r, "nome"), RS(r, "disciplina"), RD(r, "tempos") * horasPorTempo)
+                                       "GROUP BY p.pk_professor, p.nome, p.telefone, p.email, x.nomeextenso, x.ordem ORDER BY x.ordem, 2", "t", idTurma).Rows
+                dt.Rows.Add(RI(r, "pk_professor"), RS(r, "nome"), RS(r, "disciplina"), Math.Round(RD(r, "tempos") * If(horasPorTempo <= 1.5, horasPorTempo, horasPorTempo / 60), 2), RS(r, "telefone"), RS(r, "email"))
             Next
             Return dt
         End Function
