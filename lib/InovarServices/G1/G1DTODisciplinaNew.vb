@@ -5,25 +5,30 @@ Namespace InovarServices.DALDTOs
         Public Sub New()
         End Sub
 
-        ''' <summary>A subject with all its fields given (EB084 adds the "ECT" pseudo-subject and blank filler columns this way).</summary>
-        Public Sub New(pkDisciplina As Integer, nome As String, nomeReduzido As String, abreviatura As String, fkOfertaCurricular As Integer, fkTipoDisciplina As Integer,
-                       fkGrupoOpcaoDisciplinar As Integer, ordem As Integer, nomeExtenso As String, fkMatrizModuloVocacional As Integer, cargaHoraria As Integer, codigo As String)
+        ''' <summary>
+        ''' A subject with all its fields given, in the order its callers give them: EB084 adds the "ECT"
+        ''' pseudo-subject and blank filler columns this way, EB202 copies a class's subject (id, name,
+        ''' abbreviation, option group, curricular offer, shift, type) for the EB013 listing.
+        ''' </summary>
+        Public Sub New(pkDisciplina As Integer, nome As String, abreviatura As String, nomeReduzido As String, fkGrupoOpcaoDisciplinar As Integer, fkOfertaCurricular As Integer,
+                       ordem As Integer, turno As String, nomeExtenso As String, fkTipoDisciplina As Integer, cargaHoraria As Integer, codigo As String)
             Me.PK_Disciplina = pkDisciplina
             Me.Nome = nome
-            Me.NomeReduzido = nomeReduzido
             Me.Abreviatura = abreviatura
-            Me.FK_OfertaCurricular = fkOfertaCurricular
-            Me.FK_TipoDisciplina = fkTipoDisciplina
+            Me.NomeReduzido = nomeReduzido
             Me.Fk_GrupoOpcaoDisciplinar = fkGrupoOpcaoDisciplinar
+            Me.FK_OfertaCurricular = fkOfertaCurricular
             Me.Ordem = ordem
+            Me.Turno = turno
             Me.NomeExtenso = nomeExtenso
-            Me.FK_MatrizModuloVocacional = fkMatrizModuloVocacional
+            Me.FK_TipoDisciplina = fkTipoDisciplina
             Me.CargaHoraria = cargaHoraria
             Me.Codigo = codigo
         End Sub
 
         Public Property CargaHoraria As Integer
         Public Property Codigo As String = ""
+        Public Property Turno As String = ""
 
     End Class
 

@@ -8,9 +8,21 @@ Namespace InovarServices.EnsinoBasico.Impressao
         Public Function Listar(pkTurma As Integer, periodo As Integer, dataInicio As Date, dataTermo As Date, dataMaxSituacao As Date, lDisciplinas As IEnumerable,
                                numPautaTurmaProcesso As Boolean, anoLetivo As Integer, ordenarAlfabeticamente As Boolean, formatoNome As FormatoNomeAluno,
                                comAverbamento As Boolean, mostraCF As Boolean) As DataTable
-            Return PautaG1.Pauta(New PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
+            Return Colunas(PautaG1.Pauta(New PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
                                  .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .FormatoNome = formatoNome, .ComAverbamento = comAverbamento,
-                                 .ComCF = mostraCF AndAlso periodo >= 3}, lDisciplinas)
+                                 .ComCF = mostraCF AndAlso periodo >= 3}, lDisciplinas))
+        End Function
+
+        ' The EB013 sheet's own columns: the student's number in the sheet as NumOrdem, and its legends only as
+        ' LegendaNota and LegendaAlinea (EB202 renames these three to its own names).
+        Friend Shared Function Colunas(dt As DataTable) As DataTable
+            dt.Columns.Add("NumOrdem", GetType(Integer))
+            For Each r As DataRow In dt.Rows
+                r("NumOrdem") = r("Numero")
+            Next
+            dt.Columns.Remove("LegendaNotas")
+            dt.Columns.Remove("Alineas")
+            Return dt
         End Function
 
         ''' <summary>
@@ -69,9 +81,24 @@ Namespace InovarServices.EnsinoBasico.Impressao
         Public Function Listar(pkTurma As Integer, periodo As Integer, dataInicioPeriodo As Date, dataInicio As Date, dataTermo As Date, dataMaxSituacao As Date,
                                lDisciplinas As IEnumerable, numPautaTurmaProcesso As Boolean, anoLetivo As Integer, ordenarAlfabeticamente As Boolean, trancado As Boolean,
                                acores As Boolean, incluiSaidos As Boolean, formatoNome As FormatoNomeAluno, comAverbamento As Boolean, Optional comNotasInternas As Boolean = False) As DataTable
-            Return PautaG1.Pauta(New PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
+            Return Positivas(PautaG1.Pauta(New PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
                                  .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .FormatoNome = formatoNome, .ComAverbamento = comAverbamento,
-                                 .Trancado = trancado, .IncluiSaidos = incluiSaidos OrElse trancado, .ComCF = comNotasInternas OrElse periodo >= 3}, lDisciplinas)
+                                 .Trancado = trancado, .IncluiSaidos = incluiSaidos OrElse trancado, .ComCF = comNotasInternas OrElse periodo >= 3}, lDisciplinas))
+        End Function
+
+        ' PositivaN of the sheet: 1 when the final grade CFN of the subject N is positive, 0 when negative, empty when there is none
+        ' (EB202 and EB031_Ex count the non-numeric grades by it).
+        Friend Shared Function Positivas(dt As DataTable) As DataTable
+            Dim n = 1
+            While dt.Columns.Contains("CF" & n)
+                dt.Columns.Add("Positiva" & n, GetType(Integer))
+                For Each r As DataRow In dt.Rows
+                    Dim p = PautaG1.Positiva(If(IsDBNull(r("CF" & n)), "", CStr(r("CF" & n))))
+                    If p.HasValue Then r("Positiva" & n) = If(p.Value, 1, 0)
+                Next
+                n += 1
+            End While
+            Return dt
         End Function
 
         Public Shared Function GetEstatisticaAndFillDictionary(dt As DataTable, lDisciplinas As IEnumerable, mostraCF As Boolean) As EstatisticaPauta
@@ -129,7 +156,7 @@ Namespace InovarServices.Semestres.Relatorios
             Dim o = Opcoes(pkTurma, momento, False)
             o.NumProcesso = numPautaTurmaProcesso : o.Alfabetica = ordenarAlfabeticamente : o.FormatoNome = formatoNome
             o.ComAverbamento = comAverbamento : o.ComCF = mostraCF
-            Return EnsinoBasico.Impressao.PautaG1.Pauta(o, lDisciplinas)
+            Return EnsinoBasico.Impressao.EB013.Colunas(EnsinoBasico.Impressao.PautaG1.Pauta(o, lDisciplinas))
         End Function
 
         ''' <summary>The interim sheet of an interim moment.</summary>
@@ -151,7 +178,7 @@ Namespace InovarServices.Semestres.Relatorios
             Dim o = EB013.Opcoes(pkTurma, momento, False)
             o.NumProcesso = numPautaTurmaProcesso : o.Alfabetica = ordenarAlfabeticamente : o.Trancado = trancado : o.IncluiSaidos = incluiSaidos OrElse trancado
             o.FormatoNome = formatoNome : o.ComAverbamento = comAverbamento : o.ComCF = comNotasInternas
-            Return EnsinoBasico.Impressao.PautaG1.Pauta(o, lDisciplinas)
+            Return EnsinoBasico.Impressao.EB031.Positivas(EnsinoBasico.Impressao.PautaG1.Pauta(o, lDisciplinas))
         End Function
 
         Public Shared Function ListarA(pkTurma As Integer, lDisciplinas As IEnumerable, numPautaTurmaProcesso As Boolean, anoLetivo As Integer, ordenarAlfabeticamente As Boolean,
