@@ -61,7 +61,7 @@ Namespace InovarServices.EnsinoBasico
 
         Private Shared Function ToEB134(r As DataRow) As DTOEB134Helper
             Return New DTOEB134Helper With {.PK_Disciplina = Db.I(r, "pk_disciplina"), .Disciplina = Db.Str(r, "disciplina"), .PK_Ano = Db.I(r, "fk_ano"),
-                                            .Ano = Db.Str(r, "ano").Replace(".º", "").Replace("º", "").Trim()}
+                                            .Ano = New String(Db.Str(r, "ano").Where(AddressOf Char.IsDigit).ToArray())}
         End Function
 
         ''' <summary>The subjects offered to the classes of a school year (grade) in a school year.</summary>

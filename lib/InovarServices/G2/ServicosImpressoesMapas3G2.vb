@@ -30,16 +30,18 @@ Namespace InovarServices.EnsinoBasico
         End Function
 
         ''' <summary>
-        ''' The pupils enrolled for a national exam (inscricaoexame) of a subject code, level and phase
-        ''' in a school year (EB134b): IdAluno, Processo, Nome, Turma, Codigo.
+        ''' The pupils inscribed in the equivalence-to-attendance exam (inscricaoprovaequivfreq) of a
+        ''' subject (its key, or its official code when the key is 0), level and phase in a school
+        ''' year (EB134b): IdAluno, Processo, Nome, Turma, Codigo.
         ''' </summary>
-        Public Function ImprimirMapa134b(ciclo As Integer, codigoDisciplina As Integer, pkNivelEnsino As Integer, fase As Integer, anoLectivo As Integer) As DataTable
-            Return Db.Q("SELECT DISTINCT a.pk_identaluno AS ""IdAluno"", coalesce(a.numeroprocesso, 0) AS ""Processo"", coalesce(a.nome, '') AS ""Nome"", coalesce(ie.codigodisciplina, 0) AS ""Codigo"", " &
+        Public Function ImprimirMapa134b(pkDisciplina As Integer, codigoDisciplina As Integer, pkNivelEnsino As Integer, fase As Integer, anoLectivo As Integer) As DataTable
+            Return Db.Q("SELECT DISTINCT a.pk_identaluno AS ""IdAluno"", coalesce(a.numeroprocesso, 0) AS ""Processo"", coalesce(a.nome, '') AS ""Nome"", coalesce(d.codigo, 0) AS ""Codigo"", " &
                         "coalesce((SELECT trim(coalesce(nullif(n.nomeabreviadoparaturma, ''), n.designacao, '') || ' ' || coalesce(t.designacao, '')) FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma " &
-                        "LEFT JOIN nomeanoescolar n ON n.pk_nomeanoescolar = t.fk_ano WHERE m.fk_aluno = a.pk_identaluno AND t.anolectivo = @l ORDER BY m.pk_matricula DESC LIMIT 1), '') AS ""Turma"" " &
-                        "FROM inscricaoexame ie JOIN identaluno a ON a.pk_identaluno = ie.fk_aluno WHERE ie.anolectivo = @l AND ie.codigodisciplina = @c AND (@f = 0 OR ie.fase = @f) " &
-                        "AND (@n = 0 OR ie.fk_nivelensino = @n) AND (@ci = 0 OR coalesce(ie.ciclo, @ci) = @ci) ORDER BY ""Nome""",
-                        "l", anoLectivo, "c", codigoDisciplina, "f", fase, "n", pkNivelEnsino, "ci", ciclo)
+                        "LEFT JOIN nomeanoescolar n ON n.pk_nomeanoescolar = t.fk_ano WHERE (m.pk_matricula = i.fk_matricula OR (i.fk_matricula IS NULL AND m.fk_aluno = a.pk_identaluno AND t.anolectivo = @l)) " &
+                        "ORDER BY m.pk_matricula DESC LIMIT 1), '') AS ""Turma"" " &
+                        "FROM inscricaoprovaequivfreq i JOIN identaluno a ON a.pk_identaluno = i.fk_aluno JOIN disciplina d ON d.pk_disciplina = i.fk_disciplina " &
+                        "WHERE i.anolectivo = @l AND (i.fk_disciplina = @d OR (@d = 0 AND d.codigo = @c)) AND (@f = 0 OR i.fase = @f) AND (@n = 0 OR i.fk_nivelensino = @n) ORDER BY ""Nome""",
+                        "l", anoLectivo, "d", pkDisciplina, "c", codigoDisciplina, "f", fase, "n", pkNivelEnsino)
         End Function
 
     End Class

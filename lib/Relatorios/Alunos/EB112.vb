@@ -18,7 +18,11 @@ Namespace Relatorios.Alunos.EB112
         Public Property NomePresCE As String
         Public Property TipoIdent As String
 
+        ''' <summary>One clause of the contract: its number, title and text.</summary>
         Public Class Clausula
+            Public Property Numero As Integer
+            Public Property Clausula As String
+            Public Property Texto As String
         End Class
     End Class
 

@@ -32,7 +32,14 @@ Namespace Relatorios.Alunos
             Public Property Sala As String
         End Class
 
+        ''' <summary>One student called: his key, number in the class, process number, name, class and the rooms he was called to.</summary>
         Public Class Formula
+            Public Property IdAluno As Integer
+            Public Property Numero As Integer
+            Public Property Processo As Integer
+            Public Property Nome As String
+            Public Property Turma As String
+            Public Property Sala As String
         End Class
     End Class
 

@@ -35,7 +35,14 @@ Namespace Relatorios.Alunos
             Public Property Sala As String
         End Class
 
+        ''' <summary>One student called to the exam: his key, process number, name, class, the subject's code and the rooms he was called to.</summary>
         Public Class Formula
+            Public Property IdAluno As Integer
+            Public Property Processo As Integer
+            Public Property Nome As String
+            Public Property Turma As String
+            Public Property Codigo As Integer
+            Public Property Sala As String
         End Class
     End Class
 
