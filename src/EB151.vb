@@ -126,8 +126,8 @@ Public Class EB151
 
                 Using form As New JOpcoesDeclaracaoPasseEscolar()
                     form.OpccoesEscolhidas = AddressOf Print
-                    form.ShowDialog()
                     form.PopulateForm(dados, _fkAlunoSeleccionado)
+                    form.ShowDialog()
                 End Using
             End If
         End If

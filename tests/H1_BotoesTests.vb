@@ -44,7 +44,7 @@ Public Class H1_BotoesTests
     Private Shared Sub AulaSumariada()
         Executa("INSERT INTO professor (pk_professor, nome, fk_escola) VALUES (@p0, @p1, 1)", Id, Docente)
         Executa("INSERT INTO disciplina (pk_disciplina, nome, nomeextenso, nomereduzido) VALUES (@p0, @p1, @p1, 'DH1')", Id, Disciplina)
-        Executa("INSERT INTO horario (pk_horario, dia, fk_disciplina, fk_professor, fk_turma, horainicio, horatermo) VALUES (@p0, 2, @p0, @p0, @p1, '10:00', '10:50')", Id, AlunoNaTurma.Id)
+        Executa("INSERT INTO horario (pk_horario, dia, fk_disciplina, fk_professor, fk_turma, horainicio, horatermo) VALUES (@p0, '2026-10-06', @p0, @p0, @p1, '10:00', '10:50')", Id, AlunoNaTurma.Id)
         Executa("INSERT INTO sumario (pk_sumario, fk_horario, fk_professor, data, texto, numero) VALUES (@p0, @p0, @p0, '2026-10-06', 'Frações H1', 1)", Id)
     End Sub
 
@@ -201,7 +201,7 @@ Public Class H1_BotoesTests
     ''' The statistics of the data warehouse of a school year no other test loads (2031, cached for the process): the fixture's
     ''' class as H1A of the year idAno (the 5th), with the fixture's student graded 4 in the 1st term, and the grade bands of both scales.
     ''' </summary>
-    Private Shared Sub ComArmazem(acao As Action, Optional idAno As Integer = 5, Optional nota As String = "4")
+    Private Shared Sub ComArmazem(acao As Action, Optional idAno As Integer = 9, Optional nota As String = "4")
         Const Ano As Integer = 2031
         Dim limpa = Sub()
                         Executa("DELETE FROM dw_nota WHERE id_matricula = @p0", Id)
@@ -339,7 +339,7 @@ Public Class H1_BotoesTests
     Public Sub EB132_imprime_a_atividade_nao_letiva_sem_sumario()
         Executa("INSERT INTO professor (pk_professor, nome, fk_escola) VALUES (@p0, @p1, 1)", Id, Docente)
         Executa("INSERT INTO actividadenaolectiva (pk_actividadenaolectiva, descricao) VALUES (@p0, 'Cargo H1')", Id)
-        Executa("INSERT INTO horario (pk_horario, dia, fk_actividadenaolectiva, fk_professor, horainicio, horatermo) VALUES (@p0, 2, @p0, @p0, '14:00', '14:50')", Id)
+        Executa("INSERT INTO horario (pk_horario, dia, fk_actividadenaolectiva, fk_professor, horainicio, horatermo) VALUES (@p0, '2026-10-06', @p0, @p0, '14:00', '14:50')", Id)
         SessionHelper.GetFromSession().Report.FK_Professor = Id
         Try
             T1_BotoesTests.ImprimeCom(GetType(EB132), Docente, AddressOf Datas)
@@ -354,7 +354,7 @@ Public Class H1_BotoesTests
     <InlineData(GetType(EB135aWH), "Quitéria Teste")>
     Public Sub Relatorio_final_de_periodo_do_armazem_imprime_as_notas_do_ano(tipo As Type, texto As String)
         Dim r = SessionHelper.GetFromSession().Report
-        r.IDAnoEscolarRelatorioTurmas = 5
+        r.IDAnoEscolarRelatorioTurmas = 9
         r.ListaTurmasRelatorioFinalDePeriodoTurma = New List(Of DTOTurmas) From {New DTOTurmas With {.PK_Turma = AlunoNaTurma.Id, .NomeTurma = "H1A"}}
         Try
             ComArmazem(Sub() T1_BotoesTests.ImprimeCom(tipo, texto))
@@ -367,12 +367,12 @@ Public Class H1_BotoesTests
     ''' <summary>The end-of-term report of the 1st cycle for the class chosen, of the 4th year: its student graded B.</summary>
     <Fact>
     Public Sub EB135priWH_imprime_o_relatorio_final_da_turma_do_1o_ciclo()
-        Executa("UPDATE turma SET fk_ano = 4 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Executa("UPDATE turma SET fk_ano = 8 WHERE pk_turma = @p0", AlunoNaTurma.Id)
         Dim r = SessionHelper.GetFromSession().Report
-        r.IDAnoEscolarRelatorioTurmas = 4
+        r.IDAnoEscolarRelatorioTurmas = 8
         r.ListaTurmasRelatorioFinalDePeriodoTurma = New List(Of DTOTurmas) From {New DTOTurmas With {.PK_Turma = AlunoNaTurma.Id, .NomeTurma = "H1A"}}
         Try
-            ComArmazem(Sub() T1_BotoesTests.ImprimeCom(GetType(EB135priWH), "Quitéria Teste"), 4, "B")
+            ComArmazem(Sub() T1_BotoesTests.ImprimeCom(GetType(EB135priWH), "Quitéria Teste"), 8, "B")
         Finally
             r.IDAnoEscolarRelatorioTurmas = 0
             r.ListaTurmasRelatorioFinalDePeriodoTurma = Nothing

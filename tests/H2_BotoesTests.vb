@@ -315,7 +315,7 @@ Public Class H2_BotoesTests
     Private Sub AulaDaProfessora(Optional sala As Integer = 0)
         DisciplinaDoAluno("Matemática H2")
         Linha("professor", "pk_professor", "nome, activo", Id, "Professora H2", True)
-        Linha("horario", "pk_horario", "dia, fk_disciplina, fk_turma, fk_professor, horainicio, horatermo, fk_sala", Id, 1, Id, AlunoNaTurma.Id, Id, "10:00", "10:50", If(sala = 0, CObj(DBNull.Value), sala))
+        Linha("horario", "pk_horario", "dia, fk_disciplina, fk_turma, fk_professor, horainicio, horatermo, fk_sala", Id, New Date(2026, 10, 5), Id, AlunoNaTurma.Id, Id, "10:00", "10:50", If(sala = 0, CObj(DBNull.Value), sala))
     End Sub
 
     <Fact>

@@ -43,7 +43,7 @@ Public Class H3_BotoesTests
         Linha("professor", "pk_professor, nome, numerodeprocesso", 83000, "Docente H3 Sopros", 8301)
         Linha("ligacaoprofessorturma", "fk_professor, fk_turma, fk_disciplina", 83000, Id, 83000)
         Linha("horario", "pk_horario, fk_turma, fk_disciplina, fk_professor, fk_actividadenaolectiva, aplicacaoorigem, listaalunos, dia, horainicio, horatermo",
-              83000, Id, 83000, 83000, 0, CInt(aplicacao), "[" & Id & "]", 2, "10:00", "10:50")
+              83000, Id, 83000, 83000, 0, CInt(aplicacao), "[" & Id & "]", New Date(2026, 10, 6), "10:00", "10:50")
     End Sub
 
     ''' <summary>

@@ -58,7 +58,7 @@ Public Class J3_BotoesTests
     <InlineData("Sim", "Totais de horas", "Horas", "Docente J3 Sumariante</t></is></c><c r=""B4"" t=""inlineStr""><is><t xml:space=""preserve"">TT</t></is></c><c r=""C4"" t=""inlineStr""><is><t xml:space=""preserve"">3<")>
     Public Sub EB204_conta_os_sumarios_do_docente(porTurma As String, valores As String, coluna As String, celulas As String)
         Docente("Docente J3 Sumariante")
-        Linha("horario", "pk_horario, dia, fk_professor, fk_turma, horainicio, horatermo", K, 2, K, Id, "10:00", "11:30")
+        Linha("horario", "pk_horario, dia, fk_professor, fk_turma, horainicio, horatermo", K, New Date(2026, 10, 6), K, Id, "10:00", "11:30")
         Linha("sumario", "pk_sumario, fk_horario, fk_professor, data, texto", K, K, K, Today, "Frações J3")
         Linha("sumario", "pk_sumario, fk_horario, fk_professor, data, texto", K + 1, K, K, Today.AddDays(-1), "Decimais J3")
         Dim avisos As String = Nothing

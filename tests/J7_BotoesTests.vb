@@ -39,7 +39,7 @@ Public Class J7_BotoesTests
     ''' <summary>EB100's renewal form prints for the 9th year, a CEF year and a vocational year of the 3rd cycle, with the articulated teaching asked.</summary>
     <Theory>
     <InlineData(InovarServices.EnsinoBasico.Ano._9Ano)>
-    <InlineData(22)>
+    <InlineData(43)>
     <InlineData(InovarServices.EnsinoBasico.Ano.PreVocacional1No)>
     Public Sub EB100_imprime_o_boletim_do_aluno(ano As Integer)
         AnoDaTurma(ano)

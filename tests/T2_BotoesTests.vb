@@ -217,7 +217,7 @@ Public Class T2_BotoesTests
     Private Shared Sub AulaDaTurma()
         Executa("INSERT INTO professor (pk_professor, nome, fk_escola) VALUES (@p0, @p1, 1)", Professor, NomeProfessor)
         Executa("INSERT INTO disciplina (pk_disciplina, nome, nomeextenso) VALUES (@p0, 'Aula T2', 'Aula T2')", Disciplina)
-        Executa("INSERT INTO horario (pk_horario, dia, fk_disciplina, fk_professor, fk_turma, horainicio, horatermo) VALUES (@p0, 2, @p1, @p2, @p3, '10:00', '10:50')", 92001, Disciplina, Professor, AlunoNaTurma.Id)
+        Executa("INSERT INTO horario (pk_horario, dia, fk_disciplina, fk_professor, fk_turma, horainicio, horatermo) VALUES (@p0, '2026-10-06', @p1, @p2, @p3, '10:00', '10:50')", 92001, Disciplina, Professor, AlunoNaTurma.Id)
     End Sub
 
     ''' <summary>The summaries not written between the dates (EB096) or on the last date, a Tuesday (EB097): the teacher of the lesson.</summary>

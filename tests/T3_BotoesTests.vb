@@ -223,10 +223,10 @@ Public Class T3_BotoesTests
         Linha("professor", "pk_professor", "nome, activo", 93001, "Professora T3", True)
         If cargo Is Nothing Then
             DisciplinaDaTurma("Matemática T3")
-            Linha("horario", "pk_horario", "dia, fk_disciplina, fk_turma, fk_professor, horainicio, horatermo", 93001, dia, 93001, AlunoNaTurma.Id, 93001, "10:00", "10:50")
+            Linha("horario", "pk_horario", "dia, fk_disciplina, fk_turma, fk_professor, horainicio, horatermo", 93001, New Date(2026, 10, 4).AddDays(dia), 93001, AlunoNaTurma.Id, 93001, "10:00", "10:50")
         Else
             Linha("actividadenaolectiva", "pk_actividadenaolectiva", "descricao", 93001, cargo)
-            Linha("horario", "pk_horario", "dia, fk_actividadenaolectiva, fk_professor, horainicio, horatermo", 93001, dia, 93001, 93001, "10:00", "10:50")
+            Linha("horario", "pk_horario", "dia, fk_actividadenaolectiva, fk_professor, horainicio, horatermo", 93001, New Date(2026, 10, 4).AddDays(dia), 93001, 93001, "10:00", "10:50")
         End If
     End Sub
 

@@ -43,10 +43,10 @@ Public Class T8Tests
             For i = 0 To 4
                 Executa("INSERT INTO dw_correspondencia_notas (escala, id, ordem, minimo, maximo, descricao) VALUES ('SECUNDARIO', @p0, @p1, @p2, @p3, @p4)", 98006 + i, i + 1, minimos(i), maximos(i), minimos(i) & " - " & maximos(i))
             Next
-            Executa("INSERT INTO dw_turma (id, ano_letivo, nome, id_ano, tipo_ensino) VALUES ('98001', @p0, 'T8A', 5, 0)", AlunoNaTurma.Ano)
+            Executa("INSERT INTO dw_turma (id, ano_letivo, nome, id_ano, tipo_ensino) VALUES ('98001', @p0, 'T8A', 9, 0)", AlunoNaTurma.Ano)
             Executa("INSERT INTO dw_turma_disciplina (id_turma, nome, sigla, ordem) VALUES ('98001', 'Fisica T8X', 'FT8', 1)")
             Executa("INSERT INTO dw_aluno (id, numero, nome, sexo) VALUES (98001, '98001', @p0, 'F')", AlunoNaTurma.Nome)
-            Executa("INSERT INTO dw_matricula (id, id_aluno, id_turma, id_ano, data_inicio) VALUES (98001, 98001, '98001', 5, @p0)", New Date(AlunoNaTurma.Ano, 9, 1))
+            Executa("INSERT INTO dw_matricula (id, id_aluno, id_turma, id_ano, data_inicio) VALUES (98001, 98001, '98001', 9, @p0)", New Date(AlunoNaTurma.Ano, 9, 1))
             Executa("INSERT INTO dw_nota (id_matricula, disciplina, sigla, periodo, valor) VALUES (98001, 'Fisica T8X', 'FT8', 1, '4')")
             acao()
         Finally
@@ -58,7 +58,7 @@ Public Class T8Tests
     Public Sub EB135bDHW_imprime_as_notas_do_ano_escolhido()
         Dim sessao = SessionHelper.GetFromSession()
         Dim antes = sessao.Report.IDAnoEscolarRelatorioTurmas
-        sessao.Report.IDAnoEscolarRelatorioTurmas = 5
+        sessao.Report.IDAnoEscolarRelatorioTurmas = 9
         Try
             ComArmazem(Sub() T1_BotoesTests.ImprimeCom(GetType(EB135bDHW), "Fisica T8X",
                                         Sub(f) Descendentes(f).OfType(Of RadioButton)().First(Function(r) r.Name = "rbt1Periodo").Checked = True))

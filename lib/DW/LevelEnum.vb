@@ -1,10 +1,10 @@
 Namespace DW
 
     ''' <summary>
-    ''' A school year of the warehouse. Its ID is the school year's key (pk_nomeanoescolar): 1 to 12
-    ''' for the regular years, 13 to 15 for pre-school (3, 4 and 5 years old), 21 to 24 for the CEF
-    ''' courses, 31 to 33 for the vocational courses and 110 to 112 for the professional years 10 to
-    ''' 12. All lists them in school order.
+    ''' A school year of the warehouse. Its ID is the school year's key (pk_nomeanoescolar): 1 to 3 for
+    ''' pre-school (3, 4 and 5 years old), 5 to 16 for the regular years 1 to 12 (the year n is n + 4),
+    ''' 18 to 20 for the vocational courses, 42 to 45 for the CEF courses and 110 to 112 for the
+    ''' professional years 10 to 12. All lists them in school order.
     ''' </summary>
     Public NotInheritable Class LevelEnum
 
@@ -20,28 +20,28 @@ Namespace DW
             Me.NivelDeEnsino = nivel
         End Sub
 
-        Public Shared ReadOnly Pre3 As New LevelEnum(13, "Pré 3", "Pré-Escolar 3 anos", NivelDeEnsino.PreEscolar)
-        Public Shared ReadOnly Pre4 As New LevelEnum(14, "Pré 4", "Pré-Escolar 4 anos", NivelDeEnsino.PreEscolar)
-        Public Shared ReadOnly Pre5 As New LevelEnum(15, "Pré 5", "Pré-Escolar 5 anos", NivelDeEnsino.PreEscolar)
-        Public Shared ReadOnly Y1 As New LevelEnum(1, "1º", "1º Ano", NivelDeEnsino.PrimeiroCiclo)
-        Public Shared ReadOnly Y2 As New LevelEnum(2, "2º", "2º Ano", NivelDeEnsino.PrimeiroCiclo)
-        Public Shared ReadOnly Y3 As New LevelEnum(3, "3º", "3º Ano", NivelDeEnsino.PrimeiroCiclo)
-        Public Shared ReadOnly Y4 As New LevelEnum(4, "4º", "4º Ano", NivelDeEnsino.PrimeiroCiclo)
-        Public Shared ReadOnly Y5 As New LevelEnum(5, "5º", "5º Ano", NivelDeEnsino.SegundoCiclo)
-        Public Shared ReadOnly Y6 As New LevelEnum(6, "6º", "6º Ano", NivelDeEnsino.SegundoCiclo)
-        Public Shared ReadOnly Y7 As New LevelEnum(7, "7º", "7º Ano", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly Y8 As New LevelEnum(8, "8º", "8º Ano", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly Y9 As New LevelEnum(9, "9º", "9º Ano", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly CEF_1 As New LevelEnum(21, "CEF T1", "CEF Tipo 1", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly CEF_2 As New LevelEnum(22, "CEF T2", "CEF Tipo 2", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly CEF_3 As New LevelEnum(23, "CEF T3", "CEF Tipo 3", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly CEF_4 As New LevelEnum(24, "CEF T4", "CEF Tipo 4", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly Voc1 As New LevelEnum(31, "Voc 1", "Vocacional 1º Ano", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly Voc2 As New LevelEnum(32, "Voc 2", "Vocacional 2º Ano", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly Voc3 As New LevelEnum(33, "Voc 3", "Vocacional 3º Ano", NivelDeEnsino.TerceiroCiclo)
-        Public Shared ReadOnly Y10 As New LevelEnum(10, "10º", "10º Ano", NivelDeEnsino.Secundario)
-        Public Shared ReadOnly Y11 As New LevelEnum(11, "11º", "11º Ano", NivelDeEnsino.Secundario)
-        Public Shared ReadOnly Y12 As New LevelEnum(12, "12º", "12º Ano", NivelDeEnsino.Secundario)
+        Public Shared ReadOnly Pre3 As New LevelEnum(1, "Pré 3", "Pré-Escolar 3 anos", NivelDeEnsino.PreEscolar)
+        Public Shared ReadOnly Pre4 As New LevelEnum(2, "Pré 4", "Pré-Escolar 4 anos", NivelDeEnsino.PreEscolar)
+        Public Shared ReadOnly Pre5 As New LevelEnum(3, "Pré 5", "Pré-Escolar 5 anos", NivelDeEnsino.PreEscolar)
+        Public Shared ReadOnly Y1 As New LevelEnum(5, "1º", "1º Ano", NivelDeEnsino.PrimeiroCiclo)
+        Public Shared ReadOnly Y2 As New LevelEnum(6, "2º", "2º Ano", NivelDeEnsino.PrimeiroCiclo)
+        Public Shared ReadOnly Y3 As New LevelEnum(7, "3º", "3º Ano", NivelDeEnsino.PrimeiroCiclo)
+        Public Shared ReadOnly Y4 As New LevelEnum(8, "4º", "4º Ano", NivelDeEnsino.PrimeiroCiclo)
+        Public Shared ReadOnly Y5 As New LevelEnum(9, "5º", "5º Ano", NivelDeEnsino.SegundoCiclo)
+        Public Shared ReadOnly Y6 As New LevelEnum(10, "6º", "6º Ano", NivelDeEnsino.SegundoCiclo)
+        Public Shared ReadOnly Y7 As New LevelEnum(11, "7º", "7º Ano", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly Y8 As New LevelEnum(12, "8º", "8º Ano", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly Y9 As New LevelEnum(13, "9º", "9º Ano", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly CEF_1 As New LevelEnum(42, "CEF T1", "CEF Tipo 1", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly CEF_2 As New LevelEnum(43, "CEF T2", "CEF Tipo 2", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly CEF_3 As New LevelEnum(44, "CEF T3", "CEF Tipo 3", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly CEF_4 As New LevelEnum(45, "CEF T4", "CEF Tipo 4", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly Voc1 As New LevelEnum(18, "Voc 1", "Vocacional 1º Ano", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly Voc2 As New LevelEnum(19, "Voc 2", "Vocacional 2º Ano", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly Voc3 As New LevelEnum(20, "Voc 3", "Vocacional 3º Ano", NivelDeEnsino.TerceiroCiclo)
+        Public Shared ReadOnly Y10 As New LevelEnum(14, "10º", "10º Ano", NivelDeEnsino.Secundario)
+        Public Shared ReadOnly Y11 As New LevelEnum(15, "11º", "11º Ano", NivelDeEnsino.Secundario)
+        Public Shared ReadOnly Y12 As New LevelEnum(16, "12º", "12º Ano", NivelDeEnsino.Secundario)
         Public Shared ReadOnly Y10Pro As New LevelEnum(110, "10º Pro", "10º Ano Profissional", NivelDeEnsino.Secundario)
         Public Shared ReadOnly Y11Pro As New LevelEnum(111, "11º Pro", "11º Ano Profissional", NivelDeEnsino.Secundario)
         Public Shared ReadOnly Y12Pro As New LevelEnum(112, "12º Pro", "12º Ano Profissional", NivelDeEnsino.Secundario)

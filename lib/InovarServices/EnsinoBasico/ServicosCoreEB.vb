@@ -180,7 +180,7 @@ Namespace InovarServices.EnsinoBasico
             Dim lim = Limites(pkTurma)
             If lim.Item1 = 0 AndAlso lim.Item2 = 0 Then Return
             Dim dia = If(data.DayOfWeek = DayOfWeek.Sunday, 7, CInt(data.DayOfWeek))
-            Dim aulas = Db.Q("SELECT coalesce(horainicio, '') AS horainicio, coalesce(horatermo, '') AS horatermo FROM horario WHERE fk_turma = @t AND (@d = 0 OR fk_disciplina = @d) AND dia = @s ORDER BY horainicio",
+            Dim aulas = Db.Q("SELECT coalesce(horainicio, '') AS horainicio, coalesce(horatermo, '') AS horatermo FROM horario WHERE fk_turma = @t AND (@d = 0 OR fk_disciplina = @d) AND extract(isodow from dia) = @s ORDER BY horainicio",
                              "t", pkTurma, "d", pkDisciplina, "s", dia).Rows.Cast(Of DataRow)().ToList()
             Dim hora = Function(s As String) As TimeSpan?
                            Dim ts As TimeSpan

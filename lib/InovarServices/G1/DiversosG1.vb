@@ -84,24 +84,24 @@ End Namespace
 
 Namespace InovarServices.EnsinoBasico
 
-    ''' <summary>The keys (nomeanoescolar) of the school years of the basic cycles.</summary>
+    ''' <summary>The keys (nomeanoescolar) of the school years of the basic cycles: the year n is the key n + 4.</summary>
     Partial Public Class TurmaEnsinoBasico
         Public Enum AnosCurso1Ciclo
-            _1Ano = 1
-            _2Ano = 2
-            _3Ano = 3
-            _4Ano = 4
+            _1Ano = 5
+            _2Ano = 6
+            _3Ano = 7
+            _4Ano = 8
         End Enum
 
         Public Enum AnosCurso2Ciclo
-            _5Ano = 5
-            _6Ano = 6
+            _5Ano = 9
+            _6Ano = 10
         End Enum
 
         Public Enum AnosCurso3Ciclo
-            _7Ano = 7
-            _8Ano = 8
-            _9Ano = 9
+            _7Ano = 11
+            _8Ano = 12
+            _9Ano = 13
         End Enum
     End Class
 

@@ -429,7 +429,7 @@ Namespace InovarServices.EnsinoBasico
         ''' </summary>
         Public Function GetMapaEB081_Acores(pkTurma As Integer, inicio As Date, fim As Date) As DataTable
             Dim dias = {"Segunda", "Terca", "Quarta", "Quinta", "Sexta"}
-            Dim horario = QA("SELECT dia, min(horainicio) AS entrada, max(horatermo) AS saida FROM horario WHERE fk_turma = @t GROUP BY dia", "t", pkTurma)
+            Dim horario = QA("SELECT extract(isodow from dia)::int AS dia, min(horainicio) AS entrada, max(horatermo) AS saida FROM horario WHERE fk_turma = @t GROUP BY 1", "t", pkTurma)
             Dim lista = Cartoes(pkTurma, False, Nothing)
             For Each nd In dias
                 lista.Columns.Add(nd & "Entrada", GetType(String)) : lista.Columns.Add(nd & "Saida", GetType(String))

@@ -603,7 +603,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
         ''' hh:mm") and Disciplina_2feira .. Disciplina_Sabado (subject and class of each day).
         ''' </summary>
         Public Function Listar(idProfessor As Integer, dataInicio As Date, dataFim As Date, anoLectivo As Integer, sumariosPorHora As Boolean, anoCurricular123 As Boolean, novaVersao As Boolean) As DataTable
-            Return HorarioG1.Grelha(QA("SELECT h.dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
+            Return HorarioG1.Grelha(QA("SELECT extract(isodow from h.dia)::int AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
                                          "trim(coalesce(nullif(d.nomereduzido, ''), d.nomeextenso, '') || ' ' || coalesce(a.nomeabreviadoparaturma, '') || coalesce(t.designacao, '')) AS texto " &
                                          "FROM horario h LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina LEFT JOIN turma t ON t.pk_turma = h.fk_turma " &
                                          "LEFT JOIN nomeanoescolar a ON a.pk_nomeanoescolar = t.fk_ano WHERE h.fk_professor = @p AND (t.anolectivo = @a OR t.pk_turma IS NULL)",
@@ -686,7 +686,7 @@ Namespace InovarServices.Consulta.Impressao
             Dim r = t.Rows(0)
             f.AnoEscolar = Db.Str(r, "ano") : f.Turma = Db.Str(r, "turma") : f.DiretorTurma = Db.Str(r, "dt") : f.Ensino = Db.Str(r, "ensino") : f.AnoLetivo = Db.Str(r, "anoletivo")
             f.Horario = EnsinoBasico.Impressao.HorarioG1.ParaDias(EnsinoBasico.Impressao.HorarioG1.Grelha(QA(
-                "SELECT h.dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
+                "SELECT extract(isodow from h.dia)::int AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
                 "trim(coalesce(nullif(d.nomereduzido, ''), d.nomeextenso, '') || CASE WHEN coalesce(s.abreviatura, '') <> '' THEN ' (' || s.abreviatura || ')' ELSE '' END) AS texto " &
                 "FROM horario h LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina LEFT JOIN sala s ON s.pk_sala = h.fk_sala WHERE h.fk_turma = @t", "t", Db.I(r, "pk_turma"))))
             Return f

@@ -34,7 +34,7 @@ Namespace InovarServices.EnsinoBasico
 
         ''' <summary>The days (column Dia) between two dates on which the class has lessons in its timetable.</summary>
         Public Function DalistaDiasMesHorarioProfessor(dataInicio As Date, dataTermo As Date, pkTurma As Integer) As DataTable
-            Dim diasSemana = New HashSet(Of Integer)(Db.Ints("SELECT DISTINCT dia FROM horario WHERE fk_turma = @t AND dia IS NOT NULL", "t", pkTurma))
+            Dim diasSemana = New HashSet(Of Integer)(Db.Ints("SELECT DISTINCT extract(isodow from dia)::int FROM horario WHERE fk_turma = @t AND dia IS NOT NULL", "t", pkTurma))
             Dim dias As New List(Of Date)
             Dim d = dataInicio.Date
             While d <= dataTermo.Date
@@ -74,7 +74,7 @@ Namespace InovarServices.EnsinoBasico
                 Dim ds = If(dia.DayOfWeek = DayOfWeek.Sunday, 7, CInt(dia.DayOfWeek))
                 For Each h As DataRow In Db.Q("SELECT coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, coalesce(h.fk_disciplina, 0) AS fk_disciplina, " &
                                               "coalesce(h.fk_professor, 0) AS fk_professor, coalesce(nullif(d.nomereduzido, ''), d.nomeextenso, '') AS disciplina " &
-                                              "FROM horario h LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina WHERE h.fk_turma = @t AND h.dia = @s ORDER BY h.horainicio",
+                                              "FROM horario h LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina WHERE h.fk_turma = @t AND extract(isodow from h.dia) = @s ORDER BY h.horainicio",
                                               "t", pkTurma, "s", ds).Rows
                     Dim hi = Db.Str(h, "horainicio"), ht = Db.Str(h, "horatermo")
                     Dim entradas = agenda.Where(Function(a) Db.Str(a, "horainicio") = hi).ToList()

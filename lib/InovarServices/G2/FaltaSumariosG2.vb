@@ -35,7 +35,7 @@ Namespace InovarServices
         End Class
 
         Private Const SqlHorario As String =
-            "SELECT h.pk_horario, coalesce(h.dia, 0) AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
+            "SELECT h.pk_horario, coalesce(extract(isodow from h.dia)::int, 0) AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
             "coalesce(h.fk_turma, 0) AS fk_turma, coalesce(h.fk_actividadenaolectiva, 0) AS fk_actividadenaolectiva, coalesce(h.fk_disciplina, 0) AS fk_disciplina, coalesce(h.fk_professor, 0) AS fk_professor, coalesce(h.numeroturno, 0) AS numeroturno, " &
             "coalesce(p.nome, '') AS professor, coalesce(t.designacao, '') AS turma, coalesce(nullif(n.nomeabreviadoparaturma, ''), n.designacao, '') AS ano, " &
             "coalesce(d.nomeextenso, '') AS disciplina, coalesce(an.descricao, '') AS cargo, " &

@@ -35,7 +35,7 @@ Namespace InovarServices.EnsinoBasico
             Dim r As New FaltasTurmaTempo With {.PK_Turma = pkTurma, .Dia = dia.Date}
             Dim ds = If(dia.DayOfWeek = DayOfWeek.Sunday, 7, CInt(dia.DayOfWeek))
             Dim h = Db.Q("SELECT coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, coalesce(h.fk_disciplina, 0) AS fk_disciplina, coalesce(d.nomeextenso, '') AS disciplina " &
-                         "FROM horario h LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina WHERE h.fk_turma = @t AND h.dia = @s AND h.fk_disciplina IS NOT NULL ORDER BY h.horainicio LIMIT 1",
+                         "FROM horario h LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina WHERE h.fk_turma = @t AND extract(isodow from h.dia) = @s AND h.fk_disciplina IS NOT NULL ORDER BY h.horainicio LIMIT 1",
                          "t", pkTurma, "s", ds)
             If h.Rows.Count = 0 Then Return r
             r.HoraInicio = Db.Str(h.Rows(0), "horainicio")

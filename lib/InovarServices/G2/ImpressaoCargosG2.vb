@@ -20,8 +20,8 @@ Namespace InovarServices.EnsinoBasico.Impressao
         ''' </summary>
         Public Function Imprime(p As Input) As Telerik.Reporting.Report
             Dim dt = Db.Q("SELECT coalesce(pr.nome, '') AS ""Professor"", coalesce(an.descricao, '') AS ""Cargo"", " &
-                          "coalesce((SELECT string_agg(CASE h.dia WHEN 1 THEN '2.ª' WHEN 2 THEN '3.ª' WHEN 3 THEN '4.ª' WHEN 4 THEN '5.ª' WHEN 5 THEN '6.ª' WHEN 6 THEN 'Sáb.' ELSE 'Dom.' END " &
-                          "|| ' ' || coalesce(h.horainicio, '') || '-' || coalesce(h.horatermo, ''), ', ' ORDER BY h.dia, h.horainicio) FROM horario h " &
+                          "coalesce((SELECT string_agg(CASE extract(isodow from h.dia)::int WHEN 1 THEN '2.ª' WHEN 2 THEN '3.ª' WHEN 3 THEN '4.ª' WHEN 4 THEN '5.ª' WHEN 5 THEN '6.ª' WHEN 6 THEN 'Sáb.' ELSE 'Dom.' END " &
+                          "|| ' ' || coalesce(h.horainicio, '') || '-' || coalesce(h.horatermo, ''), ', ' ORDER BY extract(isodow from h.dia), h.horainicio) FROM horario h " &
                           "WHERE h.fk_professor = x.fk_professor AND h.fk_actividadenaolectiva = x.fk_actividadenaolectiva), '') AS ""Horario"" " &
                           "FROM (SELECT fk_professor, fk_actividadenaolectiva FROM professoractividadenaolectiva WHERE anolectivo = @a AND fk_professor = ANY(@p) " &
                           "UNION SELECT fk_professor, fk_actividadenaolectiva FROM horario WHERE fk_actividadenaolectiva IS NOT NULL AND fk_professor = ANY(@p)) x " &

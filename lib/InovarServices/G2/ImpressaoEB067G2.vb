@@ -23,12 +23,12 @@ Namespace InovarServices.EnsinoBasico.Impressao
                          "LEFT JOIN professor p ON p.pk_professor = t.fk_professordirectorturma WHERE t.pk_turma = @t", "t", pkTurma)
             If t.Rows.Count = 0 Then Return Nothing
             Dim tr = t.Rows(0)
-            Dim aulas = Db.Q("SELECT coalesce(h.dia, 0) AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
+            Dim aulas = Db.Q("SELECT coalesce(extract(isodow from h.dia)::int, 0) AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
                              "coalesce(nullif(d.nomereduzido, ''), d.nomeextenso, an.descricao, '') AS disciplina, " &
                              "CASE WHEN @r THEN coalesce(nullif(p.nomereduzido, ''), p.nome, '') ELSE coalesce(p.nome, '') END AS professor, coalesce(s.abreviatura, '') AS sala, " &
                              "coalesce(h.numeroturno, 0) AS turno FROM horario h LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina " &
                              "LEFT JOIN actividadenaolectiva an ON an.pk_actividadenaolectiva = h.fk_actividadenaolectiva LEFT JOIN professor p ON p.pk_professor = h.fk_professor " &
-                             "LEFT JOIN sala s ON s.pk_sala = h.fk_sala WHERE h.fk_turma = @t ORDER BY h.horainicio, h.dia, h.numeroturno", "t", pkTurma, "r", nomeReduzidoDocente).Rows.Cast(Of DataRow)().ToList()
+                             "LEFT JOIN sala s ON s.pk_sala = h.fk_sala WHERE h.fk_turma = @t ORDER BY h.horainicio, 1, h.numeroturno", "t", pkTurma, "r", nomeReduzidoDocente).Rows.Cast(Of DataRow)().ToList()
             Dim horas = aulas.Select(Function(a) Db.Str(a, "horainicio") & " - " & Db.Str(a, "horatermo")).ToList()
             If Not compacto Then
                 horas.AddRange(Db.Q("SELECT coalesce(horainicio, '') || ' - ' || coalesce(horatermo, '') AS h FROM tempolectivoturma WHERE fk_turma = @t AND activo", "t", pkTurma) _

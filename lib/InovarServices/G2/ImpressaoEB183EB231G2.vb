@@ -44,7 +44,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
             End While
             If Not comSabado Then dias.Remove(6)
             dias.Remove(7)
-            Dim sqlText = "SELECT coalesce(h.dia, 0) AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
+            Dim sqlText = "SELECT coalesce(extract(isodow from h.dia)::int, 0) AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
                           "trim(coalesce(nullif(n.nomeabreviadoparaturma, ''), n.designacao, '') || ' ' || coalesce(t.designacao, '')) AS turma, " &
                           "coalesce(nullif(ds.nomereduzido, ''), ds.nomeextenso, an.descricao, '') AS disciplina, " &
                           "CASE WHEN @abr THEN coalesce(nullif(p.nomereduzido, ''), p.nome, '') ELSE coalesce(p.nome, '') END AS professor " &

@@ -1,8 +1,8 @@
 Namespace InovarServices.Angola
 
     ''' <summary>
-    ''' The pre-school years of a class (turma.fk_ano, the key of nomeanoescolar), as the keys of the
-    ''' program's year numbering (DW.LevelEnum: 13 to 15 for pre-school).
+    ''' The pre-school years of an Angolan class (turma.fk_ano, the key of nomeanoescolar). Angola's classes
+    ''' have keys of their own (the AO reports' 69 to 80, 14 to 16); the reports give no number for these.
     ''' </summary>
     Public Enum DTurma
         PRE = 13

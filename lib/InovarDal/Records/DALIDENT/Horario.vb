@@ -26,7 +26,7 @@ Namespace InovarDal.DALIDENT
                     Dim t As New TableSchema.Table("Horario", "Identificacao")
                     t.AddColumn("Pk_Horario", DbType.Int32, True, True)
                     t.AddColumn("AplicacaoOrigem", DbType.Int32)
-                    t.AddColumn("Dia", DbType.Int32)
+                    t.AddColumn("Dia", DbType.DateTime)
                     t.AddColumn("Fk_ActividadeNaoLectiva", DbType.Int32)
                     t.AddColumn("Fk_Disciplina", DbType.Int32)
                     t.AddColumn("Fk_GrupoOpcaoDisciplinar", DbType.Int32)
@@ -76,11 +76,11 @@ Namespace InovarDal.DALIDENT
             End Get
         End Property
 
-        Public Property Dia As Integer
+        Public Property Dia As Date
             Get
-                Return GetColumnValue(Of Integer)(Columns.Dia)
+                Return GetColumnValue(Of Date)(Columns.Dia)
             End Get
-            Set(value As Integer)
+            Set(value As Date)
                 SetColumnValue(Columns.Dia, value)
             End Set
         End Property
