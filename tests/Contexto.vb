@@ -81,3 +81,22 @@ Public Module Contexto
     End Function
 
 End Module
+
+''' <summary>Rows a test inserts (the first column is each one's key), deleted in reverse when the test ends; one left by a broken run goes first.</summary>
+Public Class Linhas
+
+    Private ReadOnly _apagar As New List(Of Tuple(Of String, Object))
+
+    Public Sub Insere(tabela As String, colunas As String, ParamArray valores As Object())
+        Dim apaga = $"DELETE FROM {tabela} WHERE {colunas.Split(","c)(0).Trim()} = @p0"
+        Executa(apaga, valores(0))
+        _apagar.Add(Tuple.Create(apaga, valores(0)))
+        Executa($"INSERT INTO {tabela} ({colunas}) VALUES ({String.Join(", ", valores.Select(Function(v, i) "@p" & i))})", valores)
+    End Sub
+
+    Public Sub Apaga()
+        _apagar.Reverse()
+        _apagar.ForEach(Sub(l) Executa(l.Item1, l.Item2))
+    End Sub
+
+End Class

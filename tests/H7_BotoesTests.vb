@@ -5,21 +5,17 @@ Public Class H7_BotoesTests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
-    Private ReadOnly _linhas As New List(Of Tuple(Of String, Object))
+    Private ReadOnly _linhas As New Linhas
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        _linhas.Reverse()
-        _linhas.ForEach(Sub(l) Executa(l.Item1, l.Item2))
+        _linhas.Apaga()
         Executa("UPDATE turma SET fk_curso = NULL, fk_ano = NULL WHERE pk_turma = @p0", AlunoNaTurma.Id)
         _turma.Dispose()
     End Sub
 
-    ''' <summary>Inserts a row (the first column is its key) that goes when the test ends; one left by a broken run goes first.</summary>
+    ''' <summary>Inserts a row (the first column is its key) that goes when the test ends.</summary>
     Private Sub Linha(tabela As String, colunas As String, ParamArray valores As Object())
-        Dim apaga = $"DELETE FROM {tabela} WHERE {colunas.Split(","c)(0).Trim()} = @p0"
-        Executa(apaga, valores(0))
-        _linhas.Add(Tuple.Create(apaga, valores(0)))
-        Executa($"INSERT INTO {tabela} ({colunas}) VALUES ({String.Join(", ", valores.Select(Function(v, i) "@p" & i))})", valores)
+        _linhas.Insere(tabela, colunas, valores)
     End Sub
 
     ''' <summary>The class's course (87000) and one subject offered to it (87000, "Disc H7").</summary>

@@ -6,7 +6,7 @@ Public Class J3_BotoesTests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
-    Private ReadOnly _linhas As New List(Of Tuple(Of String, Object))
+    Private ReadOnly _linhas As New Linhas
     Private Const Id As Integer = AlunoNaTurma.Id, Nome As String = AlunoNaTurma.Nome, K As Integer = 73000
 
     ''' <summary>The module's own loading of the session (the school year, its terms: the dialogs' dates), as the start does.</summary>
@@ -15,18 +15,14 @@ Public Class J3_BotoesTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        _linhas.Reverse()
-        _linhas.ForEach(Sub(l) Executa(l.Item1, l.Item2))
+        _linhas.Apaga()
         SessionHelper.GetFromSession().Report.FK_Professor = 0
         _turma.Dispose()
     End Sub
 
-    ''' <summary>Inserts a row (the first column is its key) that goes when the test ends; one left by a broken run goes first.</summary>
+    ''' <summary>Inserts a row (the first column is its key) that goes when the test ends.</summary>
     Private Sub Linha(tabela As String, colunas As String, ParamArray valores As Object())
-        Dim apaga = $"DELETE FROM {tabela} WHERE {colunas.Split(","c)(0).Trim()} = @p0"
-        Executa(apaga, valores(0))
-        _linhas.Add(Tuple.Create(apaga, valores(0)))
-        Executa($"INSERT INTO {tabela} ({colunas}) VALUES ({String.Join(", ", valores.Select(Function(v, i) "@p" & i))})", valores)
+        _linhas.Insere(tabela, colunas, valores)
     End Sub
 
     ''' <summary>A subject of the class (its curricular matrix and offer) with the given name.</summary>
