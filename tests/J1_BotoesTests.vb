@@ -192,7 +192,7 @@ Public Class J1_BotoesTests
 
     ''' <summary>
     ''' P007 asks whether to print the contacts: either answer prints the class's teachers with their subject and the class
-    ''' director, "Sim" with the teachers' contacts; a school of the business context names the director "Orientador(a) Educativo(a)".
+    ''' director, and only "Sim" the teachers' contacts; a school of the business context names the director "Orientador(a) Educativo(a)".
     ''' </summary>
     <Theory>
     <InlineData("BtSim", False, "Diretor(a) de Turma:")>
@@ -210,7 +210,7 @@ Public Class J1_BotoesTests
         Assert.Contains(Secretario, texto)
         ' Two lesson times of 50 minutes (the module's default from 2012 on).
         Assert.Contains("1,67", texto)
-        If resposta = "BtSim" Then Assert.Contains("ermelinda.j1@escola.pt", texto)
+        Assert.Equal(resposta = "BtSim", texto.Contains("ermelinda.j1@escola.pt"))
     End Sub
 
 End Class

@@ -19,6 +19,9 @@ Namespace CrystalDecisions.CrystalReports.Engine
         Private ReadOnly pPrintOptions As New PrintOptions()
         Private ReadOnly pParameters As New List(Of KeyValuePair(Of String, Object))
 
+        ''' <summary>The data fields the layout shows, as its template places them; Nothing shows every column of a table.</summary>
+        Protected Property Campos As String()
+
         ''' <summary>The report's name; by default the name of its class.</summary>
         Public Property Name As String
             Get
@@ -142,7 +145,11 @@ Namespace CrystalDecisions.CrystalReports.Engine
                 content.AddValue(p.Key, p.Value)
             Next
             For Each t As Table In pDatabase.Tables
-                content.AddRows(t.DataSource)
+                If Campos IsNot Nothing AndAlso TypeOf t.DataSource Is DataTable Then
+                    content.AddRows(New DataView(DirectCast(t.DataSource, DataTable)).ToTable(False, Campos))
+                Else
+                    content.AddRows(t.DataSource)
+                End If
             Next
             For Each s As ReportDocument In pSubreports
                 s.AddContent(content, depth + 1)

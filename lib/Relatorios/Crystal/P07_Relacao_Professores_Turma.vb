@@ -7,6 +7,8 @@ Namespace InovarAlunos.Relatorios.Crystal
 
         Public Sub New()
             Name = "P07_Relacao_Professores_Turma"
+            ' The list without the teachers' contacts (P07a shows them).
+            Campos = {"Nome", "Disciplina", "Horas"}
         End Sub
     End Class
 
