@@ -65,6 +65,15 @@ Public Module Contexto
         If falha IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(falha).Throw()
     End Sub
 
+    ''' <summary>Lets the windows work (their messages and timers) for the seconds, or until the condition (when given) holds.</summary>
+    Public Sub Aguarda(segundos As Double, Optional feito As Func(Of Boolean) = Nothing)
+        Dim ate = Now.AddSeconds(segundos)
+        While (feito Is Nothing OrElse Not feito()) AndAlso Now < ate
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
     ''' <summary>The text of the message box (MyMsg) that the action shows, closed at once; Nothing when none opens.</summary>
     Public Function AvisoDe(acao As Action) As String
         Dim texto As String = Nothing
@@ -78,6 +87,46 @@ Public Module Contexto
 
     Public Function Descendentes(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendentes(x)))
+    End Function
+
+    ''' <summary>The form's first control of the type with the name.</summary>
+    Public Function Controlo(Of T As Control)(f As Form, nome As String) As T
+        Return Descendentes(f).OfType(Of T)().First(Function(c) c.Name = nome)
+    End Function
+
+    ''' <summary>The PDF format chosen in the dialog.</summary>
+    Public Sub EmPdf(f As Form)
+        Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtPDF").Checked = True
+    End Sub
+
+    ''' <summary>
+    ''' Clicks the bulk button (diplomas, certificates): in its dialog the student's row is ticked, PDF chosen and the
+    ''' print clicked; the PDF (named as the pattern says) that lands meanwhile in the downloads folder is waited for,
+    ''' read and deleted. Its text; Nothing when no file came.
+    ''' </summary>
+    Public Function DescarregaEmMassa(botao As Type, dialogo As Type, Optional padrao As String = "*.pdf") As String
+        Dim pasta = InovarMais.Core.Web.Downloads.DownloadFolder()
+        Dim desde = Now.AddSeconds(-1)
+        Dim ficheiro As String = Nothing
+        Try
+            AoAbrir(Function(f) dialogo.IsInstanceOfType(f),
+                    Sub(f)
+                        Controlo(Of DataGridView)(f, "dg").Rows.Cast(Of DataGridViewRow)().First(Function(r) CInt(r.Tag) = AlunoNaTurma.Id).Cells(0).Value = True
+                        EmPdf(f)
+                        Controlo(Of Button)(f, "btnPrint").PerformClick()
+                        Dim ate = Now.AddSeconds(20)
+                        While ficheiro Is Nothing AndAlso Now < ate
+                            Application.DoEvents()
+                            Threading.Thread.Sleep(20)
+                            ficheiro = IO.Directory.GetFiles(pasta, padrao).FirstOrDefault(Function(x) IO.File.GetLastWriteTime(x) >= desde)
+                        End While
+                        f.Close()
+                    End Sub,
+                    Sub() JanelaPrincipal.NovoBotao(botao).Print(False))
+            Return If(ficheiro Is Nothing, Nothing, Impresso.TextoDoPdf(IO.File.ReadAllBytes(ficheiro)))
+        Finally
+            If ficheiro IsNot Nothing Then IO.File.Delete(ficheiro)
+        End Try
     End Function
 
 End Module

@@ -395,10 +395,7 @@ Public Class H1_BotoesTests
     <InlineData(GetType(EB079i), "a data intercalar do período não está definida")>
     <InlineData(GetType(EB054), "Não selecionou o(a) docente.")>
     Public Sub Sem_o_que_o_relatorio_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        Dim avisos As String = Nothing
-
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
-        Assert.Contains(aviso, avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>With no rows for the selection (no summaries, meeting blocks, monitors, grades of the cycle), the reports say so and print nothing.</summary>
@@ -439,10 +436,7 @@ Public Class H1_BotoesTests
     Public Sub EB062_sem_turma_avisa_depois_do_dialogo()
         Dim r = SessionHelper.GetFromSession().Report
         r.FK_Turma = 0 : r.Turmas = New Dictionary(Of Integer, String)
-        Dim avisos As String = Nothing
-
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB062)), avisos))
-        Assert.Contains("Não selecionou a turma", avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(EB062)), "Não selecionou a turma")
     End Sub
 
     ''' <summary>The guardians' meetings list: the meeting's block of the class, with its subject, teacher and times, one page per subject and class.</summary>

@@ -58,11 +58,7 @@ Public Class H3_BotoesTests
                 End Sub,
                 Sub()
                     AoAbrir(Function(f) TypeOf f Is JInsereData, Sub(f) CType(Descendentes(f).Single(Function(c) c.Name = "btnOK"), Button).PerformClick(), Sub() botao.Print(False))
-                    Dim ate = Now.AddSeconds(20)
-                    While ficheiro Is Nothing AndAlso Now < ate
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(20)
-                    End While
+                    Aguarda(20, Function() ficheiro IsNot Nothing)
                 End Sub)
         sessao.FilePreview = Nothing
         Return If(ficheiro Is Nothing, "(sem ficheiro)", Impresso.TextoDoPdf(ficheiro))
@@ -405,11 +401,6 @@ Public Class H3_BotoesTests
         Linha("habilitacoes3ciclo", "pk_habilitacoes3ciclo, fk_aluno, fk_curriculo, anolectivo9ano, datadiploma, notamedia", 83000, Id, 83000, AlunoNaTurma.Ano, #6/30/2027#, 4)
     End Sub
 
-    ''' <summary>The PDF format chosen in the dialog.</summary>
-    Private Shared Sub EmPdf(f As Form)
-        Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtPDF").Checked = True
-    End Sub
-
     ''' <summary>The diploma of the chosen student who completed the 3rd cycle: his name.</summary>
     <Fact>
     Public Sub EB221_imprime_o_diploma_do_aluno_que_concluiu_o_ciclo()
@@ -421,34 +412,9 @@ Public Class H3_BotoesTests
     <Fact>
     Public Sub EB221_X_descarrega_o_diploma_do_aluno_escolhido_na_lista()
         ConcluiuOCiclo()
-        Dim pasta = InovarMais.Core.Web.Downloads.DownloadFolder()
-        Dim antigos = IO.Directory.GetFiles(pasta, "EB221*.pdf")
-        For Each f In antigos
-            IO.File.Delete(f)
-        Next
-        Dim ficheiro As String = Nothing
-        Try
-            AoAbrir(Function(f) TypeOf f Is JDiplomasBasicoMassa,
-                    Sub(f)
-                        Dim grelha = Descendentes(f).OfType(Of DataGridView)().Single()
-                        Dim linha = grelha.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CInt(r.Tag) = Id)
-                        linha.Cells(0).Value = True
-                        EmPdf(f)
-                        AlunoNaTurma.Clica(f, "Imprimir diploma")
-                        Dim ate = Now.AddSeconds(20)
-                        While ficheiro Is Nothing AndAlso Now < ate
-                            Application.DoEvents()
-                            Threading.Thread.Sleep(20)
-                            ficheiro = IO.Directory.GetFiles(pasta, "EB221*.pdf").FirstOrDefault()
-                        End While
-                        f.Close()
-                    End Sub,
-                    Sub() JanelaPrincipal.NovoBotao(GetType(EB221_X)).Print(False))
-            Assert.NotNull(ficheiro)
-            Assert.Contains(Nome, Impresso.TextoDoPdf(IO.File.ReadAllBytes(ficheiro)))
-        Finally
-            If ficheiro IsNot Nothing Then IO.File.Delete(ficheiro)
-        End Try
+        Dim texto = DescarregaEmMassa(GetType(EB221_X), GetType(JDiplomasBasicoMassa), "EB221*.pdf")
+        Assert.NotNull(texto)
+        Assert.Contains(Nome, texto)
     End Sub
 
     ''' <summary>
@@ -466,11 +432,7 @@ Public Class H3_BotoesTests
             ComoODocente(Sub() AoAbrir(Function(f) TypeOf f Is JEscolherDadosP117, Sub(f) CType(Descendentes(f).Single(Function(c) c.Name = "BtImprimir"), Button).PerformClick(),
                                        Sub()
                                            JanelaPrincipal.NovoBotao(GetType(EB219)).Print(False)
-                                           Dim ate = Now.AddSeconds(20)
-                                           While impresso.Ficheiro Is Nothing AndAlso Now < ate
-                                               Application.DoEvents()
-                                               Threading.Thread.Sleep(20)
-                                           End While
+                                           Aguarda(20, Function() impresso.Ficheiro IsNot Nothing)
                                        End Sub))
         Finally
             InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
@@ -492,11 +454,7 @@ Public Class H3_BotoesTests
                                           End Sub,
                                           Sub()
                                               botao.Print(False)
-                                              Dim ate = Now.AddSeconds(3)
-                                              While Now < ate
-                                                  Application.DoEvents()
-                                                  Threading.Thread.Sleep(20)
-                                              End While
+                                              Aguarda(3)
                                           End Sub))
         Assert.Equal("Não existem registos para imprimir.", aviso)
         Assert.Null(botao.PDF)
@@ -509,9 +467,7 @@ Public Class H3_BotoesTests
     <InlineData(GetType(EB209f), "Não existem registos para imprimir")>
     <InlineData(GetType(EB212), "Não existem dados para Imprimir")>
     Public Sub Sem_registos_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
-        Assert.Contains(aviso, avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>The reports refuse, with the reason, what the session or the dialog did not give them (a teacher, a meeting, a month), a user who is not the class's director, a student who has not completed the cycle, a term that is not the last.</summary>
@@ -526,18 +482,14 @@ Public Class H3_BotoesTests
     <InlineData(GetType(EB221), "ainda não completou o ciclo")>
     <InlineData(GetType(EB232), "só pode ser criado no momento letivo terminal")>
     Public Sub Relatorio_sem_o_que_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
-        Assert.Contains(aviso, avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>The evaluations along the year of one student, with none chosen, warn.</summary>
     <Fact>
     Public Sub EB229_sem_aluno_escolhido_avisa()
         SessionHelper.GetFromSession().Report.FK_Aluno = 0
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(New EB229(False), avisos))
-        Assert.Contains("Não selecionou o(a) aluno(a)", avisos)
+        T1_BotoesTests.AvisaENaoImprime(New EB229(False), "Não selecionou o(a) aluno(a)")
     End Sub
 
     ''' <summary>The class sheets with no class ticked in the dialog warn that no class was chosen.</summary>
@@ -546,9 +498,7 @@ Public Class H3_BotoesTests
     <InlineData(GetType(EB223))>
     Public Sub Pauta_em_excel_sem_turma_escolhida_avisa(tipo As Type)
         Executa("UPDATE turma SET fk_escola = 1 WHERE pk_turma = @p0", Id)
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
-        Assert.Contains("Não selecionou a turma", avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), "Não selecionou a turma")
     End Sub
 
 End Class

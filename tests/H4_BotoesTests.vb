@@ -18,24 +18,7 @@ Public Class H4_BotoesTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If _curso Then
             ApagaCurso()
-            Dim sessao = SessionHelper.GetFromSession()
-            With sessao.ReportProfissional
-                .Cursos_IDTurma1 = 0
-                .Cursos_AnoLectivo1 = Nothing
-                .Cursos_AnoLectivo2 = Nothing
-                .Cursos_AnoLectivo3 = Nothing
-                .Reporting_FK_Disciplina_EpocaRecuperacao = Nothing
-                .Reporting_FK_Modulo_EpocaRecuperacao = 0
-            End With
-            With sessao.AnoLectivoProfissional
-                .AnoLectivoTexto = _ano(0)
-                .AnoLectivoInicio1Periodo = _ano(1) : .AnoLectivoFim1Periodo = _ano(2)
-                .AnoLectivoInicio2Periodo = _ano(3) : .AnoLectivoFim2Periodo = _ano(4)
-                .AnoLectivoInicio3Periodo = _ano(5) : .AnoLectivoFim3Periodo = _ano(6)
-            End With
-            sessao.Report.FK_Disciplina = 0
-            sessao.Report.FK_MatrizCurricular = 0
-            sessao.Report.Reporting_Nome_Disciplina = Nothing
+            RepoeCursoNaSessao(_ano)
         End If
         _turma.Dispose()
     End Sub
@@ -75,24 +58,57 @@ Public Class H4_BotoesTests
         Executa("INSERT INTO profissional.tempotipofalta (pk_tempotipofalta, fk_linhamatriculafalta, fk_professorsumario, fk_tipofalta, tempo, recuperada) VALUES (@p0, @p0, @p0, 1, 1, FALSE)", K)
         Executa("INSERT INTO profissional.epocarecuperacao (pk_epocarecuperacao, anolectivo, designacao, activa) VALUES (@p0, @p1, 'Época H4', TRUE)", K, AlunoNaTurma.Ano)
         Executa("INSERT INTO profissional.provarecuperacao (pk_provarecuperacao, fk_epocarecuperacao, fk_linhamatriculamodulo, fk_professor, nota, data) VALUES (@p0, @p0, @p0, @p0, '12', '2026-11-10')", K)
+        _ano = CursoNaSessao(Id, K, Disciplina)
+    End Sub
+
+    ''' <summary>
+    ''' The session's course slots (the class and its three school years from 2026/2027), the school year and its terms
+    ''' (data.sql's 2026 row) as the module's loading puts them, and the subject; the year's earlier values, for RepoeCursoNaSessao.
+    ''' </summary>
+    Friend Shared Function CursoNaSessao(turma As Integer, disciplina As Integer, nomeDisciplina As String) As Object()
         Dim sessao = SessionHelper.GetFromSession()
         With sessao.ReportProfissional
-            .Cursos_IDTurma1 = Id
+            .Cursos_IDTurma1 = turma
             .Cursos_AnoLectivo1 = "2026/2027"
             .Cursos_AnoLectivo2 = "2027/2028"
             .Cursos_AnoLectivo3 = "2028/2029"
         End With
-        ' The school year and its terms (data.sql's 2026 row), as the module's loading puts them in the session.
+        Dim ano As Object()
         With sessao.AnoLectivoProfissional
-            _ano = {.AnoLectivoTexto, .AnoLectivoInicio1Periodo, .AnoLectivoFim1Periodo, .AnoLectivoInicio2Periodo, .AnoLectivoFim2Periodo, .AnoLectivoInicio3Periodo, .AnoLectivoFim3Periodo}
+            ano = {.AnoLectivoTexto, .AnoLectivoInicio1Periodo, .AnoLectivoFim1Periodo, .AnoLectivoInicio2Periodo, .AnoLectivoFim2Periodo, .AnoLectivoInicio3Periodo, .AnoLectivoFim3Periodo}
             .AnoLectivoTexto = "2026/2027"
             .AnoLectivoInicio1Periodo = #9/14/2026# : .AnoLectivoFim1Periodo = #12/18/2026#
             .AnoLectivoInicio2Periodo = #1/4/2027# : .AnoLectivoFim2Periodo = #3/26/2027#
             .AnoLectivoInicio3Periodo = #4/12/2027# : .AnoLectivoFim3Periodo = #6/30/2027#
         End With
-        sessao.Report.FK_Disciplina = K
-        sessao.Report.FK_MatrizCurricular = K
-        sessao.Report.Reporting_Nome_Disciplina = Disciplina
+        sessao.Report.FK_Disciplina = disciplina
+        sessao.Report.FK_MatrizCurricular = disciplina
+        sessao.Report.Reporting_Nome_Disciplina = nomeDisciplina
+        Return ano
+    End Function
+
+    ''' <summary>Clears the session's course slots, make-up exam choices and subject, and puts back the school year (when one was kept).</summary>
+    Friend Shared Sub RepoeCursoNaSessao(ano As Object())
+        Dim sessao = SessionHelper.GetFromSession()
+        With sessao.ReportProfissional
+            .Cursos_IDTurma1 = 0
+            .Cursos_AnoLectivo1 = Nothing
+            .Cursos_AnoLectivo2 = Nothing
+            .Cursos_AnoLectivo3 = Nothing
+            .Reporting_FK_Disciplina_EpocaRecuperacao = Nothing
+            .Reporting_FK_Modulo_EpocaRecuperacao = 0
+        End With
+        If ano IsNot Nothing Then
+            With sessao.AnoLectivoProfissional
+                .AnoLectivoTexto = ano(0)
+                .AnoLectivoInicio1Periodo = ano(1) : .AnoLectivoFim1Periodo = ano(2)
+                .AnoLectivoInicio2Periodo = ano(3) : .AnoLectivoFim2Periodo = ano(4)
+                .AnoLectivoInicio3Periodo = ano(5) : .AnoLectivoFim3Periodo = ano(6)
+            End With
+        End If
+        sessao.Report.FK_Disciplina = 0
+        sessao.Report.FK_MatrizCurricular = 0
+        sessao.Report.Reporting_Nome_Disciplina = Nothing
     End Sub
 
     ''' <summary>Answers a dialog: a check box is ticked, a button clicked, a checked list's first row ticked, a combo set to "name=text" (hoje: this month).</summary>
@@ -221,11 +237,7 @@ Public Class H4_BotoesTests
                           Dim combo = Function(n As String) Descendentes(f).OfType(Of ComboBox)().First(Function(c) c.Name = n)
                           combo("cmbDisciplinas").SelectedIndex = 0
                           combo("cmbModulos").SelectedIndex = 0
-                          Dim ate = Now.AddSeconds(15)
-                          While combo("cmbDatas").Items.Count = 0 AndAlso Now < ate
-                              Application.DoEvents()
-                              Threading.Thread.Sleep(20)
-                          End While
+                          Aguarda(15, Function() combo("cmbDatas").Items.Count > 0)
                           combo("cmbDatas").SelectedIndex = 0
                       End Sub
         Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P049)), GetType(JEscolherModuloData), escolhe)

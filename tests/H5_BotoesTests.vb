@@ -20,27 +20,9 @@ Public Class H5_BotoesTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Limpa()
+        H4_BotoesTests.RepoeCursoNaSessao(_ano)
         Dim sessao = SessionHelper.GetFromSession()
-        With sessao.ReportProfissional
-            .Reporting_FK_EmpresaSeleccionada = 0
-            .Cursos_IDTurma1 = 0
-            .Cursos_AnoLectivo1 = Nothing
-            .Cursos_AnoLectivo2 = Nothing
-            .Cursos_AnoLectivo3 = Nothing
-            .Reporting_FK_Disciplina_EpocaRecuperacao = Nothing
-            .Reporting_FK_Modulo_EpocaRecuperacao = 0
-        End With
-        If _ano IsNot Nothing Then
-            With sessao.AnoLectivoProfissional
-                .AnoLectivoTexto = _ano(0)
-                .AnoLectivoInicio1Periodo = _ano(1) : .AnoLectivoFim1Periodo = _ano(2)
-                .AnoLectivoInicio2Periodo = _ano(3) : .AnoLectivoFim2Periodo = _ano(4)
-                .AnoLectivoInicio3Periodo = _ano(5) : .AnoLectivoFim3Periodo = _ano(6)
-            End With
-        End If
-        sessao.Report.FK_Disciplina = 0
-        sessao.Report.FK_MatrizCurricular = 0
-        sessao.Report.Reporting_Nome_Disciplina = Nothing
+        sessao.ReportProfissional.Reporting_FK_EmpresaSeleccionada = 0
         sessao.ReportProfissional.Reporting_FK_Aluno_FK_TurmaFCTEmpresas = Nothing
         sessao.ReportProfissional.Reporting_MomentoAvaliacaoIntercalar = Nothing
         sessao.ReportProfissional.Reporting_PK_MomentoAvaliacaoIntercalar = ""
@@ -96,24 +78,7 @@ Public Class H5_BotoesTests
         Executa("INSERT INTO profissional.provarecuperacao (pk_provarecuperacao, fk_epocarecuperacao, fk_linhamatriculamodulo, fk_professor, nota, data) VALUES (@p0, @p0, @p0, @p0, '12', '2026-11-10')", Id)
         Executa("INSERT INTO profissional.calendarioepocarecuperacao (pk_calendarioepocarecuperacao, fk_epocarecuperacao, fk_disciplina, fk_modulo, dataprova, horaprova, salaprova, fk_professor) " &
                 "VALUES (@p0, @p0, @p0, @p0, '2026-11-10', '10:00', 'Sala H5', @p0)", Id)
-        Dim sessao = SessionHelper.GetFromSession()
-        With sessao.ReportProfissional
-            .Cursos_IDTurma1 = AlunoNaTurma.Id
-            .Cursos_AnoLectivo1 = "2026/2027"
-            .Cursos_AnoLectivo2 = "2027/2028"
-            .Cursos_AnoLectivo3 = "2028/2029"
-        End With
-        ' The school year and its terms (data.sql's 2026 row), as the module's loading puts them in the session.
-        With sessao.AnoLectivoProfissional
-            _ano = {.AnoLectivoTexto, .AnoLectivoInicio1Periodo, .AnoLectivoFim1Periodo, .AnoLectivoInicio2Periodo, .AnoLectivoFim2Periodo, .AnoLectivoInicio3Periodo, .AnoLectivoFim3Periodo}
-            .AnoLectivoTexto = "2026/2027"
-            .AnoLectivoInicio1Periodo = #9/14/2026# : .AnoLectivoFim1Periodo = #12/18/2026#
-            .AnoLectivoInicio2Periodo = #1/4/2027# : .AnoLectivoFim2Periodo = #3/26/2027#
-            .AnoLectivoInicio3Periodo = #4/12/2027# : .AnoLectivoFim3Periodo = #6/30/2027#
-        End With
-        sessao.Report.FK_Disciplina = Id
-        sessao.Report.FK_MatrizCurricular = Id
-        sessao.Report.Reporting_Nome_Disciplina = Disciplina
+        _ano = H4_BotoesTests.CursoNaSessao(AlunoNaTurma.Id, Id, Disciplina)
     End Sub
 
     ''' <summary>The school's logo on the right of the professional reports, and the module's settings loaded again.</summary>
@@ -145,11 +110,7 @@ Public Class H5_BotoesTests
                    For Each ni In nomesIndices
                        Dim partes = ni.Split("="c)
                        Dim combo = Descendentes(f).OfType(Of ComboBox)().Single(Function(c) c.Name = partes(0))
-                       Dim ate = Now.AddSeconds(5)
-                       While combo.Items.Count = 0 AndAlso Now < ate
-                           Application.DoEvents()
-                           Threading.Thread.Sleep(20)
-                       End While
+                       Aguarda(5, Function() combo.Items.Count > 0)
                        If partes.Length > 1 Then combo.SelectedIndex = CInt(partes(1))
                    Next
                End Sub

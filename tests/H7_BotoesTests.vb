@@ -88,9 +88,7 @@ Public Class H7_BotoesTests
     <InlineData(GetType(S02), "O(a) aluno(a) selecionado(a) não tem habilitações.")>
     <InlineData(GetType(S24), "Tem que selecionar um curso.")>
     Public Sub Sem_registos_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
-        Assert.Contains(aviso, avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>
@@ -154,10 +152,6 @@ Public Class H7_BotoesTests
         End Try
         Assert.True(impresso.Ficheiro IsNot Nothing, String.Join(" | ", janelas))
         Return If(impresso.Extensao = ".pdf", Impresso.TextoDoPdf(impresso.Ficheiro), Text.Encoding.UTF8.GetString(impresso.Ficheiro))
-    End Function
-
-    Private Shared Function Controlo(Of T As Control)(f As Form, nome As String) As T
-        Return Descendentes(f).OfType(Of T)().First(Function(c) c.Name = nome)
     End Function
 
     ''' <summary>The class sheet of the terms chosen in the dialog (the 1st): the file lists the class's student.</summary>
@@ -257,30 +251,9 @@ Public Class H7_BotoesTests
     <Fact>
     Public Sub S02_X_descarrega_o_diploma_do_aluno_escolhido()
         Habilitacao()
-        Dim pasta = InovarMais.Core.Web.Downloads.DownloadFolder()
-        Dim desde = Now.AddSeconds(-1)
-        Dim ficheiro As String = Nothing
-        Dim b = JanelaPrincipal.NovoBotao(GetType(S02_X))
-        AoAbrir(Function(f) TypeOf f Is JDiplomasSecundarioMassa,
-                Sub(f)
-                    Controlo(Of DataGridView)(f, "dg").Rows.Cast(Of DataGridViewRow)().First(Function(r) CInt(r.Tag) = AlunoNaTurma.Id).Cells(0).Value = True
-                    Controlo(Of RadioButton)(f, "rbtPDF").Checked = True
-                    Controlo(Of Button)(f, "btnPrint").PerformClick()
-                    Dim ate = Now.AddSeconds(15)
-                    While ficheiro Is Nothing AndAlso Now < ate
-                        Application.DoEvents()
-                        Threading.Thread.Sleep(20)
-                        ficheiro = IO.Directory.GetFiles(pasta, "*.pdf").FirstOrDefault(Function(x) IO.File.GetLastWriteTime(x) >= desde)
-                    End While
-                    f.Close()
-                End Sub,
-                Sub() b.Print(False))
-        Assert.NotNull(ficheiro)
-        Try
-            Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDoPdf(IO.File.ReadAllBytes(ficheiro)))
-        Finally
-            IO.File.Delete(ficheiro)
-        End Try
+        Dim texto = DescarregaEmMassa(GetType(S02_X), GetType(JDiplomasSecundarioMassa))
+        Assert.NotNull(texto)
+        Assert.Contains(AlunoNaTurma.Nome, texto)
     End Sub
 
     ''' <summary>The licensing request, chosen to print: it carries the school's customer code from the database.</summary>
@@ -366,9 +339,7 @@ Public Class H7_BotoesTests
     <InlineData(GetType(CEF003P), "não capitalizou nenhuma UFCD.")>
     Public Sub Curso_CEF_sem_o_que_certifica_avisa(tipo As Type, aviso As String)
         CursoCEF()
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
-        Assert.Contains(aviso, avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>The concluded CEF course ending in the situation Certificado Escolar: the diploma of school certification names the student.</summary>

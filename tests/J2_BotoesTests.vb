@@ -160,9 +160,7 @@ Public Class J2_BotoesTests
     <InlineData(True, "Não selecionou o(a) aluno(a).")>
     Public Sub EB112_sem_aluno_ou_clausulas_avisa(semAluno As Boolean, aviso As String)
         If semAluno Then SessionHelper.GetFromSession().Report.FK_Aluno = 0
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB112)), avisos))
-        Assert.Contains(aviso, avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(EB112)), aviso)
     End Sub
 
 #End Region

@@ -104,11 +104,6 @@ Public Class J3_BotoesTests
         T1_BotoesTests.ImprimeCom(GetType(EB202), Nome, Sub(f) Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtnCompleto").Checked = True)
     End Sub
 
-    ''' <summary>The PDF format chosen in the dialog.</summary>
-    Private Shared Sub EmPdf(f As Form)
-        Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtPDF").Checked = True
-    End Sub
-
     ''' <summary>The student concluded the 9th year (his enrolment's situation) with a 3rd-term grade in the class's subject, and his 3rd-cycle record of the year.</summary>
     Private Sub ConcluiuO9Ano()
         Executa("UPDATE turma SET fk_ano = 13 WHERE pk_turma = @p0", Id)
@@ -131,32 +126,9 @@ Public Class J3_BotoesTests
     <Fact>
     Public Sub EB222_X_descarrega_o_certificado_do_aluno_escolhido_na_lista()
         ConcluiuO9Ano()
-        Dim pasta = InovarMais.Core.Web.Downloads.DownloadFolder()
-        For Each f In IO.Directory.GetFiles(pasta, "EB222*")
-            IO.File.Delete(f)
-        Next
-        Dim ficheiro As String = Nothing
-        Try
-            AoAbrir(Function(f) TypeOf f Is JCertificadosBasicoMassa,
-                    Sub(f)
-                        Dim grelha = Descendentes(f).OfType(Of DataGridView)().Single()
-                        grelha.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CInt(r.Tag) = Id).Cells(0).Value = True
-                        EmPdf(f)
-                        CType(Descendentes(f).Single(Function(c) c.Name = "btnPrint"), Button).PerformClick()
-                        Dim ate = Now.AddSeconds(20)
-                        While ficheiro Is Nothing AndAlso Now < ate
-                            Application.DoEvents()
-                            Threading.Thread.Sleep(20)
-                            ficheiro = IO.Directory.GetFiles(pasta, "EB222*").FirstOrDefault()
-                        End While
-                        f.Close()
-                    End Sub,
-                    Sub() JanelaPrincipal.NovoBotao(GetType(EB222_X)).Print(False))
-            Assert.NotNull(ficheiro)
-            Assert.Contains(Nome, Impresso.TextoDoPdf(IO.File.ReadAllBytes(ficheiro)))
-        Finally
-            If ficheiro IsNot Nothing Then IO.File.Delete(ficheiro)
-        End Try
+        Dim texto = DescarregaEmMassa(GetType(EB222_X), GetType(JCertificadosBasicoMassa), "EB222*.pdf")
+        Assert.NotNull(texto)
+        Assert.Contains(Nome, texto)
     End Sub
 
     ''' <summary>The class's plan (its extra data names it), of the class of a course, with a text section that the class answered.</summary>
@@ -184,11 +156,7 @@ Public Class J3_BotoesTests
         InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
         Try
             AoAbrir(Function(f) janela.IsInstanceOfType(f), trata, Sub() JanelaPrincipal.NovoBotao(tipo).Print(False))
-            Dim ate = Now.AddSeconds(20)
-            While impresso.Ficheiro Is Nothing AndAlso Now < ate
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            End While
+            Aguarda(20, Function() impresso.Ficheiro IsNot Nothing)
         Finally
             InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
         End Try
@@ -225,9 +193,7 @@ Public Class J3_BotoesTests
         report.Turmas = New Dictionary(Of Integer, String)
         report.FK_Aluno = 0
         report.Matriculas = New Dictionary(Of Integer, Integer)
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
-        Assert.Contains(aviso, avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>
@@ -239,9 +205,7 @@ Public Class J3_BotoesTests
     <InlineData(GetType(EB222), "ainda não completou o ciclo")>
     <InlineData(GetType(EB202), "Não existem registos para imprimir")>
     Public Sub Sem_o_que_o_relatorio_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
-        Assert.Contains(aviso, avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>

@@ -31,11 +31,7 @@ Public Class J4_BotoesTests
     Private Shared Function ImprimeNoDialogo(botao As IAmReportButton, condicao As Func(Of Form, Boolean), responde As Action(Of Form),
                                              Optional ByRef avisos As String = Nothing, Optional segundos As Integer = 20) As String
         ' A file that an earlier test's background print still hands on is delivered before this one listens.
-        Dim calma = Now.AddSeconds(1)
-        While Now < calma
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
+        Aguarda(1)
         Dim impresso As New Impresso()
         Dim textos As New List(Of String)
         Dim tratadas As New HashSet(Of Form)
@@ -72,11 +68,7 @@ Public Class J4_BotoesTests
             MessageBus.Instance.Register(impresso)
             Try
                 botao.Print(False)
-                Dim ate = Now.AddSeconds(segundos)
-                While impresso.Ficheiro Is Nothing AndAlso botao.PDF Is Nothing AndAlso mostrado Is Nothing AndAlso Now < ate
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                End While
+                Aguarda(segundos, Function() impresso.Ficheiro IsNot Nothing OrElse botao.PDF IsNot Nothing OrElse mostrado IsNot Nothing)
             Finally
                 MessageBus.Instance.Unregister(impresso)
             End Try

@@ -110,9 +110,7 @@ Public Class J5_BotoesTests
     <InlineData("Certificado Escolar", 4, "Não existem registos para imprimir.")>
     Public Sub CEF003E_sem_certificado_escolar_avisa(situacao As String, mediaTecnologica As Integer, aviso As String)
         CursoCEF(situacao, mediaTecnologica)
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(CEF003E)), avisos))
-        Assert.Contains(aviso, avisos)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(CEF003E)), aviso)
     End Sub
 
 #End Region
@@ -215,9 +213,7 @@ Public Class J5_BotoesTests
     Public Sub MLC_MLR_sem_candidatos_avisam(ehMLC As Boolean)
         Dim vazia As New List(Of CandidaturaCab)
         Dim botao As IAmReportButton = If(ehMLC, CType(New MLC(vazia, 75000, "2026/2027", False), IAmReportButton), New MLR(vazia, 75000, "2026/2027"))
-        Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(botao, avisos))
-        Assert.Contains("Não existem candidatos redutores.", avisos)
+        T1_BotoesTests.AvisaENaoImprime(botao, "Não existem candidatos redutores.")
     End Sub
 
 #End Region

@@ -28,10 +28,6 @@ Public Class J6_BotoesTests
         Executa("DELETE FROM curso WHERE pk_curso = 76000")
     End Sub
 
-    Private Shared Function Controlo(Of T As Control)(f As Form, nome As String) As T
-        Return Descendentes(f).OfType(Of T)().First(Function(c) c.Name = nome)
-    End Function
-
     ''' <summary>The secondary biographical record prints the student with the other document's number (type Outro when none is set).</summary>
     <Fact>
     Public Sub S22_imprime_o_aluno_com_o_outro_documento()
@@ -49,32 +45,14 @@ Public Class J6_BotoesTests
     <Fact>
     Public Sub S17_X_descarrega_o_certificado_do_aluno_escolhido()
         Habilitacao(15)
-        Dim pasta = InovarMais.Core.Web.Downloads.DownloadFolder()
-        Dim desde = Now.AddSeconds(-1)
-        Dim ficheiro As String = Nothing
         Try
-            AoAbrir(Function(f) TypeOf f Is JCertificadosSecundarioMassa,
-                    Sub(f)
-                        Controlo(Of DataGridView)(f, "dg").Rows.Cast(Of DataGridViewRow)().First(Function(r) CInt(r.Tag) = AlunoNaTurma.Id).Cells(0).Value = True
-                        Controlo(Of RadioButton)(f, "rbtPDF").Checked = True
-                        Controlo(Of Button)(f, "btnPrint").PerformClick()
-                        Dim ate = Now.AddSeconds(15)
-                        While ficheiro Is Nothing AndAlso Now < ate
-                            Application.DoEvents()
-                            Threading.Thread.Sleep(20)
-                            ficheiro = IO.Directory.GetFiles(pasta, "*.pdf").FirstOrDefault(Function(x) IO.File.GetLastWriteTime(x) >= desde)
-                        End While
-                        f.Close()
-                    End Sub,
-                    Sub() JanelaPrincipal.NovoBotao(GetType(S17_X)).Print(False))
-            Assert.NotNull(ficheiro)
-            Dim texto = Impresso.TextoDoPdf(IO.File.ReadAllBytes(ficheiro))
+            Dim texto = DescarregaEmMassa(GetType(S17_X), GetType(JCertificadosSecundarioMassa))
+            Assert.NotNull(texto)
             Assert.Contains(AlunoNaTurma.Nome, texto)
             Assert.Contains("Curso J6", texto)
             Assert.Contains("Disciplina J6", texto)
             Assert.Contains("17", texto)
         Finally
-            If ficheiro IsNot Nothing Then IO.File.Delete(ficheiro)
             SemHabilitacao()
         End Try
     End Sub

@@ -18,11 +18,7 @@ Public Class T1_BotoesTests
     ''' </summary>
     Friend Shared Function Imprime(botao As IAmReportButton, ByRef avisos As String, Optional escolhe As Action(Of Form) = Nothing) As String
         ' A file that an earlier test's background print still hands on is delivered before this one listens.
-        Dim calma = Now.AddSeconds(1)
-        While Now < calma
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
+        Aguarda(1)
         Dim impresso As New Impresso()
         Dim textos As New List(Of String)
         Dim tratadas As New HashSet(Of Form)
@@ -82,6 +78,13 @@ Public Class T1_BotoesTests
         Dim avisos As String = Nothing
         Dim impresso = If(Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe), "(sem ficheiro)")
         Assert.True(impresso.Contains(texto), $"{tipo.Name}: {Left(impresso, 300)} / {Left(avisos, 1500)}")
+    End Sub
+
+    ''' <summary>Asserts that the button prints nothing and warns with the text.</summary>
+    Friend Shared Sub AvisaENaoImprime(botao As IAmReportButton, aviso As String)
+        Dim avisos As String = Nothing
+        Assert.Null(Imprime(botao, avisos))
+        Assert.Contains(aviso, avisos)
     End Sub
 
     ''' <summary>The options dialog answered with its defaults (1st term), the file holds the class's student.</summary>
@@ -146,9 +149,7 @@ Public Class T1_BotoesTests
     <InlineData(GetType(EB031e), "Não selecionou a escola")>
     <InlineData(GetType(EB031f), "Não selecionou a escola")>
     Public Sub Relatorio_sem_o_que_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        Dim avisos As String = Nothing
-        Assert.Null(Imprime(JanelaPrincipal.NovoBotao(tipo), avisos))
-        Assert.Contains(aviso, avisos)
+        AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>With no rows for the selection (no grades, absences or summaries), the reports say so and print nothing.</summary>

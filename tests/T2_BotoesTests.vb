@@ -86,11 +86,7 @@ Public Class T2_BotoesTests
                 relogio.Start()
                 botao.Print(False)
                 devolveu = True
-                Dim limite = Now.AddSeconds(30)
-                While impresso.Ficheiro Is Nothing AndAlso avisado Is Nothing AndAlso Now < limite
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                End While
+                Aguarda(30, Function() impresso.Ficheiro IsNot Nothing OrElse avisado IsNot Nothing)
             End Using
         Finally
             MessageBus.Instance.Unregister(impresso)

@@ -67,11 +67,7 @@ Public Class T4_Botoes
                     End Sub
                 relogio.Start()
                 botao.Print(False)
-                Dim limite = Now.AddSeconds(8)
-                While impresso.Ficheiro Is Nothing AndAlso botao.PDF Is Nothing AndAlso Now < limite
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                End While
+                Aguarda(8, Function() impresso.Ficheiro IsNot Nothing OrElse botao.PDF IsNot Nothing)
             End Using
         Finally
             InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
