@@ -27,3 +27,17 @@ INSERT INTO profissional.anolectivo (pk_anolectivo, ano, anolectivo, activo, per
 VALUES (1, 2026, '2026/2027', TRUE, 1, TRUE, '2026-09-14', '2026-12-18', '2027-01-04', '2027-03-26', '2027-04-12', '2027-06-30');
 SELECT setval(pg_get_serial_sequence('dbo.escola', 'pk_escola'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.anolectivo', 'pk_anolectivo'), 1);
+
+-- The school's classes of the active year, as a user's school has them: the 1st-cycle class 1A with
+-- its class director and two students.
+INSERT INTO nomeanoescolar (pk_nomeanoescolar, designacao, fk_nivelensino, nomeabreviadoparaturma, nomeextensoparaturma) VALUES (5, '1.º Ano', 2, '1.º', '1.º Ano');
+INSERT INTO professor (pk_professor, nome, nomereduzido, numerodeprocesso) VALUES (1, 'Maria Fernanda Lopes', 'Maria Lopes', 501);
+INSERT INTO turma (pk_turma, anolectivo, designacao, fk_ano, fk_escola, fk_nivelensino, fk_professordirectorturma) VALUES (1, 2026, '1A', 5, 1, 2, 1);
+INSERT INTO identaluno (pk_identaluno, nome, numeroprocesso, sexo, nascimento) VALUES
+    (1, 'Ana Sofia Martins', 1001, 'F', '2019-03-12'), (2, 'Bruno Miguel Costa', 1002, 'M', '2019-07-25');
+INSERT INTO matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma, datamatricula) VALUES (1, 1, 1, 1, '2026-07-01'), (2, 2, 1, 2, '2026-07-01');
+SELECT setval(pg_get_serial_sequence('dbo.nomeanoescolar', 'pk_nomeanoescolar'), 5);
+SELECT setval(pg_get_serial_sequence('dbo.professor', 'pk_professor'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.turma', 'pk_turma'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.identaluno', 'pk_identaluno'), 2);
+SELECT setval(pg_get_serial_sequence('dbo.matricula', 'pk_matricula'), 2);
