@@ -29,13 +29,13 @@ SELECT setval(pg_get_serial_sequence('dbo.escola', 'pk_escola'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.anolectivo', 'pk_anolectivo'), 1);
 
 -- The school's classes of the active year, as a user's school has them: the 1st-cycle class 1A with
--- its class director and two students.
+-- its class director and two students, enrolled (situation 1, active).
 INSERT INTO nomeanoescolar (pk_nomeanoescolar, designacao, fk_nivelensino, nomeabreviadoparaturma, nomeextensoparaturma) VALUES (5, '1.º Ano', 2, '1.º', '1.º Ano');
 INSERT INTO professor (pk_professor, nome, nomereduzido, numerodeprocesso) VALUES (1, 'Maria Fernanda Lopes', 'Maria Lopes', 501);
 INSERT INTO turma (pk_turma, anolectivo, designacao, fk_ano, fk_escola, fk_nivelensino, fk_professordirectorturma) VALUES (1, 2026, '1A', 5, 1, 2, 1);
 INSERT INTO identaluno (pk_identaluno, nome, numeroprocesso, sexo, nascimento) VALUES
     (1, 'Ana Sofia Martins', 1001, 'F', '2019-03-12'), (2, 'Bruno Miguel Costa', 1002, 'M', '2019-07-25');
-INSERT INTO matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma, datamatricula) VALUES (1, 1, 1, 1, '2026-07-01'), (2, 2, 1, 2, '2026-07-01');
+INSERT INTO matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma, datamatricula, fk_situacaodamatricula) VALUES (1, 1, 1, 1, '2026-07-01', 1), (2, 2, 1, 2, '2026-07-01', 1);
 SELECT setval(pg_get_serial_sequence('dbo.nomeanoescolar', 'pk_nomeanoescolar'), 5);
 SELECT setval(pg_get_serial_sequence('dbo.professor', 'pk_professor'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.turma', 'pk_turma'), 1);
