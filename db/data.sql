@@ -27,6 +27,12 @@ INSERT INTO profissional.anolectivo (pk_anolectivo, ano, anolectivo, activo, per
 VALUES (1, 2026, '2026/2027', TRUE, 1, TRUE, '2026-09-14', '2026-12-18', '2027-01-04', '2027-03-26', '2027-04-12', '2027-06-30');
 SELECT setval(pg_get_serial_sequence('dbo.escola', 'pk_escola'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.anolectivo', 'pk_anolectivo'), 1);
+-- The school's report logos, as a school of the host had them loaded: a blank 20x20 placeholder (PNG)
+-- for the school's logo (at the centre; on the right in the professional reports) and the footer's.
+INSERT INTO logotiposrelatorios (fk_escola, logotipo_escola, logotipoescola_posicao, logotipoescolanaimpressao, logotipo_fundosocialeuropeu, logotipofundosocialeuropeunaimpressao)
+SELECT 1, logo, 'C', TRUE, logo, TRUE FROM (SELECT decode('89504e470d0a1a0a0000000d494844520000001400000014080200000002eb8a5a0000001d4944415438cb63fcffff3f03b980896c9da39a47358f6a1ed54c15cd009ca00325729ea66f0000000049454e44ae426082', 'hex') AS logo) AS placeholder;
+INSERT INTO logotiposrelatoriosprofissional (fk_escola, logotipo_escola, logotipoescola_direita, logotipo_fse)
+SELECT fk_escola, logotipo_escola, TRUE, logotipo_fundosocialeuropeu FROM logotiposrelatorios WHERE fk_escola = 1;
 
 -- The school's classes of the active year, as a user's school has them: the 1st-cycle class 1A with
 -- its class director and two students, enrolled (situation 1, active).

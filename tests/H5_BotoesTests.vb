@@ -27,10 +27,6 @@ Public Class H5_BotoesTests
         sessao.ReportProfissional.Reporting_MomentoAvaliacaoIntercalar = Nothing
         sessao.ReportProfissional.Reporting_PK_MomentoAvaliacaoIntercalar = ""
         sessao.Report.FK_Professor = 0
-        If _logotipo Then
-            Executa("DELETE FROM logotiposrelatoriosprofissional WHERE fk_escola = @p0", ApplicationHelper.GetFromApplication().Escola.ID)
-            ApplicationHelper.Refresh()
-        End If
         _turma.Dispose()
     End Sub
 
@@ -80,23 +76,6 @@ Public Class H5_BotoesTests
                 "VALUES (@p0, @p0, @p0, @p0, '2026-11-10', '10:00', 'Sala H5', @p0)", Id)
         _ano = H4_BotoesTests.CursoNaSessao(AlunoNaTurma.Id, Id, Disciplina)
     End Sub
-
-    ''' <summary>The school's logo on the right of the professional reports, and the module's settings loaded again.</summary>
-    Private Sub Logotipo()
-        Dim png As Byte()
-        Using imagem As New Drawing.Bitmap(2, 2), ms As New IO.MemoryStream()
-            imagem.Save(ms, Drawing.Imaging.ImageFormat.Png)
-            png = ms.ToArray()
-        End Using
-        Dim escola = ApplicationHelper.GetFromApplication().Escola.ID
-        _logotipo = InovarMais.Core.SQL.Q(InovarMais.Core.Shared.BdItem.Inovar, "SELECT count(*) FROM logotiposrelatoriosprofissional WHERE fk_escola = @p0", InovarMais.Core.SQL.Parameter("p0", escola)).Rows(0)(0).ToString() = "0"
-        If _logotipo Then
-            Executa("INSERT INTO logotiposrelatoriosprofissional (fk_escola, logotipo_escola, logotipoescola_direita) VALUES (@p0, @p1, TRUE)", escola, png)
-            ApplicationHelper.Refresh()
-        End If
-    End Sub
-
-    Private _logotipo As Boolean
 
     ''' <summary>The file's text that the button, made as the start does, prints with its dialog (of the named type) answered.</summary>
     Private Shared Function Imprime(tipo As Type, dialogo As String, Optional preenche As Action(Of Form) = Nothing) As String
@@ -188,10 +167,9 @@ Public Class H5_BotoesTests
         Assert.Contains(AlunoNaTurma.Nome, Imprime(GetType(P056a), "JEscolherDadosP056", Marca("CkbAlunoSeleccionado")))
     End Sub
 
-    ''' <summary>The class's characterization lists its students (the school's logo given: Mono's GDI+ cannot draw the white stand-in of a missing one).</summary>
+    ''' <summary>The class's characterization lists its students, under the school's logo (on the right) as the program loads it.</summary>
     <Fact>
     Public Sub CT2_profissional_imprime_os_alunos_da_turma()
-        Logotipo()
         Assert.Contains(AlunoNaTurma.Nome, Imprime(GetType(CT2_profissional), "JEscolhePreImpressaoOpcoes"))
     End Sub
 

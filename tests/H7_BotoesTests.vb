@@ -286,25 +286,16 @@ Public Class H7_BotoesTests
     End Sub
 
     ''' <summary>
-    ''' The class's characterisation lists the class's active student, for a school whose report logos (centre and footer)
-    ''' the program loaded; a school without them gets a blank image drawn in a format that Mono's GDI+ does not draw on.
+    ''' The characterisation of the shipped class 1A, put in the session as the main window puts the class chosen, lists its enrolled students
+    ''' under the school's report logos (centre and footer) as the program loads them.
     ''' </summary>
     <Fact>
-    Public Sub CT2_imprime_a_caracterizacao_com_o_aluno_da_turma()
-        Executa("UPDATE matricula SET fk_situacaodamatricula = @p0 WHERE pk_matricula = @p1", CInt(InovarServices.EnsinoBasico.SituacaoMatricula.Ativo), AlunoNaTurma.Id)
-        Dim logo = ApplicationHelper.GetFromApplication().Logo.Rows(0)
-        Dim antes = {logo("EscolaCentro"), logo("Rodape")}
-        Using imagem As New Drawing.Bitmap(4, 4), fluxo As New IO.MemoryStream()
-            imagem.Save(fluxo, Drawing.Imaging.ImageFormat.Png)
-            logo("EscolaCentro") = fluxo.ToArray()
-            logo("Rodape") = fluxo.ToArray()
-        End Using
-        Try
-            T1_BotoesTests.ImprimeCom(GetType(CT2), AlunoNaTurma.Nome)
-        Finally
-            logo("EscolaCentro") = antes(0)
-            logo("Rodape") = antes(1)
-        End Try
+    Public Sub CT2_imprime_a_caracterizacao_com_os_alunos_da_turma()
+        Dim report = SessionHelper.GetFromSession().Report
+        report.Turmas = New Dictionary(Of Integer, String) From {{1, "1A"}}
+        report.FK_Turma = 1
+        report.Nome_Turma = "1A"
+        T1_BotoesTests.ImprimeCom(GetType(CT2), "Ana Sofia Martins")
     End Sub
 
     ''' <summary>
