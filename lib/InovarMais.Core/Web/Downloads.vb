@@ -19,8 +19,9 @@ Namespace InovarMais.Core.Web
 
         ''' <summary>Writes the content under the file name into the download folder; returns the full path.</summary>
         Public Function SaveDownload(ByVal content As Byte(), ByVal fileName As String, ByVal tipo As DownloadContentType) As String
-            Dim name As String = Path.GetFileName(If(String.IsNullOrWhiteSpace(fileName), Guid.NewGuid().ToString("N"), fileName))
-            For Each c In Path.GetInvalidFileNameChars()
+            ' A name with a date or school year (dd/MM/yyyy, 2026/2027) keeps all of it, as a browser kept it.
+            Dim name As String = If(String.IsNullOrWhiteSpace(fileName), Guid.NewGuid().ToString("N"), fileName)
+            For Each c In Path.GetInvalidFileNameChars().Concat({"\"c})
                 name = name.Replace(c, "_"c)
             Next
             Dim target As String = Path.Combine(DownloadFolder(), name)
