@@ -34,7 +34,6 @@ Public Class T4_Botoes
         Dim janelas As New List(Of String)
         Dim tratadas As New HashSet(Of Form)
         Dim voltas = 0
-        Dim contexto = Web.HttpContext.Current
         ' What an earlier print left queued (its follow-up) runs first, before this print is watched.
         For i = 1 To 10
             Application.DoEvents()
@@ -53,8 +52,6 @@ Public Class T4_Botoes
                             Dim janela = f
                             f.BeginInvoke(New MethodInvoker(
                                 Sub()
-                                    ' A call marshalled to the window runs without the request's context: it is given back.
-                                    Web.HttpContext.Current = contexto
                                     If voltas < 100 AndAlso TypeOf janela Is JEscolhePreImpressaoOpcoes Then
                                         If muda IsNot Nothing Then muda(janela)
                                         Descendentes(janela).OfType(Of Button)().Single(Function(b) b.Name = "btnSave").PerformClick()

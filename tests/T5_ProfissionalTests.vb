@@ -59,10 +59,8 @@ Public Class T5_ProfissionalTests
                         vistas.Add(f)
                         If dialogo IsNot Nothing AndAlso dialogo.IsInstanceOfType(f) Then
                             ' Clicked from the dialog's own loop, so that the timer goes on closing what the click opens.
-                            Dim contexto = Web.HttpContext.Current
                             f.BeginInvoke(New Action(
                                 Sub()
-                                    Web.HttpContext.Current = contexto
                                     Try
                                         If preenche IsNot Nothing Then preenche(f)
                                         Dim imprimir = Descendentes(f).OfType(Of Button)().FirstOrDefault(Function(b) {"BtImprimir", "btnSave", "btOk", "btnOK"}.Contains(b.Name))

@@ -131,7 +131,6 @@ Public Class T6_ProfissionalTests
         Dim impresso As New Impresso()
         Dim avisos As New List(Of String)
         Dim clicado = False, voltas = 0
-        Dim contexto = Web.HttpContext.Current
         InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
         Using relogio As New Timer With {.Interval = 50}
             AddHandler relogio.Tick,
@@ -149,10 +148,7 @@ Public Class T6_ProfissionalTests
                             clicado = True
                             preenche?.Invoke(f)
                             Dim imprimir = Descendentes(f).OfType(Of Button)().First(Function(b) b.Name = "BtImprimir")
-                            f.BeginInvoke(New MethodInvoker(Sub()
-                                                                Web.HttpContext.Current = contexto
-                                                                imprimir.PerformClick()
-                                                            End Sub))
+                            f.BeginInvoke(New MethodInvoker(Sub() imprimir.PerformClick()))
                         End If
                     Next
                 End Sub
@@ -167,7 +163,6 @@ Public Class T6_ProfissionalTests
             Finally
                 relogio.Stop()
                 InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
-                Web.HttpContext.Current = contexto
             End Try
         End Using
         If impresso.Ficheiro IsNot Nothing Then Return Impresso.TextoDoPdf(impresso.Ficheiro)

@@ -25,6 +25,11 @@ Public Module Arranque
             Dim papeis = Security.Roles.Provider
         End If
         HttpContext.Current = ctx
+        ' Mono keeps HttpContext.Current in the thread's call context under "c", in its illogical part;
+        ' work posted to the UI thread (BeginInvoke, its synchronization context) runs in a copy of the
+        ' caller's context that holds only the logical part. Kept there too, the request's context
+        ' reaches the code that the forms run later on the UI thread, as each request had it on the host.
+        Runtime.Remoting.Messaging.CallContext.LogicalSetData("c", ctx)
         ' The host's web site ran in Portuguese: the code writes and reads dates as dd-MM-yyyy.
         Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.GetCultureInfo("pt-PT")
         ' The fonts that the host's Windows gave PDFsharp, for the files the module draws itself.
