@@ -48,8 +48,18 @@ Namespace Gizmox.WebGUI.Forms
             End Get
             Set(value As DockStyle)
                 MyBase.Dock = CType(value, System.Windows.Forms.DockStyle)
+                ' The browser lays the panel out as a flow box: docked at the top or bottom, it is as tall as its content flows.
+                MyBase.AutoSize = value = DockStyle.Top OrElse value = DockStyle.Bottom
             End Set
         End Property
+
+        ''' <summary>Sized to its content, the panel keeps within the room its parent leaves beside the other docked controls; past that it scrolls.</summary>
+        Public Overrides Function GetPreferredSize(proposedSize As System.Drawing.Size) As System.Drawing.Size
+            Dim tamanho = MyBase.GetPreferredSize(proposedSize)
+            If Not AutoSize OrElse Parent Is Nothing Then Return tamanho
+            Dim outros = Parent.Controls.Cast(Of System.Windows.Forms.Control)().Where(Function(c) c IsNot Me AndAlso (c.Dock = System.Windows.Forms.DockStyle.Top OrElse c.Dock = System.Windows.Forms.DockStyle.Bottom)).Sum(Function(c) c.Height)
+            Return New System.Drawing.Size(tamanho.Width, Math.Min(tamanho.Height, Parent.DisplayRectangle.Height - outros))
+        End Function
 
         Protected Overrides Function CreateControlsInstance() As System.Windows.Forms.Control.ControlCollection
             Return New Gizmox.WebGUI.Forms.Control.ControlCollection(Me)

@@ -8,6 +8,18 @@ Namespace Gizmox.WebGUI.Forms
 
         Private menmBorderStyle As BorderStyle
 
+        ''' <summary>The frame goes around the window's content: a frame that a style gives the sized window keeps its client area.</summary>
+        Public Shadows Property FormBorderStyle As FormBorderStyle
+            Get
+                Return CType(MyBase.FormBorderStyle, FormBorderStyle)
+            End Get
+            Set(value As FormBorderStyle)
+                Dim cliente = ClientSize
+                MyBase.FormBorderStyle = CType(value, System.Windows.Forms.FormBorderStyle)
+                ClientSize = cliente
+            End Set
+        End Property
+
         ''' <summary>Whether the window shows its close box (the title bar's control box).</summary>
         Public Property CloseBox As Boolean
             Get
