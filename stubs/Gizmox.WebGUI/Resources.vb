@@ -1,6 +1,6 @@
 ' Stand-in for the Gizmox.WebGUI web forms framework: resource handles. A handle names an image that is read
 ' from the program's resources folder (the folder Resources beside the running program); a missing image is a
-' blank placeholder.
+' plain placeholder that shows the image's name.
 
 Imports System.Drawing
 Imports System.IO
@@ -52,7 +52,25 @@ Namespace Gizmox.WebGUI.Common.Resources
                     ' not an image: the placeholder stands in
                 End Try
             End If
-            Return New Bitmap(16, 16)
+            Return Placeholder(Path.GetFileNameWithoutExtension(If(Me.Name, "")))
+        End Function
+
+        ''' <summary>A plain placeholder drawn here that shows the text (a missing icon's name), so that buttons that show only their icon can be told apart; blank without a text.</summary>
+        Protected Shared Function Placeholder(strText As String) As Image
+            If String.IsNullOrEmpty(strText) Then Return New Bitmap(16, 16)
+            ' One line per word of the name (Imprimir2020: Imprimir, 2020), so that it keeps to a small button.
+            strText = System.Text.RegularExpressions.Regex.Replace(strText, "(?<=[a-z])(?=[A-Z0-9])", vbLf)
+            Using objFont As New Font(FontFamily.GenericSansSerif, 8, GraphicsUnit.Pixel), objFormat As New StringFormat() With {.Alignment = StringAlignment.Center},
+                  objMeasure As New Bitmap(1, 1), objMeasuring As Graphics = Graphics.FromImage(objMeasure)
+                Dim objSize As Size = Size.Ceiling(objMeasuring.MeasureString(strText, objFont))
+                Dim objImage As New Bitmap(objSize.Width + 2, objSize.Height + 2)
+                Using objGraphics As Graphics = Graphics.FromImage(objImage)
+                    objGraphics.Clear(Color.WhiteSmoke)
+                    objGraphics.DrawRectangle(Pens.DarkGray, 0, 0, objImage.Width - 1, objImage.Height - 1)
+                    objGraphics.DrawString(strText, objFont, Brushes.Black, New RectangleF(0, 1, objImage.Width, objImage.Height), objFormat)
+                End Using
+                Return objImage
+            End Using
         End Function
 
         Public Overrides Function ToString() As String
@@ -88,7 +106,10 @@ Namespace Gizmox.WebGUI.Common.Resources
         Public Sub New(arrData As Byte(), strName As String)
             MyBase.New(strName)
             marrData = arrData
+            mblnBytes = True
         End Sub
+
+        Private ReadOnly mblnBytes As Boolean
 
         Protected Overrides Function LoadImage() As Image
             If marrData IsNot Nothing AndAlso marrData.Length > 0 Then
@@ -98,6 +119,8 @@ Namespace Gizmox.WebGUI.Common.Resources
                     ' not an image: the placeholder stands in
                 End Try
             End If
+            ' A picture given by its bytes (its name made up) names no icon: its placeholder is blank.
+            If mblnBytes Then Return Placeholder("")
             Return MyBase.LoadImage()
         End Function
 
