@@ -25,6 +25,9 @@ Public Module Arranque
             Dim papeis = Security.Roles.Provider
         End If
         HttpContext.Current = ctx
+        ' Mono keeps the current context in the thread's call context ("c"), which the work that the UI thread
+        ' runs later through BeginInvoke does not get: in the logical call context too, that work sees it.
+        Runtime.Remoting.Messaging.CallContext.LogicalSetData("c", ctx)
         ' The host's web site ran in Portuguese: the code writes and reads dates as dd-MM-yyyy.
         Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.GetCultureInfo("pt-PT")
         ' The fonts that the host's Windows gave PDFsharp, for the files the module draws itself.
