@@ -41,3 +41,105 @@ SELECT setval(pg_get_serial_sequence('dbo.professor', 'pk_professor'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.turma', 'pk_turma'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.identaluno', 'pk_identaluno'), 2);
 SELECT setval(pg_get_serial_sequence('dbo.matricula', 'pk_matricula'), 2);
+
+-- What the school keeps around 1A for the main window's picks: its subject taught by the class director, her
+-- support group with a pupil and a lesson, a class council meeting (convocatória), the class's terms, and a host
+-- company with its internship protocol.
+INSERT INTO disciplina (pk_disciplina, nome, nomeextenso, nomereduzido) VALUES (1, 'Português', 'Português', 'PORT');
+INSERT INTO matrizcurricular (pk_matrizcurricular, fk_disciplina, ordem) VALUES (1, 1, 1);
+INSERT INTO ofertacurricular (pk_ofertacurricular, fk_matrizcurricular, fk_turma) VALUES (1, 1, 1);
+INSERT INTO ligacaoprofessorturma (fk_professor, fk_turma, fk_disciplina) VALUES (1, 1, 1);
+INSERT INTO apoioindividual (pk_apoioindividual, fk_professor, anolectivo, fk_disciplina, grupo) VALUES (1, 1, 2026, 1, 'Grupo A');
+INSERT INTO apoioindividualaluno (pk_apoioindividualaluno, fk_apoioindividual, fk_matricula) VALUES (1, 1, 1);
+INSERT INTO sumarioapoio (pk_sumarioapoio, fk_professor, fk_disciplina, grupo, data, horainicio, horatermo, numero, sumario)
+VALUES (1, 1, 1, 'Grupo A', '2026-10-01', '10:00', '10:50', 1, 'Leitura orientada.');
+INSERT INTO equipapedagogicaactas (pk_equipapedagogicaactas, data, hora, fk_presidente, fk_secretario, numeroata, acta)
+VALUES (1, '2026-10-20', '14:30', 1, 1, '1', 'Avaliação diagnóstica da turma.');
+INSERT INTO equipapedagogicaactasturma (pk_equipapedagogicaactasturma, fk_equipapedagogicaactas, fk_turma) VALUES (1, 1, 1);
+-- 1A's terms (the minutes name the term of their date), in the class's extra data.
+INSERT INTO dadosextraturma (fk_turma, aplicacao, dados) VALUES (1, 'EB', '{"Avaliacoes":{"Inicio1P":"2026-09-14T00:00:00","Fim1P":"2026-12-18T00:00:00","Inicio2P":"2027-01-04T00:00:00","Fim2P":"2027-03-26T00:00:00","Inicio3P":"2027-04-12T00:00:00","Fim3P":"2027-06-30T00:00:00"}}');
+INSERT INTO empresa (pk_empresa, designacaosocial, morada) VALUES (1, 'Oficina do Bairro, Lda.', 'Rua do Comércio, 10');
+INSERT INTO protocoloestagio (pk_protocoloestagio, fk_empresa, titulo) VALUES (1, 1, 'Protocolo de estágio');
+SELECT setval(pg_get_serial_sequence('dbo.disciplina', 'pk_disciplina'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.matrizcurricular', 'pk_matrizcurricular'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.ofertacurricular', 'pk_ofertacurricular'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.apoioindividual', 'pk_apoioindividual'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.apoioindividualaluno', 'pk_apoioindividualaluno'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.sumarioapoio', 'pk_sumarioapoio'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.equipapedagogicaactas', 'pk_equipapedagogicaactas'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.equipapedagogicaactasturma', 'pk_equipapedagogicaactasturma'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.empresa', 'pk_empresa'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.protocoloestagio', 'pk_protocoloestagio'), 1);
+
+-- The professional class TPI1 of the active professional year: the 1st curricular year of a course offer, with
+-- two students, a subject of the course with one module, the students' module grade (one failed and taken again
+-- in the active recovery season), its terms, its class and course council minutes, a final project (PAP) with its
+-- jury and a supervision, and a work placement (FCT) in a company with its protocol and a tutor's summary.
+INSERT INTO anocurricular (pk_anocurricular, descricao, ordem) VALUES (14, '10.º Ano', 1), (15, '11.º Ano', 2), (16, '12.º Ano', 3);
+INSERT INTO profissional.curso (pk_curso, designacao, codigo) VALUES (1, 'Técnico de Informática - Sistemas', '481039');
+INSERT INTO profissional.ofertacurso (pk_ofertacurso, fk_curso, fk_escola, anoinicio, anofim) VALUES (1, 1, 1, 2026, 2029);
+INSERT INTO profissional.turma (pk_turma, anolectivo, designacao, fk_ano, anocurricular, fk_curso, numeroofertacurso, fk_escola, fk_professordirectorturma)
+VALUES (2, 2026, 'TPI1', 14, 1, 1, 1, 1, 1);
+INSERT INTO identaluno (pk_identaluno, nome, numeroprocesso, sexo, nascimento) VALUES
+    (3, 'Carla Sofia Pereira', 1003, 'F', '2010-05-18'), (4, 'Diogo Miguel Santos', 1004, 'M', '2010-11-02');
+INSERT INTO profissional.matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma, datamatricula) VALUES (3, 3, 2, 1, '2026-07-01'), (4, 4, 2, 2, '2026-07-01');
+INSERT INTO profissional.componenteformacao (pk_componenteformacao, descricao, ordem) VALUES (1, 'Técnica', 3);
+INSERT INTO profissional.disciplina (pk_disciplina, nomeextenso, sigla) VALUES (1, 'Programação e Sistemas de Informação', 'PSI');
+INSERT INTO profissional.matrizcurricular (pk_matrizcurricular, fk_curso, fk_disciplina, fk_componenteformacao, ordem, cargahoraria) VALUES (1, 1, 1, 1, 1, 100);
+INSERT INTO profissional.distribuicaocurricular (pk_distribuicaocurricular, ano, fk_matrizcurricular, cargahoraria) VALUES (1, 1, 1, 100);
+INSERT INTO profissional.ofertacurricular (pk_ofertacurricular, fk_distribuicaocurricular, fk_turma) VALUES (1, 1, 2);
+INSERT INTO profissional.ofertaturno (pk_ofertaturno, fk_ofertacurricular, designacao) VALUES (1, 1, 'Turno 1');
+INSERT INTO profissional.professorofertaturno (pk_professorofertaturno, fk_professor, fk_ofertaturno) VALUES (1, 1, 1);
+INSERT INTO profissional.modulocurricular (pk_modulocurricular, codigo, designacao, numero, cargahoraria, fk_distribuicaocurricular) VALUES (1, 'M1', 'Algoritmia', 1, 30, 1);
+INSERT INTO profissional.distribuicaomodulo (pk_distribuicaomodulo, fk_modulocurricular, fk_ofertacurricular, ordem) VALUES (1, 1, 1, 1);
+INSERT INTO profissional.linhamatricula (pk_linhamatricula, fk_matricula, fk_ofertaturno) VALUES (1, 3, 1), (2, 4, 1);
+INSERT INTO profissional.linhamatriculamodulo (pk_linhamatriculamodulo, fk_linhamatricula, fk_distribuicaomodulo, nota, datanota) VALUES
+    (1, 1, 1, '14', '2026-11-20'), (2, 2, 1, '7', '2026-11-20');
+INSERT INTO profissional.epocarecuperacao (pk_epocarecuperacao, fk_escola, anolectivo, designacao, activa, datainicio, datafim)
+VALUES (1, 1, 2026, 'Época de recuperação de janeiro', TRUE, '2027-01-11', '2027-01-22');
+INSERT INTO profissional.provarecuperacao (pk_provarecuperacao, fk_epocarecuperacao, fk_linhamatriculamodulo, fk_professor, nota, data) VALUES (1, 1, 2, 1, '12', '2027-01-15');
+INSERT INTO profissional.equipapedagogicaacta (pk_equipapedagogicaacta, acta, data, fk_presidente, fk_secretario, hora, numero)
+VALUES (1, 'Apreciação do aproveitamento dos módulos.', '2026-12-16', 1, 1, '15:00', 1);
+INSERT INTO profissional.equipapedagogicaactasturma (pk_equipapedagogicaactasturma, fk_equipapedagogicaactas, fk_turma) VALUES (1, 1, 2);
+INSERT INTO dadosextraturma (fk_turma, aplicacao, dados) VALUES (2, 'PROFISSIONAL', '{"Avaliacoes":{"Inicio1P":"2026-09-14T00:00:00","Fim1P":"2026-12-18T00:00:00","Inicio2P":"2027-01-04T00:00:00","Fim2P":"2027-03-26T00:00:00","Inicio3P":"2027-04-12T00:00:00","Fim3P":"2027-06-30T00:00:00"}}');
+INSERT INTO profissional.actasdireccaocurso (pk_actasdireccaocurso, pk_actadireccaocurso, acta, data, fk_curso, fk_presidente, fk_secretario, hora, numero)
+VALUES (1, 1, 'Planeamento da formação em contexto de trabalho.', '2026-12-17', 1, 1, 1, '16:00', 1);
+INSERT INTO profissional.matriculaalunopap (pk_matriculaalunopap, fk_aluno, fk_turma, projecto, nota, datanota, acta) VALUES (1, 3, 2, 'Rede informática da escola', '16', '2027-06-28', 'Ata n.º 1 do júri da PAP');
+INSERT INTO profissional.juripap (pk_juripap, fk_matriculaalunopap, nomejuri, nota) VALUES (1, 1, 'Maria Fernanda Lopes', '16');
+INSERT INTO profissional.sumariopap (pk_sumariopap, fk_matriculaalunopap, fk_professor, data, horas, sumario) VALUES (1, 1, 1, '2027-02-10', 2, 'Definição dos objetivos do projeto.');
+INSERT INTO profissional.empresa (pk_empresa, nome, designacaosocial, morada, fk_escola) VALUES (1, 'Informática Central', 'Informática Central, Lda.', 'Avenida da República, 25', 1);
+INSERT INTO profissional.protocoloempresa (pk_protocoloempresa, fk_empresa, contrato, datainicio, datafim) VALUES (1, 1, 'Protocolo de formação em contexto de trabalho', '2026-09-14', '2029-07-31');
+INSERT INTO profissional.protocoloempresaclausula (pk_protocoloempresaclausula, fk_protocoloempresa, ordem, clausula, titulo) VALUES (1, 1, 1, 'Cláusula 1.ª', 'Objeto');
+INSERT INTO profissional.matriculaalunofct (pk_matriculaalunofct, fk_aluno, fk_turma) VALUES (1, 4, 2);
+INSERT INTO profissional.alunofctestagio (pk_alunofctestagio, fk_matriculaalunofct, fk_empresa, datainicio, datafim) VALUES (1, 1, 1, '2027-05-03', '2027-06-25');
+INSERT INTO profissional.sumariofct (pk_sumariofct, fk_matriculaalunofct, fk_professor, data, horas, sumario) VALUES (1, 1, 1, '2027-05-10', 1, 'Acompanhamento do estágio na empresa.');
+SELECT setval(pg_get_serial_sequence('profissional.curso', 'pk_curso'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.ofertacurso', 'pk_ofertacurso'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.turma', 'pk_turma'), 2);
+SELECT setval(pg_get_serial_sequence('dbo.identaluno', 'pk_identaluno'), 4);
+SELECT setval(pg_get_serial_sequence('profissional.matricula', 'pk_matricula'), 4);
+SELECT setval(pg_get_serial_sequence('profissional.componenteformacao', 'pk_componenteformacao'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.disciplina', 'pk_disciplina'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.matrizcurricular', 'pk_matrizcurricular'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.distribuicaocurricular', 'pk_distribuicaocurricular'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.ofertacurricular', 'pk_ofertacurricular'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.ofertaturno', 'pk_ofertaturno'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.professorofertaturno', 'pk_professorofertaturno'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.modulocurricular', 'pk_modulocurricular'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.distribuicaomodulo', 'pk_distribuicaomodulo'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.linhamatricula', 'pk_linhamatricula'), 2);
+SELECT setval(pg_get_serial_sequence('profissional.linhamatriculamodulo', 'pk_linhamatriculamodulo'), 2);
+SELECT setval(pg_get_serial_sequence('profissional.epocarecuperacao', 'pk_epocarecuperacao'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.provarecuperacao', 'pk_provarecuperacao'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.equipapedagogicaacta', 'pk_equipapedagogicaacta'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.equipapedagogicaactasturma', 'pk_equipapedagogicaactasturma'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.actasdireccaocurso', 'pk_actasdireccaocurso'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.matriculaalunopap', 'pk_matriculaalunopap'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.empresa', 'pk_empresa'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.protocoloempresa', 'pk_protocoloempresa'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.protocoloempresaclausula', 'pk_protocoloempresaclausula'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.matriculaalunofct', 'pk_matriculaalunofct'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.alunofctestagio', 'pk_alunofctestagio'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.juripap', 'pk_juripap'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.sumariopap', 'pk_sumariopap'), 1);
+SELECT setval(pg_get_serial_sequence('profissional.sumariofct', 'pk_sumariofct'), 1);

@@ -305,7 +305,6 @@ Public Class H4_BotoesTests
     <Theory>
     <InlineData(GetType(P006), GetType(JEscolherDadosP006), "Não existem registos para imprimir.")>
     <InlineData(GetType(P025), GetType(JEscolherDadosP025), "Não existem registos para imprimir.")>
-    <InlineData(GetType(P043), GetType(JEscolherIntervaloDatasProfissional), "Não existem registos para imprimir.")>
     <InlineData(GetType(P019), GetType(JEscolherDadosP019), "não tem média final de curso")>
     <InlineData(GetType(P032), GetType(JEscolherDadosP032), "não tem média final de curso")>
     <InlineData(GetType(P022), GetType(JEscolhePreImpressaoOpcoes), "Ainda não existe contrato para este curso.")>

@@ -1,5 +1,6 @@
 ' The start's main window: plays the part of the program's main menu around this module. The user
-' picks the class and the student, which fill the session, and sees the report bars, regular and
+' picks the class (regular or professional) and the student, and on the page Escolhas the other
+' selections (EscolhasDaSessao), which fill the session, and sees the report bars, regular and
 ' professional, filled with every report button that the build holds.
 Imports System.Configuration
 Imports System.Reflection
@@ -18,6 +19,7 @@ Public Class JanelaPrincipal
     Private ReadOnly _barraRegular As New BarraImpressoesBasico()
     Private ReadOnly _barraProfissional As New BarraImpressoesBasico()
     Private ReadOnly _estado As New Label()
+    Private ReadOnly _escolhas As EscolhasDaSessao
     Private ReadOnly _vigia As IO.FileSystemWatcher
 
     Public Sub New()
@@ -47,6 +49,11 @@ Public Class JanelaPrincipal
         profissional.Controls.Add(_barraProfissional)
         barras.TabPages.Add(regular)
         barras.TabPages.Add(profissional)
+        ' The other selections that the host's screens made, on a page of their own.
+        _escolhas = New EscolhasDaSessao(AddressOf PreencheBarras) With {.Dock = DockStyle.Fill}
+        Dim escolhas As New TabPage("Escolhas")
+        escolhas.Controls.Add(_escolhas)
+        barras.TabPages.Add(escolhas)
 
         _estado.Dock = DockStyle.Bottom
         _estado.Height = 24
@@ -129,13 +136,17 @@ Public Class JanelaPrincipal
         report.Nome_Turma = If(turma Is Nothing, "", turma.NomeTurma)
         report.FK_Aluno = 0
         report.FK_Matricula = 0
+        report.AppItemTurma = If(turma Is Nothing, AppItem.EnsinoBasico, turma.AppItem_)
 
         _alunos.Items.Clear()
         If turma IsNot Nothing Then
-            For Each aluno In (New InovarServices.EnsinoBasico.TurmaServiceNovoLayout()).DaListaAlunosTurma(turma.PK_Turma, False)
+            ' A professional class's students are those of the professional enrolments.
+            For Each aluno In If(turma.ModalidadeEnsino_ = ModalidadeDeEnsino.Profissional, EscolhasDaSessao.TurmaProfissional(turma),
+                                 (New InovarServices.EnsinoBasico.TurmaServiceNovoLayout()).DaListaAlunosTurma(turma.PK_Turma, False))
                 _alunos.Items.Add(aluno)
             Next
         End If
+        _escolhas.Turma(turma)
         PreencheBarras()
     End Sub
 

@@ -57,8 +57,9 @@ Namespace InovarServices.GLOBAL_
         End Function
 
         ''' <summary>
-        ''' The classes of the school year that a user may choose: all of them for a user who is no
-        ''' teacher, otherwise those the teacher is linked to or directs.
+        ''' The classes of the school year that a user may choose, with the professional classes of the
+        ''' professional school year (none for 0): all of them for a user who is no teacher, otherwise
+        ''' those the teacher is linked to or directs.
         ''' </summary>
         Public Function DaListaTurmasParaUtilizador(idEscola As Integer, anoLectivo As Integer, anoLectivoProfissional As Integer, idUtilizador As Integer,
                                                     idProfessor As Integer, incluiRegulares As Boolean, p7 As Boolean, p8 As Boolean, p9 As Boolean, p10 As Boolean,
@@ -73,6 +74,23 @@ Namespace InovarServices.GLOBAL_
                                      "WHERE t.fk_escola = @e AND t.anolectivo = @a AND (@p = 0 OR t.fk_professordirectorturma = @p OR t.fk_directorcurso = @p " &
                                      "OR EXISTS (SELECT 1 FROM ligacaoprofessorturma l WHERE l.fk_turma = t.pk_turma AND l.fk_professor = @p)) ORDER BY t.fk_ano, t.designacao",
                                      "e", idEscola, "a", anoLectivo, "p", idProfessor).Rows.Cast(Of DataRow)().Select(AddressOf EnsinoBasico.TurmaService.ToDTO))
+            End If
+            ' The professional classes of their own school year (0 leaves them out), under the professional level.
+            If anoLectivoProfissional <> 0 Then
+                result.AddRange(Db.Q("SELECT t.pk_turma, t.designacao AS nome, coalesce(t.fk_ano, 0) AS fk_ano, t.anolectivo, coalesce(t.fk_escola, @e) AS fk_escola, " &
+                                     "CASE WHEN @c AND a.ordem IS NOT NULL THEN a.ordem || '.º Ano' ELSE coalesce(a.descricao, '') END AS nomeano, coalesce(e.nomeescola, '') AS nomeescola " &
+                                     "FROM profissional.turma t LEFT JOIN anocurricular a ON a.pk_anocurricular = t.fk_ano LEFT JOIN escola e ON e.pk_escola = coalesce(t.fk_escola, @e) " &
+                                     "WHERE (t.fk_escola = @e OR t.fk_escola IS NULL) AND t.anolectivo = @a AND (@p = 0 OR t.fk_professordirectorturma = @p OR t.fk_professordirectorcurso = @p " &
+                                     "OR EXISTS (SELECT 1 FROM profissional.professorofertaturno po JOIN profissional.ofertaturno ot ON ot.pk_ofertaturno = po.fk_ofertaturno " &
+                                     "JOIN profissional.ofertacurricular oc ON oc.pk_ofertacurricular = ot.fk_ofertacurricular WHERE oc.fk_turma = t.pk_turma AND po.fk_professor = @p)) " &
+                                     "ORDER BY a.ordem, t.designacao", "e", idEscola, "a", anoLectivoProfissional, "p", idProfessor, "c", anoCurricular123).Rows.Cast(Of DataRow)().
+                                     Select(Function(r)
+                                                Dim t = EnsinoBasico.TurmaService.ToDTO(r)
+                                                t.FK_NivelEnsino = EnsinoBasico.NivelEnsino.EnsinoProfissional
+                                                t.AppItem_ = InovarMais.Core.Shared.AppItem.Profissional
+                                                t.ModalidadeEnsino_ = ModalidadeDeEnsino.Profissional
+                                                Return t
+                                            End Function))
             End If
             Return result
         End Function
