@@ -220,27 +220,18 @@ Public Class J5_BotoesTests
 
 #Region "ASE_M, CAF_M"
 
-    ''' <summary>The municipality's document, put in the web site's folder where the button reads it, is what the button sends, under its own name.</summary>
+    ''' <summary>The municipality's document that the site's folder ships is what the button sends, under its own name.</summary>
     <Theory>
     <InlineData(GetType(ASE_M), "ACAO_SOCIAL_ESCOLAR_21_22.pdf", "Ação Social Escolar.pdf")>
     <InlineData(GetType(CAF_M), "COMPONENTE_APOIO_FAMILIAR_21_22.pdf", "Componente Apoio Familiar.pdf")>
     Public Sub Documento_do_municipio_e_enviado_tal_qual(tipo As Type, ficheiro As String, nome As String)
-        Dim botao = JanelaPrincipal.NovoBotao(tipo)
-        Dim caminho = Utils.GetPhysicalWebPath(CType(botao, Gizmox.WebGUI.Forms.Control)) & "MUNICIPIOS_UTIL/" & ficheiro
-        Dim pasta = IO.Path.GetDirectoryName(caminho)
-        Dim novaPasta = Not IO.Directory.Exists(pasta)
-        Dim conteudo = Text.Encoding.ASCII.GetBytes("%PDF-1.4 documento do municipio J5 " & tipo.Name)
         Dim enviado = IO.Path.Combine(InovarMais.Core.Web.Downloads.DownloadFolder(), nome)
-        IO.Directory.CreateDirectory(pasta)
-        IO.File.WriteAllBytes(caminho, conteudo)
         IO.File.Delete(enviado)
         Try
-            botao.Print(False)
-            Assert.Equal(conteudo, IO.File.ReadAllBytes(enviado))
+            JanelaPrincipal.NovoBotao(tipo).Print(False)
+            Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(Arranque.PastaSite(), "MUNICIPIOS_UTIL", ficheiro)), IO.File.ReadAllBytes(enviado))
         Finally
-            IO.File.Delete(caminho)
             IO.File.Delete(enviado)
-            If novaPasta Then IO.Directory.Delete(pasta)
         End Try
     End Sub
 

@@ -14,7 +14,11 @@ Public Module Arranque
         ' program's own settings file stays in charge, as it did for the host.
         Dim sistemaConfiguracao = GetType(ConfigurationManager).GetField("configSystem", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
         Dim configuracao = sistemaConfiguracao?.GetValue(Nothing)
-        Dim ctx As New HttpContext(New HttpRequest("", "http://localhost/", ""), New HttpResponse(New IO.StringWriter()))
+        ' The web server gave the site its folder and its root as the application's paths, and each
+        ' request came through it: Server.MapPath and the temporary files go to the site's folder.
+        AppDomain.CurrentDomain.SetData(".appPath", PastaSite())
+        AppDomain.CurrentDomain.SetData(".appVPath", "/")
+        Dim ctx As New HttpContext(New Hosting.SimpleWorkerRequest("", "", New IO.StringWriter()))
         Dim sessao As New HttpSessionStateContainer(Guid.NewGuid().ToString("N"), New SessionStateItemCollection(), New HttpStaticObjectsCollection(),
                                                     20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False)
         SessionStateUtility.AddHttpSessionStateToContext(ctx, sessao)
@@ -30,6 +34,11 @@ Public Module Arranque
         ' The fonts that the host's Windows gave PDFsharp, for the files the module draws itself.
         Telerik.Reporting.Processing.DocumentWriter.EnsureFontResolver()
     End Sub
+
+    ''' <summary>The web site's folder (setting PastaSite, from the program's folder): the files the site held that the module reads.</summary>
+    Public Function PastaSite() As String
+        Return IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigurationManager.AppSettings("PastaSite"))) & IO.Path.DirectorySeparatorChar
+    End Function
 
     ''' <summary>Signs in the user that the settings name, as the host did (it checked the password).</summary>
     Public Sub EntraUtilizador()
