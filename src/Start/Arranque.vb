@@ -53,9 +53,24 @@ Public Module Arranque
         Vars.Variaveis.CarregaSessionHelper()
     End Sub
 
+    ''' <summary>
+    ''' The host showed a request's error to the user and the session went on: an error that a
+    ''' window's event (a report button's click) leaves on the UI thread shows in the module's
+    ''' message box, and the windows stay open.
+    ''' </summary>
+    Public Sub TrataErros()
+        RemoveHandler System.Windows.Forms.Application.ThreadException, AddressOf MostraErro
+        AddHandler System.Windows.Forms.Application.ThreadException, AddressOf MostraErro
+    End Sub
+
+    Public Sub MostraErro(sender As Object, e As Threading.ThreadExceptionEventArgs)
+        MyMsg.W(e.Exception.ToString(), "ERRO", Nothing, 640, 420)
+    End Sub
+
     <STAThread>
     Public Sub Main()
         System.Windows.Forms.Application.EnableVisualStyles()
+        TrataErros()
         Carrega()
         System.Windows.Forms.Application.Run(New JanelaPrincipal())
     End Sub
