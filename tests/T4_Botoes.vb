@@ -27,7 +27,7 @@ Public Class T4_Botoes
     ''' <summary>
     ''' The text of the file that the button prints without sending (handed to the bus, else its PDF property). Each window
     ''' that opens: the options dialog is answered (after the change) with its
-    ''' print button; any other window is closed and its text kept for the failure's message.
+    ''' print button, the administrator's classes dialog with its own; any other window is closed and its text kept for the failure's message.
     ''' </summary>
     Friend Shared Function Imprime(botao As IAmReportButton, Optional muda As Action(Of Form) = Nothing) As String
         Dim impresso As New Impresso()
@@ -58,6 +58,9 @@ Public Class T4_Botoes
                                     If voltas < 100 AndAlso TypeOf janela Is JEscolhePreImpressaoOpcoes Then
                                         If muda IsNot Nothing Then muda(janela)
                                         Descendentes(janela).OfType(Of Button)().Single(Function(b) b.Name = "btnSave").PerformClick()
+                                    ElseIf voltas < 100 AndAlso TypeOf janela Is JImprimeCargoPorTurma Then
+                                        ' The administrator (the start's user) picks the classes first: the session's one is ticked.
+                                        Controlo(Of Button)(janela, "btImprimir").PerformClick()
                                     Else
                                         janelas.Add(janela.GetType().Name & ": " & String.Join(" ", Descendentes(janela).Where(Function(c) TypeOf c Is TextBox OrElse TypeOf c Is Label).Select(Function(c) c.Text)))
                                         janela.Close()
@@ -122,7 +125,8 @@ Public Class T4_Botoes
     <Fact>
     Public Sub EB197_imprime_o_diretor_da_turma()
         Linha("professor", "pk_professor, nome", 94000, "Diretora T4 Turma")
-        Executa("UPDATE turma SET fk_professordirectorturma = 94000 WHERE pk_turma = @p0", Id)
+        ' A class of the school: the administrator's dialog lists the school's classes.
+        Executa("UPDATE turma SET fk_professordirectorturma = 94000, fk_escola = @p1 WHERE pk_turma = @p0", Id, ApplicationHelper.GetFromApplication().Escola.ID)
         Assert.Contains("Diretora T4 Turma", Imprime(JanelaPrincipal.NovoBotao(GetType(EB197))))
     End Sub
 

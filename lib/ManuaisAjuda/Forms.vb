@@ -76,7 +76,7 @@ Namespace ManuaisAjuda.Forms
             Next
         End Sub
 
-        ''' <summary>Opens the chosen manual's file, from the manuals folder.</summary>
+        ''' <summary>Sends the chosen manual's file, from the manuals folder, as the host sent a file: to the download folder.</summary>
         Private Sub Descarregar()
             Dim m = TryCast(_resultados.SelectedItem, Manual)
             If m Is Nothing Then Return
@@ -85,7 +85,7 @@ Namespace ManuaisAjuda.Forms
                 System.Windows.Forms.MessageBox.Show("O manual " & m.Ficheiro & " não existe.")
                 Return
             End If
-            Process.Start(New ProcessStartInfo(caminho) With {.UseShellExecute = True})
+            Global.InovarMais.Core.Web.Downloads.SaveDownload(File.ReadAllBytes(caminho), m.Ficheiro, DownloadContentType.PDF)
         End Sub
     End Class
 

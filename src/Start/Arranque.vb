@@ -42,7 +42,10 @@ Public Module Arranque
 
     ''' <summary>Signs in the user that the settings name, as the host did (it checked the password).</summary>
     Public Sub EntraUtilizador()
-        SessionHelper.GetFromSession().User.Username = ConfigurationManager.AppSettings("Utilizador")
+        Dim utilizador = SessionHelper.GetFromSession().User
+        utilizador.Username = ConfigurationManager.AppSettings("Utilizador")
+        ' Then the user picked the profile to work in (what E_Administrador and the others read): the first role.
+        utilizador.PerfilSelecionado = Security.Roles.GetRolesForUser(utilizador.Username).FirstOrDefault()?.ToUpper()
     End Sub
 
     ''' <summary>The host's part of a request, then the module's own loading.</summary>

@@ -51,9 +51,18 @@ Public Class JanelaPrincipal
         _estado.Dock = DockStyle.Bottom
         _estado.Height = 24
 
+        ' The screens that the host's main menu opened (EcrasDoMenu).
+        Dim menu As New System.Windows.Forms.MenuStrip()
+        menu.Items.Add("Pesquisa de manuais", Nothing, Sub() EcrasDoMenu.AbrePesquisaManuais())
+        Dim questionarios As New System.Windows.Forms.ToolStripMenuItem("Questionários")
+        EcrasDoMenu.PreencheMenuQuestionarios(questionarios)
+        AddHandler questionarios.DropDownOpening, Sub() EcrasDoMenu.PreencheMenuQuestionarios(questionarios)
+        menu.Items.Add(questionarios)
+
         Controls.Add(barras)
         Controls.Add(esquerda)
         Controls.Add(_estado)
+        Controls.Add(menu)
 
         AddHandler _alunos.SelectedIndexChanged, AddressOf EscolheuAluno
 

@@ -24,6 +24,30 @@ Namespace Gizmox.WebGUI.Forms
             End Set
         End Property
 
+        ''' <summary>
+        ''' The selected item's value. As the framework's list did, setting it selects the item of that value
+        ''' also before the combo is on a form, and finds a value given in another type than the list keeps
+        ''' (an enumeration, for the number that a table column holds).
+        ''' </summary>
+        Public Shadows Property SelectedValue As Object
+            Get
+                Return MyBase.SelectedValue
+            End Get
+            Set(value As Object)
+                If Me.DataSource IsNot Nothing AndAlso Me.BindingContext Is Nothing Then Me.BindingContext = New System.Windows.Forms.BindingContext()
+                MyBase.SelectedValue = value
+                If Me.SelectedIndex < 0 AndAlso TypeOf value Is [Enum] Then
+                    For i = 0 To Me.Items.Count - 1
+                        Dim objValor = Me.FilterItemOnProperty(Me.Items(i), Me.ValueMember)
+                        If Not TypeOf objValor Is [Enum] AndAlso IsNumeric(objValor) AndAlso CLng(objValor) = Convert.ToInt64(value) Then
+                            Me.SelectedIndex = i
+                            Exit For
+                        End If
+                    Next
+                End If
+            End Set
+        End Property
+
         Public ReadOnly Property IsInDesignMode As Boolean
             Get
                 Return Me.DesignMode

@@ -8,6 +8,11 @@ Namespace Gizmox.WebGUI.Forms
 
         Private menmBorderStyle As BorderStyle
 
+        ''' <summary>The framework's list shows its columns (details view); the twin starts with large icons.</summary>
+        Public Sub New()
+            Me.View = System.Windows.Forms.View.Details
+        End Sub
+
         ''' <summary>Name of the client-side template; kept as given.</summary>
         Public Property CustomTemplate As String
 
