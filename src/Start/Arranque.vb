@@ -14,7 +14,11 @@ Public Module Arranque
         ' program's own settings file stays in charge, as it did for the host.
         Dim sistemaConfiguracao = GetType(ConfigurationManager).GetField("configSystem", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
         Dim configuracao = sistemaConfiguracao?.GetValue(Nothing)
-        Dim ctx As New HttpContext(New HttpRequest("", "http://localhost/", ""), New HttpResponse(New IO.StringWriter()))
+        ' The web server gave the site its folder and its root as the application's paths, and each
+        ' request came through it: Server.MapPath and the temporary files go to the site's folder.
+        AppDomain.CurrentDomain.SetData(".appPath", PastaSite())
+        AppDomain.CurrentDomain.SetData(".appVPath", "/")
+        Dim ctx As New HttpContext(New Hosting.SimpleWorkerRequest("", "", New IO.StringWriter()))
         Dim sessao As New HttpSessionStateContainer(Guid.NewGuid().ToString("N"), New SessionStateItemCollection(), New HttpStaticObjectsCollection(),
                                                     20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False)
         SessionStateUtility.AddHttpSessionStateToContext(ctx, sessao)
@@ -36,9 +40,17 @@ Public Module Arranque
         Telerik.Reporting.Processing.DocumentWriter.EnsureFontResolver()
     End Sub
 
+    ''' <summary>The web site's folder (setting PastaSite, from the program's folder): the files the site held that the module reads.</summary>
+    Public Function PastaSite() As String
+        Return IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigurationManager.AppSettings("PastaSite"))) & IO.Path.DirectorySeparatorChar
+    End Function
+
     ''' <summary>Signs in the user that the settings name, as the host did (it checked the password).</summary>
     Public Sub EntraUtilizador()
-        SessionHelper.GetFromSession().User.Username = ConfigurationManager.AppSettings("Utilizador")
+        Dim utilizador = SessionHelper.GetFromSession().User
+        utilizador.Username = ConfigurationManager.AppSettings("Utilizador")
+        ' Then the user picked the profile to work in (what E_Administrador and the others read): the first role.
+        utilizador.PerfilSelecionado = Security.Roles.GetRolesForUser(utilizador.Username).FirstOrDefault()?.ToUpper()
     End Sub
 
     ''' <summary>The host's part of a request, then the module's own loading.</summary>
@@ -49,9 +61,24 @@ Public Module Arranque
         Vars.Variaveis.CarregaSessionHelper()
     End Sub
 
+    ''' <summary>
+    ''' The host showed a request's error to the user and the session went on: an error that a
+    ''' window's event (a report button's click) leaves on the UI thread shows in the module's
+    ''' message box, and the windows stay open.
+    ''' </summary>
+    Public Sub TrataErros()
+        RemoveHandler System.Windows.Forms.Application.ThreadException, AddressOf MostraErro
+        AddHandler System.Windows.Forms.Application.ThreadException, AddressOf MostraErro
+    End Sub
+
+    Public Sub MostraErro(sender As Object, e As Threading.ThreadExceptionEventArgs)
+        MyMsg.W(e.Exception.ToString(), "ERRO", Nothing, 640, 420)
+    End Sub
+
     <STAThread>
     Public Sub Main()
         System.Windows.Forms.Application.EnableVisualStyles()
+        TrataErros()
         Carrega()
         System.Windows.Forms.Application.Run(New JanelaPrincipal())
     End Sub
