@@ -77,6 +77,42 @@ SELECT setval(pg_get_serial_sequence('dbo.equipapedagogicaactasturma', 'pk_equip
 SELECT setval(pg_get_serial_sequence('dbo.empresa', 'pk_empresa'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.protocoloestagio', 'pk_protocoloestagio'), 1);
 
+-- More of what the school keeps around 1A for the picks: the shift of its subject (both students in it) with an interim
+-- grade proposal, a parents' meeting with its block, a support record for the support group's pupil with its report,
+-- the 1st year's textbook, a department's and the pedagogical council's minutes, and the class director's post with a
+-- summary of it.
+INSERT INTO ofertaturno (pk_ofertaturno, fk_ofertacurricular) VALUES (1, 1);
+INSERT INTO linhamatricula (pk_linhamatricula, fk_matricula, fk_ofertaturno) VALUES (1, 1, 1), (2, 2, 1);
+INSERT INTO propostaavaliacao (pk_propostaavaliacao, fk_matricula, fk_disciplina, periodo, intercalar, nota) VALUES (1, 1, 1, 1, TRUE, 'Bom');
+INSERT INTO reuniaoencarregadoeducacao (pk_reuniaoencarregadoeducacao, aplicacao, fk_turma, data, numeroata, textoata, local)
+VALUES (1, 2, 1, '2026-10-21 18:00', 1, 'Eleição do representante dos encarregados de educação.', 'Sala 1');
+INSERT INTO reuniaoencarregadoeducacaobloco (pk_reuniaoencarregadoeducacaobloco, fk_reuniaoencarregadoeducacao, fk_turma, fk_disciplina, fk_professor, data, horainicio, horatermo)
+VALUES (1, 1, 1, 1, 1, '2026-10-21', '18:00', '18:30');
+INSERT INTO fichaapoio (pk_fichaapoio, fk_disciplina, fk_professorapoio, dificuldades, proposta, data) VALUES (1, 1, 1, 'Leitura pouco fluente.', 'Leitura orientada em pequeno grupo.', '2026-09-30');
+INSERT INTO relatorioapoio (pk_relatorioapoio, fk_fichaapoio, nomeficheiro, data) VALUES (1, 1, 'Relatório de apoio.pdf', '2026-12-11');
+INSERT INTO manualescolar (pk_manualescolar, anolectivo, fk_ano, fk_disciplina, titulo, autores, editora, isbn, preco) VALUES (1, 2026, 5, 1, 'Alfa - Português 1.º Ano', 'Ana Sousa', 'Editora Escolar', '9789720000001', 12.50);
+INSERT INTO departamento (pk_departamento, designacao) VALUES (1, 'Departamento do 1.º Ciclo');
+INSERT INTO estruturaata (pk_estruturaata, designacao) VALUES (1, 'Conselho Pedagógico');
+INSERT INTO ata (pk_ata, tipo, fk_departamento, fk_estruturaata, numero, data, textoata) VALUES
+    (1, 1, 1, NULL, 1, '2026-09-09 15:00', 'Aprovadas as planificações do 1.º Ciclo.'), (2, 0, NULL, 1, 1, '2026-09-16 15:00', 'Aprovado o plano anual de atividades.');
+INSERT INTO ataordemtrabalhos (fk_ata, ordem, texto) VALUES (1, 1, 'Planificações do ano letivo.'), (2, 1, 'Plano anual de atividades.');
+INSERT INTO actividadenaolectiva (pk_actividadenaolectiva, descricao) VALUES (1, 'Director de Turma');
+INSERT INTO sumarioactividadenaolectiva (pk_sumarioactividadenaolectiva, fk_professor, fk_turma, fk_actividadenaolectiva, data, horainicio, horatermo, numero, sumario)
+VALUES (1, 1, 1, 1, '2026-10-07', '14:00', '15:00', 1, 'Reunião com os encarregados de educação.');
+SELECT setval(pg_get_serial_sequence('dbo.ofertaturno', 'pk_ofertaturno'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.linhamatricula', 'pk_linhamatricula'), 2);
+SELECT setval(pg_get_serial_sequence('dbo.propostaavaliacao', 'pk_propostaavaliacao'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.reuniaoencarregadoeducacao', 'pk_reuniaoencarregadoeducacao'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.reuniaoencarregadoeducacaobloco', 'pk_reuniaoencarregadoeducacaobloco'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.fichaapoio', 'pk_fichaapoio'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.relatorioapoio', 'pk_relatorioapoio'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.manualescolar', 'pk_manualescolar'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.departamento', 'pk_departamento'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.estruturaata', 'pk_estruturaata'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.ata', 'pk_ata'), 2);
+SELECT setval(pg_get_serial_sequence('dbo.actividadenaolectiva', 'pk_actividadenaolectiva'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.sumarioactividadenaolectiva', 'pk_sumarioactividadenaolectiva'), 1);
+
 -- The professional class TPI1 of the active professional year: the 1st curricular year of a course offer, with
 -- two students, a subject of the course with one module, the students' module grade (one failed and taken again
 -- in the active recovery season), its terms, its class and course council minutes, a final project (PAP) with its
@@ -107,7 +143,7 @@ INSERT INTO profissional.provarecuperacao (pk_provarecuperacao, fk_epocarecupera
 INSERT INTO profissional.equipapedagogicaacta (pk_equipapedagogicaacta, acta, data, fk_presidente, fk_secretario, hora, numero)
 VALUES (1, 'Apreciação do aproveitamento dos módulos.', '2026-12-16', 1, 1, '15:00', 1);
 INSERT INTO profissional.equipapedagogicaactasturma (pk_equipapedagogicaactasturma, fk_equipapedagogicaactas, fk_turma) VALUES (1, 1, 2);
-INSERT INTO dadosextraturma (fk_turma, aplicacao, dados) VALUES (2, 'PROFISSIONAL', '{"Avaliacoes":{"Inicio1P":"2026-09-14T00:00:00","Fim1P":"2026-12-18T00:00:00","Inicio2P":"2027-01-04T00:00:00","Fim2P":"2027-03-26T00:00:00","Inicio3P":"2027-04-12T00:00:00","Fim3P":"2027-06-30T00:00:00"}}');
+INSERT INTO dadosextraturma (fk_turma, aplicacao, dados) VALUES (2, 'PROFISSIONAL', '{"Avaliacoes":{"Inicio1P":"2026-09-14T00:00:00","Fim1P":"2026-12-18T00:00:00","Inicio2P":"2027-01-04T00:00:00","Fim2P":"2027-03-26T00:00:00","Inicio3P":"2027-04-12T00:00:00","Fim3P":"2027-06-30T00:00:00","Intercalar1P":"2026-11-27T00:00:00"}}');
 INSERT INTO profissional.actasdireccaocurso (pk_actasdireccaocurso, pk_actadireccaocurso, acta, data, fk_curso, fk_presidente, fk_secretario, hora, numero)
 VALUES (1, 1, 'Planeamento da formação em contexto de trabalho.', '2026-12-17', 1, 1, 1, '16:00', 1);
 INSERT INTO profissional.matriculaalunopap (pk_matriculaalunopap, fk_aluno, fk_turma, projecto, nota, datanota, acta) VALUES (1, 3, 2, 'Rede informática da escola', '16', '2027-06-28', 'Ata n.º 1 do júri da PAP');
@@ -149,3 +185,28 @@ SELECT setval(pg_get_serial_sequence('profissional.alunofctestagio', 'pk_alunofc
 SELECT setval(pg_get_serial_sequence('profissional.juripap', 'pk_juripap'), 1);
 SELECT setval(pg_get_serial_sequence('profissional.sumariopap', 'pk_sumariopap'), 1);
 SELECT setval(pg_get_serial_sequence('profissional.sumariofct', 'pk_sumariofct'), 1);
+
+-- The vocational class 7V of the active year, of a vocational course: its student, the course's subject with a module
+-- graded, and the student's internship in the host company with a summary.
+INSERT INTO nomeanoescolar (pk_nomeanoescolar, designacao, fk_nivelensino, nomeabreviadoparaturma, nomeextensoparaturma) VALUES (11, '7.º Ano', 8, '7.º', '7.º Ano');
+INSERT INTO curso (pk_curso, nome) VALUES (1, 'Vocacional de Informática');
+INSERT INTO turma (pk_turma, anolectivo, designacao, fk_ano, fk_escola, fk_nivelensino, fk_professordirectorturma, fk_curso) VALUES (3, 2026, '7V', 11, 1, 8, 1, 1);
+INSERT INTO identaluno (pk_identaluno, nome, numeroprocesso, sexo, nascimento) VALUES (5, 'Eduardo Filipe Ramos', 1005, 'M', '2013-02-14');
+INSERT INTO matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma, datamatricula, fk_situacaodamatricula) VALUES (3, 5, 3, 1, '2026-07-01', 1);
+INSERT INTO disciplina (pk_disciplina, nome, nomeextenso, nomereduzido) VALUES (2, 'Informática', 'Aplicações Informáticas', 'AI');
+INSERT INTO matrizcurricular (pk_matrizcurricular, fk_disciplina, ordem, fk_curso) VALUES (2, 2, 1, 1);
+INSERT INTO modulomatrizcurricular (pk_modulomatrizcurricular, fk_curso, fk_matrizcurricular, ano, numero, designacao) VALUES (1, 1, 2, 11, 1, 'Folha de cálculo');
+INSERT INTO avaliacaomodulovocacional (pk_avaliacaomodulovocacional, fk_modulomatrizcurricular, fk_matricula, data, nota) VALUES (1, 1, 3, '2026-12-11', '15');
+INSERT INTO matriculaalunocefect (pk_matriculaalunocefect, fk_aluno, fk_matricula, fk_empresa, datainicio) VALUES (1, 5, 3, 1, '2027-05-03');
+INSERT INTO sumarioalunocefect (pk_sumarioalunocefect, fk_matriculaalunocefect, data, horas, sumario) VALUES (1, 1, '2027-05-10', 6, 'Instalação de postos de trabalho.');
+SELECT setval(pg_get_serial_sequence('dbo.nomeanoescolar', 'pk_nomeanoescolar'), 11);
+SELECT setval(pg_get_serial_sequence('dbo.curso', 'pk_curso'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.turma', 'pk_turma'), 3);
+SELECT setval(pg_get_serial_sequence('dbo.identaluno', 'pk_identaluno'), 5);
+SELECT setval(pg_get_serial_sequence('dbo.matricula', 'pk_matricula'), 3);
+SELECT setval(pg_get_serial_sequence('dbo.disciplina', 'pk_disciplina'), 2);
+SELECT setval(pg_get_serial_sequence('dbo.matrizcurricular', 'pk_matrizcurricular'), 2);
+SELECT setval(pg_get_serial_sequence('dbo.modulomatrizcurricular', 'pk_modulomatrizcurricular'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.avaliacaomodulovocacional', 'pk_avaliacaomodulovocacional'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.matriculaalunocefect', 'pk_matriculaalunocefect'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.sumarioalunocefect', 'pk_sumarioalunocefect'), 1);

@@ -121,9 +121,9 @@ Public Class SemestresReportsHelper
                 End If
             End If
         End If
-        ' Professional classes read the professional class configuration; every other app uses
-        ' the global one.
-        If (app = AppItem.Profissional) Then
+        ' Professional classes (also the course council's minutes) read the professional class
+        ' configuration; every other app uses the global one.
+        If (app = AppItem.Profissional OrElse app = AppItem.Profissional_DC) Then
             Return SessionHelper.GetFromSession.ConfigTurmaProfissional.GetPeriodoParaAtas(idTurma, data).ToStringPeriodo(False)
         Else
             Return SessionHelper.GetFromSession.ConfigTurmaGlobal.GetPeriodoParaAtas(idTurma, data).ToStringPeriodo(False)

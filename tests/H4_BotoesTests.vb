@@ -198,19 +198,19 @@ Public Class H4_BotoesTests
     Public Sub P070_imprime_a_ata_do_conselho_de_curso()
         Curso()
         Executa("INSERT INTO profissional.actasdireccaocurso (pk_actasdireccaocurso, pk_actadireccaocurso, fk_presidente, fk_secretario, numero, acta, data, fk_curso) VALUES (@p0, @p0, @p0, @p0, 1, 'Assuntos Hermínia', @p1, @p0)", K, Date.Today)
-        ' The class's terms (the minutes name the term of their date; course council minutes read the class's general settings), in its extra data, read afresh by the session.
+        ' The professional class's terms (the minutes name the term of their date), in its extra data, read afresh by the session.
         Executa("DELETE FROM dadosextraturma WHERE fk_turma = @p0", Id)
-        Call New InovarServices.DadosExtraTurmaService().Set(Id, New InovarDal.DataStructRegular.ConfigTurmaAvaliacao With {
+        Call New InovarServices.DadosExtraTurmaProfissionalService().Set(Id, New InovarDal.DataStructRegular.ConfigTurmaAvaliacao With {
             .Inicio1P = #9/14/2026#, .Fim1P = #12/18/2026#, .Inicio2P = #1/4/2027#, .Fim2P = #3/26/2027#, .Inicio3P = #4/12/2027#, .Fim3P = #6/30/2027#})
         Dim sessao = SessionHelper.GetFromSession()
-        sessao.ConfigTurmaGlobal.Remove(Id)
+        sessao.ConfigTurmaProfissional.Remove(Id)
         sessao.ReportProfissional.Reporting_Actas_IDActaSeleccionadaDC = K
         Try
             Assert.Contains(Professor, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P070)), GetType(JEscolherProfessoresP070), Escolhe("CkProfessoresTurma")))
         Finally
             sessao.ReportProfissional.Reporting_Actas_IDActaSeleccionadaDC = 0
             Executa("DELETE FROM dadosextraturma WHERE fk_turma = @p0", Id)
-            sessao.ConfigTurmaGlobal.Remove(Id)
+            sessao.ConfigTurmaProfissional.Remove(Id)
         End Try
     End Sub
 

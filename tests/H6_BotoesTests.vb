@@ -134,7 +134,7 @@ Public Class H6_BotoesTests
     End Sub
 
     ''' <summary>The text of the PDF that the button shows in the preview window (JShowFile keeps it in the session's FilePreview while open), its dialog printed with its defaults.</summary>
-    Private Shared Function Mostrado(tipo As Type) As String
+    Friend Shared Function Mostrado(tipo As Type) As String
         Dim texto As String = "(sem pré-visualização)"
         Dim botao = JanelaPrincipal.NovoBotao(tipo)
         AoAbrir(Function(f) TypeOf f Is JShowFile,

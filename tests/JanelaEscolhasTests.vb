@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' The start's main window (JanelaPrincipal) sets what the host's screens set before a bar's button ran: the shipped
-''' professional class TPI1 chosen under its level, and the teacher, subject and recovery season chosen in its lists;
-''' the buttons that read them print.
+''' professional class TPI1 chosen under its level, and the teacher, subject, recovery season and the other selections
+''' chosen in its lists; the buttons that read them print.
 ''' </summary>
 Public Class JanelaEscolhasTests
     Implements IDisposable
@@ -46,6 +46,17 @@ Public Class JanelaEscolhasTests
         Marca("dgTurmas", turma)
     End Sub
 
+    ''' <summary>The window's list of the class's students.</summary>
+    Private Function Alunos() As ListBox
+        Return Descendentes(_janela).OfType(Of ListBox)().Single(Function(l) Not TypeOf l Is CheckedListBox)
+    End Function
+
+    ''' <summary>The text of the file the button, made as the start makes it, prints with its dialog answered (when it opens one).</summary>
+    Private Shared Function Ficheiro(tipo As Type, Optional escolhe As Action(Of Form) = Nothing) As String
+        Dim avisos As String = Nothing
+        Return If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe), avisos)
+    End Function
+
     ''' <summary>The window stays open behind the buttons' dialogs (the print helpers close any other window that opens).</summary>
     Private Sub Esconde()
         _janela.Hide()
@@ -56,7 +67,7 @@ Public Class JanelaEscolhasTests
     Public Sub Turma_profissional_escolhida_imprime_o_plano_do_seu_curso()
         Turma("Ensino Profissional", "10.º Ano", "TPI1")
 
-        Assert.Contains("Carla Sofia Pereira", Descendentes(_janela).OfType(Of ListBox)().Single().Items.Cast(Of Object)().Select(Function(a) CStr(CallByName(a, "NomeAluno", CallType.Get))))
+        Assert.Contains("Carla Sofia Pereira", Alunos().Items.Cast(Of Object)().Select(Function(a) CStr(CallByName(a, "NomeAluno", CallType.Get))))
         Esconde()
         Assert.Contains("Programação e Sistemas de Informação", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P008)), GetType(JEscolherDadosP008)))
     End Sub
@@ -85,6 +96,113 @@ Public Class JanelaEscolhasTests
                                                  Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "CkModuloSeleccionado").Checked = True)
         Assert.Contains("Diogo Miguel Santos", texto)
         Assert.Contains("12 (doze)", texto)
+    End Sub
+
+    ''' <summary>The shift of 1A's subject chosen: the interim proposals of its students (EB142) print.</summary>
+    <Fact>
+    Public Sub Turno_da_disciplina_escolhido_imprime_as_propostas()
+        Turma("1.º Ciclo", "1.º Ano", "1A")
+        Escolhe("Disciplina da turma", "Português")
+        Escolhe("Turno da disciplina", "Turno 1")
+        Esconde()
+
+        Assert.Equal({1}, SessionHelper.GetFromSession().Report.IDsOfertaTurnoProfessor)
+
+        Dim texto = Ficheiro(GetType(EB142))
+        Assert.Contains("Ana Sofia Martins", texto)
+        Assert.Contains("Bom", texto)
+    End Sub
+
+    ''' <summary>The post chosen: the hours summarised in it (P045) print with its teacher.</summary>
+    <Fact>
+    Public Sub Cargo_escolhido_imprime_as_horas_sumariadas()
+        Escolhe("Cargo do docente (profissional)", "Director de Turma")
+        Esconde()
+
+        Assert.Contains("Maria Fernanda Lopes", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P045)), Nothing))
+    End Sub
+
+    ''' <summary>TPI1's interim moment chosen: its interim synthesis (P051I) prints the module graded before the moment's end.</summary>
+    <Fact>
+    Public Sub Momento_intercalar_escolhido_imprime_a_sintese()
+        Turma("Ensino Profissional", "10.º Ano", "TPI1")
+        Escolhe("Momento de avaliação intercalar (profissional)", "Intercalar do 1")
+        Esconde()
+
+        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P051I)), GetType(JEscolherDadosSintesesIntercalar),
+                                                 Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "chkTodos").Checked = True)
+        Assert.Contains("Periodo: Intercalar do 1.º período", texto)
+        Assert.Contains("M1 - Algoritmia 14 20-11-2026", texto)
+    End Sub
+
+    ''' <summary>TPI1's subject chosen: its module schedule (P105, in the preview) and its final sheet (P111) print.</summary>
+    <Fact>
+    Public Sub Disciplina_profissional_escolhida_imprime_o_cronograma_e_a_pauta()
+        Turma("Ensino Profissional", "10.º Ano", "TPI1")
+        Escolhe("Disciplina da turma", "Programação")
+        Esconde()
+
+        Assert.Contains("Algoritmia", H6_BotoesTests.Mostrado(GetType(P105)))
+        Assert.Contains("Diogo Miguel Santos", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P111)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional),
+                                                                      Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "CkbAlunoSeleccionado").Checked = True))
+    End Sub
+
+    ''' <summary>1A's parents' meeting chosen: its blocks (EB138) and its minutes with the class's students (EB199) print.</summary>
+    <Fact>
+    Public Sub Reuniao_com_os_encarregados_escolhida_imprime_os_blocos_e_a_ata()
+        Turma("1.º Ciclo", "1.º Ano", "1A")
+        Escolhe("Reunião com os encarregados de educação", "Reunião de 21-10-2026")
+        Esconde()
+
+        Assert.Contains("18:30", Ficheiro(GetType(EB138)))
+        Dim ata = Ficheiro(GetType(EB199))
+        Assert.Contains("Eleição do representante", ata)
+        Assert.Contains("Ana Sofia Martins", ata)
+    End Sub
+
+    ''' <summary>The minutes of the department (EB211) and of the pedagogical council (EB213) chosen print their agendas.</summary>
+    <Fact>
+    Public Sub Atas_escolhidas_imprimem_a_ordem_de_trabalhos()
+        Escolhe("Ata de departamento", "Departamento do 1.º Ciclo")
+        Escolhe("Ata de outra estrutura", "Conselho Pedagógico")
+        Esconde()
+
+        Assert.Contains("Planificações do ano letivo.", Ficheiro(GetType(EB211)))
+        Assert.Contains("Plano anual de atividades.", Ficheiro(GetType(EB213)))
+    End Sub
+
+    ''' <summary>1A's student with a support record chosen: her support lessons (EB121) and the class's support records (EB123) print.</summary>
+    <Fact>
+    Public Sub Aluno_com_ficha_de_apoio_escolhido_imprime_os_apoios()
+        Turma("1.º Ciclo", "1.º Ano", "1A")
+        Escolhe("Aluno com ficha de apoio", "Ana Sofia Martins")
+        Esconde()
+
+        Assert.Contains("Leitura orientada.", Ficheiro(GetType(EB121)))
+        Assert.Contains("Leitura pouco fluente.", Ficheiro(GetType(EB123)))
+    End Sub
+
+    ''' <summary>The 1st year ticked among the textbooks' years: its textbook (EB135m) prints.</summary>
+    <Fact>
+    Public Sub Ano_dos_manuais_marcado_imprime_o_manual()
+        Dim anos = Controlo(Of CheckedListBox)(_janela, "Anos dos manuais escolares")
+        anos.SetItemChecked(anos.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "1.º Ano"), True)
+        Esconde()
+
+        Assert.Contains("Alfa - Português 1.º Ano", Ficheiro(GetType(EB135m)))
+    End Sub
+
+    ''' <summary>7V's student chosen, with her internship and vocational course: the internship's summary sheet (CEF009) and the course's graded modules (EB189) print.</summary>
+    <Fact>
+    Public Sub Estagio_e_curso_do_aluno_escolhidos_imprimem()
+        Turma("Ensino Vocacional", "7.º Ano", "7V")
+        Alunos().SelectedIndex = 0
+        Escolhe("Estágio do aluno (CEF)", "Oficina do Bairro")
+        Escolhe("Curso vocacional do aluno", "Vocacional de Informática")
+        Esconde()
+
+        Assert.Contains("NomeEmpresa: Oficina do Bairro, Lda.", Ficheiro(GetType(CEF009)))
+        Assert.Contains("Folha de cálculo", Ficheiro(GetType(EB189)))
     End Sub
 
     ''' <summary>The classes a user may choose hold the professional classes of the professional year given, under their level; 0 leaves them out.</summary>

@@ -37,7 +37,7 @@ Public Class SessaoTests
                 wndProc.Invoke(grelha, {Message.Create(grelha.Handle, &H201, New IntPtr(1), ponto)})
                 wndProc.Invoke(grelha, {Message.Create(grelha.Handle, &H202, IntPtr.Zero, ponto)})
             Next
-            Aguarda(5, Function() Descendentes(janela).OfType(Of ListBox)().Single().Items.Count = 2)
+            Aguarda(5, Function() Descendentes(janela).OfType(Of ListBox)().Single(Function(l) Not TypeOf l Is CheckedListBox).Items.Count = 2)
         End Using
 
         Dim texto = T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(CT3)))

@@ -2,8 +2,10 @@
 ' session besides the class and the student (which the main window picks): the teacher, the class's subject, the
 ' teacher's support group, the professional subject's module, the recovery season's subject and module, the class
 ' council's meeting notice, the host company and its protocol, the professional class's minutes, and its PAP and
-' FCT students and companies. Each is a plain list from the database; a choice sets the session as the host's
-' screen did, and the main window fills its bars again.
+' FCT students and companies; the subject's shift, the teacher's post, the interim assessment moment, the guardians'
+' meeting, the minutes of departments and other structures, the support records, the years of the textbooks and of
+' the end-of-term reports, and the chosen student's internship and vocational course. Each is a plain list from the
+' database; a choice sets the session as the host's screen did, and the main window fills its bars again.
 Imports InovarServices.DALDTOs
 Imports Prof = InovarProfissionalDAL.DAL
 
@@ -24,7 +26,9 @@ Public Class EscolhasDaSessao
     Private _enchendo As Boolean
     Private _turma As DTOTurmas
     Private ReadOnly _docente, _disciplina, _grupoApoio, _modulo, _disciplinaRecuperacao, _moduloRecuperacao, _convocatoria, _empresa, _protocolo,
-        _ataTurma, _ataCurso, _alunoPAP, _alunoFCT, _empresaFCT, _protocoloFCT As ComboBox
+        _ataTurma, _ataCurso, _alunoPAP, _alunoFCT, _empresaFCT, _protocoloFCT, _turno, _cargo, _momentoIntercalar, _reuniaoEE, _ataDepartamento, _ataOutras,
+        _apoio, _anoRelatorioFinal, _estagioCEF, _cursoVocacional As ComboBox
+    Private ReadOnly _anosManuais As CheckedListBox
 
     ''' <summary>The lists, filled with what does not depend on the class; mudou runs after each choice.</summary>
     Public Sub New(mudou As Action)
@@ -47,6 +51,17 @@ Public Class EscolhasDaSessao
         _alunoFCT = Lista("Aluno da FCT", AddressOf EscolheuAlunoFCT)
         _empresaFCT = Lista("Empresa da FCT", AddressOf EscolheuEmpresaFCT)
         _protocoloFCT = Lista("Protocolo da empresa da FCT", Sub(v) SessionHelper.GetFromSession().ReportProfissional.Reporting_FK_ProtocoloEmpresaSeleccionada = If(v, 0))
+        _turno = Lista("Turno da disciplina", AddressOf EscolheuTurno)
+        _cargo = Lista("Cargo do docente (profissional)", AddressOf EscolheuCargo)
+        _momentoIntercalar = Lista("Momento de avaliação intercalar (profissional)", AddressOf EscolheuMomentoIntercalar)
+        _reuniaoEE = Lista("Reunião com os encarregados de educação", Sub(v) ReportingHelper.PK_ReuniaoEncarregadoEducacao = If(v, 0))
+        _ataDepartamento = Lista("Ata de departamento", AddressOf EscolheuAtaDepartamento)
+        _ataOutras = Lista("Ata de outra estrutura", AddressOf EscolheuAtaOutras)
+        _apoio = Lista("Aluno com ficha de apoio", Sub(v) ReportingHelper.AlunosSeleccionadoRelatoriosApoio = CType(v, DtoApoiosImpressoes))
+        _anosManuais = ListaMultipla("Anos dos manuais escolares", Sub(l) SessionHelper.GetFromSession().Report.AnosManuaisEscolares = l.Cast(Of KeyValuePair(Of Integer, String)).ToList())
+        _anoRelatorioFinal = Lista("Ano escolar do relatório final de período (todas as suas turmas)", AddressOf EscolheuAnoRelatorioFinal)
+        _estagioCEF = Lista("Estágio do aluno (CEF)", Sub(v) SessionHelper.GetFromSession().Report.FK_MatriculaAlunoECT = If(v, 0))
+        _cursoVocacional = Lista("Curso vocacional do aluno", Sub(v) SessionHelper.GetFromSession().Report.IDCursoSelecionadoHabilitacoesDoVocacional = If(v, 0))
 
         Dim app = ApplicationHelper.GetFromApplication(), sessao = SessionHelper.GetFromSession()
         Preenche(_docente, New InovarServices.EnsinoBasico.ProfessorService().DaListaProfessores(app.Escola.ID).Select(Function(p) Item(p.Nome, p)))
@@ -55,6 +70,19 @@ Public Class EscolhasDaSessao
         Preenche(_empresa, New InovarDal.DALENSINOBASICO.EmpresaCollection().OrderByAsc(InovarDal.DALENSINOBASICO.Empresa.Columns.DesignacaoSocial).Load().GetList().
                             Select(Function(e) Item(e.DesignacaoSocial, e.Pk_Empresa)))
         Preenche(_empresaFCT, New Prof.EmpresaService().DaListaEmpresas(app.Escola.ID).Select(Function(e) Item(e.DesignacaoSocial, e.PK_Empresa)))
+        Preenche(_cargo, New InovarServices.EnsinoBasico.ProfessorService().Get_ListaActividadesNaoLectivas().Select(Function(c) Item(c.Value, c)))
+        Preenche(_ataDepartamento, InovarMais.Core.SQL.Q(BdItem.Inovar, "SELECT a.pk_ata, a.numero, a.data, d.designacao FROM ata a JOIN departamento d ON d.pk_departamento = a.fk_departamento ORDER BY a.data").Rows.Cast(Of DataRow)().
+                                    Select(Function(r) Item($"{r("designacao")}: ata n.º {r("numero")} de {r("data"):dd-MM-yyyy}", CInt(r("pk_ata")))))
+        Preenche(_ataOutras, InovarMais.Core.SQL.Q(BdItem.Inovar, "SELECT a.pk_ata, a.numero, a.data, e.designacao FROM ata a JOIN estruturaata e ON e.pk_estruturaata = a.fk_estruturaata ORDER BY a.data").Rows.Cast(Of DataRow)().
+                                    Select(Function(r) Item($"{r("designacao")}: ata n.º {r("numero")} de {r("data"):dd-MM-yyyy}", CInt(r("pk_ata")))))
+        ' The school years of the classes the user may choose, as the main window's selector lists them: the textbooks'
+        ' years (regular), and the years of the end-of-term reports, each with all its classes.
+        Dim turmas = New InovarServices.GLOBAL_.TurmaService().DaListaTurmasParaUtilizador(app.Escola.ID, sessao.AnoLectivo.Inteiro, sessao.AnoLectivoProfissional.AnoLectivoInteiro, sessao.User.ID, 0,
+                                                                                         True, False, False, False, False, app.Config_profissional.AnoCurricular123)
+        Dim anos = turmas.GroupBy(Function(t) t.FK_Ano).Select(Function(g) g.ToList())
+        _anosManuais.Items.AddRange(anos.Where(Function(g) g(0).ModalidadeEnsino_ <> ModalidadeDeEnsino.Profissional).
+                                    Select(Function(g) Item(g(0).AnoEscolar, New KeyValuePair(Of Integer, String)(g(0).FK_Ano, g(0).AnoEscolar))).ToArray())
+        Preenche(_anoRelatorioFinal, anos.Select(Function(g) Item(g(0).AnoEscolar, g)))
         Turma(Nothing)
     End Sub
 
@@ -70,6 +98,20 @@ Public Class EscolhasDaSessao
                 _mudou()
             End Sub
         Return combo
+    End Function
+
+    ''' <summary>A list of which several entries are ticked; escolheu gets the values of those ticked.</summary>
+    Private Function ListaMultipla(titulo As String, escolheu As Action(Of List(Of Object))) As CheckedListBox
+        Dim lista As New CheckedListBox() With {.Width = 380, .Height = 60, .Name = titulo, .CheckOnClick = True}
+        Controls.Add(New Label() With {.Text = titulo, .AutoSize = True})
+        Controls.Add(lista)
+        AddHandler lista.ItemCheck,
+            Sub(s, e)
+                escolheu(Enumerable.Range(0, lista.Items.Count).Where(Function(i) If(i = e.Index, e.NewValue = System.Windows.Forms.CheckState.Checked, lista.GetItemChecked(i))).
+                         Select(Function(i) CType(lista.Items(i), Opcao).Valor).ToList())
+                _mudou()
+            End Sub
+        Return lista
     End Function
 
     Private Shared Function Item(texto As String, valor As Object) As Opcao
@@ -117,7 +159,47 @@ Public Class EscolhasDaSessao
         fct.ForEach(Sub(a) todos(a.FK_Aluno) = pk)
         SessionHelper.GetFromSession().ReportProfissional.Reporting_FK_AlunosFK_TurmasFCTEmpresas = todos
         Preenche(_alunoFCT, fct.Select(Function(a) Item(a.Nome, a)))
+        Preenche(_momentoIntercalar, If(profissional, MomentosIntercalares(pk), vazia))
+        Preenche(_reuniaoEE, If(regular, Linhas(BdItem.Inovar, "SELECT pk_reuniaoencarregadoeducacao, data FROM reuniaoencarregadoeducacao WHERE fk_turma = @v ORDER BY data", pk).
+                                    Select(Function(r) Item($"Reunião de {r("data"):dd-MM-yyyy}", CInt(r("pk_reuniaoencarregadoeducacao")))), vazia))
+        ' The support records (fichaapoio) of the class's students, through the support group of the record's teacher and
+        ' subject: the list that the support screen printed whole, and the student chosen in it.
+        Dim apoios = If(regular, Linhas(BdItem.Inovar, "SELECT f.pk_fichaapoio, a.pk_identaluno, a.nome, t.pk_turma, t.designacao, coalesce(n.designacao, '') AS ano, " &
+                                        "coalesce(d.nomeextenso, '') AS disciplina, ai.grupo FROM fichaapoio f " &
+                                        "JOIN apoioindividual ai ON ai.fk_professor = f.fk_professorapoio AND ai.fk_disciplina = f.fk_disciplina " &
+                                        "JOIN apoioindividualaluno aa ON aa.fk_apoioindividual = ai.pk_apoioindividual JOIN matricula m ON m.pk_matricula = aa.fk_matricula " &
+                                        "JOIN turma t ON t.pk_turma = m.fk_turma AND t.anolectivo = ai.anolectivo JOIN identaluno a ON a.pk_identaluno = m.fk_aluno " &
+                                        "LEFT JOIN nomeanoescolar n ON n.pk_nomeanoescolar = t.fk_ano LEFT JOIN disciplina d ON d.pk_disciplina = f.fk_disciplina " &
+                                        "WHERE m.fk_turma = @v ORDER BY a.nome, d.nomeextenso", pk).
+                                Select(Function(r) New DtoApoiosImpressoes With {.pk_FichaApoio = CInt(r("pk_fichaapoio")), .idAluno = CInt(r("pk_identaluno")), .nomeAluno = CStr(r("nome")),
+                                    .id_Turma = CInt(r("pk_turma")), .turma = CStr(r("designacao")), .ano = CStr(r("ano")), .nomeDisciplina = CStr(r("disciplina")), .grupo = CStr(r("grupo"))}).ToList(),
+                            New List(Of DtoApoiosImpressoes))
+        ReportingHelper.ListaRelatoriosApoio = apoios
+        Preenche(_apoio, apoios.Select(Function(a) Item(a.nomeAluno & " - " & a.nomeDisciplina, a)))
+        Aluno(Nothing)
     End Sub
+
+    ''' <summary>The student chosen in the main window (Nothing for none): the lists of the student are filled again.</summary>
+    Public Sub Aluno(aluno As DTOAlunoDaTurmaEDisciplina)
+        Dim regular = aluno IsNot Nothing AndAlso _turma IsNot Nothing AndAlso _turma.ModalidadeEnsino_ <> ModalidadeDeEnsino.Profissional
+        Preenche(_estagioCEF, If(regular, New InovarServices.EnsinoBasico.Vocacional.EstagioService().GetMatriculaEstagio(aluno.FK_Matricula).Select(Function(e) Item(e.Empresa, e.Id)),
+                                 Enumerable.Empty(Of Opcao)()))
+        Preenche(_cursoVocacional, If(regular, New InovarServices.EnsinoBasico.HabilitacaoService().GetHabilitacao(aluno.PK_Aluno).Select(Function(h) Item(h.Curso, h.FK_Curso)),
+                                      Enumerable.Empty(Of Opcao)()))
+    End Sub
+
+    ''' <summary>
+    ''' The interim assessment moments of a professional class: one for each term whose interim end its evaluation
+    ''' settings give, from the term's start; each knows them all (the list its sheet's dialog offers).
+    ''' </summary>
+    Private Shared Function MomentosIntercalares(pkTurma As Integer) As IEnumerable(Of Opcao)
+        Dim c = New InovarServices.DadosExtraTurmaProfissionalService().Get(Of InovarDal.DataStructRegular.ConfigTurmaAvaliacao)(pkTurma)
+        Dim momentos = {Tuple.Create(1, c.Inicio1P, c.Intercalar1P), Tuple.Create(2, c.Inicio2P, c.Intercalar2P), Tuple.Create(3, c.Inicio3P, c.Intercalar3P)}.
+            Where(Function(m) m.Item3.Year > 2000).Select(Function(m) New DTOMomentoAvalIntercalar With {._PKMomentoAvaliacao = m.Item1, ._DescricaoMomento = $"Intercalar do {m.Item1}.º período",
+                ._DataInicio = m.Item2, ._DataFim = m.Item3, ._MomentoBasePeriodo = m.Item1, ._RegistoDeMomentoBasePeriodo = True}).ToList()
+        momentos.ForEach(Sub(m) m._ListaMomentosAvalParaSelecAluno = momentos)
+        Return momentos.Select(Function(m) Item(m._DescricaoMomento, m))
+    End Function
 
     Private Sub EscolheuDocente(v As Object)
         Dim r = SessionHelper.GetFromSession().Report
@@ -154,11 +236,64 @@ Public Class EscolhasDaSessao
         r.IdTipoDisciplina = tipo
         r.FK_GrupoOpcaoDisciplinar = grupo
         sessao.ReportProfissional.Reporting_FK_Disciplina_ParaFaltas = id
+        r.FK_MatrizCurricular_MenuEA = matriz
         Dim app = ApplicationHelper.GetFromApplication()
+        ' A professional subject, as the class's curriculum menu and its schedule screen left it: the subject, and its modules' schedule.
+        Dim dp = TryCast(v, InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma)
+        ReportingHelper.Reporting_DtoDisciplina_MenuTurmasCurriculos = dp
+        Dim cronograma = If(dp Is Nothing, Nothing, New Prof.ModuloService().DaCronogramaDisciplinas(_turma.PK_Turma, app.Escola.ID, sessao.AnoLectivoProfissional.AnoLectivoInteiro,
+                            UtilsProfissional.GetValorFormulaParaMinutosTempoLectivo(), sessao.AnoLectivoProfissional.AnoLectivoInicio1Periodo.ToShortDateString(),
+                            app.Config_profissional.SumariosPorHoraInicioFim, False).FirstOrDefault(Function(c) c.FK_Disciplina = id))
+        With sessao.ReportProfissional
+            .Reporting_Cronograma_ListaModulos = If(cronograma?.Lista_Modulos, New List(Of InovarProfissionalDAL.DALDTOs.DTOCronogramaModulo))
+            .Reporting_Cronograma_Nome_Disciplina = If(cronograma?.Nome_Disciplina, "")
+            .Reporting_Cronograma_Nome_Docente = If(cronograma?.Professores_Turma, "")
+        End With
+        Preenche(_turno, Linhas(If(dp Is Nothing, BdItem.Inovar, BdItem.Profissional), "SELECT pk_ofertaturno FROM ofertaturno WHERE fk_ofertacurricular = @v ORDER BY pk_ofertaturno", oferta).
+                             Select(Function(t, i) Item("Turno " & (i + 1), CInt(t("pk_ofertaturno")))))
         Preenche(_modulo, If(TypeOf v Is InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma,
                              New Prof.MatriculaService().DaModulosTurmaDisciplina(_turma.PK_Turma, id, app.Config_profissional.ConfigOrdemNAturalModulos, app.Escola.ID).Rows.Cast(Of DataRow)().
                                  Select(Function(m) Item(m("Codigo") & " - " & m("Designacao"), CInt(m("Pk_ModuloCurricular")))),
                              Enumerable.Empty(Of Opcao)()))
+    End Sub
+
+    ''' <summary>A shift of the subject: the teacher's shift, and the shifts whose students the teacher's reports list.</summary>
+    Private Sub EscolheuTurno(v As Object)
+        Dim r = SessionHelper.GetFromSession().Report
+        r.FK_OfertaTurno = If(v, 0)
+        r.IDsOfertaTurnoProfessor = If(v Is Nothing, Nothing, New List(Of Integer) From {CInt(v)})
+    End Sub
+
+    Private Sub EscolheuCargo(v As Object)
+        Dim rp = SessionHelper.GetFromSession().ReportProfissional
+        Dim c = If(v, New KeyValuePair(Of Integer, String)(0, ""))
+        rp.Reporting_IDCargo_Professor_Profissional = c.Key
+        rp.Reporting_Nome_CargoProfessor_Profissional = c.Value
+    End Sub
+
+    Private Sub EscolheuMomentoIntercalar(v As Object)
+        Dim rp = SessionHelper.GetFromSession().ReportProfissional
+        Dim m = CType(v, DTOMomentoAvalIntercalar)
+        rp.Reporting_MomentoAvaliacaoIntercalar = m
+        rp.Reporting_PK_MomentoAvaliacaoIntercalar = If(m Is Nothing, "", CStr(m._PKMomentoAvaliacao))
+    End Sub
+
+    Private Sub EscolheuAtaDepartamento(v As Object)
+        ReportingHelper.IDAtaDepartamento = If(v, 0)
+        ReportingHelper.AtaDepartamentoCanUseWord = ApplicationHelper.GetFromApplication().Config.PermiteImpressaoWord
+    End Sub
+
+    Private Sub EscolheuAtaOutras(v As Object)
+        ReportingHelper.IDAtaOutras = If(v, 0)
+        ReportingHelper.AtaOutrasCanUseWord = ApplicationHelper.GetFromApplication().Config.PermiteImpressaoWord
+    End Sub
+
+    ''' <summary>A school year: it and every class of it, for its end-of-term reports.</summary>
+    Private Sub EscolheuAnoRelatorioFinal(v As Object)
+        Dim r = SessionHelper.GetFromSession().Report
+        Dim turmas = If(CType(v, List(Of DTOTurmas)), New List(Of DTOTurmas))
+        r.IDAnoEscolarRelatorioTurmas = turmas.Select(Function(t) t.FK_Ano).FirstOrDefault()
+        r.ListaTurmasRelatorioFinalDePeriodoTurma = turmas
     End Sub
 
     Private Sub EscolheuGrupoApoio(v As Object)

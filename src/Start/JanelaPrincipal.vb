@@ -157,6 +157,7 @@ Public Class JanelaPrincipal
         report.FK_Aluno = aluno.PK_Aluno
         report.FK_Matricula = aluno.FK_Matricula
         report.Matriculas = New Dictionary(Of Integer, Integer) From {{aluno.FK_Matricula, aluno.PK_Aluno}}
+        _escolhas.Aluno(aluno)
         PreencheBarras()
     End Sub
 
