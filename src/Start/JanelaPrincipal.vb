@@ -9,6 +9,7 @@ Imports InovarServices.DALDTOs
 
 Public Class JanelaPrincipal
     Inherits Form
+    Implements InovarMais.Core.Bus.IHandle(Of Msg.ImprimeRelatorio)
 
     ''' <summary>The menu code under which the main window's bar keeps its buttons' visibility.</summary>
     Public Const CodigoMenu As Integer = 1
@@ -65,6 +66,7 @@ Public Class JanelaPrincipal
         AddHandler _vigia.Changed, Sub(s, e) _estado.Text = "Ficheiro escrito: " & e.FullPath
 
         AddHandler Hosts.AspPageBox.PaginaPedida, AddressOf ServePagina
+        InovarMais.Core.Bus.MessageBus.Instance.Register(Me)
 
         _turmas.Populate(AddressOf EscolheuTurmas, False, False)
         PreencheBarras()
@@ -80,6 +82,18 @@ Public Class JanelaPrincipal
         If caixa.Path IsNot Nothing AndAlso caixa.Path.EndsWith("ShowPDF.aspx") AndAlso sessao.FilePreview IsNot Nothing Then
             IO.File.WriteAllBytes(IO.Path.Combine(PastaDownloads(), IO.Path.GetFileName(sessao.FileNamePreview)), sessao.FilePreview)
         End If
+    End Sub
+
+    ''' <summary>The request's session: the bus hands the window the reports that its buttons publish.</summary>
+    Public ReadOnly Property Identity As String Implements InovarMais.Core.Bus.IIdentityible.Identity
+        Get
+            Return InovarMais.Core.Web.Sessions.CurrentSessionId()
+        End Get
+    End Property
+
+    ''' <summary>What the host did with a report that a button publishes instead of sending it: the file lands in the download folder.</summary>
+    Public Sub React(message As Msg.ImprimeRelatorio) Implements InovarMais.Core.Bus.IHandle(Of Msg.ImprimeRelatorio).React
+        InovarMais.Core.Web.Downloads.SaveDownload(message.FileBytes, message.Name & message.Ext, message.Tipo)
     End Sub
 
     Public Shared Function PastaDownloads() As String
