@@ -72,11 +72,17 @@ Namespace InovarMais.Core.Web
                     post(Sub()
                              HttpContext.Current = context
                              back.Dispose()
-                             If failure IsNot Nothing Then
-                                 ShowMessage(failure.ToString())
-                             ElseIf followUp IsNot Nothing Then
-                                 followUp()
-                             End If
+                             Try
+                                 If failure IsNot Nothing Then
+                                     ShowMessage(failure.ToString())
+                                 ElseIf followUp IsNot Nothing Then
+                                     followUp()
+                                 End If
+                             Catch ex As Exception
+                                 ' Mono keeps the failure of a delegate run by BeginInvoke for an EndInvoke that nobody
+                                 ' calls; the host's message loop raised it as the UI thread's error.
+                                 System.Windows.Forms.Application.OnThreadException(ex)
+                             End Try
                          End Sub)
                 End Sub)
             worker.IsBackground = True
