@@ -199,7 +199,7 @@ Public Class H1_BotoesTests
 
     ''' <summary>
     ''' The statistics of the data warehouse of a school year no other test loads (2031, cached for the process): the fixture's
-    ''' class as H1A of the year idAno (the 5th), with the fixture's student graded 4 in the 1st term, and the grade bands of both scales.
+    ''' class as H1A of the year idAno (the 5th), with the fixture's student graded 4 in the 1st term (the grade bands are the shipped ones).
     ''' </summary>
     Private Shared Sub ComArmazem(acao As Action, Optional idAno As Integer = 9, Optional nota As String = "4")
         Const Ano As Integer = 2031
@@ -209,7 +209,6 @@ Public Class H1_BotoesTests
                         Executa("DELETE FROM dw_aluno WHERE id = @p0", Id)
                         Executa("DELETE FROM dw_turma_disciplina WHERE id_turma = '9401' AND nome = @p0", Disciplina)
                         Executa("DELETE FROM dw_turma WHERE id = '9401' AND ano_letivo = @p0", Ano)
-                        Executa("DELETE FROM dw_correspondencia_notas WHERE id BETWEEN 81001 AND 81010")
                         Executa("DELETE FROM dw_periodo WHERE ano_letivo = @p0", Ano)
                     End Sub
         Dim sessao = SessionHelper.GetFromSession()
@@ -218,11 +217,6 @@ Public Class H1_BotoesTests
             Dim inicios = {New Date(Ano, 9, 1), New Date(Ano + 1, 1, 4), New Date(Ano + 1, 4, 12)}, fins = {New Date(Ano, 12, 20), New Date(Ano + 1, 3, 31), New Date(Ano + 1, 6, 30)}
             For p = 1 To 3
                 Executa("INSERT INTO dw_periodo (ano_letivo, tipo_organizacao, periodo, data_inicio, data_fim) VALUES (@p0, 0, @p1, @p2, @p3)", Ano, p, inicios(p - 1), fins(p - 1))
-            Next
-            Dim minimos = {0, 5, 10, 14, 17}, maximos = {4, 9, 13, 16, 20}
-            For n = 1 To 5
-                Executa("INSERT INTO dw_correspondencia_notas (escala, id, ordem, minimo, maximo, descricao) VALUES ('BASICO', @p0, @p1, @p1, @p1, @p2)", 81000 + n, n, "Nivel " & n)
-                Executa("INSERT INTO dw_correspondencia_notas (escala, id, ordem, minimo, maximo, descricao) VALUES ('SECUNDARIO', @p0, @p1, @p2, @p3, @p4)", 81005 + n, n, minimos(n - 1), maximos(n - 1), minimos(n - 1) & " - " & maximos(n - 1))
             Next
             Executa("INSERT INTO dw_turma (id, ano_letivo, nome, id_ano, tipo_ensino) VALUES ('9401', @p0, 'H1A', @p1, 0)", Ano, idAno)
             Executa("INSERT INTO dw_turma_disciplina (id_turma, nome, sigla, ordem) VALUES ('9401', @p0, 'DH1', 1)", Disciplina)

@@ -21,7 +21,7 @@ Public Class T8Tests
 
     ''' <summary>
     ''' A class of the 5th year in the data warehouse of the fixture's year, with the fixture's student graded 4
-    ''' in one subject in the first period, the period's dates and the grade bands of the basic (1 to 5) and secondary (0 to 20) scales; the rows go at the end.
+    ''' in one subject in the first period (the periods' dates and the grade bands are the shipped ones); the rows go at the end.
     ''' </summary>
     Private Shared Sub ComArmazem(acao As Action)
         Dim limpa = Sub()
@@ -30,19 +30,9 @@ Public Class T8Tests
                         Executa("DELETE FROM dw_aluno WHERE id = 98001")
                         Executa("DELETE FROM dw_turma_disciplina WHERE id_turma = '98001'")
                         Executa("DELETE FROM dw_turma WHERE id = '98001'")
-                        Executa("DELETE FROM dw_correspondencia_notas WHERE id BETWEEN 98001 AND 98010")
-                        Executa("DELETE FROM dw_periodo WHERE ano_letivo = @p0 AND periodo = 1 AND data_inicio = @p1", AlunoNaTurma.Ano, New Date(AlunoNaTurma.Ano, 9, 1))
                     End Sub
         limpa()
         Try
-            Executa("INSERT INTO dw_periodo (ano_letivo, tipo_organizacao, periodo, data_inicio, data_fim) VALUES (@p0, 0, 1, @p1, @p2)", AlunoNaTurma.Ano, New Date(AlunoNaTurma.Ano, 9, 1), New Date(AlunoNaTurma.Ano, 12, 20))
-            For n = 1 To 5
-                Executa("INSERT INTO dw_correspondencia_notas (escala, id, ordem, minimo, maximo, descricao) VALUES ('BASICO', @p0, @p1, @p1, @p1, @p2)", 98000 + n, n, "Nivel " & n)
-            Next
-            Dim minimos = {0, 5, 10, 14, 17}, maximos = {4, 9, 13, 16, 20}
-            For i = 0 To 4
-                Executa("INSERT INTO dw_correspondencia_notas (escala, id, ordem, minimo, maximo, descricao) VALUES ('SECUNDARIO', @p0, @p1, @p2, @p3, @p4)", 98006 + i, i + 1, minimos(i), maximos(i), minimos(i) & " - " & maximos(i))
-            Next
             Executa("INSERT INTO dw_turma (id, ano_letivo, nome, id_ano, tipo_ensino) VALUES ('98001', @p0, 'T8A', 9, 0)", AlunoNaTurma.Ano)
             Executa("INSERT INTO dw_turma_disciplina (id_turma, nome, sigla, ordem) VALUES ('98001', 'Fisica T8X', 'FT8', 1)")
             Executa("INSERT INTO dw_aluno (id, numero, nome, sexo) VALUES (98001, '98001', @p0, 'F')", AlunoNaTurma.Nome)
