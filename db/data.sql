@@ -38,12 +38,15 @@ SELECT fk_escola, logotipo_escola, TRUE, logotipo_fundosocialeuropeu FROM logoti
 -- its class director and two students, enrolled (situation 1, active).
 INSERT INTO nomeanoescolar (pk_nomeanoescolar, designacao, fk_nivelensino, nomeabreviadoparaturma, nomeextensoparaturma) VALUES (5, '1.º Ano', 2, '1.º', '1.º Ano');
 INSERT INTO professor (pk_professor, nome, nomereduzido, numerodeprocesso) VALUES (1, 'Maria Fernanda Lopes', 'Maria Lopes', 501);
-INSERT INTO turma (pk_turma, anolectivo, designacao, fk_ano, fk_escola, fk_nivelensino, fk_professordirectorturma) VALUES (1, 2026, '1A', 5, 1, 2, 1);
+-- Every class follows a course (its grade sheet names it): 1A the 1st cycle's.
+INSERT INTO curso (pk_curso, nome, fk_nivelensino) VALUES (1, '1.º Ciclo do Ensino Básico', 2);
+INSERT INTO turma (pk_turma, anolectivo, designacao, fk_ano, fk_escola, fk_nivelensino, fk_professordirectorturma, fk_curso) VALUES (1, 2026, '1A', 5, 1, 2, 1, 1);
 INSERT INTO identaluno (pk_identaluno, nome, numeroprocesso, sexo, nascimento) VALUES
     (1, 'Ana Sofia Martins', 1001, 'F', '2019-03-12'), (2, 'Bruno Miguel Costa', 1002, 'M', '2019-07-25');
 INSERT INTO matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma, datamatricula, fk_situacaodamatricula) VALUES (1, 1, 1, 1, '2026-07-01', 1), (2, 2, 1, 2, '2026-07-01', 1);
 SELECT setval(pg_get_serial_sequence('dbo.nomeanoescolar', 'pk_nomeanoescolar'), 5);
 SELECT setval(pg_get_serial_sequence('dbo.professor', 'pk_professor'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.curso', 'pk_curso'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.turma', 'pk_turma'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.identaluno', 'pk_identaluno'), 2);
 SELECT setval(pg_get_serial_sequence('dbo.matricula', 'pk_matricula'), 2);
@@ -189,18 +192,18 @@ SELECT setval(pg_get_serial_sequence('profissional.sumariofct', 'pk_sumariofct')
 -- The vocational class 7V of the active year, of a vocational course: its student, the course's subject with a module
 -- graded, and the student's internship in the host company with a summary.
 INSERT INTO nomeanoescolar (pk_nomeanoescolar, designacao, fk_nivelensino, nomeabreviadoparaturma, nomeextensoparaturma) VALUES (11, '7.º Ano', 8, '7.º', '7.º Ano');
-INSERT INTO curso (pk_curso, nome) VALUES (1, 'Vocacional de Informática');
-INSERT INTO turma (pk_turma, anolectivo, designacao, fk_ano, fk_escola, fk_nivelensino, fk_professordirectorturma, fk_curso) VALUES (3, 2026, '7V', 11, 1, 8, 1, 1);
+INSERT INTO curso (pk_curso, nome) VALUES (2, 'Vocacional de Informática');
+INSERT INTO turma (pk_turma, anolectivo, designacao, fk_ano, fk_escola, fk_nivelensino, fk_professordirectorturma, fk_curso) VALUES (3, 2026, '7V', 11, 1, 8, 1, 2);
 INSERT INTO identaluno (pk_identaluno, nome, numeroprocesso, sexo, nascimento) VALUES (5, 'Eduardo Filipe Ramos', 1005, 'M', '2013-02-14');
 INSERT INTO matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma, datamatricula, fk_situacaodamatricula) VALUES (3, 5, 3, 1, '2026-07-01', 1);
 INSERT INTO disciplina (pk_disciplina, nome, nomeextenso, nomereduzido) VALUES (2, 'Informática', 'Aplicações Informáticas', 'AI');
-INSERT INTO matrizcurricular (pk_matrizcurricular, fk_disciplina, ordem, fk_curso) VALUES (2, 2, 1, 1);
-INSERT INTO modulomatrizcurricular (pk_modulomatrizcurricular, fk_curso, fk_matrizcurricular, ano, numero, designacao) VALUES (1, 1, 2, 11, 1, 'Folha de cálculo');
+INSERT INTO matrizcurricular (pk_matrizcurricular, fk_disciplina, ordem, fk_curso) VALUES (2, 2, 1, 2);
+INSERT INTO modulomatrizcurricular (pk_modulomatrizcurricular, fk_curso, fk_matrizcurricular, ano, numero, designacao) VALUES (1, 2, 2, 11, 1, 'Folha de cálculo');
 INSERT INTO avaliacaomodulovocacional (pk_avaliacaomodulovocacional, fk_modulomatrizcurricular, fk_matricula, data, nota) VALUES (1, 1, 3, '2026-12-11', '15');
 INSERT INTO matriculaalunocefect (pk_matriculaalunocefect, fk_aluno, fk_matricula, fk_empresa, datainicio) VALUES (1, 5, 3, 1, '2027-05-03');
 INSERT INTO sumarioalunocefect (pk_sumarioalunocefect, fk_matriculaalunocefect, data, horas, sumario) VALUES (1, 1, '2027-05-10', 6, 'Instalação de postos de trabalho.');
 SELECT setval(pg_get_serial_sequence('dbo.nomeanoescolar', 'pk_nomeanoescolar'), 11);
-SELECT setval(pg_get_serial_sequence('dbo.curso', 'pk_curso'), 1);
+SELECT setval(pg_get_serial_sequence('dbo.curso', 'pk_curso'), 2);
 SELECT setval(pg_get_serial_sequence('dbo.turma', 'pk_turma'), 3);
 SELECT setval(pg_get_serial_sequence('dbo.identaluno', 'pk_identaluno'), 5);
 SELECT setval(pg_get_serial_sequence('dbo.matricula', 'pk_matricula'), 3);
@@ -210,3 +213,11 @@ SELECT setval(pg_get_serial_sequence('dbo.modulomatrizcurricular', 'pk_modulomat
 SELECT setval(pg_get_serial_sequence('dbo.avaliacaomodulovocacional', 'pk_avaliacaomodulovocacional'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.matriculaalunocefect', 'pk_matriculaalunocefect'), 1);
 SELECT setval(pg_get_serial_sequence('dbo.sumarioalunocefect', 'pk_sumarioalunocefect'), 1);
+
+-- The statistics' data warehouse: the periods of the active school year (as the year's dates above),
+-- and the grade bands of the basic scale (levels 1 to 5) and of the secondary scale (0 to 20).
+INSERT INTO dw_periodo (ano_letivo, tipo_organizacao, periodo, data_inicio, data_fim) VALUES
+    (2026, 0, 1, '2026-09-14', '2026-12-18'), (2026, 0, 2, '2027-01-04', '2027-03-26'), (2026, 0, 3, '2027-04-12', '2027-06-30');
+INSERT INTO dw_correspondencia_notas (escala, id, ordem, minimo, maximo, descricao) VALUES
+    ('BASICO', 1, 1, 1, 1, 'Nível 1'), ('BASICO', 2, 2, 2, 2, 'Nível 2'), ('BASICO', 3, 3, 3, 3, 'Nível 3'), ('BASICO', 4, 4, 4, 4, 'Nível 4'), ('BASICO', 5, 5, 5, 5, 'Nível 5'),
+    ('SECUNDARIO', 6, 1, 0, 4, '0 - 4'), ('SECUNDARIO', 7, 2, 5, 9, '5 - 9'), ('SECUNDARIO', 8, 3, 10, 13, '10 - 13'), ('SECUNDARIO', 9, 4, 14, 16, '14 - 16'), ('SECUNDARIO', 10, 5, 17, 20, '17 - 20');
