@@ -66,7 +66,7 @@ Public Class P071b
 
     Private Sub Print()
         If SessionHelper.GetFromSession().Report.FK_Turma = 0 Then
-            MyMsg.W("Impressões", "Não indicou a Turma.")
+            MyMsg.W("Não indicou a Turma.", "Impressões")
             Exit Sub
         End If
 

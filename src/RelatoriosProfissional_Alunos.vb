@@ -377,7 +377,7 @@ Public Class P054
 
             ' The wait cursor set above has to be restored before the early exit.
             Cursor = Cursors.Default
-            MyMsg.W("Impressões", "Não existem dados para Imprimir.")
+            MyMsg.W("Não existem dados para Imprimir.", "Impressões")
             Exit Sub
 
         End If
