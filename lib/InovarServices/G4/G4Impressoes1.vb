@@ -226,13 +226,13 @@ Namespace InovarProfissionalDAL.DAL
         End Function
 
         ''' <summary>
-        ''' The hours attended by the students of a class in the school year, per subject: NumOrdem,
-        ''' Processo, Nome, Disciplina, HorasPrevistas, HorasFaltas, HorasRecuperadas, HorasFrequentadas,
+        ''' The hours attended by the students of a class in the school year, per subject: NumOrdemTurma,
+        ''' Processo, Aluno, Disciplina, HorasPrevistas, HorasFaltas, HorasRecuperadas, HorasFrequentadas,
         ''' Percentagem (periods turned into hours with the lesson length given, or that of the class's school year
         ''' among the lengths by year, unless by start and end hour).
         ''' </summary>
         Public Function ImprimirMapa026(idTurma As Integer, valorTempo As Object, comRecuperacao As Boolean, porHoraInicioFim As Boolean) As DataTable
-            Dim dt = NovaTabela("Mapa026", "NumOrdem:Int32", "Processo:Int32", "Nome", "Disciplina", "HorasPrevistas:Double", "HorasFaltas:Double", "HorasRecuperadas:Double", "HorasFrequentadas:Double", "Percentagem:Double")
+            Dim dt = NovaTabela("Mapa026", "NumOrdemTurma:Int32", "Processo:Int32", "Aluno", "Disciplina", "HorasPrevistas:Double", "HorasFaltas:Double", "HorasRecuperadas:Double", "HorasFrequentadas:Double", "Percentagem:Double")
             ' the lesson length: a value, or the lengths by school year (of the class's year)
             Dim valor = If(TypeOf valorTempo Is Dictionary(Of Integer, Double), New UtilService().DaValorFormulaParaMinutosTempoLectivo(idTurma, DirectCast(valorTempo, Dictionary(Of Integer, Double)), 0), CDbl(If(valorTempo, 0)))
             Dim horasTempo = CursoService.MinutosDoTempo(valor) / 60
