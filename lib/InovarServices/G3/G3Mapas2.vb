@@ -9,12 +9,13 @@ Namespace InovarProfissionalDAL.DAL
         ''' a class, as printed on certificates and qualification records: Componente, Disciplina,
         ''' Modulo, CargaHoraria, Classificacao (the module's grade, or the subject's final grade:
         ''' the mean of its module grades, rounded), Data (of the last grade), Ano (curricular
-        ''' year), then the final project (PAP) and work placement (FCT) rows when their grades
-        ''' are above 0. Modules without a grade only with comSemNotas.
+        ''' year), FaltamModulos (on a subject's row: its modules not yet passed), then the final
+        ''' project (PAP) and work placement (FCT) rows when their grades are above 0. Modules
+        ''' without a grade only with comSemNotas.
         ''' </summary>
         Public Function TabelaCertificado(idTurma As Integer, idAluno As Integer, comModulos As Boolean, pap As Double, fct As Double, comSemNotas As Boolean,
                                           ordemNatural As Boolean, Optional turmas As List(Of Integer) = Nothing) As DataTable
-            Dim dt = NovaTabela("Certificado", "Componente", "Disciplina", "Modulo", "CargaHoraria:Double", "Classificacao", "Data", "Ano")
+            Dim dt = NovaTabela("Certificado", "Componente", "Disciplina", "Modulo", "CargaHoraria:Double", "Classificacao", "Data", "Ano", "FaltamModulos:Int32")
             Dim lt = If(turmas IsNot Nothing AndAlso turmas.Count > 0, turmas.Where(Function(t) t > 0).ToList(), TurmasCurso(idTurma))
             Dim rows = PQ("SELECT x.pk_disciplina, x.nomeextenso, x.componente, x.fk_componenteformacao, x.ordem AS ordemdisc, mo.pk_modulocurricular, mo.codigo, mo.numero, mo.designacao, " &
                           "coalesce(mo.cargahoraria, 0) AS horas, coalesce(an.ordem, 0) AS ano, " &
@@ -32,7 +33,7 @@ Namespace InovarProfissionalDAL.DAL
                 Dim completa = g.All(Function(r) TurmaService.NotaNumero(RS(r, "nota")) >= 9.5)
                 Dim final = If(completa AndAlso notas.Count > 0, CStr(CInt(Math.Round(notas.Average(), MidpointRounding.AwayFromZero))), "")
                 dt.Rows.Add(RS(f, "componente"), RS(f, "nomeextenso"), "", g.Sum(Function(r) RD(r, "horas")), final, If(final = "" OrElse ultima = Nothing, "", ultima.ToString("dd-MM-yyyy")),
-                            If(RI(f, "ano") > 0, RI(f, "ano") & ".º Ano", ""))
+                            If(RI(f, "ano") > 0, RI(f, "ano") & ".º Ano", ""), g.Count(Function(r) TurmaService.NotaNumero(RS(r, "nota")) < 9.5))
                 If comModulos Then
                     For Each r In g
                         If Not comSemNotas AndAlso RS(r, "nota") = "" Then Continue For
