@@ -62,7 +62,10 @@ Public Class JanelaEscolhasTests
         _janela.Hide()
     End Sub
 
-    ''' <summary>TPI1, under the professional level, lists its enrolled students and leaves its course in the session: its course plan prints the course's subject.</summary>
+    ''' <summary>
+    ''' TPI1, under the professional level, lists its enrolled students and leaves its course in the session: its course
+    ''' plan prints the course's subject, and the hours its students attended (P073, in class order) print.
+    ''' </summary>
     <Fact>
     Public Sub Turma_profissional_escolhida_imprime_o_plano_do_seu_curso()
         Turma("Ensino Profissional", "10.º Ano", "TPI1")
@@ -70,6 +73,26 @@ Public Class JanelaEscolhasTests
         Assert.Contains("Carla Sofia Pereira", Alunos().Items.Cast(Of Object)().Select(Function(a) CStr(CallByName(a, "NomeAluno", CallType.Get))))
         Esconde()
         Assert.Contains("Programação e Sistemas de Informação", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P008)), GetType(JEscolherDadosP008)))
+        Assert.Contains("Diogo Miguel Santos", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P073)), GetType(JEscolherDadosP073)))
+    End Sub
+
+    ''' <summary>TPI1's student with a module not yet passed: P015 asks before her certificate, and prints it on yes.</summary>
+    <Fact>
+    Public Sub Aluno_com_modulos_por_concluir_P015_pergunta_antes_da_certidao()
+        Turma("Ensino Profissional", "10.º Ano", "TPI1")
+        Alunos().SelectedIndex = Alunos().Items.Cast(Of Object)().ToList().FindIndex(Function(a) CStr(CallByName(a, "NomeAluno", CallType.Get)) = "Diogo Miguel Santos")
+        Esconde()
+
+        Dim pergunta As String = Nothing
+        ' Each window it opens is answered: the options dialog is printed, the question is answered yes.
+        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P015)), GetType(Form),
+                                                 Sub(f)
+                                                     If Not TypeOf f Is MyYesOrNoMessageBox Then Return
+                                                     pergunta = Controlo(Of TextBox)(f, "txtMsg").Text
+                                                     Controlo(Of Button)(f, "BtSim").PerformClick()
+                                                 End Sub)
+        Assert.Contains("não tem todos os módulos concluidos", pergunta)
+        Assert.Contains("Diogo Miguel Santos", texto)
     End Sub
 
     ''' <summary>The teacher and the subject of 1A chosen in the lists: the teacher's summaries (EB033) and the subject's (EB032) print.</summary>
