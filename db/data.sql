@@ -215,9 +215,10 @@ SELECT setval(pg_get_serial_sequence('dbo.matriculaalunocefect', 'pk_matriculaal
 SELECT setval(pg_get_serial_sequence('dbo.sumarioalunocefect', 'pk_sumarioalunocefect'), 1);
 
 -- The statistics' data warehouse: the periods of the active school year (as the year's dates above),
--- and the grade bands of the basic scale (levels 1 to 5) and of the secondary scale (0 to 20).
+-- and the grade bands of the basic scale (levels 1 to 5), of the secondary scale (0 to 20) and of the professional scale (0 to 20).
 INSERT INTO dw_periodo (ano_letivo, tipo_organizacao, periodo, data_inicio, data_fim) VALUES
     (2026, 0, 1, '2026-09-14', '2026-12-18'), (2026, 0, 2, '2027-01-04', '2027-03-26'), (2026, 0, 3, '2027-04-12', '2027-06-30');
 INSERT INTO dw_correspondencia_notas (escala, id, ordem, minimo, maximo, descricao) VALUES
     ('BASICO', 1, 1, 1, 1, 'Nível 1'), ('BASICO', 2, 2, 2, 2, 'Nível 2'), ('BASICO', 3, 3, 3, 3, 'Nível 3'), ('BASICO', 4, 4, 4, 4, 'Nível 4'), ('BASICO', 5, 5, 5, 5, 'Nível 5'),
-    ('SECUNDARIO', 6, 1, 0, 4, '0 - 4'), ('SECUNDARIO', 7, 2, 5, 9, '5 - 9'), ('SECUNDARIO', 8, 3, 10, 13, '10 - 13'), ('SECUNDARIO', 9, 4, 14, 16, '14 - 16'), ('SECUNDARIO', 10, 5, 17, 20, '17 - 20');
+    ('SECUNDARIO', 6, 1, 0, 4, '0 - 4'), ('SECUNDARIO', 7, 2, 5, 9, '5 - 9'), ('SECUNDARIO', 8, 3, 10, 13, '10 - 13'), ('SECUNDARIO', 9, 4, 14, 16, '14 - 16'), ('SECUNDARIO', 10, 5, 17, 20, '17 - 20'),
+    ('PROFISSIONAL', 11, 1, 0, 4, '0 - 4'), ('PROFISSIONAL', 12, 2, 5, 9, '5 - 9'), ('PROFISSIONAL', 13, 3, 10, 13, '10 - 13'), ('PROFISSIONAL', 14, 4, 14, 16, '14 - 16'), ('PROFISSIONAL', 15, 5, 17, 20, '17 - 20');

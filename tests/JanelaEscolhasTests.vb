@@ -64,7 +64,8 @@ Public Class JanelaEscolhasTests
 
     ''' <summary>
     ''' TPI1, under the professional level, lists its enrolled students and leaves its course in the session: its course
-    ''' plan prints the course's subject, and the hours its students attended (P073, in class order) print.
+    ''' plan prints the course's subject, the hours its students attended (P073, in class order) print, and so does
+    ''' its year's end-of-term report on the professional grade bands (P135aWH).
     ''' </summary>
     <Fact>
     Public Sub Turma_profissional_escolhida_imprime_o_plano_do_seu_curso()
@@ -74,6 +75,8 @@ Public Class JanelaEscolhasTests
         Esconde()
         Assert.Contains("Programação e Sistemas de Informação", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P008)), GetType(JEscolherDadosP008)))
         Assert.Contains("Diogo Miguel Santos", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P073)), GetType(JEscolherDadosP073)))
+        Escolhe("Ano escolar do relatório final de período (todas as suas turmas)", "10.º Ano")
+        Assert.Contains("Classif5: 17 - 20", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P135aWH)), GetType(JEscolhePreImpressaoOpcoes)))
     End Sub
 
     ''' <summary>TPI1's student with a module not yet passed: P015 asks before her certificate, and prints it on yes.</summary>
