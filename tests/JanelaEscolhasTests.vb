@@ -98,6 +98,14 @@ Public Class JanelaEscolhasTests
         Assert.Contains("Diogo Miguel Santos", texto)
     End Sub
 
+    ''' <summary>1A, with a subject and no organisation of its own (the classic periods): its grade sheet (A01C) prints a column for the subject.</summary>
+    <Fact>
+    Public Sub Turma_com_disciplina_imprime_a_pauta_com_a_sua_coluna()
+        Turma("1.º Ciclo", "1.º Ano", "1A")
+        Esconde()
+        Assert.Contains("PORT", Ficheiro(GetType(A01C)))
+    End Sub
+
     ''' <summary>The teacher and the subject of 1A chosen in the lists: the teacher's summaries (EB033) and the subject's (EB032) print.</summary>
     <Fact>
     Public Sub Docente_e_disciplina_escolhidos_imprimem_os_sumarios()

@@ -49,7 +49,8 @@ Namespace InovarDal.IdentOrmModel
             JardimInfancia = 12
             EscolaBasica = 13
             DSGOrganizacaoAssitidaModular = 14
-            PorPeriodos = 15
+            ' The classic periods under the name that A01C reads them by.
+            PorPeriodos = Periodo
             PorSemestres = 16
         End Enum
     End Class
