@@ -8,11 +8,7 @@ Public Class ArranqueTests
 
     ''' <summary>The start's sign-in and the module's loading, then its main window.</summary>
     Public Sub New()
-        Prepara()
-        Arranque.EntraUtilizador()
-        Vars.Variaveis.CarregaSessionHelper()
-        _janela = New JanelaPrincipal()
-        _janela.Show()
+        _janela = JanelaDoArranque()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

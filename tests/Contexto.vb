@@ -29,6 +29,16 @@ Public Module Contexto
         ApplicationHelper.GetFromApplication()
     End Sub
 
+    ''' <summary>The start's sign-in and the module's loading (Prepara as Arranque.Carrega), then its main window, shown.</summary>
+    Public Function JanelaDoArranque() As JanelaPrincipal
+        Prepara()
+        Arranque.EntraUtilizador()
+        Vars.Variaveis.CarregaSessionHelper()
+        Dim janela As New JanelaPrincipal()
+        janela.Show()
+        Return janela
+    End Function
+
     ''' <summary>Runs a command on the database; the values are the parameters @p0, @p1, ...</summary>
     Public Sub Executa(comando As String, ParamArray valores As Object())
         InovarMais.Core.SQL.X(BdItem.Inovar, comando, valores.Select(Function(v, i) InovarMais.Core.SQL.Parameter("p" & i, v)).ToArray())

@@ -12,11 +12,7 @@ Public Class JanelaEscolhasTests
 
     ''' <summary>The start's loading (Arranque.Carrega) and its main window.</summary>
     Public Sub New()
-        Prepara()
-        Arranque.EntraUtilizador()
-        Vars.Variaveis.CarregaSessionHelper()
-        _janela = New JanelaPrincipal()
-        _janela.Show()
+        _janela = JanelaDoArranque()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

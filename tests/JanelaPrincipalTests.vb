@@ -6,13 +6,9 @@ Public Class JanelaPrincipalTests
     ''' <summary>A report that a button of the bar publishes instead of sending it (EB228's spreadsheet) lands in the download folder.</summary>
     <Fact>
     Public Sub Relatorio_publicado_por_um_botao_da_barra_chega_a_pasta_de_downloads()
-        Prepara()
-        Arranque.EntraUtilizador()
-        Vars.Variaveis.CarregaSessionHelper()
         Dim ficheiro = IO.Path.Combine(JanelaPrincipal.PastaDownloads(), "EB228.xlsx")
         IO.File.Delete(ficheiro)
-        Using janela As New JanelaPrincipal()
-            janela.Show()
+        Using janela = JanelaDoArranque()
             Descendentes(janela).OfType(Of EB228)().Single().PerformClick()
             Aguarda(20, Function() IO.File.Exists(ficheiro))
         End Using

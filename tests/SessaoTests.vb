@@ -18,11 +18,7 @@ Public Class SessaoTests
     ''' </summary>
     <Fact>
     Public Sub Turma_marcada_no_seletor_da_janela_principal_chega_ao_CT3()
-        Prepara()
-        Arranque.EntraUtilizador()
-        Vars.Variaveis.CarregaSessionHelper()
-        Using janela As New JanelaPrincipal()
-            janela.Show()
+        Using janela = JanelaDoArranque()
             Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             For Each passo In {("dgNiveis", "1.º Ciclo"), ("dgAnos", "1.º Ano"), ("dgTurmas", "1A (1.º Ano)")}
                 Dim grelha = Controlo(Of DataGridView)(janela, passo.Item1)

@@ -106,10 +106,7 @@ Namespace Gizmox.WebGUI.Common.Resources
         Public Sub New(arrData As Byte(), strName As String)
             MyBase.New(strName)
             marrData = arrData
-            mblnBytes = True
         End Sub
-
-        Private ReadOnly mblnBytes As Boolean
 
         Protected Overrides Function LoadImage() As Image
             If marrData IsNot Nothing AndAlso marrData.Length > 0 Then
@@ -120,7 +117,7 @@ Namespace Gizmox.WebGUI.Common.Resources
                 End Try
             End If
             ' A picture given by its bytes (its name made up) names no icon: its placeholder is blank.
-            If mblnBytes Then Return Placeholder("")
+            If marrData IsNot Nothing Then Return Placeholder("")
             Return MyBase.LoadImage()
         End Function
 
