@@ -36,4 +36,18 @@ Public Class JanelaPrincipalTests
         Assert.Equal("seguimento", falha?.Message)
     End Sub
 
+    ''' <summary>The bars of the start's window take the dark grey of their style, under the buttons' labels.</summary>
+    <Fact>
+    Public Sub As_barras_da_janela_ficam_cinzento_escuro()
+        Using janela = JanelaDoArranque()
+            Dim barras = Descendentes(janela).OfType(Of BarraImpressoesBasico)().ToList()
+            Assert.Equal(2, barras.Count)
+            For Each barra In barras
+                Dim pagina = DirectCast(barra.Parent, TabPage)
+                DirectCast(pagina.Parent, TabControl).SelectedTab = pagina
+                Assert.Equal(Drawing.Color.DarkGray, barra.BackColor)
+            Next
+        End Using
+    End Sub
+
 End Class

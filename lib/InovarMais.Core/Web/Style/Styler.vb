@@ -14,7 +14,7 @@ Namespace InovarMais.Core.Web.Style
     ''' <summary>
     ''' Styles controls of type T: first the defaults of ApplyDefaultStyles, then, for each name of
     ''' the control's CustomTemplate (names separated by spaces), the styler's own method of that
-    ''' name taking the control.
+    ''' name whose parameter takes the control being styled.
     ''' </summary>
     Public MustInherit Class BaseStyle(Of T As Class)
         Implements IStyle
@@ -39,12 +39,12 @@ Namespace InovarMais.Core.Web.Style
             Dim template As String = c.CustomTemplate
             If String.IsNullOrWhiteSpace(template) Then Return
             For Each name In template.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
-                Dim m = FindTemplateMethod(name)
+                Dim m = FindTemplateMethod(name, target)
                 If m IsNot Nothing Then m.Invoke(Me, New Object() {target})
             Next
         End Sub
 
-        Private Function FindTemplateMethod(ByVal name As String) As MethodInfo
+        Private Function FindTemplateMethod(ByVal name As String, ByVal target As T) As MethodInfo
             Dim t As Type = Me.GetType()
             While t IsNot Nothing
                 For Each m In t.GetMethods(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
@@ -53,7 +53,7 @@ Namespace InovarMais.Core.Web.Style
                     If ps.Length <> 1 Then Continue For
                     Dim pt = ps(0).ParameterType
                     If pt.IsByRef Then pt = pt.GetElementType()
-                    If pt.IsAssignableFrom(GetType(T)) Then Return m
+                    If pt.IsInstanceOfType(target) Then Return m
                 Next
                 t = t.BaseType
             End While
