@@ -14,7 +14,10 @@ SELECT setval(pg_get_serial_sequence('dbo.perfildaaplicacao', 'pk_perfildaaplica
 -- The school (ID 1, the one the program serves), its settings rows and its active school year.
 INSERT INTO escola (pk_escola, nomeescola, nome, nomeimpressao, codigoescola, nif, morada, localidadeimpressao, nomeorgaogestao, tipoorgaogestao, nomeservicosadm, tiposervicoadministrativo, usasemestres)
 VALUES (1, 'Escola Básica', 'Escola Básica', 'Escola Básica', '000000', '500000000', 'Rua da Escola', 'Lisboa', 'Diretor', 'Diretor', 'Chefe dos Serviços', 'Chefe dos Serviços Administrativos', FALSE);
-INSERT INTO configuracao (fk_escola, permiteimpressoesexcel, permiteimpressoesword, usasumarios) VALUES (1, TRUE, TRUE, TRUE);
+-- The school uses the canteen's SIGE (EB179 asks it for the day's meal tickets): its server on this machine,
+-- the stand-in that stubs/Sige3Cantina/start.sh starts at this address.
+INSERT INTO configuracao (fk_escola, permiteimpressoesexcel, permiteimpressoesword, usasumarios, usasige3, sige3webserviceurl)
+VALUES (1, TRUE, TRUE, TRUE, TRUE, 'http://127.0.0.1:54330/');
 INSERT INTO anolectivo (pk_anolectivo, fk_escola, ano, anolectivo, activo, periodoactivo, disponivelparaconsulta,
     p1datainicio, p1datafim, p2datainicio, p2datafim, p3datainicio, p3datafim)
 VALUES (1, 1, 2026, '2026/2027', TRUE, 1, TRUE, '2026-09-14', '2026-12-18', '2027-01-04', '2027-03-26', '2027-04-12', '2027-06-30');

@@ -65,29 +65,31 @@ Public Class H8_BotoesTests
         End Try
     End Sub
 
-    ''' <summary>The canteen server (its stand-in on this machine) has the student's ticket of the day, unused: the report names him.</summary>
+    ''' <summary>
+    ''' The canteen server (its stand-in, at the address of the school's setting) has the tickets of 1A's two students for the
+    ''' day picked in the dialog, one used before the hour given: the report names the student whose ticket was not used, not the other.
+    ''' </summary>
     <Fact>
-    Public Sub EB179_lista_o_aluno_com_senha_que_nao_almocou()
-        Dim config = ApplicationHelper.GetFromApplication().Config
-        Dim usava = config.EscolaUsaProgramaSige3, url = config.Sige3WebServiceURL
-        ' The dialog's day (today) falls in the session's school year.
-        Dim ano = SessionHelper.GetFromSession().AnoLectivo
-        Dim inicio = ano.Inicio1PGlobal, fim = ano.Fim3PGlobal
-        ano.Inicio1PGlobal = Date.Today.AddMonths(-3)
-        ano.Fim3PGlobal = Date.Today.AddMonths(6)
-        Using cantina As New Sige3Cantina.ServidorCantina()
-            cantina.Senhas.Add(New Sige3Cantina.Senha With {.Processo = 94017, .Data = Date.Today})
-            config.EscolaUsaProgramaSige3 = True
-            config.Sige3WebServiceURL = cantina.Url
-            Try
-                T1_BotoesTests.ImprimeCom(GetType(EB179), AlunoNaTurma.Nome)
-            Finally
-                config.EscolaUsaProgramaSige3 = usava
-                config.Sige3WebServiceURL = url
-                ano.Inicio1PGlobal = inicio
-                ano.Fim3PGlobal = fim
-            End Try
-        End Using
+    Public Sub EB179_lista_o_aluno_cuja_senha_nao_foi_usada()
+        ' The session's school year (it bounds the dialog's day), loaded as the start does.
+        Vars.Variaveis.CarregaSessionHelper()
+        Dim senhas = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(senhas, {"1001;2026-10-01;", "1002;2026-10-01;12:30"})
+        Try
+            Using New Sige3Cantina.ServidorCantina(ApplicationHelper.GetFromApplication().Config.Sige3WebServiceURL, senhas)
+                Dim avisos As String = Nothing
+                Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB179)), avisos,
+                                                   Sub(f)
+                                                       Controlo(Of DateTimePicker)(f, "dtpData").Value = New Date(2026, 10, 1)
+                                                       Controlo(Of MaskedTextBox)(f, "MTb_Hora").Text = "14:00"
+                                                   End Sub)
+                Assert.True(texto IsNot Nothing, avisos)
+                Assert.Contains("Ana Sofia Martins", texto)
+                Assert.DoesNotContain("Bruno Miguel Costa", texto)
+            End Using
+        Finally
+            IO.File.Delete(senhas)
+        End Try
     End Sub
 
     ''' <summary>A pupil of a CEF course, his enrolment concluded, graded in a subject of his class: the term (CEF001) and the certificate with grades (CEF003N) name him, the subject and the grade.</summary>

@@ -1,34 +1,31 @@
 ' Stand-in for the school canteen's SIGE server (outside software that is not here): a small HTTP
-' server on this machine that keeps the meal tickets (senhas) it is given and answers the one query
-' the program makes of it, GET senhas?data=yyyy-MM-dd, with the tickets of that day as a JSON list
-' of {Processo, Data, Consumo} (Consumo: the hour the meal was taken, null when it was not).
+' server on this machine that answers the one query the program makes of it, GET
+' senhas?data=yyyy-MM-dd, with the meal tickets (senhas) of that day as a JSON list of
+' {Processo, Data, Consumo} (Consumo: the hour the meal was taken, null when it was not). It keeps
+' the tickets in a plain file, one a line: process number;day (yyyy-MM-dd);hour used (empty when
+' not used), read at each request, so an edit applies at once.
 Imports System.Net
-Imports System.Net.Sockets
 
 Namespace Sige3Cantina
 
-    ''' <summary>A meal ticket: the student's process number, its day and the hour it was used (Nothing when not used).</summary>
-    Public Class Senha
-        Public Property Processo As Integer
-        Public Property Data As Date
-        Public Property Consumo As String
-    End Class
-
-    ''' <summary>The canteen server: listens on 127.0.0.1 on a free port (Url) until disposed.</summary>
+    ''' <summary>The canteen server: listens at the address given (http://host:port/) until disposed, answering from the tickets file given.</summary>
     Public Class ServidorCantina
         Implements IDisposable
 
         Private ReadOnly _escuta As New HttpListener
-        Public ReadOnly Property Senhas As New List(Of Senha)
-        Public ReadOnly Property Url As String
+        Private ReadOnly _senhas As String
 
-        Public Sub New()
-            Dim livre As New TcpListener(IPAddress.Loopback, 0)
-            livre.Start()
-            Dim porta = DirectCast(livre.LocalEndpoint, IPEndPoint).Port
-            livre.Stop()
-            Url = $"http://127.0.0.1:{porta}/"
-            _escuta.Prefixes.Add(Url)
+        ''' <summary>Run by stubs/Sige3Cantina/start.sh: the address and the tickets file; serves until the process ends.</summary>
+        Public Shared Sub Main(args As String())
+            Using New ServidorCantina(args(0), args(1))
+                Console.WriteLine($"SIGE (cantina) em {args(0)}, senhas de {args(1)}")
+                Threading.Thread.Sleep(Threading.Timeout.Infinite)
+            End Using
+        End Sub
+
+        Public Sub New(url As String, senhas As String)
+            _senhas = senhas
+            _escuta.Prefixes.Add(url)
             _escuta.Start()
             _escuta.BeginGetContext(AddressOf Atende, Nothing)
         End Sub
@@ -45,10 +42,10 @@ Namespace Sige3Cantina
             Dim dia As Date
             If ctx.Request.Url.AbsolutePath.TrimEnd("/"c).EndsWith("/senhas") AndAlso
                Date.TryParseExact(ctx.Request.QueryString("data"), "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, dia) Then
-                SyncLock Senhas
-                    corpo = "[" & String.Join(",", Senhas.Where(Function(s) s.Data.Date = dia).Select(
-                        Function(s) $"{{""Processo"":{s.Processo},""Data"":""{s.Data:yyyy-MM-dd}"",""Consumo"":{If(s.Consumo Is Nothing, "null", """" & s.Consumo & """")}}}")) & "]"
-                End SyncLock
+                Dim senhas = From linha In IO.File.ReadAllLines(_senhas) Select campos = linha.Split(";"c).Select(Function(c) c.Trim()).ToArray()
+                             Where campos.Length > 1 AndAlso campos(1) = dia.ToString("yyyy-MM-dd")
+                corpo = "[" & String.Join(",", senhas.Select(
+                    Function(s) $"{{""Processo"":{s(0)},""Data"":""{s(1)}"",""Consumo"":{If(s.Length < 3 OrElse s(2) = "", "null", """" & s(2) & """")}}}")) & "]"
             Else
                 estado = 404
             End If
