@@ -235,6 +235,37 @@ Public Class JanelaEscolhasTests
         Assert.Contains("Folha de cálculo", Ficheiro(GetType(EB189)))
     End Sub
 
+    ''' <summary>
+    ''' The print button of each options dialog that the class's reports open lies whole within the dialog, whatever its
+    ''' frame, and no control in front of it covers it: the user finds it where the dialog's designer placed it.
+    ''' </summary>
+    <Theory>
+    <InlineData("1.º Ciclo", "1.º Ano", "1A", New Type() {GetType(CEF002), GetType(CEF002E), GetType(CEF003), GetType(CEF003E), GetType(EB019), GetType(EB229), GetType(S02), GetType(S24), GetType(S26)})>
+    <InlineData("Ensino Profissional", "10.º Ano", "TPI1", New Type() {GetType(P049), GetType(P075)})>
+    Public Sub Botao_de_imprimir_do_dialogo_fica_inteiro_e_a_frente(nivel As String, ano As String, nomeTurma As String, botoes As Type())
+        Turma(nivel, ano, nomeTurma)
+        Alunos().SelectedIndex = 0
+        Esconde()
+        Dim vistos As New List(Of String)
+        For Each botao In botoes
+            AoAbrir(Function(f) f.GetType().Name.StartsWith("J"),
+                    Sub(f)
+                        Dim imprimir = Descendentes(f).OfType(Of Button)().Single(Function(b) b.Visible)
+                        Dim lugar = imprimir.RectangleToScreen(imprimir.ClientRectangle)
+                        Dim ramo As Control = imprimir
+                        While ramo IsNot f
+                            Dim pai = ramo.Parent, frente = pai.Controls.Cast(Of Control)().TakeWhile(Function(c) c IsNot ramo)
+                            Assert.True(pai.RectangleToScreen(pai.ClientRectangle).Contains(lugar), botao.Name)
+                            Assert.DoesNotContain(frente, Function(c) c.Visible AndAlso pai.RectangleToScreen(c.Bounds).IntersectsWith(lugar))
+                            ramo = pai
+                        End While
+                        vistos.Add(botao.Name)
+                        f.Close()
+                    End Sub, Sub() JanelaPrincipal.NovoBotao(botao).Print(False))
+        Next
+        Assert.Equal(botoes.Select(Function(b) b.Name), vistos)
+    End Sub
+
     ''' <summary>The classes a user may choose hold the professional classes of the professional year given, under their level; 0 leaves them out.</summary>
     <Theory>
     <InlineData(AlunoNaTurma.Ano, True)>

@@ -20,6 +20,48 @@ Namespace Gizmox.WebGUI.Forms
             End Set
         End Property
 
+        ''' <summary>The window's size is the room its designer lays its controls in: the frame of any style goes around it.</summary>
+        Public Shadows Property Size As System.Drawing.Size
+            Get
+                Return ClientSize
+            End Get
+            Set(value As System.Drawing.Size)
+                ClientSize = value
+            End Set
+        End Property
+
+        ''' <summary>The browser shows a button over a panel that only overlaps it: once loaded, the window keeps each of its buttons so.</summary>
+        Protected Overrides Sub OnLoad(e As System.EventArgs)
+            MyBase.OnLoad(e)
+            MostraBotoes(Me)
+        End Sub
+
+        ''' <summary>
+        ''' Each button within the control that a visible panel, in front of one of the button's containers, overlaps
+        ''' without holding it whole comes up beside that panel, at its place, in front of it.
+        ''' </summary>
+        Private Sub MostraBotoes(contentor As System.Windows.Forms.Control)
+            For Each filho In contentor.Controls.Cast(Of System.Windows.Forms.Control)().ToList()
+                If Not TypeOf filho Is System.Windows.Forms.Button OrElse Not filho.Visible Then
+                    MostraBotoes(filho)
+                    Continue For
+                End If
+                Dim ramo = contentor
+                While ramo IsNot Me
+                    Dim nivel = ramo.Parent
+                    Dim lugar = nivel.RectangleToClient(contentor.RectangleToScreen(filho.Bounds))
+                    Dim frente = nivel.Controls.Cast(Of System.Windows.Forms.Control)().TakeWhile(Function(c) c IsNot ramo)
+                    If frente.Any(Function(c) TypeOf c Is System.Windows.Forms.Panel AndAlso c.Visible AndAlso c.Bounds.IntersectsWith(lugar) AndAlso Not c.Bounds.Contains(lugar)) Then
+                        nivel.Controls.Add(filho)
+                        filho.Location = lugar.Location
+                        filho.BringToFront()
+                        Exit While
+                    End If
+                    ramo = nivel
+                End While
+            Next
+        End Sub
+
         ''' <summary>Whether the window shows its close box (the title bar's control box).</summary>
         Public Property CloseBox As Boolean
             Get
