@@ -1,4 +1,5 @@
 Imports System.Windows.Forms
+Imports InovarDal.QuestionariosCommonObjects
 
 ''' <summary>The start's own part: its error handling and the screens of its main window's menu, with the shipped site folder.</summary>
 Public Class ArranqueTests
@@ -119,6 +120,77 @@ Public Class ArranqueTests
                     End Sub,
                     Sub() Controlo(Of Button)(construtor, "bntPreview").PerformClick())
             Assert.Equal({"Família", "Nenhum", "Um ou mais"}, vistas)
+        Finally
+            Executa("DELETE FROM questionario WHERE nome = @p0", Nome)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The preview of a questionnaire with a question of each type that the builder offers (list, options, checks, text)
+    ''' shows each question's text above its answers, and each answer, where the user sees it; the checks question's text
+    ''' runs over more than one line.
+    ''' </summary>
+    <Fact>
+    Public Sub A_pre_visualizacao_mostra_cada_pergunta_com_as_suas_respostas()
+        Const Nome = "Inquérito aos pais"
+        Dim pergunta = Function(ordem As Integer, texto As String, tipo As QTipoDeResposta, opcoes As String())
+                           Dim p As New QPergunta With {.ID = "P" & ordem, .Texto = texto, .Seccao = "Família", .Ordem = ordem, .TipoDeResposta = tipo}
+                           p.OpcoesDeResposta.AddRange(opcoes.Select(Function(o, i) New QOpcaoResposta With {.ID = p.ID & "O" & i, .Valor = o, .Ordem = i}))
+                           Return p
+                       End Function
+        Dim familia As New QSeccao With {.Nome = "Família", .Ordem = 1}
+        familia.Perguntas.AddRange({
+            pergunta(1, "Quantos irmãos tem?", QTipoDeResposta.SimplesEscolha, {"Nenhum", "Um ou mais"}),
+            pergunta(2, "Vive com os pais?", QTipoDeResposta.Radiobutton, {"Sim", "Não"}),
+            pergunta(3, "Que transportes usa para vir para a escola e voltar para casa, nos dias de aulas e nos dias em que há atividades fora do horário, contando todos os que usa?", QTipoDeResposta.Checklist, {"Autocarro", "Comboio", "A pé"}),
+            pergunta(4, "Observações", QTipoDeResposta.Unik, {})})
+        Dim q As New QQuestionario()
+        q.Seccoes.Add(familia)
+        Executa("DELETE FROM questionario WHERE nome = @p0", Nome)
+        Try
+            Dim construtor = EcrasDoMenu.AbreQuestionario(Nome, EcrasDoMenu.GravaQuestionario(Nome, q))
+            Dim falhas As New List(Of String)
+            AoAbrir(Function(f) TypeOf f Is QJQuestionarioViewer,
+                    Sub(f)
+                        Dim controlos = Descendentes(f).ToList()
+                        ' Shown: visible, not zero-size and inside its parent's client area, up to the window.
+                        Dim mostrado = Function(c As Control)
+                                           Dim x = c
+                                           While x IsNot f
+                                               If Not x.Visible OrElse x.Width <= 0 OrElse x.Height <= 0 OrElse Not x.Parent.ClientRectangle.Contains(x.Bounds) Then Return False
+                                               x = x.Parent
+                                           End While
+                                           Return True
+                                       End Function
+                        Dim topo = Function(c As Control) f.PointToClient(c.PointToScreen(Drawing.Point.Empty)).Y
+                        For Each p In familia.Perguntas
+                            Dim texto = controlos.OfType(Of Label)().SingleOrDefault(Function(l) l.Text.Trim() = p.Texto)
+                            If texto Is Nothing OrElse Not mostrado(texto) Then falhas.Add("texto: " & p.Texto) : Continue For
+                            If Not texto.AutoSize AndAlso TextRenderer.MeasureText(texto.Text, texto.Font, New Drawing.Size(texto.Width, Integer.MaxValue), TextFormatFlags.WordBreak).Height > texto.Height Then falhas.Add("texto cortado: " & p.Texto)
+                            Dim respostas As IEnumerable(Of Control)
+                            If p.TipoDeResposta = QTipoDeResposta.SimplesEscolha Then
+                                Dim lista = controlos.OfType(Of ComboBox)().Single(Function(c) c.Items.Count = p.OpcoesDeResposta.Count)
+                                If Not p.OpcoesDeResposta.Select(Function(o) o.Valor).SequenceEqual(lista.Items.Cast(Of Object)().Select(Function(i) lista.GetItemText(i))) Then falhas.Add("opções: " & p.Texto)
+                                respostas = {lista}
+                            ElseIf p.TipoDeResposta = QTipoDeResposta.Unik Then
+                                respostas = {controlos.OfType(Of TextBox)().Single(Function(c) c.Multiline)}
+                            Else
+                                respostas = p.OpcoesDeResposta.Select(Function(o) controlos.OfType(Of ButtonBase)().SingleOrDefault(Function(b) b.Text = o.Valor)).ToList()
+                            End If
+                            For Each r In respostas
+                                If r Is Nothing OrElse Not mostrado(r) Then
+                                    falhas.Add("resposta: " & p.Texto & " " & r?.Text)
+                                ElseIf topo(r) < topo(texto) + texto.Height Then
+                                    falhas.Add("resposta acima do texto: " & p.Texto & " " & r.Text)
+                                End If
+                            Next
+                        Next
+                        If falhas.Any() Then falhas.AddRange(controlos.Select(Function(c) $"{c.GetType().Name} '{c.Text}' {c.Bounds} dock={c.Dock} vis={c.Visible} em {c.Parent.GetType().Name} {c.Parent.ClientRectangle}"))
+                        f.Close()
+                    End Sub,
+                    Sub() Controlo(Of Button)(construtor, "bntPreview").PerformClick())
+            construtor.Close()
+            Assert.True(falhas.Count = 0, String.Join(Environment.NewLine, falhas))
         Finally
             Executa("DELETE FROM questionario WHERE nome = @p0", Nome)
         End Try

@@ -54,6 +54,13 @@ Namespace Gizmox.WebGUI.Forms
             Return New Gizmox.WebGUI.Forms.Control.ControlCollection(Me)
         End Function
 
+        ''' <summary>The framework gives a check box no margin unless told (Windows Forms gives it 3 px on each side).</summary>
+        Protected Overrides ReadOnly Property DefaultMargin As System.Windows.Forms.Padding
+            Get
+                Return System.Windows.Forms.Padding.Empty
+            End Get
+        End Property
+
         Private menmFlatStyle As FlatStyle = FlatStyle.Standard
 
         Public Shadows Property FlatStyle As FlatStyle

@@ -12,6 +12,13 @@ Namespace Gizmox.WebGUI.Forms
             Return False
         End Function
 
+        Private ReadOnly mobjVisibleInternal As System.Reflection.PropertyInfo = GetType(System.Windows.Forms.Control).GetProperty("VisibleInternal", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)
+
+        ''' <summary>True when the control itself is visible, whether or not its parent is shown yet (as the twin's layout sees it).</summary>
+        Public Function IsShown(objControl As System.Windows.Forms.Control) As Boolean
+            Return If(mobjVisibleInternal Is Nothing, objControl.Visible, CBool(mobjVisibleInternal.GetValue(objControl)))
+        End Function
+
         ''' <summary>The twin's border style closest to the framework's one.</summary>
         Public Function ToTwin(enmBorderStyle As BorderStyle) As System.Windows.Forms.BorderStyle
             Select Case enmBorderStyle

@@ -55,11 +55,35 @@ Namespace Gizmox.WebGUI.Forms
 
         ''' <summary>Sized to its content, the panel keeps within the room its parent leaves beside the other docked controls; past that it scrolls.</summary>
         Public Overrides Function GetPreferredSize(proposedSize As System.Drawing.Size) As System.Drawing.Size
-            Dim tamanho = MyBase.GetPreferredSize(proposedSize)
+            Dim tamanho = ComEsticados(MyBase.GetPreferredSize(proposedSize))
             If Not AutoSize OrElse Parent Is Nothing Then Return tamanho
             Dim outros = Parent.Controls.Cast(Of System.Windows.Forms.Control)().Where(Function(c) c IsNot Me AndAlso (c.Dock = System.Windows.Forms.DockStyle.Top OrElse c.Dock = System.Windows.Forms.DockStyle.Bottom)).Sum(Function(c) c.Height)
             Return New System.Drawing.Size(tamanho.Width, Math.Min(tamanho.Height, Parent.DisplayRectangle.Height - outros))
         End Function
+
+        ''' <summary>
+        ''' Anchored to the panel's top and bottom, a control spans its line; when nothing else sets the line's height (where
+        ''' the twin would make the control 0 px high), the line is as tall as the control would be, within the panel.
+        ''' </summary>
+        Private Function Esticados() As IEnumerable(Of System.Windows.Forms.Control)
+            Return Controls.Cast(Of System.Windows.Forms.Control)().Where(Function(c) ControlHelper.IsShown(c) AndAlso Not c.AutoSize AndAlso (c.Anchor And (System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom)) = (System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom))
+        End Function
+
+        Private Function ComEsticados(tamanho As System.Drawing.Size) As System.Drawing.Size
+            If Not Esticados().Any() Then Return tamanho
+            Return New System.Drawing.Size(tamanho.Width, Math.Max(tamanho.Height, Esticados().Max(Function(c) c.PreferredSize.Height + c.Margin.Vertical) + Padding.Vertical))
+        End Function
+
+        Protected Overrides Sub OnLayout(levent As System.Windows.Forms.LayoutEventArgs)
+            MyBase.OnLayout(levent)
+            Dim vazios = Esticados().Where(Function(c) c.Height = 0).ToList()
+            If vazios.Count = 0 Then Return
+            SuspendLayout()
+            For Each c In vazios
+                c.Height = Math.Max(0, Math.Min(c.PreferredSize.Height, DisplayRectangle.Bottom - c.Top - c.Margin.Bottom))
+            Next
+            ResumeLayout(False)
+        End Sub
 
         Protected Overrides Function CreateControlsInstance() As System.Windows.Forms.Control.ControlCollection
             Return New Gizmox.WebGUI.Forms.Control.ControlCollection(Me)

@@ -51,6 +51,16 @@ Namespace Gizmox.WebGUI.Forms
             End Set
         End Property
 
+        Private mobjLayoutEngine As DockLayout
+
+        ''' <summary>The browser's layout of the controls docked at the top and bottom (DockLayout).</summary>
+        Public Overrides ReadOnly Property LayoutEngine As System.Windows.Forms.Layout.LayoutEngine
+            Get
+                If mobjLayoutEngine Is Nothing Then mobjLayoutEngine = New DockLayout(MyBase.LayoutEngine)
+                Return mobjLayoutEngine
+            End Get
+        End Property
+
         Protected Overrides Function CreateControlsInstance() As System.Windows.Forms.Control.ControlCollection
             Return New Gizmox.WebGUI.Forms.Control.ControlCollection(Me)
         End Function
