@@ -83,6 +83,11 @@ Public Class JanelaPrincipal
 
         AddHandler Hosts.AspPageBox.PaginaPedida, AddressOf ServePagina
         InovarMais.Core.Bus.MessageBus.Instance.Register(Me)
+        ' A closed window stops watching the folder (its watcher's thread ends) and serving the pages.
+        AddHandler Disposed, Sub()
+                                 _vigia.Dispose()
+                                 RemoveHandler Hosts.AspPageBox.PaginaPedida, AddressOf ServePagina
+                             End Sub
 
         _turmas.Populate(AddressOf EscolheuTurmas, False, False)
         PreencheBarras()
