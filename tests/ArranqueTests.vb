@@ -127,8 +127,8 @@ Public Class ArranqueTests
 
     ''' <summary>
     ''' The preview of a questionnaire with a question of each type that the builder offers (list, options, checks, text)
-    ''' shows each question's text above its answers, and each answer, where the user sees it; the checks question's text
-    ''' runs over more than one line.
+    ''' shows each question's text whole above its answers, and each answer, where the user sees it; the options and checks
+    ''' questions' texts run over more than one line. The builder's buttons read.
     ''' </summary>
     <Fact>
     Public Sub A_pre_visualizacao_mostra_cada_pergunta_com_as_suas_respostas()
@@ -141,7 +141,7 @@ Public Class ArranqueTests
         Dim familia As New QSeccao With {.Nome = "Família", .Ordem = 1}
         familia.Perguntas.AddRange({
             pergunta(1, "Quantos irmãos tem?", QTipoDeResposta.SimplesEscolha, {"Nenhum", "Um ou mais"}),
-            pergunta(2, "Vive com os pais?", QTipoDeResposta.Radiobutton, {"Sim", "Não"}),
+            pergunta(2, "Considera que a escola informa os encarregados de educacao de forma clara e atempada sobre as atividades, as avaliacoes, as visitas de estudo e as reunioes do ano letivo?", QTipoDeResposta.Radiobutton, {"Sim", "Não"}),
             pergunta(3, "Que transportes usa para vir para a escola e voltar para casa, nos dias de aulas e nos dias em que há atividades fora do horário, contando todos os que usa?", QTipoDeResposta.Checklist, {"Autocarro", "Comboio", "A pé"}),
             pergunta(4, "Observações", QTipoDeResposta.Unik, {})})
         Dim q As New QQuestionario()
@@ -149,6 +149,9 @@ Public Class ArranqueTests
         Executa("DELETE FROM questionario WHERE nome = @p0", Nome)
         Try
             Dim construtor = EcrasDoMenu.AbreQuestionario(Nome, EcrasDoMenu.GravaQuestionario(Nome, q))
+            For Each botao In {"btnAddPergunta", "bntPreview", "btnConfig", "btnAddPerguntaInfo"}.Select(Function(n) Controlo(Of Button)(construtor, n)).Where(Function(b) b.Visible)
+                Assert.True(LegendaLegivel(botao), botao.Text)
+            Next
             Dim falhas As New List(Of String)
             AoAbrir(Function(f) TypeOf f Is QJQuestionarioViewer,
                     Sub(f)
@@ -166,7 +169,7 @@ Public Class ArranqueTests
                         For Each p In familia.Perguntas
                             Dim texto = controlos.OfType(Of Label)().SingleOrDefault(Function(l) l.Text.Trim() = p.Texto)
                             If texto Is Nothing OrElse Not mostrado(texto) Then falhas.Add("texto: " & p.Texto) : Continue For
-                            If Not texto.AutoSize AndAlso TextRenderer.MeasureText(texto.Text, texto.Font, New Drawing.Size(texto.Width, Integer.MaxValue), TextFormatFlags.WordBreak).Height > texto.Height Then falhas.Add("texto cortado: " & p.Texto)
+                            If TextRenderer.MeasureText(texto.Text, texto.Font, New Drawing.Size(texto.Width, Integer.MaxValue), TextFormatFlags.WordBreak Or TextFormatFlags.NoPadding).Height > texto.Height Then falhas.Add("texto cortado: " & p.Texto)
                             Dim respostas As IEnumerable(Of Control)
                             If p.TipoDeResposta = QTipoDeResposta.SimplesEscolha Then
                                 Dim lista = controlos.OfType(Of ComboBox)().Single(Function(c) c.Items.Count = p.OpcoesDeResposta.Count)

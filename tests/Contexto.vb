@@ -95,6 +95,35 @@ Public Module Contexto
         Return texto
     End Function
 
+    ''' <summary>
+    ''' Whether the user reads the button's caption on the screen: its colour stands out from the fill behind it at
+    ''' least twice in luminance contrast (the bar's yellow on dark grey: 2.2; white on the window's white: 1) and
+    ''' it is as wide as its text drawn whole on one line.
+    ''' </summary>
+    Public Function LegendaLegivel(b As ButtonBase) As Boolean
+        b.FindForm().Refresh()
+        Application.DoEvents()
+        Dim largura = Function(imagem As Drawing.Bitmap, fundo As Drawing.Color)
+                          Dim colunas = Enumerable.Range(2, imagem.Width - 4).Where(Function(x) Enumerable.Range(2, imagem.Height - 4).Any(Function(y)
+                                                                                                                                Dim p = imagem.GetPixel(x, y)
+                                                                                                                                Return Math.Abs(CInt(p.R) - fundo.R) + Math.Abs(CInt(p.G) - fundo.G) + Math.Abs(CInt(p.B) - fundo.B) > 100
+                                                                                                                            End Function)).ToList()
+                          Return If(colunas.Any(), colunas.Last() - colunas.First() + 1, 0)
+                      End Function
+        Dim luz = Function(c As Drawing.Color) {c.R, c.G, c.B}.Select(Function(v) If(v / 255 <= 0.03928, v / 255 / 12.92, ((v / 255 + 0.055) / 1.055) ^ 2.4)).Zip({0.2126, 0.7152, 0.0722}, Function(v, p) v * p).Sum() + 0.05
+        Using ecra As New Drawing.Bitmap(b.Width, b.Height), texto As New Drawing.Bitmap(b.Width * 3, b.Height)
+            Using g = Drawing.Graphics.FromImage(ecra)
+                g.CopyFromScreen(b.PointToScreen(Drawing.Point.Empty), Drawing.Point.Empty, b.Size)
+            End Using
+            Dim fundo = ecra.GetPixel(3, 3)
+            Using g = Drawing.Graphics.FromImage(texto)
+                g.Clear(fundo)
+                TextRenderer.DrawText(g, b.Text, b.Font, New Drawing.Point(4, 0), b.ForeColor, TextFormatFlags.NoPadding)
+            End Using
+            Return Math.Max(luz(fundo), luz(b.ForeColor)) / Math.Min(luz(fundo), luz(b.ForeColor)) >= 2 AndAlso Math.Abs(largura(ecra, fundo) - largura(texto, fundo)) <= 1
+        End Using
+    End Function
+
     Public Function Descendentes(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendentes(x)))
     End Function

@@ -36,7 +36,7 @@ Public Class JanelaPrincipalTests
         Assert.Equal("seguimento", falha?.Message)
     End Sub
 
-    ''' <summary>The bars of the start's window take the dark grey of their style, under the buttons' labels.</summary>
+    ''' <summary>The bars of the start's window take the dark grey of their style, under the buttons' labels, which read whole.</summary>
     <Fact>
     Public Sub As_barras_da_janela_ficam_cinzento_escuro()
         Using janela = JanelaDoArranque()
@@ -46,6 +46,12 @@ Public Class JanelaPrincipalTests
                 Dim pagina = DirectCast(barra.Parent, TabPage)
                 DirectCast(pagina.Parent, TabControl).SelectedTab = pagina
                 Assert.Equal(Drawing.Color.DarkGray, barra.BackColor)
+            Next
+            For Each nome In {"EB019", "CEF002"}
+                Dim botao = Descendentes(janela).OfType(Of Button)().First(Function(b) b.Text = nome)
+                Dim pagina = DirectCast(barras.First(Function(b) b.Contains(botao)).Parent, TabPage)
+                DirectCast(pagina.Parent, TabControl).SelectedTab = pagina
+                Assert.True(LegendaLegivel(botao), nome)
             Next
         End Using
     End Sub

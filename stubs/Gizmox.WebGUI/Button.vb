@@ -66,6 +66,52 @@ Namespace Gizmox.WebGUI.Forms
             End Set
         End Property
 
+        Private mblnPintando As Boolean
+
+        ''' <summary>A caption of one word, without an image: the browser never breaks it (see OnPaint).</summary>
+        Private ReadOnly Property TextoNumaLinha As Boolean
+            Get
+                Return Me.Image Is Nothing AndAlso Not String.IsNullOrEmpty(MyBase.Text) AndAlso MyBase.Text.IndexOfAny({" "c, ControlChars.Lf}) < 0
+            End Get
+        End Property
+
+        ''' <summary>The caption; empty while Windows Forms paints a button whose caption OnPaint draws.</summary>
+        Public Overrides Property Text As String
+            Get
+                Return If(mblnPintando AndAlso Me.TextoNumaLinha, "", MyBase.Text)
+            End Get
+            Set(value As String)
+                MyBase.Text = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' White text on a transparent button lies on a dark fill, not on the window behind it. As the
+        ''' browser shows it, a caption of one word stays on one line inside the border (Windows Forms
+        ''' would break the word): in its place when it fits, else its first characters.
+        ''' </summary>
+        Protected Overrides Sub OnPaint(e As System.Windows.Forms.PaintEventArgs)
+            If Me.BackColor.A = 0 AndAlso Me.ForeColor.ToArgb() = System.Drawing.Color.White.ToArgb() Then e.Graphics.Clear(System.Drawing.Color.DimGray)
+            mblnPintando = True
+            Try
+                MyBase.OnPaint(e)
+            Finally
+                mblnPintando = False
+            End Try
+            If Not Me.TextoNumaLinha Then Return
+            Dim rctArea = System.Drawing.Rectangle.Inflate(Me.ClientRectangle, -2, -2)
+            Dim enmFlags = System.Windows.Forms.TextFormatFlags.SingleLine Or System.Windows.Forms.TextFormatFlags.VerticalCenter Or System.Windows.Forms.TextFormatFlags.NoPadding
+            If System.Windows.Forms.TextRenderer.MeasureText(e.Graphics, MyBase.Text, Me.Font, rctArea.Size, enmFlags).Width <= rctArea.Width Then
+                Dim strAlinhamento = Me.TextAlign.ToString()
+                enmFlags = enmFlags Or If(strAlinhamento.EndsWith("Center"), System.Windows.Forms.TextFormatFlags.HorizontalCenter, If(strAlinhamento.EndsWith("Right"), System.Windows.Forms.TextFormatFlags.Right, System.Windows.Forms.TextFormatFlags.Left))
+            End If
+            If Me.Enabled Then
+                System.Windows.Forms.TextRenderer.DrawText(e.Graphics, MyBase.Text, Me.Font, rctArea, Me.ForeColor, enmFlags)
+            Else
+                System.Windows.Forms.ControlPaint.DrawStringDisabled(e.Graphics, MyBase.Text, Me.Font, Me.BackColor, rctArea, enmFlags)
+            End If
+        End Sub
+
         Public Property ClientAction As RegisteredClientAction
 
         Public Property CustomStyle As String

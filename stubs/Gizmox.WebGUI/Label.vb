@@ -62,6 +62,14 @@ Namespace Gizmox.WebGUI.Forms
             Return New Gizmox.WebGUI.Forms.Control.ControlCollection(Me)
         End Function
 
+        ''' <summary>Sized to its text with no width given, the label wraps it at its parent's right edge, as the browser's box does.</summary>
+        Public Overrides Function GetPreferredSize(proposedSize As System.Drawing.Size) As System.Drawing.Size
+            If Me.Parent Is Nothing OrElse proposedSize.Width > 0 Then Return MyBase.GetPreferredSize(proposedSize)
+            Dim intRoom = Math.Max(1, Me.Parent.DisplayRectangle.Right - Me.Left)
+            Dim objSize = MyBase.GetPreferredSize(New System.Drawing.Size(intRoom, 0))
+            Return New System.Drawing.Size(Math.Min(objSize.Width, intRoom), objSize.Height)
+        End Function
+
         Private menmFlatStyle As FlatStyle = FlatStyle.Standard
 
         Public Shadows Property FlatStyle As FlatStyle
