@@ -85,14 +85,25 @@ Namespace Gizmox.WebGUI.Forms
             End Set
         End Property
 
+        ''' <summary>While Windows Forms paints it, white text on a transparent button lies on a dark fill, also under the mouse.</summary>
+        Public Overrides Property BackColor As System.Drawing.Color
+            Get
+                If mblnPintando AndAlso MyBase.BackColor.A = 0 AndAlso Me.ForeColor.ToArgb() = System.Drawing.Color.White.ToArgb() Then Return System.Drawing.Color.DimGray
+                Return MyBase.BackColor
+            End Get
+            Set(value As System.Drawing.Color)
+                MyBase.BackColor = value
+            End Set
+        End Property
+
         ''' <summary>
-        ''' White text on a transparent button lies on a dark fill, not on the window behind it. As the
-        ''' browser shows it, a caption of one word stays on one line inside the border (Windows Forms
+        ''' Paints the dark fill (Windows Forms leaves a flat button's face unpainted), then the button. As
+        ''' the browser shows it, a caption of one word stays on one line inside the border (Windows Forms
         ''' would break the word): in its place when it fits, else its first characters.
         ''' </summary>
         Protected Overrides Sub OnPaint(e As System.Windows.Forms.PaintEventArgs)
-            If Me.BackColor.A = 0 AndAlso Me.ForeColor.ToArgb() = System.Drawing.Color.White.ToArgb() Then e.Graphics.Clear(System.Drawing.Color.DimGray)
             mblnPintando = True
+            If Me.BackColor = System.Drawing.Color.DimGray Then e.Graphics.Clear(Me.BackColor)
             Try
                 MyBase.OnPaint(e)
             Finally
