@@ -103,11 +103,9 @@ Public Module Contexto
     Public Function LegendaLegivel(b As ButtonBase) As Boolean
         b.FindForm().Refresh()
         Application.DoEvents()
+        Dim tinta = Function(imagem As Drawing.Bitmap, fundo As Drawing.Color, x As Integer) Enumerable.Range(2, imagem.Height - 4).Select(Function(y) imagem.GetPixel(x, y)).Any(Function(p) Math.Abs(CInt(p.R) - fundo.R) + Math.Abs(CInt(p.G) - fundo.G) + Math.Abs(CInt(p.B) - fundo.B) > 100)
         Dim largura = Function(imagem As Drawing.Bitmap, fundo As Drawing.Color)
-                          Dim colunas = Enumerable.Range(2, imagem.Width - 4).Where(Function(x) Enumerable.Range(2, imagem.Height - 4).Any(Function(y)
-                                                                                                                                Dim p = imagem.GetPixel(x, y)
-                                                                                                                                Return Math.Abs(CInt(p.R) - fundo.R) + Math.Abs(CInt(p.G) - fundo.G) + Math.Abs(CInt(p.B) - fundo.B) > 100
-                                                                                                                            End Function)).ToList()
+                          Dim colunas = Enumerable.Range(2, imagem.Width - 4).Where(Function(x) tinta(imagem, fundo, x)).ToList()
                           Return If(colunas.Any(), colunas.Last() - colunas.First() + 1, 0)
                       End Function
         Dim luz = Function(c As Drawing.Color) {c.R, c.G, c.B}.Select(Function(v) If(v / 255 <= 0.03928, v / 255 / 12.92, ((v / 255 + 0.055) / 1.055) ^ 2.4)).Zip({0.2126, 0.7152, 0.0722}, Function(v, p) v * p).Sum() + 0.05
