@@ -206,7 +206,6 @@ Public Class A01D
 
         Dim formula1 As New Formula
         Dim doc As New Construtor
-        Dim relatorio As New RelatorioA01D()
         Using report As New RelatorioA01D()
             Dim formula2 As New Formula
             Dim notas As New List(Of Formula.Notas)
