@@ -141,6 +141,7 @@ Public Class A02
         If _naoImprimiuParaTurmas1Ciclo Then
             MyMsg.W("A configuração de PDA (global) impede a produção do relatório solicitado para as turmas de 1.º Ciclo.")
             If Not myListPDF.Any Then
+                _pdf = Nothing
                 Return
             End If
         End If
