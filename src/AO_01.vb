@@ -41,6 +41,7 @@ Public Class AO_01
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -148,7 +149,8 @@ Public Class AO_01
 
         rel.SetToReport(f)
 
-        SendFile(rel.ToPDF, "AO01.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+        _PDF = rel.ToPDF
+        If _send Then SendFile(_PDF, "AO01.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _PDF, "AO01", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
 
     End Sub
 End Class
