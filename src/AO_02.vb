@@ -40,6 +40,7 @@ Public Class AO_02
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -162,6 +163,11 @@ Public Class AO_02
 
         rel.SetToReport(f)
 
-        SendFile(rel.ToPDF, "AO02.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+        _PDF = rel.ToPDF
+        If _send Then
+            SendFile(_PDF, "AO02.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+        Else
+            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _PDF, "AO02", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
+        End If
     End Sub
 End Class
