@@ -63,7 +63,12 @@ Public Class AO_11 : Inherits ButtonTelerik
   Public Sub New()
     ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "AO11")
     ButtonToolTip = "Pauta de avaliação trimestral (MAC, CPP, CT), com faltas"
-    SetActionToPrintClick(AddressOf Print)
+    SetActionToPrintClick(AddressOf PrintFromButton)
+  End Sub
+
+  Private Sub PrintFromButton()
+    _send = True
+    Print()
   End Sub
 
   Private Sub Print()
@@ -333,7 +338,7 @@ Public Class AO_11 : Inherits ButtonTelerik
               notaAluno.Averbamentos = av.GetDescription
           End Select
           ' Each footnote text is listed once, however many students share it.
-          If Not averbamentosAplicados.Contains(avText) Then averbamentosAplicados.Add(avText)
+          If avText <> "" AndAlso Not averbamentosAplicados.Contains(avText) Then averbamentosAplicados.Add(avText)
 
         End If
         'Mudar de turma = transferido de turma
