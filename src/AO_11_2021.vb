@@ -139,6 +139,7 @@ Public Class AO_11_2021
     End Sub
     Private Sub PrintIt()
         _pdf = Publish(_send, _Tipo, _Extensao, "", False)
+        _send = True
     End Sub
     ''' <summary>
     ''' Each class adds its own page through ImprimeMapa. PrintIt then publishes all pages in one go
@@ -367,7 +368,7 @@ Public Class AO_11_2021
                         not1.Averbamentos = avb.GetDescription
                 End Select
                 ' Each legend text is listed once, in the order it first appears.
-                If Not leg.Contains(idxColAsterisco) Then
+                If idxColAsterisco <> "" AndAlso Not leg.Contains(idxColAsterisco) Then
                     leg.Add(idxColAsterisco)
                 End If
             End If
