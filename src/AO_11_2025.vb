@@ -123,8 +123,9 @@ Public Class AO_11_2025
 
     Private Sub PrintIt()
         ' _send is True when the button is clicked and only the IAmReportButton.Print(send) path
-        ' changes it.
+        ' changes it; it is set back after use, so a later click sends again.
         _pdf = Publish(_send, _Tipo, _Extensao, "", False)
+        _send = True
     End Sub
 
     Private Sub ImprimeMapa031(ByVal dto As MyData)
@@ -357,7 +358,7 @@ Public Class AO_11_2025
 
                 ' Each footnote is added once per sheet, even when many pupils share the same
                 ' remark.
-                If Not tSub.Contains(sNotasAverb) Then
+                If sNotasAverb <> "" AndAlso Not tSub.Contains(sNotasAverb) Then
                     tSub.Add(sNotasAverb)
                 End If
             End If
