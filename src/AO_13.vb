@@ -60,6 +60,7 @@ Public Class AO_13
     Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     ''' <summary>
@@ -155,17 +156,19 @@ Public Class AO_13
 
                 Dim ParametroText As New Dictionary(Of String, Object)
                 Dim DescriptivoText As New Dictionary(Of String, Object)
+                Dim offset As Integer = 0
                 For Each d In aluno.Dominios
                     Dim numParan = d.Parametros.Count
-                    ' Keys use the parameter's 1-based position within its domain, so the third
-                    ' parameter fills Cabecalho3 and Nota3.
+                    ' Keys use the parameter's 1-based position across the student's domains, so the
+                    ' third parameter fills Cabecalho3 and Nota3.
                     For i As Integer = 1 To numParan
                         Dim item = d.Parametros(i - 1)
                         If cabecalhos.Contains(item.IDParametro) Then
-                            ParametroText("Cabecalho{0}".FormatWith(i)) = d.Parametros(i - 1).Parametro
-                            DescriptivoText("Nota{0}".FormatWith(i)) = d.Parametros(i - 1).NotaDescritiva
+                            ParametroText("Cabecalho{0}".FormatWith(offset + i)) = d.Parametros(i - 1).Parametro
+                            DescriptivoText("Nota{0}".FormatWith(offset + i)) = d.Parametros(i - 1).NotaDescritiva
                         End If
                     Next
+                    offset += numParan
                 Next
 
                 ' The header and descriptor dictionaries are applied to the same row; their keys
@@ -181,7 +184,7 @@ Public Class AO_13
             AddPage(Mapa)
         Next
         ' Published once, after every subject, so all sheets go out in one output.
-        Publish(_send)
+        _pdf = Publish(_send)
     End Sub
 #End Region
 
