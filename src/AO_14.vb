@@ -197,13 +197,14 @@ Public Class AO_14
                 ' still reaches Finish.
                 If _showWarning Then
                     MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
+                    Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
                     Exit Sub
                 End If
             End If
 
             Finish(options)
-            Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
         End If
+        Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
     End Sub
 
     Private Sub Finish(options As PrePrintDTO)
