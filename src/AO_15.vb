@@ -166,6 +166,7 @@ Public Class AO_15
 
     Private Sub PrintIt()
         _pdf = Publish(_send, _Tipo, _Extensao, "", False)
+        _send = True
     End Sub
 
     Private Sub ImprimeMapa031(dto As MyData)
@@ -413,7 +414,7 @@ Public Class AO_15
 
                 ' The legend is built once per class. A note already listed is not repeated,
                 ' however many students share it.
-                If Not Averbamentos.Contains(desc) Then
+                If desc <> "" AndAlso Not Averbamentos.Contains(desc) Then
                     Averbamentos.Add(desc)
                 End If
 
