@@ -328,7 +328,7 @@ Public Class AO_15F
                 End Select
                 ' Each legend line is kept once, in first-seen order. They are joined with ";
                 ' " for the sheet footer.
-                If Not lAverbamentos.Contains(linhaAverb) Then
+                If linhaAverb <> "" AndAlso Not lAverbamentos.Contains(linhaAverb) Then
                     lAverbamentos.Add(linhaAverb)
                 End If
 
