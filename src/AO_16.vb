@@ -158,6 +158,7 @@ Public Class AO_16 : Inherits ButtonTelerik : Implements IAmReportButton
         ' _send decides whether Publish sends the result; the returned bytes are exposed through
         ' PDF.
         _pdf = Me.Publish(_send, _Tipo, _Extensao, "", False)
+        _send = True
     End Sub
 
     Private Sub ImprimeMapa031(dto As MyData)
@@ -422,7 +423,7 @@ Public Class AO_16 : Inherits ButtonTelerik : Implements IAmReportButton
                 End Select
                 ' Each legend text is added once, in the order first met, and later joined with ";
                 ' " into the report legend.
-                If Not averbamentos.Contains(stravss) Then
+                If stravss <> "" AndAlso Not averbamentos.Contains(stravss) Then
                     averbamentos.Add(stravss)
                 End If
             End If
