@@ -148,6 +148,7 @@ Public Class AO_16CR
 
     Private Sub PrintIt()
         _pdf = Publish(_send, _Tipo, _Extensao, "", False)
+        _send = True
     End Sub
 
     Private Sub ImprimeMapa031(dto As MyData)
@@ -398,7 +399,7 @@ Public Class AO_16CR
                 End Select
                 ' Each footnote text enters the legend once. Two students marked b) produce a
                 ' single b) entry in the joined list.
-                If Not lOutrosAvb.Contains(sObj) Then
+                If sObj <> "" AndAlso Not lOutrosAvb.Contains(sObj) Then
                     lOutrosAvb.Add(sObj)
                 End If
             End If
