@@ -107,6 +107,7 @@ Public Class AO_17
             ' attended. A result of 0 means there is none, and that student gets no page.
             If alunoService.DaAnoTurmaAluno(kvp.Value, anoLectivo).Count = 0 Then
                 Dim ultimoAnoLectivoDoAluno As Integer = alunoService.DaUltimoAnoLectivoFrequentadoPeloAluno(kvp.Value)
+                jaEnviadoUmalguns = False
 
                 If ultimoAnoLectivoDoAluno > 0 Then
                     jaEnviadoUmalguns = True
