@@ -416,7 +416,7 @@ Public Class AO_20
 
     Dim HabilitacoesPai = DaCampoHab(IdHabilitacoesPai, "Pai")
     Dim HabilitacoesMae = DaCampoHab(IdHabilitacoesMae, "Mae")
-    Dim HabilitacoesEE = DaCampoHab(IdFormacaoProfissionalEE, "EE")
+    Dim HabilitacoesEE = If(ObjMat.Fk_EncarregadoEducacaoHasValue, DaCampoHab(IdFormacaoProfissionalEE, "EE"), "")
 
     vec.Add(camposPai)
     vec.Add(camposMae)
