@@ -409,22 +409,23 @@ Public Class AO_22
         ' used above is excluded.
         Dim matriculas = _MatriculaService.Get_MatriculaETurma(pkAluno, SessionHelper.GetFromSession.AnoLectivo.Inteiro).Where(Function(x) x.Key <> idMatricula)
 
-        Dim nTurmaNumero3 = ""
-        ' Looks at no more than two other enrolments. Each pass overwrites nTurmaNumero3, so the
-        ' second one wins when both exist.
+        Dim nTurmaNumero3 As String() = {"", ""}
+        ' Looks at no more than two other enrolments. Each pass fills its own entry of
+        ' nTurmaNumero3.
         For index = 0 To 1
             ' Stops early when fewer enrolments exist than the current index requires.
             If (matriculas.Count - 1) < index Then Exit For
             Dim matr As New DALENSINOBASICO.Matricula(matriculas(index).Key)
-            nTurmaNumero3 = TurmaService.DaNomeTurmaParaImpressao(matr.Fk_Turma, True)
+            nTurmaNumero3(index) = TurmaService.DaNomeTurmaParaImpressao(matr.Fk_Turma, True)
         Next
 
         Dim record As New AN22.Construtor
         record.AnoLetivo = SessionHelper.GetFromSession.AnoLectivo.Texto
-        ' Only the first class slot is filled. Slots 2 and 3 are printed empty.
-        record.AnoTurmaNumOrdam_1 = nTurmaNumero3
-        record.AnoTurmaNumOrdam_2 = ""
-        record.AnoTurmaNumOrdam_3 = ""
+        ' The first class slot holds the current year, class and number. Slots 2 and 3 hold the other
+        ' enrolments.
+        record.AnoTurmaNumOrdam_1 = nTurmaNumero1 & " - Turma " & sT & " - " & sNumero
+        record.AnoTurmaNumOrdam_2 = nTurmaNumero3(0)
+        record.AnoTurmaNumOrdam_3 = nTurmaNumero3(1)
         record.ArquivoBI = sArquivoID
         record.Cedula = sCedula
         record.ContatoEE = sContatoEE
