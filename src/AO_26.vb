@@ -104,6 +104,7 @@ Public Class AO_26
     Private Sub ImprimeMapa(pkAluno As Integer)
 
         Cursor = Cursors.WaitCursor
+        Try
 
         Dim avaliacaoes = GetMatriculasParaRegisto(pkAluno)
 
@@ -273,6 +274,10 @@ Public Class AO_26
         ' Publishing happens once, after every page has been added. It uses _send, which is
         ' True unless Print(send) changed it.
         MyBase.Publish(_send)
+
+        Finally
+            Cursor = Cursors.Default
+        End Try
 
     End Sub
 
