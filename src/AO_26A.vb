@@ -122,6 +122,7 @@ Public Class AO_26A
         If regRegistos.Any() = False Then
             MyMsg.W("Não existem dados para imprimir.")
 
+            Me.Cursor = Cursors.Default
             Exit Sub
         End If
 
@@ -303,6 +304,7 @@ Public Class AO_26A
 
         'Result
         Publish(_send)
+        Me.Cursor = Cursors.Default
 
     End Sub
 
