@@ -264,9 +264,9 @@ Public Class AO_27a_2021
                             MFD = If(IsNumeric(disciplinaAvaliar.MFD), Math.Round(CDbl(disciplinaAvaliar.MFD), 2, MidpointRounding.AwayFromZero).ToString, disciplinaAvaliar.MFD)
 
                             EXA = disciplinaAvaliar.EXA
-                            ' A blank MF is kept as it is. Any other MF must convert with CDbl,
-                            ' and "N0" formats it with no decimals.
-                            Dim _MF = If(String.IsNullOrWhiteSpace(disciplinaAvaliar.MF), disciplinaAvaliar.MF, CDbl(disciplinaAvaliar.MF).ToString("N0"))
+                            ' A non-numeric MF (blank, a dash or a word) is kept as it is. A numeric
+                            ' MF is converted with CDbl, and "N0" formats it with no decimals.
+                            Dim _MF = If(IsNumeric(disciplinaAvaliar.MF), CDbl(disciplinaAvaliar.MF).ToString("N0"), disciplinaAvaliar.MF)
                             ' MF is shown only when MT3 is numeric. Otherwise the MT3 text takes
                             ' its place.
                             MF = If(IsNumeric(disciplinaAvaliar.MT3), _MF, disciplinaAvaliar.MT3)
@@ -352,7 +352,7 @@ Public Class AO_27a_2021
                         n.Averbamentos = avr.GetDescription
                 End Select
                 ' Each legend line is kept only once, however many students share the annotation.
-                If Not legenda.Contains(leg) Then legenda.Add(leg)
+                If leg <> "" AndAlso Not legenda.Contains(leg) Then legenda.Add(leg)
             End If
 
             ' An enrolment situation replaces any annotation set above and appends the situation
