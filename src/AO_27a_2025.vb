@@ -274,9 +274,9 @@ Public Class AO_27a_2025
               ' "12.13". Non-numeric text is shown unchanged.
               Media = If(IsNumeric(discAval.MFD), Math.Round(CDbl(discAval.MFD), 2, MidpointRounding.AwayFromZero).ToString, discAval.MFD)
               Prova = discAval.EXA
-              ' A blank MF passes through. Otherwise it is shown as a whole number, e.g. 13.6
-              ' prints "14".
-              Dim mfFormatado As String = If(String.IsNullOrWhiteSpace(discAval.MF), discAval.MF, CDbl(discAval.MF).ToString("N0"))
+              ' A non-numeric MF (blank, a dash or a word) passes through. Otherwise it is shown as
+              ' a whole number, e.g. 13.6 prints "14".
+              Dim mfFormatado As String = If(IsNumeric(discAval.MF), CDbl(discAval.MF).ToString("N0"), discAval.MF)
               ' The final mark appears only when MT3 is numeric. Otherwise MT3's own text takes
               ' its place.
               MFzao = If(IsNumeric(discAval.MT3), mfFormatado, discAval.MT3)
