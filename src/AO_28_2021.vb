@@ -26,7 +26,7 @@ Public Class AO_28_2021
         ButtonToolTip = "Registo de avaliação"
         _isFinal = False
 
-        SetActionToPrintClick(AddressOf Print)
+        SetActionToPrintClick(Sub() Print(True))
     End Sub
 
 #Region "Implements IAmReportButton"
