@@ -91,8 +91,8 @@ Public Class AcessoPorJanelaHelper
             If Not ListaNomes.Contains(hash) Then
                 Lista.Add(New ConfiguracaoDeAcesso(configureAccessInstance.NomeDescritivo, configureAccessInstance.Grupo, "", True, True, True, False))
                 ListaNomes.Add(hash)
-                configureAccessInstance.TryDispose()
             End If
+            configureAccessInstance.TryDispose()
         Next
 
 
