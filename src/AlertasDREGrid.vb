@@ -114,6 +114,7 @@ Public Class EB019
     ''' </summary>
     Public Sub PrintByGalmelioTest(data As DTOPrintEB019)
         _send = False
+        _idsAlunos = New List(Of Integer)
         Imprime(data, False)
     End Sub
 
@@ -343,6 +344,8 @@ Public Class EB020
 
         ' One timestamp is shared so every page shows the same date and time.
         Dim agora = Now
+
+        alunos = New List(Of InovarDal.DALIDENT.IdentAluno)
 
         For Each aluno In myMatriculas
             ' aluno.Value is the student id and aluno.Key is the enrolment id.
