@@ -24,6 +24,8 @@ Public Class ApplicationHelper
             With CarregaApplicationHelper()
                 .SetToApplication()
             End With
+            ' Set only after the new instance is stored, so readers never see the old one as loaded.
+            Loaded = True
         End SyncLock
 
         ' Runs after s_loadLock is released, so it is not called while the lock is held.
@@ -56,6 +58,7 @@ Public Class ApplicationHelper
             helper = CarregaApplicationHelper()
 
             helper.SetToApplication()
+            Loaded = True
         End SyncLock
         Return helper
 
@@ -106,9 +109,9 @@ Public Class ApplicationHelper
 
         helper.Politicas = New InovarServices.GLOBAL_.Politicas.PoliticasController().LoadAndGetPoliticas()
 
-        ' Loaded becomes True only after every loader above has finished. If any of them throws,
-        ' it stays False and the next GetFromApplication tries the whole load again.
-        Loaded = True
+        ' Loaded is set by the callers only after every loader above has finished and the instance
+        ' is stored. If any of them throws, it stays False and the next GetFromApplication tries
+        ' the whole load again.
 
         Return helper
     End Function
