@@ -13,7 +13,7 @@ Public Class CarregaVariaveisProfissional
         Dim c As InovarProfissionalDAL.DAL.Configuracao = InovarServices.GLOBAL_.Profissional.ProfisionalService.GetConfig(_app.Escola.ID)
 
         ' With no saved record for this school, every setting below gets a fixed default and the
-        ' method returns early. That path never builds ValorFormulaParaMinutosTempoLetivo and
+        ' method returns early. That path still builds ValorFormulaParaMinutosTempoLetivo but
         ' never sets the SMTP fields, MostraLicencaNosRelatorios, SumariosPorHoraInicioFim or
         ' FaltasRecupParaLimiteFaltas.
         If c.IsNew Then
@@ -49,6 +49,8 @@ Public Class CarregaVariaveisProfissional
             _app.Config_profissional.ConfigUsaObjetivosDeAvaliacao = False
             _app.Config_profissional.ConfigTipoMXPortaria235 = InovarProfissionalDAL.DAL.UtilService.TipoConfigMXPortaria235.PortariaAntiga
             _app.Config_profissional.ConfigNotificacoesLimiteFaltas = False
+            _app.Config_profissional.ValorFormulaParaMinutosTempoLetivo =
+            u.ConstroiValorFormulaParaMinutosTempoLectivo(_app.Escola.ID, _app.Escola_Profissional.CodigoMISI)
             Exit Sub
         End If
 
