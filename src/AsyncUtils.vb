@@ -65,8 +65,13 @@ Public Class ASilenceSyncTask
     End Sub
 
     Private Sub RunLongTask(taskArguments As TaskArgs)
-        result = taskArguments.LongRunnigTask(taskArguments.Params)
-        taskFinished = True
+        Try
+            result = taskArguments.LongRunnigTask(taskArguments.Params)
+        Catch ex As Exception
+            result = Nothing
+        Finally
+            taskFinished = True
+        End Try
     End Sub
 
     Private Structure TaskArgs
@@ -96,8 +101,13 @@ Public Class ASilenceSyncTask
     End Sub
 
     Private Sub RunLongTaskWithouParams(task As FunctNoParams)
-        Me.result = task()
-        Me.taskFinished = True
+        Try
+            Me.result = task()
+        Catch ex As Exception
+            Me.result = Nothing
+        Finally
+            Me.taskFinished = True
+        End Try
     End Sub
 
     Public Delegate Function FunctNoParams() As Object
