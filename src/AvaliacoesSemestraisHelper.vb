@@ -85,6 +85,10 @@ Public Class AvaliacoesSemestraisHelper
         Dim momentoAtivo = momentosHelper.GetMomentoAtivo()
         Dim periodoToConsiderar = momentosHelper.configSemestre.Periodos.FirstOrDefault(Function(x) x.Id = periodo)
 
+        If periodoToConsiderar Is Nothing Then
+            Return False
+        End If
+
         If periodoToConsiderar.Intercalar AndAlso momentoAtivo.Id <> periodoToConsiderar.IdOrganizacaoPeriodoBase Then
             Return True
         End If
@@ -139,6 +143,10 @@ Public Class AvaliacoesSemestraisHelper
 
         Dim momentoAtivo = momentosHelper.GetMomentoAtivo()
         Dim periodoToConsiderar = momentosHelper.configSemestre.Periodos.FirstOrDefault(Function(x) x.Id = periodo)
+
+        If periodoToConsiderar Is Nothing Then
+            Return False
+        End If
 
         ' Unlike AvaliacoesBloqueadas, the active-term check still applies to vocational classes;
         ' only the Bloquear flag is cleared for them.
