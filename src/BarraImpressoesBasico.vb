@@ -221,6 +221,9 @@ Partial Public Class BarraImpressoesBasico
     End Property
 
     Public Sub React(message As Msg.ReportButtonsVisibilityStateChanged) Implements IHandle(Of Msg.ReportButtonsVisibilityStateChanged).React
+        If _modalidImpressas = ModalidadeDeEnsino.Profissional Then
+            Return
+        End If
         Dim fields As Dictionary(Of String, Boolean) = (New BotaoImpressaoService).Get_ListOfButtons(CType(Me.Tag, Integer))
         RefreshMe(FlowLayoutPanel1, fields)
     End Sub
