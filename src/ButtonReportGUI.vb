@@ -199,7 +199,7 @@ Public Class ButtonReportGUI
 
             ' Only header and footer subreports, recognised by the start of their name, have their
             ' logos resized.
-            If subReport.Name.ToLower.StartsWith("sub_cabecalho") OrElse subReport.Name.StartsWith("sub_rodape") Then
+            If subReport.Name.ToLower.StartsWith("sub_cabecalho") OrElse subReport.Name.ToLower.StartsWith("sub_rodape") Then
                 Me.RedimensionaLogosCrystal(subReport, dt, maxHeight, maxWidth, maxHeightPOPH, maxWidthPOPH)
             End If
         Next
@@ -245,7 +245,7 @@ Public Class ButtonReportGUI
         For iSubRep As Integer = 0 To crReportDocument.Subreports.Count - 1
 
             Dim subReport As ReportDocument = crReportDocument.Subreports.Item(iSubRep)
-            If subReport.Name.ToLower.StartsWith("sub_cabecalho") OrElse subReport.Name.StartsWith("sub_rodape") Then
+            If subReport.Name.ToLower.StartsWith("sub_cabecalho") OrElse subReport.Name.ToLower.StartsWith("sub_rodape") Then
                 Dim blobFieldObjects As List(Of BlobFieldObject) = Me.GetBlobFieldObjects(subReport.ReportDefinition.ReportObjects)
                 RedimensionaLogosSubReportsProfissional(logosColumns, dcLogoColumnPictureBoxCrystal, blobFieldObjects, newDt, maxHeight, maxWidth, maxHeightPOPH, maxWidthPOPH)
             End If
@@ -287,12 +287,13 @@ Public Class ButtonReportGUI
             End If
 
             Dim img As Image = imgBytes.ToImage()
-            Dim size As Tuple(Of Integer, Integer) = GetImageSizeWithRatio(img, maxHeight, maxWidth)
+            Dim size As Tuple(Of Integer, Integer) = GetImageSizeWithRatio(img, If(logoColumn = "POPH", maxHeightPOPH, maxHeight), If(logoColumn = "POPH", maxWidthPOPH, maxWidth))
+            If img IsNot Nothing Then img.Dispose()
             ' Crystal positions and sizes are in twips, 15 per pixel at 96 dpi, so a 55 pixel high
             ' logo becomes 825 twips.
             Dim newHeight As Integer = size.Item1 * 15
             Dim newWidth As Integer = size.Item2 * 15
-            blobObjBem.Left += If(blobObjBem.Width >= newWidth, blobObjBem.Width - newWidth, newWidth - blobObjBem.Width)
+            blobObjBem.Left += (blobObjBem.Width - newWidth) \ 2
             ' Can Grow is on only while the new height and width are set, and is left off
             ' afterwards so the object keeps the computed size.
             blobObjBem.ObjectFormat.EnableCanGrow = True
@@ -373,10 +374,10 @@ Public Class ButtonReportGUI
                                 imageForUse = img
                             End If
                         End If
-                        Dim size As Tuple(Of Integer, Integer) = GetImageSizeWithRatio(imageForUse, maxHeight, maxWidth)
+                        Dim size As Tuple(Of Integer, Integer) = GetImageSizeWithRatio(imageForUse, If(blobObj.Name = "POPH", maxHeightPOPH, maxHeight), If(blobObj.Name = "POPH", maxWidthPOPH, maxWidth))
                         Dim newHeight As Integer = size.Item1 * 15
                         Dim newWidth As Integer = size.Item2 * 15
-                        blobObj.Left += If(blobObj.Width >= newWidth, blobObj.Width - newWidth, newWidth - blobObj.Width)
+                        blobObj.Left += (blobObj.Width - newWidth) \ 2
                         blobObj.ObjectFormat.EnableCanGrow = True
                         blobObj.Height = newHeight
                         blobObj.Width = newWidth
@@ -470,6 +471,7 @@ Public Class ButtonReportGUI
     ''' </summary>
     Public Sub AlteraNomeCertificacao(novoNome As String)
         _novoNomeCertificacao = novoNome
+        Controls.Remove(btn)
         InitializeComponent()
     End Sub
 
