@@ -462,7 +462,7 @@ Public Class ButtonStyler
     End Sub
     Private Sub BtApagarCaixoteGridFlatDisabled(ByVal c As Button)
         c.Text = ""
-        c.BackgroundImage = MyResources.GetIcon(MyResourcesIcons.DeleteNowGRID)
+        c.BackgroundImage = MyResources.GetIcon(MyResourcesIcons.DeleteInctiveNowGRID)
         c.BackgroundImageLayout = ImageLayout.Center
     End Sub
 
