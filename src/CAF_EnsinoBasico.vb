@@ -349,7 +349,7 @@ Public Class P108
         Dim listaTurma As List(Of String) = New List(Of String)
         listaTurma = ServicoAluno.DaAnoTurmaAluno(IDAluno, _AnoLectivoInteiro)
         If listaTurma.Count = 0 Then
-            listaTurma = ServicoAluno.DaAnoTurmaAluno(IDAluno, _AnoLectivoInteiro)
+            listaTurma = ServicoAluno.DaAnoTurmaAluno(IDAluno, _AnoLectivoInteiro - 1)
         End If
 
         Dim AnoTentativoTurma As String = ""
