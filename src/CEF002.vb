@@ -138,8 +138,7 @@ Public Class CEF002
         Dim tipoDoc As String = u.DaTipoIdentificacao(aluno.Id_TipoDocIdent, False)
         Dim numeroDocumento = aluno.OutroDocIdent
         ' Only for document type 5 without the CC digits is the number passed through
-        ' TryGetBIFromCC. The 2022 layout prints aluno.OutroDocIdent directly, so this value only
-        ' reaches the older layout.
+        ' TryGetBIFromCC. This value reaches both the older layout and the 2022 layout.
         If (aluno.Id_TipoDocIdent = 5) AndAlso comDigitosCC = False Then
             numeroDocumento = Extensions.TryGetBIFromCC(aluno.OutroDocIdent)
         End If
@@ -210,7 +209,7 @@ Public Class CEF002
             ' Each value is wrapped in single quotes so Crystal reads it as a string literal. The
             ' keys must exist as formula fields in the report.
             For Each kvp As KeyValuePair(Of String, String) In (New ImpressaoCEFService).ImprimeMapaCEF002(pkMatricula)
-                report.DataDefinition.FormulaFields(kvp.Key).Text = "'" + kvp.Value + "'"
+                report.DataDefinition.FormulaFields(kvp.Key).Text = "'" + If(kvp.Value, "").Replace("'", "''") + "'"
             Next
 
             ' The subreport has its own database and needs the logo bound separately.
@@ -338,7 +337,7 @@ Public Class CEF002
             report.SetFormula("Fls", folha)
             report.SetFormula("LocalEmissao", appHelper.Escola.LocalidadeImpressao)
             report.SetFormula("NomeTitular", aluno.Nome)
-            report.SetFormula("NumeroDocumentoIdentificacao", aluno.OutroDocIdent)
+            report.SetFormula("NumeroDocumentoIdentificacao", doc)
             report.SetFormula("NumeroLivroTermo", livro)
             report.SetFormula("OrgaoCompetente", appHelper.Escola.TipoOrgaoGestao)
             report.SetFormula("TipoDocumentoIdentificacao", tipodoc)
