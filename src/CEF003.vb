@@ -238,6 +238,7 @@ Public Class CEF003
             ' enrollments already produced streams.
             If Not CanPrint(reg.PK_Matricula) Then
                 MyMsg.W("Não existem registos para imprimir.")
+                Clean(pdfs)
                 Exit Sub
             End If
             If modeloWordAPartir2022 Then
@@ -276,9 +277,8 @@ Public Class CEF003
         If _send Then
             MyBase.SendFile(_pdf, NomeReduzidoRelatorio & extensao, tipo)
         Else
-            ' The published message is always labelled PDF with ".pdf", whatever tipo was
-            ' chosen.
-            Bus.Publish(Of Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeReduzidoRelatorio, ".pdf", DownloadContentType.PDF))
+            ' The published message carries the same extension and content type as the download.
+            Bus.Publish(Of Msg.ImprimeRelatorio)(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeReduzidoRelatorio, extensao, tipo))
         End If
 
         ' The access log is written only after a file was sent or published. Every earlier
