@@ -176,7 +176,7 @@ Public Class CEF003E
             If _send Then
                 SendFile(_pdf, NomeReduzidoRelatorio & data.Extensao, data.Formato)
             Else
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeReduzidoRelatorio, ".pdf", DownloadContentType.PDF))
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeReduzidoRelatorio, data.Extensao, data.Formato))
             End If
             ' One log entry per enrolment printed, always for the same student.
             SaveRGPDLog({pkAluno})
