@@ -104,9 +104,15 @@ Public Class CEF003F
         Dim mep As List(Of DTODadosMatriculaAlunoCEFParaImpressao) = _
            New MatriculasNovoLayoutService().DaListaPKMatriculasCEFEDataConclusaoDoAluno(pkAluno)
 
-        ' With no CEF enrolments nothing is published and nothing is logged.
+        ' With no CEF enrolments, or none with a completion date, nothing is published and
+        ' nothing is logged.
         If mep.Count = 0 Then
             MyMsg.W("O(A) aluno(a) selecionado(a) não teve CEF.")
+            Exit Sub
+        End If
+
+        If Not mep.Any(Function(x) Utils.EData(x.DataConclusao)) Then
+            MyMsg.W("O(A) aluno(a) selecionado(a) não tem data(s) de conclusão preenchidas.")
             Exit Sub
         End If
 
