@@ -180,8 +180,8 @@ Public Class CEF003P
         If _send Then
             SendFile(_pdf, NomeReduzidoRelatorio & extensao, tipo)
         Else
-            ' The bus message always carries a .pdf name and the PDF content type.
-            Bus.Publish(Of EnsinoBasico.Msg.ImprimeRelatorio)(New EnsinoBasico.Msg.ImprimeRelatorio(SessionId, _pdf, NomeReduzidoRelatorio, ".pdf", DownloadContentType.PDF))
+            ' The bus message carries the same extension and content type as the download.
+            Bus.Publish(Of EnsinoBasico.Msg.ImprimeRelatorio)(New EnsinoBasico.Msg.ImprimeRelatorio(SessionId, _pdf, NomeReduzidoRelatorio, extensao, tipo))
         End If
 
         ' Logged once per run, only after output was produced. Every early return above skips the
