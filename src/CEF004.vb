@@ -160,6 +160,7 @@ Public Class CEF004
             autoDto.PrePrintConfis.Extensao = Me._extensao
             autoDto.LocalidadeEscola = UtilsNewLayout.GetLocalidadeEscola()
             Imprime(autoDto)
+            Finish(autoDto)
             Exit Sub
         End If
 
@@ -180,11 +181,12 @@ Public Class CEF004
     End Sub
 
     Private Sub Imprime(data As MyDto)
+        iDsAlunos.Clear()
         'tenho de fazer a verificacao para todas as matriculas da pessoa
         Dim pks = data.MySession.Report.Matriculas.Values.ToList()
         ' Enrolment keys and the selected student are merged without duplicates, so each key is
-        ' checked once even when FK_Aluno is also in Matriculas.
-        If Not pks.Contains(data.MySession.Report.FK_Aluno) Then
+        ' checked once even when FK_Aluno is also in Matriculas. An unset FK_Aluno (0) is not added.
+        If data.MySession.Report.FK_Aluno <> 0 AndAlso Not pks.Contains(data.MySession.Report.FK_Aluno) Then
             pks.Add(data.MySession.Report.FK_Aluno)
         End If
         ' ver se o aluno possui e CEF 2 e 3 C
