@@ -157,9 +157,10 @@ Public Class CEF005
 #Region "private overloads"
     Private Sub Imprime(data As MyDTO)
         ' Selected enrolments and the single selected student are merged. FK_Aluno is appended
-        ' only when it is not already among the enrolment values.
+        ' only when it is set and not already among the enrolment values.
+        iDsAlunos.Clear()
         Dim alunos As List(Of Integer) = data.MySession.Report.Matriculas.Values.ToList()
-        If Not alunos.Contains(data.MySession.Report.FK_Aluno) Then alunos.Add(data.MySession.Report.FK_Aluno)
+        If data.MySession.Report.FK_Aluno <> 0 AndAlso Not alunos.Contains(data.MySession.Report.FK_Aluno) Then alunos.Add(data.MySession.Report.FK_Aluno)
         For Each fkAl As Integer In alunos
             Me.VeQualReportImprime(fkAl, data)
         Next
