@@ -154,14 +154,15 @@ Public Class CEdu001
     End Function
 
     Private Function GetDadosRespostas(registo As CEdu_Registo, formulario As CEdu_Formulario) As List(Of Relatorios.Alunos.CEdu_Registo_SubPerguntas.Formula)
-        ' Order key is the question, section and question orders joined as digits and then
-        ' parsed, so orders 1, 2 and 3 give 123.
-        Dim campos = From q In formulario.Questionarios From s In q.Seccoes From p In s.Perguntas Select q.Titulo, seccaoQuestionario = s.Nome, pergunta = p, ordem = Utils.CInteger(q.Ordem.ToString() + s.Ordem.ToString() + p.Ordem.ToString(), 0)
+        ' The Ordem value is the question, section and question orders joined as digits and then
+        ' parsed, so orders 1, 2 and 3 give 123. Lines are sorted by each of the three orders in turn.
+        Dim campos = From q In formulario.Questionarios From s In q.Seccoes From p In s.Perguntas Select q.Titulo, seccaoQuestionario = s.Nome, pergunta = p, ordem = Utils.CInteger(q.Ordem.ToString() + s.Ordem.ToString() + p.Ordem.ToString(), 0), ordemQ = Utils.CInteger(q.Ordem.ToString(), 0), ordemS = Utils.CInteger(s.Ordem.ToString(), 0), ordemP = Utils.CInteger(p.Ordem.ToString(), 0)
 
         ' Inner join: answers whose key matches no question of this form are dropped, and
         ' unanswered questions produce no line.
         Dim lista = (From s In registo.Seccoes, re In s.Respostas
             Join a In campos On re.Key Equals a.pergunta.ID
+            Order By a.ordemQ, a.ordemS, a.ordemP
             Select New Relatorios.Alunos.CEdu_Registo_SubPerguntas.Formula With {
                 .SeccaoQuestionario = a.Titulo,
                 .SeccaoPergunta = a.seccaoQuestionario,
@@ -170,7 +171,7 @@ Public Class CEdu001
                 .Ordem = a.ordem
                     })
 
-        Return lista.OrderBy(Function(x) x.Ordem).ToList()
+        Return lista.ToList()
     End Function
 
     Private Function GetDadosFinais(registo As CEdu_Registo) As List(Of Relatorios.Alunos.CEdu_Registo_SubPerguntas.Formula)
