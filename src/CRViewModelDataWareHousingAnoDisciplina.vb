@@ -70,14 +70,14 @@ Public Class CRViewModelDataWareHousingAnoDisciplina
         dt.Columns.Add("Media", GetType(String))
         Dim alunos = GetAlunosAnoInscritosComNotas(level)
 
-        ' This needs at least five grade bands in intervalosNotas. The last column uses the full
-        ' grade range, so it is measured against all grades.
+        ' This needs at least five grade bands in intervalosNotas. The last column is the mean of
+        ' all numeric grades for the period.
         dt.Rows.Add(alunos.PercentagemNotas(Periodo, intervalosNotas(0).Gama.ToArray, _todasNotas).ToString("0.00"),
                     alunos.PercentagemNotas(Periodo, intervalosNotas(1).Gama.ToArray, _todasNotas).ToString("0.00"),
                     alunos.PercentagemNotas(Periodo, intervalosNotas(2).Gama.ToArray, _todasNotas).ToString("0.00"),
                     alunos.PercentagemNotas(Periodo, intervalosNotas(3).Gama.ToArray, _todasNotas).ToString("0.00"),
                     alunos.PercentagemNotas(Periodo, intervalosNotas(4).Gama.ToArray, _todasNotas).ToString("0.00"),
-                    alunos.PercentagemNotas(Periodo, _todasNotas, _todasNotas).ToString("0.00")
+                    If(alunos.GetNotasNumericasToArray(Periodo).Any, Average.Mean(alunos.GetNotasNumericasToArray(Periodo)), New Double).ToString("0.00")
                     )
 
         Return dt
