@@ -46,7 +46,8 @@ Public Class CRViewModelDataWareHousingBase
     Protected Property EstatDL54 As DL54_EstatisticaAvaliacaoService
 
     ''' <summary>
-    ''' Each cache entry is filled on first request and kept for the life of the instance.
+    ''' Each cache entry is filled on first request and kept for the life of the instance, except
+    ''' the year pupils, which are dropped when the period changes.
     ''' </summary>
     Private _cacheAlunosTurma As New Dictionary(Of String, List(Of DW.Entities.Student))
     Private _cacheAlunosAno As New Dictionary(Of DW.LevelEnum, List(Of DW.Entities.Student))
@@ -85,7 +86,7 @@ Public Class CRViewModelDataWareHousingBase
 
     ''' <summary>
     ''' Only _inicioPeriodo and _fimPeriodo change here. Lists already cached by the Get methods are
-    ''' kept.
+    ''' kept, except the year pupils, which depend on the period end.
     ''' </summary>
     Public Sub ChangePeriodo(p As PeriodoEB135)
         PeriodosConfig = p
@@ -94,6 +95,7 @@ Public Class CRViewModelDataWareHousingBase
         Dim per = PeriodosConfig.Periodo
         _inicioPeriodo = Armazem.DataPeriodoInicio(per, tipo)
         _fimPeriodo = Armazem.DataPeriodoFim(per, tipo)
+        _cacheAlunosAno.Clear()
     End Sub
 
     ''' <summary>
