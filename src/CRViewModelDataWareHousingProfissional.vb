@@ -187,11 +187,12 @@ Partial Public Class CRViewModelDataWareHousingProfissional
     End Function
 
     Private _disciplinasModulos As List(Of DisciplinaModulos)
+    Private _disciplinasModulosTurma As String
     Private Function GetDisciplinasAvaliadasModulos(turma As String) As List(Of DisciplinaModulos)
 
-        ' Filled once per instance and never keyed by turma, so every later call returns the list
-        ' built for the first turma passed.
-        If _disciplinasModulos Is Nothing Then
+        ' Filled for the turma passed and kept while later calls ask for the same turma; a
+        ' different turma rebuilds the list.
+        If _disciplinasModulos Is Nothing OrElse _disciplinasModulosTurma <> turma Then
             Dim alunos = Me.GetAlunosTurmaInscritos(turma)
             Dim disciplinasModulos = alunos.GetDisciplinasEModulosComNotas(Me.Periodo, _todasNotas)
 
@@ -202,6 +203,7 @@ Partial Public Class CRViewModelDataWareHousingProfissional
             Next
 
             _disciplinasModulos = disciplinasModulos
+            _disciplinasModulosTurma = turma
         End If
 
         Return _disciplinasModulos
