@@ -86,6 +86,11 @@ Public Class TextBoxWithPopup
 
     Private Sub OnFormClosed(sender As Object, e As FormClosedEventArgs)
 
+        Dim f As Form = DirectCast(sender, Form)
+        RemoveHandler f.FormClosed, AddressOf OnFormClosed
+        ' The popup text box is reused, so it must leave the form before the form is disposed.
+        f.Controls.Remove(_popupTextBoxControl)
+
         ' Compare before copying back, because after the assignment the texts are always equal and
         ' the callback would never run.
         Dim Changed As Boolean = _textBoxControl.Text <> _popupTextBoxControl.Text
@@ -95,6 +100,8 @@ Public Class TextBoxWithPopup
         If Changed AndAlso OnTextChangedAction IsNot Nothing Then
             OnTextChangedAction.Invoke()
         End If
+
+        f.Dispose()
 
     End Sub
 
@@ -123,7 +130,7 @@ Public Class TextBoxWithPopup
 
         End If
 
-        Using f As New MyForm
+        Dim f As New MyForm
 
             f.Text = TitleTmp
             f.CustomTemplate = "PopUpMove"
@@ -140,12 +147,10 @@ Public Class TextBoxWithPopup
             f.Controls.Add(_popupTextBoxControl)
 
             ' The handler is attached to a new form on every opening, and the form is disposed
-            ' when the Using block ends.
+            ' when it closes.
             AddHandler f.FormClosed, AddressOf OnFormClosed
 
             f.ShowDialog()
-
-        End Using
 
 
     End Sub
@@ -158,7 +163,7 @@ Public Class TextBoxWithPopup
         Me.pnlShowPopup.Cursor = Cursors.Hand
 
         If Me.TextBoxControl Is Nothing Then
-            Me._textBoxControl = New TextBox With {.Multiline = True}
+            Me.Populate(New TextBox With {.Multiline = True}, Me.OnTextChangedAction)
         End If
 
     End Sub
