@@ -38,10 +38,9 @@ Public Class CopyToClipboardControl
         ElseIf objEvent.Type = "copyToClipboardResultFailed" Then
             ' When the manual window is shown, OnCopyEnded is not called for the failure.
             If ShowManualCopyOnFail Then
-                Using jCopiarManual As New JCopiarTextoManual()
-                    jCopiarManual.Populate(_textToCopy)
-                    jCopiarManual.ShowDialog()
-                End Using
+                Dim jCopiarManual As New JCopiarTextoManual()
+                jCopiarManual.Populate(_textToCopy)
+                jCopiarManual.ShowDialog()
             Else
                 If OnCopyEnded IsNot Nothing Then
                     OnCopyEnded.Invoke(False)
