@@ -382,7 +382,7 @@ Public Class DTOReport
         Dim subReport As ReportDocument = rpt.Subreports("Sub_Rodape_PautaAvaliacao_SecundarioTecnologico")
         subReport.SetFormula("Alineas", legenda)
         subReport.SetFormula("TituloDocente", footProp.TituloDocente)
-        subReport.SetFormula("DT", footProp.TituloDocente)
+        subReport.SetFormula("DT", footProp.DT)
         subReport.SetFormula("OrgaoGestao", footProp.OrgaoGestao)
         subReport.SetFormula("NomeMod", modname)
         subReport.SetFormula("EscondeData", footProp.EscondeData)
