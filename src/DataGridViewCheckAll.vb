@@ -24,26 +24,8 @@ Public Class DataGridViewCheckAll
         Dim X As Double = (dg.Location.X + (colSelect.Width - Me.Width) / 2)
         Dim Y As Double = dg.Location.Y + (dg.ColumnHeadersHeight - Me.Height) / 2
 
-        If locationByColumnSelect Then
-            X = 0
-            ' X counts from the grid's left edge at 0, summing the widths of the columns before
-            ' this one.
-            For i = 0 To _colSelect.Index - 1 'coluna anterior (ou anteriores) à de selecção
-                X += _dg.Columns(i).Width
-            Next
-
-            Dim diff As Integer = _colSelect.Width - Me.Width
-            If String.IsNullOrWhiteSpace(_colSelect.HeaderText) Then
-                X += (diff / 2)
-            Else
-                ' About 6 pixels per header character; e.g. column 60, control 24, header "Sel"
-                ' adds (36 + 18) / 2 = 27.
-                X += (diff + (_colSelect.HeaderText.Length * 6)) / 2
-            End If
-            Y += 4
-        End If
-
-        Me.Location = If(locationByColumnSelect, GetLocation(X, Y, offSetY, offSetX), New Drawing.Point(X, Y))
+        ' By column, GetLocation counts X from the grid's left edge at 0 and adds the offsets once.
+        Me.Location = If(locationByColumnSelect, GetLocation(0, Y, offSetY, offSetX), New Drawing.Point(X, Y))
     End Sub
 
     Private Function GetLocation(x As Double, y As Double, offSetY As Double, offSetX As Double) As Drawing.Point
