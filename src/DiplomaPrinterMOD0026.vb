@@ -102,9 +102,9 @@ Public Class DiplomaPrinterMOD0026
 
                     AddText(xgr, FieldsPositions.Front.PosicaoAnoConclusaoDiplomado, Info.Curso.AnoConclusao, height)
 
-                    ' Splits the course name into keys 1 and 2. A name that is Nothing or has no
-                    ' space yields two empty lines, so no course name prints at all.
-                    Dim stringWelltoPrint = GetDicOfSpitedString(Info.Curso.Nome)
+                    ' Splits the course name into keys 1 and 2. A name that is Nothing yields two
+                    ' empty lines; a name with no space goes whole on line 1.
+                    Dim stringWelltoPrint = GetDicOfSpitedString(If(Info.Curso.Nome, "").Replace(" (DEC. LEI 272/2007)", "").Replace(" (DEC. LEI 139/2012)", ""))
                     AddText(xgr, FieldsPositions.Front.PosicaoCursoDiplomaLinha1, stringWelltoPrint(1), height)
                     AddText(xgr, FieldsPositions.Front.PosicaoCursoDiplomaLinha2, stringWelltoPrint(2).Replace(" (DEC. LEI 272/2007)", "").Replace(" (DEC. LEI 139/2012)", ""), height)
 
@@ -174,7 +174,10 @@ Public Class DiplomaPrinterMOD0026
         ret(2) = ""
 
         If str Is Nothing Then Return ret
-        If Not str.Contains(" ") Then Return ret
+        If Not str.Contains(" ") Then
+            ret(1) = " " + str
+            Return ret
+        End If
 
         Dim words = str.Split(" ")
         Dim n = 1
