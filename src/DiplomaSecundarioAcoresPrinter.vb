@@ -92,7 +92,7 @@ Public Class DiplomaSecundarioAcoresPrinter
                     AddText(xgr, pos.PosicaoFeguesiaEscola, Info.FreguesiaEscola, height)
                     AddText(xgr, pos.PosicaoConselhoEscola, Info.ConcelhoEscola, height)
 
-                    AddText(xgr, pos.PosicaoFeguesiaEscola, Info.Emissao.Local, height)
+                    AddText(xgr, pos.PosicaoLocalTermo, Info.Emissao.Local, height)
                     AddText(xgr, pos.PosicaoDiaTermo, Info.Emissao.Dia, height)
                     AddText(xgr, pos.PosicaoMesTermo, Info.Emissao.Mes, height)
                     AddText(xgr, pos.PosicaoAnoTermo, Info.Emissao.Ano, height)

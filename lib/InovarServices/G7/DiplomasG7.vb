@@ -175,6 +175,7 @@ Namespace InovarServices.EnsinoBasico
             Public Property PosicaoEscola2 As Ponto2D
             Public Property PosicaoFeguesiaEscola As Ponto2D
             Public Property PosicaoConselhoEscola As Ponto2D
+            Public Property PosicaoLocalTermo As Ponto2D
             Public Property PosicaoDiaTermo As Ponto2D
             Public Property PosicaoMesTermo As Ponto2D
             Public Property PosicaoAnoTermo As Ponto2D
