@@ -95,6 +95,7 @@ Public Class EB003a
             End If
             Dim data As New MyDTO
             data.dtoReport.PrePrintConfis = options
+            data.TituloDocente = Global.InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(New DALENSINOBASICO.Turma(CObj(data.dtoReport.MySession.Report.FK_Turma)).Fk_Ano)
 
             ' Printing needs either an interim date for the period in this class or a chosen
             ' interim moment. Either one is enough; without both it stops with a warning.
@@ -255,20 +256,20 @@ Public Class EB003a
         Me._mysession = dtoR.MySession
         _showWarning = False
         HideWarningMessage()
-        ' Defaults are stored only while options is still Nothing. From then on this instance
-        ' keeps those settings, and later dtoR configurations are replaced by them.
+        ' Without preset options, domains and domain marks are hidden and the options of this
+        ' call's dtoR are used.
         If (options Is Nothing) Then
             dtoR.PrePrintConfis.MostraDominio = False
             dtoR.PrePrintConfis.MostraNotaDoDominio = False
-            SetPreConfigs(dtoR.PrePrintConfis)
         End If
+        Dim opcoes As PrePrintDTO = If(options, dtoR.PrePrintConfis)
 
 
         Dim data As New MyDTO(dtoR)
-        data.dtoReport.PrePrintConfis = options
+        data.dtoReport.PrePrintConfis = opcoes
         data.TituloDocente = Global.InovarServices.EnsinoBasico.UtilService.GetDirectorDesignation(New DALENSINOBASICO.Turma(idTurma).Fk_Ano)
 
-        If (InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(options.Periodo, idTurma) OrElse (options.MomentoIntercalar IsNot Nothing)) Then
+        If (InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(opcoes.Periodo, idTurma) OrElse (opcoes.MomentoIntercalar IsNot Nothing)) Then
             ImprimeMapa(idAluno, idMatricula, idTurma, data)
             Me.Finish(data)
         End If
