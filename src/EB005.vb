@@ -105,6 +105,7 @@ Public Class EB005
     Private Sub Generate(sase As Boolean, obs As String, tipo As DownloadContentType, extensao As String, ComMorada As Boolean, comBI As Boolean)
         Dim task As New ASyncTask
         Dim dtoR As New DTOReport
+        idAlunoIdMatricula.Clear()
         ' Print fills idAlunoIdMatricula in the task, and Finish reads it afterwards to decide
         ' whether to publish.
         task.Run(Sub() Print(sase, obs, tipo, extensao, ComMorada, comBI, dtoR), Sub() Finish(sase, tipo, extensao, ComMorada, comBI))
