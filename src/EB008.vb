@@ -150,6 +150,7 @@ Public Class EB008
         _ip = General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
 
+        idAlunoIdMatricula.Clear()
         Dim asyncTask = New ASyncTask(300, "", Nothing)
         asyncTask.Run(If(taskParam.PrePrintConfis.TodosAlunos, New Action(Sub() StartPrintTaskTurma(taskParam)), New Action(Sub() StartPrintTask(taskParam))), New Action(Sub() DoFinalWork(taskParam)))
     End Sub
@@ -321,13 +322,13 @@ Public Class EB008
 
         Dim habilitacaoPai = aluno.Codigo_Nivel_Pai
         Dim habilitacaoMae = aluno.Codigo_Nivel_Mae
-        Dim habilitacaoEE = 0
+        Dim habilitacaoEE = -1
         ' EE
         If matricula.IdEE.HasValue Then
             Dim ee = New EncarregadoEducacao(matricula.IdEE)
             Dim P = New DALMISI.Parentesco_Misi(ee.Tipo)
             situacaoProfEE = ee.Fk_SituacaoEmprego
-            habilitacaoEE = ee.Fk_FormacaoProfissional
+            If ee.Fk_FormacaoProfissionalHasValue Then habilitacaoEE = ee.Fk_FormacaoProfissional
 
             EEParentesco = P.Parentesco
             EENome = ee.Nome

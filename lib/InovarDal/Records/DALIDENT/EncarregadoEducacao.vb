@@ -125,6 +125,12 @@ Namespace InovarDal.DALIDENT
             End Set
         End Property
 
+        Public ReadOnly Property Fk_FormacaoProfissionalHasValue As Boolean
+            Get
+                Return HasColumnValue(Columns.Fk_FormacaoProfissional)
+            End Get
+        End Property
+
         Public Shared ReadOnly Property Fk_FormacaoProfissionalColumn As TableSchema.TableColumn
             Get
                 Return Schema.GetColumn("Fk_FormacaoProfissional")
