@@ -252,6 +252,7 @@ Public Class EB012
         _pdf = Nothing
         _send = send
         _mysession = dtoR.MySession
+        _NifEscola = dtoR.MyApp.Escola.NIF
         PreImpressao_NivelEnsinoEB012.SetAvailableLevels(AddLevels())
         SetDadosRGPD(dtoR.GetEntidadeUtilizador())
 
