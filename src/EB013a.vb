@@ -129,10 +129,12 @@ Public Class EB013a
         ' for every page.
         dto.PrePrintConfis = data
         ' This check runs only when no semester moment was chosen. It looks up the interim date
-        ' with the period and the session's FK_Turma. If the date is missing, it stops before any
+        ' with the period and each class to be printed. If the date is missing, it stops before any
         ' page is added, so nothing is published.
         If data.MomentoIntercalar Is Nothing AndAlso
-           Not InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(_periodo, session.Report.FK_Turma) Then
+           If(session.Report.Turmas.Count > 0,
+              session.Report.Turmas.Keys.Any(Function(k) Not InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(_periodo, k)),
+              Not InovarServices.EnsinoBasico.AnoLectivoService.HasDataIntercalar(_periodo, session.Report.FK_Turma)) Then
             MyMsg.W("Não é possível imprimir este relatório porque a data intercalar do " & Lang.Periodo.ToLower & " não está definida.")
             Return
         End If
