@@ -105,6 +105,8 @@ Public Class EB021S : Inherits ButtonTelerik : Implements IAmReportButton, IHave
         ElseIf _mysession.Report.FK_Turma > 0 Then
             Dim matriculas = New InovarDal.DALENSINOBASICO.MatriculaCollection().Where(InovarDal.DALENSINOBASICO.Matricula.Columns.Fk_Turma, _mysession.Report.FK_Turma).Load
             list = (From x In matriculas Select x.Fk_Aluno).ToList
+        ElseIf _mysession.Report.FK_Aluno > 0 Then
+            list.Add(_mysession.Report.FK_Aluno)
         End If
         ' Duplicates are dropped so each student gets one page and one log entry. FK_Aluno may
         ' also be among the Matriculas values, e.g. {7, 7, 9} becomes {7, 9}.
