@@ -62,6 +62,7 @@ Public Class EB022
     End Sub
 
     Private Sub Imprime(data As DTOReport, localidadeEscola As String)
+        alunos.Clear()
 
         ' FK_Aluno is added only when missing from the enrolments, so it never gets a second page.
         ' Matriculas must not be Nothing here.
