@@ -148,7 +148,7 @@ Public Class EB028D
     Private Sub ImprimeOne(dados As InovarServices.EnsinoBasico.Impressao.EB028D.Result, inicio As Date, fim As Date)
         Dim rpt = New Relatorios.Alunos.EB028d(New Relatorios.Alunos.EB028d.Construtor() With {
             .Ano = dados.AnoTurma,
-            .CargoAssinatura = "Docente Titular",
+            .CargoAssinatura = If(Val(dados.AnoTurma) <= 4, "Docente Titular", "Diretor de Turma"),
             .CodPostal = dados.EncEduCodPostal,
             .Concelho = _escolaLocalidadeImpressao,
             .DataDiretorTurma = Utils.ConstroiDataExtenso(Now.Date(), True),
