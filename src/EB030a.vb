@@ -181,7 +181,7 @@ Public Class EB030a
             ' The director-signature choice is passed with the rows.
             report.AddSource(data, obj.MostraAss)
 
-            report.SetCabecalhoDaTabela(GetColumnNames(disciplinas, obj.MostraIdade))
+            report.SetCabecalhoDaTabela(GetColumnNames(disciplinas, obj.Ase))
             AddPage(report, _tipo)
         End Using
     End Sub
