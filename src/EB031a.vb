@@ -277,7 +277,7 @@ Public Class EB031a
                                                           strLegenda,
                                                           r.TituloSecretario, r.Secretario, r.DT, r.TituloDocente, r.NomeOrgaoGestao, r.OrgaoGestao,
                                                           dto.Config.Estatistica, False,
-                                                          r.EscondeData, r.EscondeDiretor, r.EscondeDT, r.EscondeDiretor,
+                                                          r.EscondeData, r.EscondeDiretor, r.EscondeDT, r.EscondeSecretario,
                                                           If(dto.Config.Trancado, "--", ""), alineas, "", dto.Config.MostraFaltasPautas, r.MostraLogoFSE)
 
         Dim d As New Dictionary(Of String, Object)
