@@ -218,10 +218,10 @@ Public Class EB034
         Dim srv As New InovarServices.EnsinoBasico.Impressao.EB034
         Dim lst As New List(Of Integer)
 
-        ' The class list is used only when it holds two or more entries; with one entry or none,
-        ' FK_Turma is used instead. For example, Turmas with keys 7 and 9 gives ClassesId {7, 9},
-        ' while Turmas holding only key 7 gives ClassesId {FK_Turma}.
-        If data.MySession.Report.Turmas.Count > 1 Then
+        ' The class list is used when it holds two or more entries or when FK_Turma is not set;
+        ' otherwise FK_Turma is used instead. For example, Turmas with keys 7 and 9 gives ClassesId {7, 9},
+        ' while Turmas holding only key 7 with FK_Turma set gives ClassesId {FK_Turma}.
+        If data.MySession.Report.Turmas.Count > 1 OrElse data.MySession.Report.FK_Turma = 0 Then
             lst.AddRange(data.MySession.Report.Turmas.Keys)
         Else
             lst.Add(data.MySession.Report.FK_Turma)
