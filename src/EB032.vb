@@ -126,7 +126,7 @@ Public Class EB032
                                         .ShowIntervalClock = data.PrePrintConfis.HoraInicioHoraTermo,
                                         .ShowProcess = data.MyApp.Config.NumPautaTurmaProcesso
                                    },
-                                   .Disciplines = (From x As SessionHelperReport.DadosDisciplina In data.MySession.Report.GetDisciplinas Select x.DisciplinaId),
+                                   .Disciplines = (From x As SessionHelperReport.DadosDisciplina In data.MySession.Report.GetDisciplinas Select x.DisciplinaId).DefaultIfEmpty(data.MySession.Report.FK_Disciplina),
                                    .MostraDataImpressao = data.PrePrintConfis.MostraDataImpressao
                                })
     End Sub
