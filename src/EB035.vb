@@ -106,7 +106,12 @@ Public Class EB035
         ' Worked out once for the class and passed to every student's report.
         Dim usesModuleComunicadoV3 As Boolean = New InovarServices.EnsinoBasico.TurmaServiceNovoLayout().CheckTurmaFinanciadaPOPH(turmaId)
 
-        For Each alunoId In pageData.MySession.Report.Matriculas.Keys
+        Dim alunoIds As New List(Of Integer)(pageData.MySession.Report.Matriculas.Keys)
+        If alunoIds.Count = 0 AndAlso pageData.MySession.Report.FK_Matricula <> 0 Then
+            alunoIds.Add(pageData.MySession.Report.FK_Matricula)
+        End If
+
+        For Each alunoId In alunoIds
             Dim dtDadosRpt As New DataTable()
             Dim UsesSemestres As Boolean = InovarServices.Semestres.MomentosAvaliacaoHelper.VerificaTurmaUsaSemestres(turmaId)
             If UsesSemestres Then
@@ -232,7 +237,7 @@ Public Class EB038
         Me.Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
 
         Dim UserSession As SessionHelper = SessionHelper.GetFromSession()
-        Dim DictProfessores As Dictionary(Of Integer, String) = UserSession.Report.Professores
+        Dim DictProfessores As New Dictionary(Of Integer, String)(UserSession.Report.Professores)
 
         ' With no teacher list, the single selected teacher is added with an empty name so the
         ' loop still covers it.
