@@ -179,10 +179,12 @@ Public Class EB039
         ' The ids of the ticked grades, passed to the service with the grades flag for every
         ' student.
         Dim listId As List(Of Integer) = data.Config.GrausDeComportamento.Select(Function(x) x.Grau).ToList
-        Dim selecteds As Dictionary(Of Integer, Integer) = data.dtoReport.MySession.Report.Matriculas
-        ' The indexer adds or overwrites, so the current enrolment is always in the loop below
-        ' and appears only once, even if Matriculas already held it.
-        selecteds(data.dtoReport.MySession.Report.FK_Matricula) = data.dtoReport.MySession.Report.FK_Aluno
+        Dim selecteds As New Dictionary(Of Integer, Integer)(data.dtoReport.MySession.Report.Matriculas)
+        ' The indexer adds or overwrites, so the current enrolment, when one is selected, is
+        ' always in the loop below and appears only once, even if Matriculas already held it.
+        If data.dtoReport.MySession.Report.FK_Matricula <> 0 Then
+            selecteds(data.dtoReport.MySession.Report.FK_Matricula) = data.dtoReport.MySession.Report.FK_Aluno
+        End If
 
         ' Choosing all students replaces the selection: every student of the class is printed,
         ' ordered by name, and selecteds is ignored.
