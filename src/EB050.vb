@@ -70,7 +70,7 @@ Public Class EB050
     Public Sub New()
         ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "EB050")
         ButtonToolTip = "Mapa de Análise de Classificações - Por Disciplina"
-        SetActionToPrintClick(Sub() Print())
+        SetActionToPrintClick(Sub() Print(True))
     End Sub
 
     Private Overloads Sub Print()
