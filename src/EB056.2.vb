@@ -151,9 +151,9 @@ Public Class EB056a
             Return
         End If
 
-        ' A class must come from either the single selection or the class list before options
-        ' are shown.
-        If _pkTurma = 0 AndAlso _mysession.Report.Turmas.Count = 0 Then
+        ' A class must come from the single selection before options are shown, because
+        ' printing uses that class.
+        If _pkTurma = 0 Then
             MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Exit Sub
         End If
@@ -423,14 +423,17 @@ Public Class EB056a
         SetDadosRGPD(dtoR.GetEntidadeUtilizador)
 
         _showWarning = False
-        ' Communications always print exactly one enrolment. This flag is also changed on the
-        ' caller's DTOReport.
+        ' Communications always print exactly one enrolment. The caller's flag is restored
+        ' afterwards.
+        Dim todosAlunosOriginal As Boolean = dtoR.PrePrintConfis.TodosAlunos
         dtoR.PrePrintConfis.TodosAlunos = False
 
-        ' Options that were set earlier are kept, so later calls reuse the first
-        ' configuration.
-        If Me.options Is Nothing Then SetPreConfigs(dtoR.PrePrintConfis)
-        Imprime(idMatricula, idTurma, {idMatricula}.ToList, Me.options, False, dtoR)
+        ' The options passed with this call are used.
+        Try
+            Imprime(idMatricula, idTurma, {idMatricula}.ToList, dtoR.PrePrintConfis, False, dtoR)
+        Finally
+            dtoR.PrePrintConfis.TodosAlunos = todosAlunosOriginal
+        End Try
     End Sub
 
 End Class
