@@ -454,12 +454,12 @@ Public Class EB056
 
         ' Options already set through SetPreConfigs take precedence over the ones carried by
         ' dtoR.
-        If options Is Nothing Then
-            SetPreConfigs(dtoR.PrePrintConfis)
-        End If
+        Dim opcoes As PrePrintDTO = If(options, dtoR.PrePrintConfis)
+        opcoes.TodosAlunos = False
+        opcoes.ComAvaliacoesGlobais = True
 
         ' comProgress False keeps the run synchronous, so _pdf is filled when this method
         ' returns.
-        Imprime(idMatricula, idTurma, {idMatricula}.ToList(), options, False, dtoR)
+        Imprime(idMatricula, idTurma, {idMatricula}.ToList(), opcoes, False, dtoR)
     End Sub
 End Class
