@@ -253,9 +253,9 @@ Public Class EB056Ex
                                        dicionarioNiveis.Item(NivelEnsino.Pre_Escolar), "--", nivelNome.Designacao + "/" + anoDaTurma.Designacao)
         End If
         Dim cfg As New EB056_EX.Configuracao() With {
-            .MostraTransita = True, .MostraDominio = obj.PrePrintConfis.MostraDominio, .MostraAvaliacaoGlobal = True, .DisciplinaNaMesmaPagina = obj.PrePrintConfis.ImpressaoContinua, .NumeroAluno = If(obj.PrePrintConfis.NumeroAluno, Enums.NumeroAluno.PRocessoIndividual, Enums.NumeroAluno.NumeroTurma), .MostraMorada = obj.PrePrintConfis.ComMorada}
-        ' CInt of a Boolean is 0 only for False (True gives -1), so NProcesso takes the
-        ' process number when NumeroAluno is False and the class order number otherwise.
+            .MostraTransita = True, .MostraDominio = obj.PrePrintConfis.MostraDominio, .MostraAvaliacaoGlobal = True, .DisciplinaNaMesmaPagina = obj.PrePrintConfis.ImpressaoContinua, .NumeroAluno = If(obj.PrePrintConfis.NumeroAluno, Enums.NumeroAluno.NumeroTurma, Enums.NumeroAluno.PRocessoIndividual), .MostraMorada = obj.PrePrintConfis.ComMorada}
+        ' CInt of NumeroAluno is 0 only for Processo, so NProcesso takes the process number
+        ' for Processo and the class order number otherwise.
         Dim EB056Ex As New EB056_EX(New EB056_EX.Construtor() With {
             .IDRelatorio = NomeReduzidoRelatorio, .EncEducacao = encedu, .MoradaEE = moradaEE, .LocalidadeEE = localidadeEE, .CodigoPostalEE = codigopostalEE, .CicloEnsino = cliloEnsino,
             .AnoLetivo = obj.MySession.AnoLectivo.Texto, .Periodo = desigPeriodo, .Ano = ts.DaNomeAnoTurmaFormatado(matricula.Fk_Turma), .Turma = ts.DaDesignacaoTurma(matricula.Fk_Turma),
