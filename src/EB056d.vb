@@ -350,7 +350,7 @@ Public Class EB056d
             .ECT = habilitacao.Ect
         }
             ' Continuous printing turns off starting each subject on the same page.
-            Dim ct = New EB056_ELRALOR(c, New EB056_ELRALOR.Configuracao With {.MostraAvaliacaoGlobal = obj.PrePrintConfis.ComAvaliacoesGlobais, .MostraDominio = obj.PrePrintConfis.MostraDominio, .MostraNotaDominio = obj.PrePrintConfis.MostraNotaDoDominio, .MostraTransita = dataTransita.Item2 <> "", .DisciplinaNaMesmaPagina = Not obj.PrePrintConfis.ImpressaoContinua, .NumeroAluno = If(obj.PrePrintConfis.NumeroAluno = 0, 0, NumeroAluno.Processo)})
+            Dim ct = New EB056_ELRALOR(c, New EB056_ELRALOR.Configuracao With {.MostraAvaliacaoGlobal = obj.PrePrintConfis.ComAvaliacoesGlobais, .MostraDominio = obj.PrePrintConfis.MostraDominio, .MostraNotaDominio = obj.PrePrintConfis.MostraNotaDoDominio, .MostraTransita = dataTransita.Item2 <> "", .DisciplinaNaMesmaPagina = Not obj.PrePrintConfis.ImpressaoContinua, .NumeroAluno = obj.PrePrintConfis.NumeroAluno})
             ct.AddSource(dt)
 
             If obj.PrePrintConfis.ComAvaliacoesGlobais Then
