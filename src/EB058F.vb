@@ -181,7 +181,7 @@ Public Class EB058F
             nivelEns = "VOCACIONAL"
         ElseIf True = dic(NivelEnsino.Creche) Then
             nivelEns = "CRECHE"
-        ElseIf True = dic(NivelEnsino.Creche) Then
+        ElseIf True = dic(NivelEnsino.Pre) Then
             nivelEns = "PRE"
         End If
         '##############################################################################################################
