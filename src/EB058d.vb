@@ -91,6 +91,7 @@ Public Class EB058d
     Private Sub Imprime(data As PrePrintDTO)
         Dim sh = SessionHelper.GetFromSession
         Dim idsTurmas = sh.Report.Turmas.Keys.ToList
+        If Not idsTurmas.Any AndAlso sh.Report.FK_Turma <> 0 Then idsTurmas.Add(CInt(sh.Report.FK_Turma))
         Dim model As New MyData With {
             .DTO = New DTOReport With {
                 .PrePrintConfis = data,
