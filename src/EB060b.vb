@@ -190,8 +190,8 @@ Public Class EB060b
         Dim dt As New DataTable
 
         ' Without a moment, the classic term number and its date range are used. With a moment
-        ' (semester schools), periodo is overwritten with momento.Id. Every later use of periodo
-        ' therefore receives the moment id, including the periodo = 3 check for MostraTransita.
+        ' (semester schools), periodo is overwritten with momento.Id, so the lookups below are keyed
+        ' by the moment; the third-term check for MostraTransita uses the moment's classic term.
         If momento Is Nothing Then
             Dim datas = InovarServices.EnsinoBasico.Impressao.Helper.BuildDatasPeriodos(periodo, UtilsNewLayout.DaListaDatasPeriodos, True)
             dataInicio = datas.DataInicio
@@ -310,7 +310,7 @@ Public Class EB060b
                                 .MostraAvaliacaoGlobal = mostraAvaliacoesGlobais,
                                 .Intercalar = False,
                                 .PreenchePDA = fillPDA,
-                                .MostraTransita = If(periodo = 3, carregaAverbamento, False),
+                                .MostraTransita = If(If(momento Is Nothing, periodo, momento.PeriodoClassico) = 3, carregaAverbamento, False),
                                 .DisciplinaNaMesmaPagina = Not impressaoContinua,
                                 .NumeroAluno = If(numeroAluno = PreImpressao_NumeroAluno.NumeroAluno.Processo, Relatorios.Alunos.Enums.NumeroAluno.Processo, Relatorios.Alunos.Enums.NumeroAluno.NumeroOrdemTurma),
                                .MostraMorada = comMorada
