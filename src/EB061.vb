@@ -71,7 +71,7 @@ Public Class EB061
 
     Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {NivelEnsino.JardimInfancia, NivelEnsino.PrimeiroCiclo, NivelEnsino.SegundoCiclo}
+            Return {NivelEnsino.JardimInfancia, NivelEnsino.PrimeiroCiclo}
         End Get
     End Property
 
@@ -124,6 +124,7 @@ Public Class EB061
         _ip = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
         _vista = NomeReduzidoRelatorio & " " & NomeExtensoRelatorio
         _encEdus = New Generic.List(Of DTOEncEducacao)
+        MyBase.RGPD_SetDados(_entUtilizador, _vista)
 
         ' Schools working in semesters get the semester selector and the others get the term
         ' selector.
