@@ -71,7 +71,12 @@ Public Class EB061Ex
     Public Sub New()
         ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(ToString, NameOf(EB061Ex))
         ButtonToolTip = "Síntese Descritiva"
-        Me.SetActionToPrintClick(AddressOf Print)
+        Me.SetActionToPrintClick(AddressOf PrintClick)
+    End Sub
+
+    Private Sub PrintClick()
+        _send = True
+        Print()
     End Sub
 
     Private Sub Print()
@@ -324,7 +329,12 @@ Public Class EB062
     Public Sub New()
         ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(ToString, NameOf(EB062))
         ButtonToolTip = "Relação de Encarregados de Educação"
-        Me.SetActionToPrintClick(AddressOf Print)
+        Me.SetActionToPrintClick(AddressOf PrintClick)
+    End Sub
+
+    Private Sub PrintClick()
+        _send = True
+        Print()
     End Sub
 
     Private Sub Print()
