@@ -141,6 +141,7 @@ Public Class EB061a
         Me.Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
 
         If Not Me.CheckTemDataIntercalar(_mysession.Report.FK_Turma, data.Periodo, data.MomentoIntercalar) Then
+            Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
             Exit Sub
         End If
 
@@ -155,6 +156,7 @@ Public Class EB061a
             If _showWarning Then
                 MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
             End If
+            Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
             Exit Sub
         Else
             ' Every selected enrolment (the dictionary key) is printed with the session's class.
