@@ -80,7 +80,7 @@ Public Class EB067_Professor
         eObvaRio = Vars.SingularCases.GetManager.ObvaRio
         ' Either a single teacher or a selection list is required; with neither, it warns and
         ' stops before the options dialog opens.
-        If s.Report.FK_Professor = 0 AndAlso s.Report.Professores Is Nothing Then
+        If s.Report.FK_Professor = 0 AndAlso (s.Report.Professores Is Nothing OrElse s.Report.Professores.Count = 0) Then
             MyMsg.W(MyMsg.MyWarnings.NaoSelecionouODocente) : Exit Sub
         End If
         PrePrint.Open(AddressOf Print, PrePrint.Opcao.DatadoHorario, PrePrint.Opcao.ComSabado, PrePrint.Opcao.ImprimirDoMesmoGrupo, PrePrint.Opcao.ListaTempos)
