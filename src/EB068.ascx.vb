@@ -15,6 +15,7 @@ Public Class EB068
             pdf.Read(b, 0, Length)
             pdf.Close()
             pdf.Dispose()
+            pdf = New IO.MemoryStream(b)
             Using fs As New IO.FileStream(path, IO.FileMode.Create, IO.FileAccess.ReadWrite)
                 fs.Write(b, 0, b.Length)
                 fs.Flush()
