@@ -111,6 +111,7 @@ Public Class EB077
     End If
     ' Publishes once, after each class has added its page.
     _pdf = PublishWithFileName(_send, options, NomeReduzidoRelatorio)
+    Cursor = Gizmox.WebGUI.Forms.Cursors.Default
   End Sub
 
   Private Sub Imprime(pkTurma As Integer, dataInicio As Date, dataTermo As Date, comFaltasApoio As Boolean, comFaltasAtv As Boolean, format As InovarMais.Core.[Shared].DownloadContentType)
