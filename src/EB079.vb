@@ -148,9 +148,14 @@ Public Class EB079
         ' class with no rows adds nothing to the file.
         For Each dt As DataTable In dts
             ' Passing the Integer periodo selects the overload that takes a period number, so
-            ' observations are looked up for that period. A String argument here would select
-            ' the other overload, which prints that text as the observations.
-            ImprimePautaAvaliacao(dt, pkTurma, periodo, tipo, trancado, faltasporcurso, sombreado, comFaltasRecuperadas, mostrarFaltas, nomePeriodo)
+            ' observations are looked up for that period. With a momento the moment's own
+            ' observations are read as text, and that String argument selects the other
+            ' overload, which prints that text as the observations.
+            If momento IsNot Nothing Then
+                ImprimePautaAvaliacao(dt, pkTurma, TurmaServiceNovoLayout.GetObservacoesTurma(pkTurma, periodo, momento), tipo, trancado, faltasporcurso, sombreado, comFaltasRecuperadas, mostrarFaltas, nomePeriodo)
+            Else
+                ImprimePautaAvaliacao(dt, pkTurma, periodo, tipo, trancado, faltasporcurso, sombreado, comFaltasRecuperadas, mostrarFaltas, nomePeriodo)
+            End If
         Next
     End Sub
 
