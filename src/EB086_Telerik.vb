@@ -105,8 +105,8 @@ Public Class EB086_Telerik
 
         Dim sh = SessionHelper.GetFromSession
 
-        ' With zero or one entry in Turmas, only FK_Turma is used and Turmas is not read.
-        If sh.Report.Turmas.Count > 1 Then
+        ' With zero or one entry in Turmas and FK_Turma set, only FK_Turma is used and Turmas is not read.
+        If sh.Report.Turmas.Count > 1 OrElse sh.Report.FK_Turma = 0 Then
             For Each _pair In sh.Report.Turmas
                 GerarMapa(_pair.Key, data.Formato)
             Next
