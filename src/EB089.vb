@@ -72,7 +72,7 @@ Public Class EB089 : Inherits ButtonTelerik : Implements IAmReportButton
         relatorio.AddSource(formulas)
 
         ' Excel output uses .xlsx here, while EB088 uses .xls.
-        PublishWithFileName(relatorio, _send, formato, If(formato = InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", ".xlsx"), NomeReduzidoRelatorio)
+        _pdf = PublishWithFileName(relatorio, _send, formato, If(formato = InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", ".xlsx"), NomeReduzidoRelatorio)
         ' The table is disposed only after publishing.
         tabela.Dispose()
 
