@@ -132,7 +132,7 @@ Public Class EB092
         relatorio.AddSource(formulas)
 
         relatorio.SetToReport()
-        PublishWithFileName(relatorio, _send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
+        _pdf = PublishWithFileName(relatorio, _send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
         ' The table is disposed only after publishing.
         tabela.Dispose()
         Me.Cursor = Cursors.Default
