@@ -131,6 +131,7 @@ Public Class EB094
     Private Sub Imprime(data As PrePrintDTO)
 
         Dim rData As New DTOReport() With {.PrePrintConfis = data}
+        iDsAlunos.Clear()
 
         ' Generate adds every page before Finish runs, so the PDF and the log cover the whole
         ' batch.
