@@ -133,6 +133,8 @@ Public Class EB095
 
     Private Sub Generate(data As DTOReport)
 
+        _idsAlunos.Clear()
+
         Dim lstStudent = data.MySession.Report.Matriculas.Values.ToList()
 
         ' The single student is added only if absent from the enrolment list, so nobody gets two
