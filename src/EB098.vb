@@ -165,7 +165,7 @@ Public Class EB098 : Inherits ButtonTelerik : Implements IAmReportButton
         Dim utilService = New InovarServices.GLOBAL_.UtilService
         Dim cotrutorEB098 = New Relatorios.Alunos.EB098.Construtor With {
             .IDRelatorio = "EB098",
-            .DataDeXaY = CStr(data.Config.DataInicio) & " a " & data.Config.DataTermo.To_ddmmyyyy_ZeroPadded,
+            .DataDeXaY = data.Config.DataInicio.To_ddmmyyyy_ZeroPadded & " a " & data.Config.DataTermo.To_ddmmyyyy_ZeroPadded,
             .Professor = data.MySession.Report.Nome_Professor
         }
 
