@@ -75,8 +75,8 @@ Public Class EB106
             Return
         End If
         Me.Cursor = Cursors.WaitCursor
-        ' With exactly one entry in Turmas, FK_Turma is printed rather than that entry.
-        If args.Report.Turmas.Count > 1 Then
+        ' With exactly one entry in Turmas, FK_Turma is printed rather than that entry when it is set.
+        If args.Report.Turmas.Count > 1 OrElse args.Report.FK_Turma = 0 Then
             For Each st In args.Report.Turmas
                 ' Each selected class adds its own page. st.Key is used as the class id.
                 AddPage(Print(st.Key), DownloadContentType.PDF, False)
