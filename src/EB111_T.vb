@@ -189,7 +189,7 @@ Public Class EB111_T
             .Periodo = period.ToStringPeriodo(False).ToCrystal(True),
             .PresidenteEscola = pres.DaNomeProfessor(itemEquipa.Fk_Presidente),
             .Secretario = pres.DaNomeProfessor(itemEquipa.Fk_Secretario),
-            .Turma = String.Join(", ", lPkTurma),
+            .Turma = String.Join(", ", lTurmaComAno),
             .ListaOT = New List(Of EB111_111b.Formula.OrdemTrabalho)
         }
 
