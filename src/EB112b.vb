@@ -200,9 +200,18 @@ Public Class EB112b
 
         End If
 
+        If _FK_MatriculaAlunoECT = -1 Then
+            MyMsg.W(MyMsg.MyWarnings.FaltaDeInformacaoSobreEstagioDoAluno)
+            Return
+        End If
+
         Imprime(session.Report.FK_Aluno, _FK_MatriculaAlunoECT, param.Extensao, param.Formato)
         ' This must run after Imprime, because Imprime fills _idsAlunos that the log reads.
         SaveRGPDLog(_idsAlunos)
+
+        If _idsAlunos.Count = 0 Then
+            Return
+        End If
 
         _pdf = Publish(_send, param)
     End Sub
@@ -457,7 +466,7 @@ Public Class EB113
         Dim session = SessionHelper.GetFromSession
         ' The single selected class and the multi-selection are merged. Distinct drops the
         ' repeat when the same class is in both, e.g. keys {5, 7} plus FK_Turma 7 give {5, 7}.
-        Dim pkTmp = {session.Report.FK_Turma}
+        Dim pkTmp = If(session.Report.FK_Turma = 0, New Integer() {}, New Integer() {session.Report.FK_Turma})
         Dim Turmas As IEnumerable(Of Integer) = session.Report.Turmas.Keys.Concat(pkTmp)
 
         Imprime(Turmas.Distinct(),
