@@ -112,13 +112,14 @@ Public Class EB114
     ''' One page per day that has at least one row to report.
     ''' </summary>
     Private Sub Implementa_EB114(Sumarios As List(Of InovarServices.FaltaSumarios.DTOFaltasSumarios), opcoes As PrePrintDTO)
-        ' Lives across all days of the range, so a slot key added here is skipped on every later
-        ' day too, not only the current one.
+        ' Emptied at the start of each day, so a slot key added here is skipped only on the
+        ' current day.
         Dim HorarioJaCheioNoPeriodo As New List(Of Integer)
 
         Dim ComCorVermelha As String = "<span style=""color:red"">{0}</span>"
         For Each g In Sumarios.OrderBy(Function(x) x.DataSumario.Date).GroupBy(Function(x) x.DataSumario.Date)
             Dim aux_form As New List(Of Global.Relatorios.Alunos.EB114.Formula)
+            HorarioJaCheioNoPeriodo.Clear()
 
             For Each í In g
 
@@ -197,6 +198,7 @@ Public Class EB114
         Dim ComCorVermelha As String = "<span style=""color:red"">{0}</span>"
         For Each g In Sumarios.OrderBy(Function(x) x.DataSumario.Date).GroupBy(Function(x) x.DataSumario.Date)
             Dim aux_form As New List(Of Global.Relatorios.Alunos.EB144.Formula)
+            HorarioJaCheioNoPeriodo.Clear()
             For Each í In g
                 If Not í.SumarioFeito OrElse Not í.ProfessorNaoFaltou Then
 
