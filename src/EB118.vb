@@ -86,10 +86,10 @@ Public Class EB118
 	End Sub
 
 	Private Sub StartASyncPrint(data As DTOReport)
-		' The selected teacher is written into Professores first, so the loop below also
+		' A selected teacher is written into Professores first, so the loop below also
 		' covers that teacher.
 		With data.MySession.Report.Professores
-			.Item(data.MySession.Report.FK_Professor) = data.MySession.Report.Nome_Professor
+			If data.MySession.Report.FK_Professor <> 0 Then .Item(data.MySession.Report.FK_Professor) = data.MySession.Report.Nome_Professor
 
 			For Each kvp In data.MySession.Report.Professores
 				' Generate reads the teacher from the session, so both fields must be set
