@@ -164,8 +164,13 @@ Public Class EB121
             Relatorios.Add(ReportingHelper.AlunosSeleccionadoRelatoriosApoio)
 
         End If
-        ' Both dates are unwrapped with .Value, so one of the branches above must have set
-        ' them.
+        ' Both dates are unwrapped with .Value, so the report stops here when no branch above
+        ' set them.
+        If Not dataInicio.HasValue OrElse Not dataFim.HasValue Then
+            Me.Cursor = Cursors.Default
+            MyMsg.W("Não foi possível determinar as datas do período")
+            Exit Sub
+        End If
         Imprime(Relatorios, data.ComAnexos, IDEpoca, periodo, anoLetivo, dataInicio.Value, dataFim.Value, data.IncluirDificuldadeRegistadaNasDificuldades)
         Me.Cursor = Cursors.Default
     End Sub
