@@ -119,9 +119,9 @@ Public Class EB131
                 ' branches apart from the Primeiro/Segundo prefix.
                 If PrimeiroOutorEmpresa Then
                     formula.PrimeiroOutorgante = String.Format("Primeiro Outorgante: Entidade de Acolhimento: {0}, sita no(a) {1}, {2}, representada por {3}, {4}.", empresaStr, empresa.Morada, localCPEmpresa, empresa.RepresentanteEmpresa, empresa.CargoRepresentante)
-                    formula.SegundoOutorgante = String.Format("Segundo Outorgante: Escola: {0}, sita no(a) {1}, {2}, representada por {3}, {4}.", NomeEscola, Morada, applicaion.Escola.CodigoPostal, applicaion.Escola.NomeOrgaoGestao, applicaion.Escola.TipoOrgaoGestao)
+                    formula.SegundoOutorgante = String.Format("Segundo Outorgante: Escola: {0}, sita no(a) {1}, {2}, representada por {3}, {4}.", NomeEscola, applicaion.Escola.Morada, applicaion.Escola.CodigoPostal, applicaion.Escola.NomeOrgaoGestao, applicaion.Escola.TipoOrgaoGestao)
                 Else
-                    formula.PrimeiroOutorgante = String.Format("Primeiro Outorgante: Escola: {0}, sita no(a) {1}, {2}, representada por {3}, {4}.", NomeEscola, Morada, applicaion.Escola.CodigoPostal, applicaion.Escola.NomeOrgaoGestao, applicaion.Escola.TipoOrgaoGestao)
+                    formula.PrimeiroOutorgante = String.Format("Primeiro Outorgante: Escola: {0}, sita no(a) {1}, {2}, representada por {3}, {4}.", NomeEscola, applicaion.Escola.Morada, applicaion.Escola.CodigoPostal, applicaion.Escola.NomeOrgaoGestao, applicaion.Escola.TipoOrgaoGestao)
                     formula.SegundoOutorgante = String.Format("Segundo Outorgante: Entidade de Acolhimento: {0}, sita no(a) {1}, {2}, representada por {3}, {4}.", empresaStr, empresa.Morada, localCPEmpresa, empresa.RepresentanteEmpresa, empresa.CargoRepresentante)
                 End If
 
