@@ -125,6 +125,12 @@ Public Class EB133
     End Sub
 
     Private Sub DoFinalWork()
+        If _DescricaoErro <> "" Then
+            _pdf = Nothing
+            ClearPages()
+            UtilsNewLayout.ShowStackTracePopUp(_DescricaoErro)
+            Exit Sub
+        End If
         Me.Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
         ' Publishes every page added by GenerateReport as one PDF named after the report.
         _pdf = PublishWithFileName(Me._send, InovarMais.Core.Shared.DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio, False)
