@@ -161,6 +161,7 @@ Public Class EB135aWH
         Dim r As New EB135aWH()
         ' Output is ordered by class, and within each class by period in list order. One shared
         ' model is switched to each period before its report is built.
+        Try
         For Each itemturma In turmas
             For Each per In periodos
                 modelo.ChangePeriodo(per)
@@ -171,6 +172,11 @@ Public Class EB135aWH
         ' PDF output is merged into one document. Any other format is zipped, with each stream
         ' saved under a ".doc" name.
         Return If(formato = InovarMais.Core.Shared.DownloadContentType.PdfDoc, Utils.JuntarVariosPDFsNumSo(Nothing, _lpdf, False), Zip.CompressStreamsToByteArray(_lpdf, ".doc"))
+        Finally
+            For Each st In _lpdf
+                st?.Dispose()
+            Next
+        End Try
     End Function
 
 #Region "Threading"
@@ -228,6 +234,7 @@ Public Class EB135aWH
             MyMsg.Print("Não foi possível gerar o relatório." & Environment.NewLine &
                    "Por favor, tente novamente." & Environment.NewLine & Environment.NewLine & Environment.NewLine &
                    _erros, "Erro")
+            Clean(_lpdf)
             Exit Sub
         End If
         If _lpdf.Count() = 0 Then
@@ -242,8 +249,8 @@ Public Class EB135aWH
         Else
             Bus.Publish(New Msg.ImprimeRelatorio(SessionId, pdf, NomeReduzidoRelatorio, _extensao, _tipo))
         End If
-        ' The streams are cleaned up only after delivery. The error and empty paths return before
-        ' this line.
+        ' The streams are cleaned up after delivery. The error path cleans them before returning,
+        ' and the empty path returns before this line.
         Clean(_lpdf)
     End Sub
     Private Sub ProgressBarValueChanged(sender As Object, e As TaskBar.MProgressValueEventArgs)
