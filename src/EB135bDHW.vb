@@ -32,6 +32,7 @@ Public Class EB135bDHW
     Private _send As Boolean = True
     Private _pdf() As Byte
     Private modelo As CRViewModelRelatorioFinalPeriodoAnoDataWareHousing
+    Private ReadOnly _modelos As New Dictionary(Of CrViewModelDTO, CRViewModelRelatorioFinalPeriodoAnoDataWareHousing)
     Private _erro As String
     Private _lpdf As New List(Of Stream)
     Private _tipo As DownloadContentType
@@ -146,9 +147,14 @@ Public Class EB135bDHW
         ' Only ExternalRedirect exports as PDF. Every other download type, including a ".zip"
         ' choice, exports as a Word document.
         Dim tipodoc = If(_tipo = DownloadContentType.ExternalRedirect, ExportFormatType.PortableDocFormat, ExportFormatType.WordForWindows)
-        ' FazReport reads the modelo field that Imprime assigns, so Imprime must have run for
-        ' this same request first. Another request on this button overwrites modelo.
-        _pdf = FazReport(modelo, d.MyApp.Escola.NomeImpressao, tipodoc, DW.LevelEnum.GetLevelByID(d.IDAnoEscolarRelatorioTurmas)).ToByteArray
+        ' FazReport reads the model that Imprime stored for this same request, so Imprime must
+        ' have run for this same request first.
+        Dim modeloPedido As CRViewModelRelatorioFinalPeriodoAnoDataWareHousing = Nothing
+        SyncLock _modelos
+            _modelos.TryGetValue(d, modeloPedido)
+            _modelos.Remove(d)
+        End SyncLock
+        _pdf = FazReport(modeloPedido, d.MyApp.Escola.NomeImpressao, tipodoc, DW.LevelEnum.GetLevelByID(d.IDAnoEscolarRelatorioTurmas)).ToByteArray
         If _send Then
             ' A ".zip" extension is swapped for ".doc" because the bytes are a Word export,
             ' not an archive.
@@ -163,7 +169,11 @@ Public Class EB135bDHW
     Private Sub Imprime(d As CrViewModelDTO)
         Dim sh = d.MySession
         Dim nomeEscola = d.MyApp.Escola.NomeImpressao
-        modelo = New CRViewModelRelatorioFinalPeriodoAnoDataWareHousing(DW.TipoEnsino.Regular, DW.LevelEnum.GetLevelByID(d.IDAnoEscolarRelatorioTurmas), sh.AnoLectivo.Inteiro, d.Periodo, 12, d.MyApp.Escola.Acores, d.MyApp.Escola.NIF)
+        Dim modeloPedido = New CRViewModelRelatorioFinalPeriodoAnoDataWareHousing(DW.TipoEnsino.Regular, DW.LevelEnum.GetLevelByID(d.IDAnoEscolarRelatorioTurmas), sh.AnoLectivo.Inteiro, d.Periodo, 12, d.MyApp.Escola.Acores, d.MyApp.Escola.NIF)
+        SyncLock _modelos
+            _modelos(d) = modeloPedido
+        End SyncLock
+        modelo = modeloPedido
     End Sub
 
     Private Function FazReport(arm As CRViewModelRelatorioFinalPeriodoAnoDataWareHousing, nomeEscola As String, tipo As ExportFormatType, ano As LevelEnum) As Stream
@@ -282,8 +292,8 @@ Public Class EB135bDHW
             FillGlobalInsucesso(crRpt, "Sub5", listTotalPercentInsucesso.ToArray())
             ' The first set of class names labels the tables of the first set of subreports,
             ' and the second set labels the suffixed ones.
-            FillNomeTurmas(crvm.GetTurmasString(0), quantidadeAnosPrimeiroCiclo, crRpt, {"Sub3", "Sub4", "Sub5", "Sub5_a", "Sub8"})
-            FillNomeTurmas(crvm.GetTurmasString(quantidadeAnosPrimeiroCiclo), quantidadeAnosPrimeiroCiclo, crRpt, {"Sub3_a", "Sub4_a", "Sub5_b", "Sub8_a"})
+            FillNomeTurmas(crvm.GetTurmasString(0), quantidadeAnosPrimeiroCiclo, crRpt, If(ens, New String() {"Sub3", "Sub4", "Sub5", "Sub5_a"}, New String() {"Sub3", "Sub4", "Sub5", "Sub5_a", "Sub8"}))
+            FillNomeTurmas(crvm.GetTurmasString(quantidadeAnosPrimeiroCiclo), quantidadeAnosPrimeiroCiclo, crRpt, If(ens, New String() {"Sub3_a", "Sub4_a", "Sub5_b"}, New String() {"Sub3_a", "Sub4_a", "Sub5_b", "Sub8_a"}))
 
             FillNomeTurmasComMedia(crvm.GetTurmasString(0), quantidadeAnosPrimeiroCiclo, crRpt, {"Sub9", "Sub10", "Sub11", "Sub10_b", "Sub11_b"}, ens)
             FillNomeTurmasComMedia(crvm.GetTurmasString(quantidadeAnosPrimeiroCiclo), quantidadeAnosPrimeiroCiclo, crRpt, {"Sub9_a", "Sub10_a", "Sub11_a", "Sub10_b_2", "Sub11_b2"}, ens)
@@ -456,7 +466,7 @@ Public Class EB135bDHW
                 End If
             Next
 
-            For i As Integer = numeroDepaginas To numeroMaxinoTurma
+            For i As Integer = 1 To numeroMaxinoTurma
                 If count <= numeroMaxinoTurma Then
                     crRpt.Subreports(s).SetFormula("Turma" & count, "")
                     count += 1
@@ -487,7 +497,7 @@ Public Class EB135bDHW
                 End If
             Next
 
-            For i As Integer = numeroDepaginas To numeroMaxinoTurma
+            For i As Integer = 1 To numeroMaxinoTurma
                 If count <= numeroMaxinoTurma Then
                     crRpt.Subreports(s).SetFormula("Turma" & count, "")
                     count += 1
@@ -524,7 +534,7 @@ Public Class EB135bDHW
                 End If
             Next
 
-            For i As Integer = numeroDepaginas To numeroMaxinoTurma
+            For i As Integer = 1 To numeroMaxinoTurma
                 If count <= numeroMaxinoTurma Then
                     crRpt.Subreports(s).SetFormula("Med" & count, "")
                     count += 1
