@@ -261,7 +261,7 @@ Public Class EB135cWH
         ' With five names and a maximum of 12, the first loop fills Turma1 to Turma5 and
         ' leaves indice at 6, and this loop blanks from there. It stops once indice passes the
         ' maximum.
-        For i = iniciar To numeroMaxinoDisciplinas
+        For i = indice To numeroMaxinoDisciplinas
             If indice > numeroMaxinoDisciplinas Then Exit For
             crRpt.Subreports(subReportName).SetFormula("Turma" & indice, "")
             indice += 1
