@@ -362,7 +362,7 @@ Public Class EB135priWH
             crRpt.Subreports.Item("EB135_SubC").SetFormula("Disc" & i, d)
             i += 1
         Next
-        For j = a To numeroMaxinoDisciplinas
+        For j = 1 To numeroMaxinoDisciplinas
 
 
             If i > numeroMaxinoDisciplinas Then Exit For
@@ -383,7 +383,7 @@ Public Class EB135priWH
             crRpt.Subreports.Item("EB135_SubC_2").SetFormula("Disc" & i, d)
             i += 1
         Next
-        For j = a To numeroMaxinoDisciplinas
+        For j = 1 To numeroMaxinoDisciplinas
 
 
             If i > numeroMaxinoDisciplinas Then Exit For
