@@ -82,8 +82,9 @@ Public Class EB138
         Dim dt = sImpressoes.GetBlocosReunioesEncaregadosDeEducacao2(ReportingHelper.PK_ReuniaoEncarregadoEducacao, sessao.AnoLectivo.Inteiro)
         Dim dtoReunioesEncarregadosEducacao = sImpressoes.GetBlocosReunioesEncaregadosDeEducacao(ReportingHelper.PK_ReuniaoEncarregadoEducacao)
 
-        ' With no rows it only warns, so _pdf keeps whatever an earlier print left in it.
+        ' With no rows it clears _pdf and only warns.
         If dt.Rows.Count = 0 Then
+            _pdf = Nothing
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
             Exit Sub
         End If
