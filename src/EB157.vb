@@ -80,20 +80,20 @@ Public Class EB157 : Inherits ButtonTelerik : Implements IAmReportButton
         Me.Cursor = Cursors.WaitCursor
 
         Dim _session As SessionHelper = SessionHelper.GetFromSession
+        Dim turmasImprimir = _session.Report.Turmas
         If data.TodosTurmas Then
-            ' "All classes" replaces the session's class selection with every class returned
-            ' for the current school year.
+            ' "All classes" prints every class returned for the current school year, leaving
+            ' the session's class selection as it was.
             Dim turmasNivel As List(Of DALDTOs.DTOTurmas) = (New TurmaService).DaListaTurmas(1, _session.AnoLectivo.Inteiro)
-            _session.Report.Turmas.Clear()
             Dim turmas As New Dictionary(Of Integer, String)
             For Each t In turmasNivel
                 turmas(t.PK_Turma) = t.NomeTurma
             Next
-            _session.Report.Turmas = turmas
+            turmasImprimir = turmas
         End If
 
-        If _session.Report.Turmas.Count > 0 Then  'selecionou turmas nos filtros
-            For Each _turma In _session.Report.Turmas
+        If turmasImprimir.Count > 0 Then  'selecionou turmas nos filtros
+            For Each _turma In turmasImprimir
                 ' The date is always today's, taken at print time. No other day can be
                 ' requested.
                 ImprimeFaltasTurma(_turma.Key, Now.Date)
