@@ -37,7 +37,7 @@ Public Class EB159
         ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(ToString, "EB159")
         ButtonToolTip = "Registo Individual (Termos)"
 
-        Me.SetActionToPrintClick(AddressOf Print)
+        Me.SetActionToPrintClick(Sub() Print(True))
     End Sub
 
 #End Region 'Construtores
