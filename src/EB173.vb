@@ -129,6 +129,10 @@ Public Class EB173
             _PDF = PublishWithFileName(_send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio, False)
         Else
             ' The single-student path reads FK_Aluno only.
+            If mysession.Report.FK_Aluno = 0 Then
+                MyMsg.W(MyMsg.MyWarnings.NaoSelecionouOAluno)
+                Exit Sub
+            End If
             PrintOne(mysession.Report.FK_Aluno, conf.Periodo, mysession.AnoLectivo.Inteiro)
         End If
 
