@@ -291,9 +291,9 @@ Public Class EB177
                 If (item.Regular) Then
                     Pre = If(_dicP.ContainsKey(item.IDProfessorPresidente), _dicP.Item(item.IDProfessorPresidente), "--")
                     Sec = If(_dicP.ContainsKey(item.IDProfessorSecretario), _dicP.Item(item.IDProfessorSecretario), "--")
-                    ' Throws KeyNotFoundException when the class level number has no entry in
-                    ' the name table, for example 17 or 24.
-                    Ano = Dic_name.Item(_dicNi.Item(item.TurmaAplicacao))
+                    ' A class level number with no entry in the name table, for example 17 or
+                    ' 24, prints as "--".
+                    Ano = Dic_name.Try(NIP, "--")
                 Else
                     Pre = If(_dicPP.ContainsKey(item.IDProfessorPresidente), _dicPP.Item(item.IDProfessorPresidente), "--")
                     Sec = If(_dicPP.ContainsKey(item.IDProfessorSecretario), _dicPP.Item(item.IDProfessorSecretario), "--")
