@@ -62,12 +62,9 @@ Public Class EB178b
     Private Sub Print()
         Dim s As SessionHelper = SessionHelper.GetFromSession() 'conexão na sessão, ir buscar o valor a sessão
 
-        ' The subject is checked before the class, so when both are missing only the subject
-        ' warning shows.
-        If s.Report.FK_Disciplina = 0 Then
-            MyMsg.W(MyMsg.MyWarnings.NaoSelecionouADisciplina)
-            Exit Sub
-        ElseIf s.Report.FK_Turma = 0 Then
+        ' Only the class is required here. The subject is checked after the dialog, since the
+        ' report may cover all subjects of the class.
+        If s.Report.FK_Turma = 0 Then
             MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Exit Sub
         End If
