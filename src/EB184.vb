@@ -141,6 +141,11 @@ Public Class EB184
 
         Else
             ' In this dictionary the key is the enrolment id and the value is the student id.
+            If data.MySession.Report.Matriculas.Count = 0 Then
+                data.PK_Aluno = data.MySession.Report.FK_Aluno
+                data.PK_Matricula = 0
+                GenerateReport(data)
+            End If
             For Each item In data.MySession.Report.Matriculas
                 data.PK_Aluno = item.Value
                 data.PK_Matricula = item.Key
@@ -265,7 +270,7 @@ Public Class EB184
             f1.Naturalidade = Naturalidade
             f1.IDRelatorio = NomeReduzidoRelatorio
             f1.NomeAluno = identaluno.Nome
-            f1.DataNascimento = CStr(identaluno.Nascimento)
+            f1.DataNascimento = dataNasc
             f1.NomeMae = identaluno.Mae
             f1.NomePai = identaluno.Pai
             f1.NumDocID = NumeroDocID
