@@ -70,7 +70,7 @@ Public Class EB191
 
 	Private Sub GenerateReport(data As PrePrintDTO)
 		Dim reportData = GetData(data)
-		If reportData.TurmasAlunos Is Nothing OrElse Not reportData.TurmasAlunos.Any Then
+		If reportData.TurmasAlunos Is Nothing OrElse Not reportData.TurmasAlunos.Any(Function(t) t.Value.Any) Then
 			MyMsg.W("Não existem registos a imprimir.")
 			Exit Sub
 		End If
@@ -148,8 +148,8 @@ Public Class EB191
 
 		Dim _alunos = New GLOBAL_.AlunoService().DaListaPKAlunosPorIntervaloProcessos(numeroInicial, numeroFinal)
 		' The interval result goes under a single placeholder key, and GenerateReport ignores
-		' keys. Because the map always has this entry, the empty check never stops an interval
-		' print, even when nothing matches.
+		' keys. The empty check looks at the student lists, so an interval that matches
+		' nothing still shows the no-records warning.
 		_return("1") = _alunos
 
 		Return New MyData(_return, data)
