@@ -516,7 +516,7 @@ Public Class EB202
                     ' A non-numeric grade counts only when a matching evaluation type is
                     ' found; otherwise the student is left out of both counts.
                     If _dic.ContainsKey(valor) Then
-                        Dim tipoAval = lTipoAvaliacoes.Find(Function(x As DTOTipoAvaliacao) x.Descricao = valor)
+                        Dim tipoAval = _dic(valor)
                         If tipoAval Is Nothing Then
                             Continue For
                         Else
