@@ -232,7 +232,7 @@ Partial Public Class EB208
                                     criteriodto.InstrumentoDeAvaliacao = subDominios.FirstOrDefault(Function(x) x.Pk_SubDominio = itemCrit.IDSubDominio).Designacao
                                     ' Without a start date the range is left empty.
                                     criteriodto.IntervaloDeDatas =
-                                        If(itemCrit.DataInico.HasValue, (itemCrit.DataInico.Value & " - " & itemCrit.DataFim.Value), "")
+                                        If(itemCrit.DataInico.HasValue, (itemCrit.DataInico.Value & " - " & If(itemCrit.DataFim.HasValue, CStr(itemCrit.DataFim.Value), "")), "")
 
                                     criteriosdto.Add(criteriodto)
                                 Next
@@ -297,12 +297,12 @@ Partial Public Class EB208
 
                                     ' A domain without a name in the lookup is shown as "SD".
                                     Dim nomeDominio = dominios.Try(dominio.IDDominio, "SD")
-                                    ' This total sums the period-1 weight over every criterion
-                                    ' of the module in this period, not per domain. So every
-                                    ' row of the module shows the same figure: weights 30, 30
-                                    ' and 40 give "(100.00%)" on all three rows, with the
+                                    ' This total sums the period-1 weight over the criteria of
+                                    ' this domain in this period. So every row of the domain
+                                    ' shows the same figure: weights 30 and 40 in one domain
+                                    ' give "(70.00%)" on both rows, with the
                                     ' decimal mark following the current culture.
-                                    Dim porcentagem = dominiosDaDisciplina.Sum(Function(x) x.PesoDoPeriodo(1))
+                                    Dim porcentagem = dominiosDaDisciplina.Where(Function(x) x.IDDominio = dominio.IDDominio).Sum(Function(x) x.PesoDoPeriodo(1))
 
                                     Dim criteriodto As New Dados.Criterio
                                     criteriodto.Dominio = nomeDominio & " (" & Format(porcentagem, "F2") & "%)"
@@ -310,7 +310,7 @@ Partial Public Class EB208
                                     criteriodto.InstrumentoDeAvaliacao = subDominios.FirstOrDefault(Function(x) x.Pk_SubDominio = itemDominioCriterio.IDSubDominio).Designacao
 
                                     criteriodto.IntervaloDeDatas =
-                                        If(itemDominioCriterio.DataInico.HasValue, (itemDominioCriterio.DataInico.Value & " - " & itemDominioCriterio.DataFim.Value), "")
+                                        If(itemDominioCriterio.DataInico.HasValue, (itemDominioCriterio.DataInico.Value & " - " & If(itemDominioCriterio.DataFim.HasValue, CStr(itemDominioCriterio.DataFim.Value), "")), "")
 
                                     ' Only the period-1 weight is filled for vocational rows.
                                     criteriodto.Peso1 = itemDominioCriterio.Pesos.FirstOrDefault(Function(x) x.Periodo = 1).Peso
