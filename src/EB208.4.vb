@@ -98,9 +98,9 @@ Partial Public Class EB208
                                     ' culture, e.g. a weight of 25 gives "Domínio (25.00%)".
                                     criterio.Dominio = String.Concat(dominio.Dominio, " (", Format(dominio.Peso, "F2"), "%)")
                                     criterio.InstrumentoDeAvaliacao = item.Instrumento
-                                    ' Stays empty when there is no start date. When a start date
-                                    ' is set, an end date is expected too.
-                                    criterio.IntervaloDeDatas = If(Not item.DataInico.HasValue, "", item.DataInico.Value & " - " & item.DataFim.Value)
+                                    ' Stays empty when there is no start date. A missing end date
+                                    ' leaves the end of the range empty.
+                                    criterio.IntervaloDeDatas = If(Not item.DataInico.HasValue, "", item.DataInico.Value & " - " & If(item.DataFim.HasValue, CStr(item.DataFim.Value), ""))
                                     Dim periodosDoInstrumento = item.Pesos.Select(Function(x) x.Periodo).ToList()
 
                                     ' Weights are filled only for periods the class configuration
@@ -142,7 +142,7 @@ Partial Public Class EB208
 
                                     criterio.Dominio = String.Concat(dominio.Dominio, " (", Format(dominio.Peso, "F2"), "%)")
                                     criterio.InstrumentoDeAvaliacao = item.Instrumento
-                                    criterio.IntervaloDeDatas = If(Not item.DataInico.HasValue, "", item.DataInico.Value & " - " & item.DataFim.Value)
+                                    criterio.IntervaloDeDatas = If(Not item.DataInico.HasValue, "", item.DataInico.Value & " - " & If(item.DataFim.HasValue, CStr(item.DataFim.Value), ""))
 
                                     ' This layout expects a weight entry for each of periods 1 to
                                     ' 3. Peso4 is always 0 because there is no fourth period here.
@@ -162,7 +162,7 @@ Partial Public Class EB208
                 d.Criterios = criterios
                 dados2.Add(d)
             Else
-                Exit For
+                Continue For
             End If
         Next
 
