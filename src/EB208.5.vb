@@ -59,10 +59,10 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
         If mostra3Ano2AnoTurma = True Then listaDisciplinasCurso.RemoveAll(Function(x) x.Horas2Ano = 0)
         If mostra3Ano3AnoTurma = True Then listaDisciplinasCurso.RemoveAll(Function(x) x.Horas3Ano = 0)
 
-        ' Filters the subject list on both subject and module ids. An empty result gives an empty
+        ' Filters the subject list on the subject id. An empty result gives an empty
         ' report.
         If todasDisciplinasModulos = False Then
-            listaDisciplinasCurso = listaDisciplinasCurso.Where(Function(x) x.IDDisciplina = idDisciplina AndAlso x.IDModulo = idModulo).ToList()
+            listaDisciplinasCurso = listaDisciplinasCurso.Where(Function(x) x.Fk_Disciplina = idDisciplina).ToList()
         End If
 
         Dim result As New List(Of Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados)
@@ -140,12 +140,12 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
                             ' culture using a point. Peso1 takes only the first period 1 weight.
                             ' Each criterion's subdomain must be in listaSubdominios and must have
                             ' a period 1 weight, or the access throws. With no start date the
-                            ' interval is empty. With a start date, the end date must also be set.
+                            ' interval is empty. Without an end date the range ends empty.
                             Dim crita As New Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados.Criterio With
                                     {
                                     .Dominio = domstr & " (" & Format(y.Pesos.Where(Function(x) x.Periodo = 1).Sum(Function(x) x.Peso), "F2") & "%)",
                                     .InstrumentoDeAvaliacao = listaSubdominios.FirstOrDefault(Function(x) x.Id = y.IDSubDominio).Designacao,
-                                    .IntervaloDeDatas = If(y.DataInico.HasValue = False, "", CStr(y.DataInico.Value) & " - " & CStr(y.DataFim.Value)),
+                                    .IntervaloDeDatas = If(y.DataInico.HasValue = False, "", CStr(y.DataInico.Value) & " - " & If(y.DataFim.HasValue, CStr(y.DataFim.Value), "")),
                                     .Peso1 = y.Pesos.FirstOrDefault(Function(x) x.Periodo = 1).Peso
                                     }
                             listCriteriosNEWModulo.Add(crita)
