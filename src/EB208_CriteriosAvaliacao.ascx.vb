@@ -100,19 +100,19 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
 
                     Dim lCriterios As New List(Of Alunos.EB208_CriteriosAvaliacao.Dados.Criterio)
 
-                    For Each domId In criteriosDisciplina.Select(Function(x) x.IDDominio).Distinct()
+                    For Each domId In criteriosDisciplina.Where(Function(x) x.IDModulo = mod_aux).Select(Function(x) x.IDDominio).Distinct()
 
                         Dim dominio = lDominios(domId)
 
-                        For Each crtr In criteriosDisciplina.FindAll(Function(x) x.IDDominio = domId)
+                        For Each crtr In criteriosDisciplina.FindAll(Function(x) x.IDDominio = domId AndAlso x.IDModulo = mod_aux)
                             Dim crit = New Alunos.EB208_CriteriosAvaliacao.Dados.Criterio
                             crit.Dominio = dominio
                             ' subs was loaded from the sub-domain ids of these same criteria,
                             ' so each lookup targets an entry that was requested.
                             crit.InstrumentoDeAvaliacao = subs.FirstOrDefault(Function(x) x.IDSubDominio = crtr.IDSubDominio).Designacao
-                            ' When a start date exists, an end date must exist too. The dates
+                            ' A missing end date leaves the end of the range empty. The dates
                             ' are joined using the current culture's date format.
-                            crit.IntervaloDeDatas = If(crtr.DataInico.HasValue, crtr.DataInico.Value & " - " & crtr.DataFim.Value, "")
+                            crit.IntervaloDeDatas = If(crtr.DataInico.HasValue, crtr.DataInico.Value & " - " & If(crtr.DataFim.HasValue, CStr(crtr.DataFim.Value), ""), "")
 
                             Dim l_pesosP_aux = crtr.Pesos.Select(Function(z) z.Periodo).ToList()
 
@@ -242,7 +242,7 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
                                 ' becomes "33.33%".
                                 crit.Dominio = dom.Dominio + " (" & Format(dom.Peso, "F2") & "%)"
                                 crit.InstrumentoDeAvaliacao = SubDom.Instrumento
-                                crit.IntervaloDeDatas = If(SubDom.DataInico.HasValue, SubDom.DataInico.Value & " - " & SubDom.DataFim.Value, "")
+                                crit.IntervaloDeDatas = If(SubDom.DataInico.HasValue, SubDom.DataInico.Value & " - " & If(SubDom.DataFim.HasValue, CStr(SubDom.DataFim.Value), ""), "")
 
                                 'Pesos por periodo
                                 crit.Peso1 = Convert.ToDouble(SubDom.Pesos.FirstOrDefault(Function(x) x.Periodo = 1).Peso)
