@@ -179,6 +179,7 @@ Public Class EB209L
         If formulas.Any Then
             Dim configuracao = New Relatorios.Alunos.EB209l.Configuracao
             configuracao.MostraMorada = False
+            configuracao.MostraLogotipoRodape = conf.MostraLogotipoRodape
             ' The label type and the number passed in NProcesso below both depend on
             ' NumeroProcesso, so the two must change together.
             configuracao.NumeroAluno = If(conf.NumeroProcesso,

@@ -23,6 +23,7 @@ Namespace Relatorios.Alunos
         Public Class Configuracao
 
             Public Property MostraMorada As Boolean
+            Public Property MostraLogotipoRodape As Boolean
             Public Property NumeroAluno As Global.Relatorios.Alunos.Enums.NumeroAluno
         End Class
 
