@@ -123,9 +123,9 @@ Public Class EB209a
       dados.Alunos = lalunos.
           Select(Function(a) New MyData.Aluno(a.IdAluno, a.IdMatricula, a.Nome)).ToList
     Else
-      ' The student on screen is written into the session selection, keyed by enrolment, so they
+      ' A student on screen is written into the session selection, keyed by enrolment, so they
       ' are always printed. An existing entry for that enrolment is overwritten.
-      ses.Report.Matriculas(ses.Report.FK_Matricula) = ses.Report.FK_Aluno
+      If Not 0.IsIn(ses.Report.FK_Aluno, ses.Report.FK_Matricula) Then ses.Report.Matriculas(ses.Report.FK_Matricula) = ses.Report.FK_Aluno
       Dim hashAlunos = InovarServices.EnsinoBasico.UtilService.HashNomesAlunos(ses.Report.Matriculas.Values.ToList)
       dados.Alunos = New List(Of MyData.Aluno)
       For Each p In ses.Report.Matriculas
