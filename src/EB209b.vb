@@ -85,7 +85,7 @@ Public Class EB209b
             Return
         End If
 
-        If UiExtensions.IsIn(0, {sessHlp.Report.FK_Aluno, sessHlp.Report.FK_Matricula}) Then
+        If UiExtensions.IsIn(0, {sessHlp.Report.FK_Disciplina}) Then
             MyMsg.W(MyMsg.MyWarnings.NaoSelecionouADisciplina)
             Return
         End If
