@@ -105,6 +105,7 @@ Public Class EB209e
 		' Kept in a field because SendReport runs as the completion callback of the background
 		' task and publishes in this format.
 		_tipo = conf.Formato
+		ClearPages()
 
 		Dim myd As _
 			New MyData With {.AnoLetivo = session.AnoLectivo.Inteiro, .AnoLetivoTexto = session.AnoLectivo.Texto, .IDRelatorio = ButtonText, .TituloRelatorio = TituloRelatorio, .IdsProcessos = _idsProcessos, .NomeDiretor = app.Escola.NomeOrgaoGestao, .AssinaturaSinalizador = MostraAssinaturaSinalizador, .AssinaturaAluno = conf.AssinaturaAluno, .AssinaturaEE = conf.AssinaturaEncEdc, .MedidasPorDisciplina = MedidasPorDisciplina, .CabecalhoAssinaturas = CabecalhoAssinaturas, .TituloMedidas = TituloMedidas, .ApenasMedidasDecididas = ApenasMedidasDecididas, .MostraLogotipoRodape = conf.MostraLogotipoRodape}
