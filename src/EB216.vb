@@ -97,7 +97,7 @@ Public Class EB216
         Dim asyncTask = New ASyncTask(300)
         ' With selected teachers, every AEC subject of each one is printed. Otherwise only the
         ' session teacher and the chosen subjects are printed.
-        If conf.Docentes.Any Then
+        If conf.Docentes IsNot Nothing AndAlso conf.Docentes.Any Then
             ' SendReport is the completion callback, so the file is published only after all
             ' pages have been added.
             asyncTask.Run(Sub()
