@@ -112,7 +112,10 @@ Public Class EB224
 
         ' A date outside the range from the start of period 1 to the start of period 3
         ' produces no report and no message.
-        If DataForaDosLimites(data, dataMinima, dataMaxima) Then Return
+        If DataForaDosLimites(data, dataMinima, dataMaxima) Then
+            Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
+            Return
+        End If
 
         Dim ser As New InovarServices.GLOBAL_.UtilService
         Dim lstDatasSemana As List(Of Date) = ser.DaDatasSemana(data, False)
@@ -122,7 +125,10 @@ Public Class EB224
         Dim df As Date = lstDatasSemana.Where(Function(x) x.DayOfWeek = DayOfWeek.Saturday).First
 
         Dim dados = GetDados(idTurma, di, df, numPautaTurmaProcesso)
-        If dados Is Nothing OrElse Not dados.Any Then Exit Sub
+        If dados Is Nothing OrElse Not dados.Any Then
+            Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
+            Exit Sub
+        End If
 
         Dim eB224Data = New Construtor With {
             .AnoLetivo = anoLetivoTexto,
@@ -308,7 +314,7 @@ Public Class EB224
 
     Private Sub PublishReport()
         ' PDF stays Nothing until this has run.
-        _pdf = PublishWithFileName(True, DownloadContentType.Pdf, "", NomeReduzidoRelatorio, False)
+        _pdf = PublishWithFileName(_send, DownloadContentType.Pdf, "", NomeReduzidoRelatorio, False)
     End Sub
 
     Private _pdf As Byte()
