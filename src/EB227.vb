@@ -96,6 +96,7 @@ Public Class EB227
 
     Private Sub Imprime(idTurma As Integer, anoLetivoTexto As String, numPautaTurmaProcesso As Boolean)
         Cursor = Cursors.WaitCursor
+        Try
         ' Id 0 means no class, so no page is added.
         If idTurma = 0 Then
             Return
@@ -118,7 +119,9 @@ Public Class EB227
 
         report.SetToReport(dadosRelatório)
         Me.AddPage(report, DownloadContentType.PDF, False)
-        Cursor = Cursors.Default
+        Finally
+            Cursor = Cursors.Default
+        End Try
     End Sub
 
     Private Function GetDados(pkTurma As Integer, ordemProcesso As Boolean) As List(Of Relatorios.Alunos.EB227.Linha)
@@ -291,7 +294,7 @@ Public Class EB227
 
     Private Sub PublishReport()
         ' The published PDF bytes are kept for the PDF property.
-        Me._pdf = PublishWithFileName(True, DownloadContentType.PDF, "", Me.NomeReduzidoRelatorio, False)
+        Me._pdf = PublishWithFileName(Me._send, DownloadContentType.PDF, "", Me.NomeReduzidoRelatorio, False)
 
     End Sub
 
