@@ -112,8 +112,9 @@ Public Class EB231
             Next
         Else
             ' In Matriculas the Key is the enrolment id and the Value is the student id, as the
-            ' tuple below shows.
-            For Each kvp In data.MySession.Report.Matriculas
+            ' tuple below shows. With no list, the selected student's enrolment is printed.
+            Dim matriculas = If(data.MySession.Report.Matriculas.Count = 0, New Dictionary(Of Integer, Integer) From {{data.MySession.Report.FK_Matricula, data.MySession.Report.FK_Aluno}}, data.MySession.Report.Matriculas)
+            For Each kvp In matriculas
                 data.IdAluno = kvp.Value
                 If data.ImpressaoSemDados Then
                     AddPage(InovarServices.EnsinoBasico.Impressao.EB231.GetReportEmpty(), data.Config.Formato, False)
