@@ -87,7 +87,7 @@ Public Class EB063 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
         Dim lstMat As List(Of Integer) = data.MySession.Report.Matriculas.Values.ToList()
         ' The current student is merged into the batch only when absent, so a student who is
         ' both current and in the list gets one page, not two.
-        If Not lstMat.Contains(data.MySession.Report.FK_Aluno) Then
+        If data.MySession.Report.FK_Aluno > 0 AndAlso Not lstMat.Contains(data.MySession.Report.FK_Aluno) Then
             lstMat.Add(data.MySession.Report.FK_Aluno)
         End If
         For Each Mat As Integer In lstMat
