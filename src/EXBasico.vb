@@ -42,6 +42,7 @@ Public Class EXBasico : Inherits ButtonReport : Implements IAmReportButton
     Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
     '''<summary>Niveis de ensino onde esta seccao eh utilizavel.</summary>
     Public ReadOnly Property NiveisEnsino() As NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -84,6 +85,7 @@ Public Class EXBasico : Inherits ButtonReport : Implements IAmReportButton
                 Dim classSheet As String = turma.Split("#")(1)
                 Dim yearSheet As String = turma.Split("#")(0)
                 Dim cellTurmasRadical As List(Of String) = New List(Of String)
+                provas.Clear()
 
                 '----> Construi Cabeçalho
                 Dim listTurma = listExport.Where(Function(x) x.Classe = classSheet AndAlso x.Year = yearSheet).ToList
@@ -138,7 +140,12 @@ Public Class EXBasico : Inherits ButtonReport : Implements IAmReportButton
             Next
 
             ' AsByteArray runs inside the Using, before the workbook is disposed.
-            SendFile(pretty.AsByteArray, "Excel.xlsx")
+            If _send Then
+                SendFile(pretty.AsByteArray, "Excel.xlsx")
+            Else
+                _pdf = pretty.AsByteArray
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Excel", ".xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx))
+            End If
         End Using
     End Sub
 
