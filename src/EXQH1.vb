@@ -46,7 +46,11 @@ Public Class EXQH1
         _send = send
         ' Programmatic prints go through the click handler, so _send has to be set before
         ' PerformClick.
-        btPrint.PerformClick()
+        Try
+            btPrint.PerformClick()
+        Finally
+            _send = True
+        End Try
     End Sub
 
     ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -72,8 +76,8 @@ Public Class EXQH1
         Dim results = SessionHelper.GetFromSession.Report.Reporting_DataTable_Mapa_QH1
         Using fs = New MemoryStream
             results.ToExcelStream(fs)
-            ' _send is never reset, so after Print(False) a later user click also keeps the bytes
-            ' instead of downloading them.
+            ' Print restores _send to True afterwards, so a later user click downloads the bytes
+            ' instead of keeping them.
             If _send Then
                 ' The name embeds the current date, zero padded, and uses the .xls extension.
                 SendFile(fs.ToByteArray(8192), "MAPAQH1(" + Now.To_ddmmyyyy_ZeroPadded() + ").xls", InovarMais.Core.Shared.DownloadContentType.EXCEL)
