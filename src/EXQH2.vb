@@ -46,6 +46,7 @@ Public Class EXQH2
         _send = send
         ' Programmatic prints share the click handler, so _send must be set before PerformClick.
         btPrint.PerformClick()
+        _send = True
     End Sub
 
     ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -72,8 +73,8 @@ Public Class EXQH2
         Dim results = SessionHelper.GetFromSession.Report.Reporting_DataTable_Mapa_QH2
         Using fs = New MemoryStream
             results.ToExcelStream(fs)
-            ' _send keeps its last value, so after Print(False) a user click also stores the bytes
-            ' instead of downloading them.
+            ' _send is False only while Print(False) runs, so a user click downloads the bytes
+            ' instead of storing them.
             If _send Then
                 ' The file name embeds the current date, zero padded, and uses the .xls extension.
                 SendFile(fs.ToByteArray(8192), "MAPAQH2(" + Now.To_ddmmyyyy_ZeroPadded() + ").xls", InovarMais.Core.Shared.DownloadContentType.EXCEL)
