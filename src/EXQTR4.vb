@@ -60,7 +60,7 @@ Public Class EXQTR4
     End Sub
 
     ''' <summary>
-    ''' True for plain user clicks. Print overwrites it and nothing resets it afterwards.
+    ''' True for plain user clicks. Print sets it for its own click and then restores it.
     ''' </summary>
     Private _send As Boolean = True
     Private _pdf As Byte()
@@ -68,7 +68,11 @@ Public Class EXQTR4
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         ' Set before the click because the handler reads it.
         Me._send = send
-        Me.btPrint.PerformClick()
+        Try
+            Me.btPrint.PerformClick()
+        Finally
+            Me._send = True
+        End Try
     End Sub
 
     Private Sub btPrint_Click(sender As System.Object, e As System.EventArgs) Handles btPrint.Click
