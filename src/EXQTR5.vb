@@ -12,7 +12,7 @@ Public Class EXQTR5
    Implements IAmReportButton
 #Region "Globals"
    ''' <summary>
-   ''' True makes a direct click download the file; Print overwrites it and nothing resets it
+   ''' True makes a direct click download the file; Print sets it for its own run and restores it
    ''' afterwards.
    ''' </summary>
    Dim _send As Boolean = True
@@ -59,6 +59,7 @@ Public Class EXQTR5
       _send = send
       ' Runs the same click handler, so download and batch share one export path.
       btPrint.PerformClick()
+      _send = True
    End Sub
 #End Region
 
