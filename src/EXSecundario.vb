@@ -41,6 +41,7 @@ Public Class EXSecundario : Inherits ButtonReport : Implements IAmReportButton
     Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
     '''<summary>Niveis de ensino onde esta seccao eh utilizavel.</summary>
     Public ReadOnly Property NiveisEnsino() As NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -127,7 +128,13 @@ Public Class EXSecundario : Inherits ButtonReport : Implements IAmReportButton
             Next
 
             ' The bytes are taken inside the Using, before the workbook is disposed.
-            SendFile(pretty.AsByteArray, "Excel.xlsx")
+            Dim bytes As Byte() = pretty.AsByteArray
+            If _send Then
+                SendFile(bytes, "Excel.xlsx")
+            Else
+                _pdf = bytes
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Excel", ".xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx))
+            End If
         End Using
     End Sub
 
