@@ -103,6 +103,7 @@ Public Class Zip
 
     Private ms As System.IO.MemoryStream
     Private zipNewFile As ICSharpCode.SharpZipLib.Zip.ZipOutputStream
+    Private pendingEntries As New List(Of Tuple(Of ICSharpCode.SharpZipLib.Zip.ZipEntry, Byte()))
 
     Public Shared Function CompressStreamsToByteArray(ByVal mStream As IO.Stream, ByVal fileExtension As String) As Byte()
         ' A single stream becomes one entry named "pag_1" plus the extension.
@@ -126,11 +127,13 @@ Public Class Zip
 
         For Each t As Tuple(Of String, IO.Stream) In mStreamsWithNames
             Dim fileName As String = t.Item1
-            ' A repeated name gets "(1)" before the extension. For example, "notas" twice with
-            ' ".pdf" gives "notas.pdf" and "notas(1).pdf".
-            If fileNames.Contains(fileName & fileExtension) Then
-                fileName &= "(1)"
-            End If
+            Dim n As Integer = 0
+            ' A repeated name gets the next free "(n)" before the extension. For example, "notas"
+            ' twice with ".pdf" gives "notas.pdf" and "notas(1).pdf".
+            Do While fileNames.Contains(fileName & fileExtension)
+                n += 1
+                fileName = t.Item1 & "(" & n & ")"
+            Loop
             fileNames.Add(fileName & fileExtension)
             streams.Add(t.Item2)
         Next
@@ -225,18 +228,22 @@ Public Class Zip
         End If
 
         Dim sr As System.IO.Stream = Nothing
-        ' Entries are visited in archive order, including directory entries, which only create
-        ' folders in ExtractFile.
-        For Each ze As ICSharpCode.SharpZipLib.Zip.ZipEntry In zf
-            sr = zf.GetInputStream(ze)
-            ExtractFile(sr, ze, targetPath)
-        Next
-
-        If (sr IsNot Nothing) Then
-            sr.Dispose()
-        End If
-
-        zf.Close()
+        Try
+            ' Entries are visited in archive order, including directory entries, which only create
+            ' folders in ExtractFile.
+            For Each ze As ICSharpCode.SharpZipLib.Zip.ZipEntry In zf
+                sr = zf.GetInputStream(ze)
+                Try
+                    ExtractFile(sr, ze, targetPath)
+                Finally
+                    If (sr IsNot Nothing) Then
+                        sr.Dispose()
+                    End If
+                End Try
+            Next
+        Finally
+            zf.Close()
+        End Try
     End Sub
 
     Public Shared Sub DeCompress(ByVal zipFilePath As String, ByVal targetPath As String)
@@ -320,18 +327,15 @@ Public Class Zip
         ' A Nothing json adds no entry, so the archive can end up with fewer entries than
         ' calls.
         If json IsNot Nothing Then
-            Dim encoding As System.Text.ASCIIEncoding
-            encoding = New System.Text.ASCIIEncoding()
+            Dim encoding As System.Text.UTF8Encoding
+            encoding = New System.Text.UTF8Encoding(False)
             ' Convert to bytes
             Dim byteJson() As Byte = encoding.GetBytes(json)
 
-            'Add a new entry at the zip
+            'Keep the new entry until the zip is completed
             Dim newEntry As New ICSharpCode.SharpZipLib.Zip.ZipEntry(filename)
             newEntry.DateTime = DateTime.Now
-            Me.zipNewFile.PutNextEntry(newEntry)
-            Me.zipNewFile.Write(byteJson, 0, byteJson.Length)
-
-            Me.zipNewFile.CloseEntry()
+            Me.pendingEntries.Add(Tuple.Create(newEntry, byteJson))
         End If
     End Sub
 
@@ -341,6 +345,11 @@ Public Class Zip
     ''' </summary>
     Public Function RetornaZipComPassWord(ByVal PassWord As String) As Byte()
         Me.zipNewFile.Password = PassWord
+        For Each pending As Tuple(Of ICSharpCode.SharpZipLib.Zip.ZipEntry, Byte()) In Me.pendingEntries
+            Me.zipNewFile.PutNextEntry(pending.Item1)
+            Me.zipNewFile.Write(pending.Item2, 0, pending.Item2.Length)
+            Me.zipNewFile.CloseEntry()
+        Next
         ' With IsStreamOwner set, closing the zip stream also closes ms; the ToArray below
         ' still works on the closed stream.
         Me.zipNewFile.IsStreamOwner = True
