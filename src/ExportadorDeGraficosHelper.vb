@@ -62,7 +62,7 @@ Public Class ExportadorDeGraficosHelper
                 ' series pair is used.
                 Dim dsmItem = SessionHelperGraficosTelerik.DataSource.Find(Function(x) x.NameField = cn And x.SerieName = cs)
                 If dsmItem Is Nothing Then
-                    l.Add("")
+                    l.Add(DBNull.Value)
                     Continue For
                 End If
 
