@@ -31,7 +31,7 @@ Public Module GizmoxRegistryHelper
         ctrl.Parent?.Controls.Remove(ctrl)
         ' Remove filhos explicitamente
         For Each Filho In ctrl.Controls.Cast(Of Gizmox.WebGUI.Forms.Control)().ToList()
-            ctrl.Controls.Remove(Filho)
+            LibertaControlo(Filho)
         Next
         ctrl.Dispose()
     End Sub
