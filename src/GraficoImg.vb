@@ -55,7 +55,11 @@ Public Class GraficoImg
 
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         Me._send = send
-        Me.btPrint.PerformClick()
+        Try
+            Me.btPrint.PerformClick()
+        Finally
+            Me._send = True
+        End Try
     End Sub
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
@@ -184,7 +188,7 @@ Public Class GraficoImg
                     End If
 
                     ' The stored bytes are sent on as a print message tied to this session id.
-                    Bus.Publish(New Msg.ImprimeRelatorio(Me.SessionId, Me._pdf, Me.NomeReduzidoRelatorio, ".pdf", InovarMais.Core.Shared.DownloadContentType.Pdf))
+                    Bus.Publish(New Msg.ImprimeRelatorio(Me.SessionId, Me._pdf, Me.NomeReduzidoRelatorio, If(word, ".doc", ".pdf"), If(word, InovarMais.Core.Shared.DownloadContentType.Word, InovarMais.Core.Shared.DownloadContentType.Pdf)))
 
                 End If
 
