@@ -99,9 +99,9 @@ Public Class P115
         ' The sort column depends on the NumPautaTurmaProcesso setting. ToTable below copies the
         ' rows in this sorted order.
         If AppHelper.Config_profissional.NumPautaTurmaProcesso Then
-            view.Sort = "Aluno"
-        Else
             view.Sort = "Processo"
+        Else
+            view.Sort = "Aluno"
         End If
 
         Dim cursoNome = sCurso.DaNomeCursoPelaTurma(IDTurma)
@@ -221,6 +221,7 @@ Public Class P116
         Dim APPH = ApplicationHelper.GetFromApplication()
         ' The first class of the course whose school year starts in the current year wins. CInt
         ' fails if the first four characters are not numeric.
+        _IDTurma = 0
         Select Case True
             Case CInt(Mid(SH.ReportProfissional.Cursos_AnoLectivo1, 1, 4)) = SH.AnoLectivoProfissional.AnoLectivoInteiro
                 _IDTurma = SH.ReportProfissional.Cursos_IDTurma1
