@@ -17,8 +17,14 @@ Public Class HelperAlunosFotos
     Public Shared Function GetFotoAlunoAsResourceHandle(id As Integer, Optional defaultImageIfEmpty As Boolean = True) As ResourceHandle
         AddToCacheFotosAlunos(New Integer() {id})
 
-        If AlunosFotos.ContainsKey(id) Then
-            Return New ImageResourceHandle(AlunosFotos(id), "")
+        Dim foto As Byte() = Nothing
+        Dim found As Boolean
+        SyncLock (lock)
+            found = AlunosFotos.TryGetValue(id, foto)
+        End SyncLock
+
+        If found Then
+            Return New ImageResourceHandle(foto, "")
         End If
 
         If defaultImageIfEmpty Then
@@ -31,8 +37,14 @@ Public Class HelperAlunosFotos
     Public Shared Function GetFotoAluno(id As Integer) As Byte()
         AddToCacheFotosAlunos(New Integer() {id})
 
-        If AlunosFotos.ContainsKey(id) Then
-            Return AlunosFotos(id)
+        Dim foto As Byte() = Nothing
+        Dim found As Boolean
+        SyncLock (lock)
+            found = AlunosFotos.TryGetValue(id, foto)
+        End SyncLock
+
+        If found Then
+            Return foto
         End If
 
         ' An empty array, not Nothing, when the student has no photo.
@@ -65,11 +77,13 @@ Public Class HelperAlunosFotos
 
         AddToCacheFotosAlunos(_ids)
 
-        For Each id In _ids
-            If AlunosFotos.ContainsKey(id) Then
-                _res(id) = AlunosFotos(id)
-            End If
-        Next
+        SyncLock (lock)
+            For Each id In _ids
+                If AlunosFotos.ContainsKey(id) Then
+                    _res(id) = AlunosFotos(id)
+                End If
+            Next
+        End SyncLock
 
         Return _res
     End Function
