@@ -453,7 +453,7 @@ Public Class PGrafico
             r.Subreports(1).Database.Tables(0).SetDataSource(a.Escola_Profissional.LogotiposRelatoriosDataTable)
             r.Subreports(1).DataDefinition.FormulaFields("NomeEscola").Text = "'" & FazTexto(a.Escola_Profissional.NomeImpressao) & "'"
 
-            r.DataDefinition.FormulaFields("TituloReport").Text = "'" & SessionHelperGraficosTelerik.CurrentChartTitle & "'"
+            r.DataDefinition.FormulaFields("TituloReport").Text = "'" & FazTexto(SessionHelperGraficosTelerik.CurrentChartTitle) & "'"
 
             r.Subreports(0).DataDefinition.FormulaFields("NomeMod").Text = "'Grafico'"
             r.Subreports(0).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(a.Config_profissional.LicenciadoNosRelatorios) & "'"
