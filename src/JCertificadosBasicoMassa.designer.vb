@@ -152,7 +152,7 @@ Partial Class JCertificadosBasicoMassa
     '
     'rbtDoc
     '
-    Me.rbtDoc.Checked = True
+    Me.rbtDoc.Checked = False
     Me.rbtDoc.CustomTemplate = "TemporarioRadioButtonStyler"
     Me.rbtDoc.ForeColor = System.Drawing.Color.Blue
     Me.rbtDoc.Location = New System.Drawing.Point(176, 24)
