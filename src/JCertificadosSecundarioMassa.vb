@@ -110,7 +110,7 @@ Public Class JCertificadosSecundarioMassa
             }
         'Gerar relatório
         If rbtDoc.Checked Then
-            dto.Extensao = ".doc"
+            dto.Extensao = ".docx"
             dto.Formato = InovarMais.Core.Shared.DownloadContentType.Docx
         ElseIf rbtPDF.Checked Then
             dto.Extensao = ".pdf"
