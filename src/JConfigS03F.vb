@@ -104,8 +104,6 @@ Public Class JConfigS03F
         ' Formato, Extensao and ExcelComRodape are read from printDTO after this call, so it must
         ' stay ahead of the ConfigS03F construction below.
         PreImpressao_PDF_DOC_Excel1.Print(printDTO)
-        Me.Close()
-        Me.Dispose()
 
         Dim configs As New ConfigS03F(ckbEstatistica.Checked, printDTO.Formato, printDTO.Extensao, rbtComAverbamento.Checked, ckbSemAver.Checked, ckbSemAverPositivos.Checked, ckbSemAverNegativos.Checked,
                                      ckbNotasEmPontos.Checked, ckbAlineas.Checked, ckbSombreado.Checked, ckbCIFPositivoComReprovacao.Checked, formatoNome, ckbMostraFaltasExcluidos.Checked,
@@ -114,5 +112,7 @@ Public Class JConfigS03F
         ' Does nothing when the opener set no handler; otherwise the handler gets one ConfigS03F
         ' per click.
         SelecionouOpcoes?.Invoke(configs)
+        Me.Close()
+        Me.Dispose()
     End Sub
 End Class
