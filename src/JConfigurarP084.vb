@@ -9,6 +9,7 @@ Public Class JConfigurarP084
     ''' </summary>
     Public PodeImprimir As Action(Of Boolean, Boolean, Boolean, Boolean, DataSet, Boolean, Boolean, Boolean, Boolean)
     Dim DSDisciplinas As New DataSet
+    Dim SemMediaDecLei139 As Boolean = False
 
     Private Sub BtFechar_Click(sender As Object, e As EventArgs)
         Dispose()
@@ -46,6 +47,7 @@ Public Class JConfigurarP084
         If anoInicialCurso >= anoLetivoPort235 Then
             chkMediaCursoDecLei139.Checked = False
             chkMediaCursoDecLei139.Visible = False
+            SemMediaDecLei139 = True
         End If
 
         Cursor = Cursors.Default
@@ -64,34 +66,33 @@ Public Class JConfigurarP084
             End If
         Next
 
+        ' With nothing ticked, the form stays open and the callback is not run.
+        If Lista.Count = DSDisciplinas.Tables(0).Rows.Count Then
+            MyMsg.W("Não indicou nenhuma disciplina", "Impressões")
+            Exit Sub
+        End If
+
         For i As Integer = 0 To Lista.Count - 1
             ' The grid rows hold these same DataRow objects in Tag, so unticked subjects are
             ' dropped from the table and the dataset passed on holds only ticked ones.
             DSDisciplinas.Tables(0).Rows.Remove(Lista(i))
         Next
-
-        ' With nothing ticked, the form stays open and the callback is not run.
-        If DSDisciplinas.Tables(0).Rows.Count = 0 Then
-            MyMsg.W("Não indicou nenhuma disciplina", "Impressões")
-            Exit Sub
-        End If
         Dim impObs As Boolean = chkObs.Checked
         ' Ticking enrolment observations also turns on the observations flag.
         If chkObsMatricula.Checked Then
             impObs = True
         End If
-        Dispose()
-        Close()
-
         If PodeImprimir IsNot Nothing Then
             PodeImprimir(CkbFCT.Checked, CkbPAP.Checked, impObs, chkMedia.Checked, DSDisciplinas, chkWord.Checked, chkMediaCursoDecLei139.Checked, chkLetraPreta.Checked, chkObsMatricula.Checked)
         End If
+        Dispose()
+        Close()
 
     End Sub
 
     Private Sub chkMedia_CheckedChanged(sender As Object, e As EventArgs) Handles chkMedia.CheckedChanged
         ' Only visibility changes, so the DL 139 box keeps its checked state.
-        chkMediaCursoDecLei139.Visible = chkMedia.Checked
+        chkMediaCursoDecLei139.Visible = chkMedia.Checked AndAlso Not SemMediaDecLei139
     End Sub
 
 
