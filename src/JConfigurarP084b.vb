@@ -21,8 +21,6 @@ Public Class JConfigurarP084b
     End Sub
 
     Private Sub BtGravar_Click(sender As Object, e As EventArgs) Handles BtImprimir.Click
-        Me.Dispose()
-        Me.Close()
         ' The third argument is true when either observations box is checked; the
         ' enrolment-observations box is also passed alone as the last argument.
         Dim lBoPodeImprimirObs As Boolean
@@ -34,6 +32,8 @@ Public Class JConfigurarP084b
         If PodeImprimir IsNot Nothing Then
             PodeImprimir(CkbFCT.Checked, CkbPAP.Checked, lBoPodeImprimirObs, chkMedia.Checked, chkMediaCursoDecLei139.Checked, chkLetraPreta.Checked, chkObsMatricula.Checked)
         End If
+        Me.Dispose()
+        Me.Close()
     End Sub
 
     ''' <summary>
