@@ -165,7 +165,7 @@ Partial Class JDiplomasBasicoMassa
         '
         'rbtDoc
         '
-        Me.rbtDoc.Checked = True
+        Me.rbtDoc.Checked = False
         Me.rbtDoc.CustomTemplate = "TemporarioRadioButtonStyler"
         Me.rbtDoc.ForeColor = System.Drawing.Color.Blue
         Me.rbtDoc.Location = New System.Drawing.Point(176, 24)
