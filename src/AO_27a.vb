@@ -364,8 +364,8 @@ Public Class AO_27a
                         n.Averbamentos = aver.GetDescription()
                 End Select
                 ' Legend entries are kept unique across students. The empty legend from
-                ' AdmitidoAExame or Case Else is also added once.
-                If Not legenda.Contains(legend) Then
+                ' AdmitidoAExame or Case Else is left out.
+                If legend <> "" AndAlso Not legenda.Contains(legend) Then
                     legenda.Add(legend)
                 End If
             End If
