@@ -26,6 +26,7 @@ Public Class AO_26A_2021
         Dim Reports = GetMatriculasParaRegisto(pkAluno)
         If Not Reports.Any Then
             MyMsg.W("Não existem dados para imprimir.")
+            Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
             Return
         End If
 
@@ -206,5 +207,6 @@ Public Class AO_26A_2021
         Next
         ' end file
         Publish(_send)
+        Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
     End Sub
 End Class
