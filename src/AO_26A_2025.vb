@@ -23,6 +23,7 @@ Public Class AO_26A_2025
 		' If the pupil has no enrolments, no page is built and nothing is published.
 		If Not listaMatriculas.Any Then
 			MyMsg.W("Não existem dados para imprimir.")
+			Me.Cursor = Cursors.Default
 			Return
 		End If
 
@@ -186,6 +187,7 @@ Public Class AO_26A_2025
 
 		' Publish only runs after the loop, so every page goes out together in one document.
 		Me.Publish(_send)
+		Me.Cursor = Cursors.Default
 
 	End Sub
 
