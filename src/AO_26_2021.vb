@@ -93,6 +93,7 @@ Public Class AO_26_2021
         ' A pupil with no enrolment at the accepted levels gets a warning and no report.
         If Not lstMatriculas.Any Then
             MyMsg.W("Não existem dados para imprimir.")
+            Me.Cursor = Cursors.Default
             Return
         End If
 
@@ -232,6 +233,7 @@ Public Class AO_26_2021
         ' Published once, after every page is added. _send stays True on a button click and takes
         ' the caller's value through Print(send).
         MyBase.Publish(_send)
+        Me.Cursor = Cursors.Default
     End Sub
 
     Private Function GetMatriculasParaRegisto(idAluno As Integer) As List(Of Registo2021)
