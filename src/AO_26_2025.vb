@@ -106,6 +106,7 @@ Public Class AO_26_2025
         ' Leaves before any page is added or published, so no empty document is produced.
         If Not ListObjAlunosMatricula.Any Then
             MyMsg.W("Não existem dados para imprimir.")
+            Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
             Exit Sub
         End If
 
@@ -260,6 +261,7 @@ Public Class AO_26_2025
         Next
 
         Me.Publish(_send)
+        Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
 
     End Sub
 
