@@ -38,6 +38,7 @@ Public Class AO_03
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -136,6 +137,7 @@ Public Class AO_03
 
         r.SetToReport(f)
 
-        SendFile(r.ToPDF, "AO03.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+        _PDF = r.ToPDF
+        If _send Then SendFile(_PDF, "AO03.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _PDF, "AO03", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
     End Sub
 End Class
