@@ -41,6 +41,7 @@ Public Class AO_04
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -156,6 +157,7 @@ Public Class AO_04
         ' A single report gets the whole list, with one row per subject in habs.Disciplinas order.
         rel.SetToReport(f)
 
-        SendFile(rel.ToPDF, "AO04.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+        _PDF = rel.ToPDF
+        If _send Then SendFile(_PDF, "AO04.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _PDF, "AO04", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
     End Sub
 End Class
