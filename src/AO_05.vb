@@ -45,6 +45,7 @@ Public Class AO_05
     Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -120,7 +121,8 @@ Public Class AO_05
                 .TipoFormacao = "Formação Média Técnica"
             }
         Dim reb = New AN05.Relatorio(rel)
-        Me.SendFile(reb.ToPDF, "AO05.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+        _pdf = reb.ToPDF
+        If _send Then Me.SendFile(_pdf, "AO05.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "AO05", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
 
     End Sub
 
