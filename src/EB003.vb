@@ -291,11 +291,10 @@ Public Class EB003
         If options Is Nothing Then
             dtoR.PrePrintConfis.MostraDominio = False
             dtoR.PrePrintConfis.MostraNotaDoDominio = False
-            SetPreConfigs(dtoR.PrePrintConfis)
         End If
 
         Dim reportDTO = New MyDTO(dtoR)
-        reportDTO.dtoReport.PrePrintConfis = options
+        reportDTO.dtoReport.PrePrintConfis = If(options, dtoR.PrePrintConfis)
         Dim tituloDocente = UtilService.GetDirectorDesignation(New DALENSINOBASICO.Turma(idTurma).Fk_Ano)
         reportDTO.TituloDocente = tituloDocente
 
