@@ -191,6 +191,12 @@ Public Class T2_BotoesTests
         Assert.Contains(AlunoNaTurma.Nome, Imprime(JanelaPrincipal.NovoBotao(tipo), AddressOf NomeCompleto))
     End Sub
 
+    ''' <summary>With the process number chosen in the dialog, the student's sheet prints the process number.</summary>
+    <Fact>
+    Public Sub EB056Ex_com_numero_de_processo_imprime_o_processo()
+        Assert.Contains("94017", Imprime(JanelaPrincipal.NovoBotao(GetType(EB056Ex)), Sub(f) Descendentes(f).OfType(Of RadioButton)().Where(Function(r) r.Name = "rbtnProcesso").ToList().ForEach(Sub(r) r.Checked = True)))
+    End Sub
+
     ''' <summary>The interim reports of the class: the school year has the interim end date of its terms set.</summary>
     <Theory>
     <InlineData(GetType(EB056a), "Quitéria Turma Teste")>
