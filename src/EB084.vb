@@ -85,9 +85,9 @@ Public Class EB084
 
 
         Dim oSessionHelper As SessionHelper = SessionHelper.GetFromSession
-        ' Only more than one entry in Turmas triggers the loop. With exactly one entry,
-        ' FK_Turma is used instead.
-        If oSessionHelper.Report.Turmas.Count > 1 Then
+        ' More than one entry in Turmas, or no FK_Turma, triggers the loop. With exactly one
+        ' entry and FK_Turma set, FK_Turma is used instead.
+        If oSessionHelper.Report.Turmas.Count > 1 OrElse oSessionHelper.Report.FK_Turma = 0 Then
             For Each kPi As KeyValuePair(Of Integer, String) In oSessionHelper.Report.Turmas
                 GeraRelatorio(kPi.Key, data.DataInicio, data.DataTermo, data.Formato, data.HorasMinimasParaSubsidioAlimentacao, data.NomeAbreviado, data.IncluirAssiduidadeECT)
             Next
