@@ -123,9 +123,9 @@ Public Class P103
 
         'Preparoação para várias turmas/cursos diferentes
         _LPKSTurmas.Clear()
-        ' With one class or none in Turmas, only FK_Turma is reported; the keys of Turmas are used
-        ' only when more than one class is selected.
-        If SessaoCurrente.Report.Turmas.Count > 1 Then
+        ' With one class or none in Turmas and FK_Turma set, only FK_Turma is reported; the keys
+        ' of Turmas are used when more than one class is selected or FK_Turma is not set.
+        If SessaoCurrente.Report.Turmas.Count > 1 OrElse SessaoCurrente.Report.FK_Turma = 0 Then
             _LPKSTurmas = SessaoCurrente.Report.Turmas.Keys.ToList
         Else
             _LPKSTurmas.Add(SessaoCurrente.Report.FK_Turma)
