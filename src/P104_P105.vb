@@ -162,9 +162,9 @@ Public Class P104
         _MostraLicencaNosRelatorios = ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios
 
         _LPKSTurmas.Clear()
-        ' Only a multi-class selection uses the Turmas keys. With one or no entry there,
-        ' FK_Turma is used.
-        If sh.Report.Turmas.Count > 1 Then
+        ' A multi-class selection, or no FK_Turma, uses the Turmas keys. With one or no entry
+        ' there and FK_Turma set, FK_Turma is used.
+        If sh.Report.Turmas.Count > 1 OrElse sh.Report.FK_Turma = 0 Then
             _LPKSTurmas = sh.Report.Turmas.Keys.ToList
         Else
             _LPKSTurmas.Add(sh.Report.FK_Turma)
