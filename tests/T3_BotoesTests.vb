@@ -141,6 +141,15 @@ Public Class T3_BotoesTests
     End Sub
 
     <Fact>
+    Public Sub EB106_imprime_a_turma_escolhida_so_na_selecao_de_turmas()
+        Executa("UPDATE identaluno SET nascimento = '2000-03-01' WHERE pk_identaluno = @p0", AlunoNaTurma.Id)
+        SessionHelper.GetFromSession().Report.FK_Turma = 0
+        _limpezaSessao.Add(Sub() SessionHelper.GetFromSession().Report.FK_Turma = AlunoNaTurma.Id)
+
+        Assert.Contains(AlunoNaTurma.Nome, T3_BotoesTests.Texto(New EB106()))
+    End Sub
+
+    <Fact>
     Public Sub EB064_imprime_as_faltas_do_aluno_por_disciplina_ate_a_data()
         AnoDoSessao()
         DisciplinaDaTurma("Matemática T3")
@@ -181,7 +190,9 @@ Public Class T3_BotoesTests
     Public Sub EB111_T_imprime_a_ata_com_a_ordem_de_trabalhos()
         Acta()
         PeriodosDaTurma()
-        Assert.Contains("Ponto T3", T3_BotoesTests.Texto(New EB111_T(), AddressOf Grava, GetType(JEscolhe_SeparaActaReuniao)))
+        Dim texto = T3_BotoesTests.Texto(New EB111_T(), AddressOf Grava, GetType(JEscolhe_SeparaActaReuniao))
+        Assert.Contains("Ponto T3", texto)
+        Assert.Contains("Turma: TT", texto)
     End Sub
 
     <Theory>
