@@ -95,9 +95,8 @@ Partial Public Class EB208
                                     ' decimal separator follows the current culture.
                                     valNovoCrt.Dominio = String.Format("{0} ({1}%)", dom.Dominio, Format(dom.Peso, "F2"))
                                     valNovoCrt.InstrumentoDeAvaliacao = instru.Instrumento
-                                    ' When a start date exists, the end date must exist too,
-                                    ' because reading .Value on an empty Nullable throws.
-                                    valNovoCrt.IntervaloDeDatas = If(Not instru.DataInico.HasValue, "", instru.DataInico.Value & " - " & instru.DataFim.Value)
+                                    ' A missing end date leaves the end of the range empty.
+                                    valNovoCrt.IntervaloDeDatas = If(Not instru.DataInico.HasValue, "", instru.DataInico.Value & " - " & If(instru.DataFim.HasValue, CStr(instru.DataFim.Value), ""))
 
                                     Dim periodosdoP = instru.Pesos.Select(Function(x) x.Periodo).ToList()
                                     ' A weight for period N is filled only when at least N regular
@@ -125,7 +124,7 @@ Partial Public Class EB208
                                     valNovoCrt = New Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados.Criterio
                                     valNovoCrt.Dominio = String.Format("{0} ({1}%)", dom.Dominio, Format(dom.Peso, "F2"))
                                     valNovoCrt.InstrumentoDeAvaliacao = instru.Instrumento
-                                    valNovoCrt.IntervaloDeDatas = If(Not instru.DataInico.HasValue, "", instru.DataInico.Value & " - " & instru.DataFim.Value)
+                                    valNovoCrt.IntervaloDeDatas = If(Not instru.DataInico.HasValue, "", instru.DataInico.Value & " - " & If(instru.DataFim.HasValue, CStr(instru.DataFim.Value), ""))
 
                                     ' Without semesters, the first three periods are always read,
                                     ' whether or not a weight exists for them, and each result is
