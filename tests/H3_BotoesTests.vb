@@ -57,7 +57,7 @@ Public Class H3_BotoesTests
                     f.Close()
                 End Sub,
                 Sub()
-                    AoAbrir(Function(f) TypeOf f Is JInsereData, Sub(f) CType(Descendentes(f).Single(Function(c) c.Name = "btnOK"), Button).PerformClick(), Sub() botao.Print(False))
+                    AoAbrir(Function(f) TypeOf f Is JInsereData, Sub(f) CType(Descendentes(f).Single(Function(c) c.Name = "btnOK"), Button).PerformClick(), Sub() botao.Print(True))
                     Aguarda(20, Function() ficheiro IsNot Nothing)
                 End Sub)
         sessao.FilePreview = Nothing
