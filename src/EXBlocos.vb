@@ -36,6 +36,7 @@ Public Class EXBlocos : Inherits ButtonTelerik : Implements IAmReportButton
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -98,7 +99,12 @@ Public Class EXBlocos : Inherits ButtonTelerik : Implements IAmReportButton
         ' the CQAP exports.
         Using xlsx As New PrettyXLSX()
             xlsx.AddShet(rowsArr, "Blocos", w, 0)
-            SendFile(xlsx.AsByteArray, "Blocos.xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx)
+            If _send Then
+                SendFile(xlsx.AsByteArray, "Blocos.xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx)
+            Else
+                _pdf = xlsx.AsByteArray
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Blocos", ".xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx))
+            End If
         End Using
     End Sub
 
