@@ -4,8 +4,8 @@ Imports InovarServices.EnsinoBasico
 Imports i9.Services.AtividadesExtra
 
 ''' <summary>
-''' Excel export of student criteria monitoring. It always downloads; PDF is never assigned and
-''' stays Nothing.
+''' Excel export of student criteria monitoring. A click downloads it; Print(False) keeps the
+''' bytes in PDF and hands them to the host instead.
 ''' </summary>
 Public Class EXMonitorizacaoCriteriosAlunos
     Inherits ButtonTelerik
@@ -43,9 +43,9 @@ Public Class EXMonitorizacaoCriteriosAlunos
     End Property
 
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
-        ' The stored flag is not read by the parameterless Print, so Print(False) still downloads.
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -72,7 +72,12 @@ Public Class EXMonitorizacaoCriteriosAlunos
 
         Dim _filebytes As Byte() = _dt.ExportToNewXLSXByteArrayExcel()
         ' The file name is fixed here, unlike the generic "Excel.xlsx" used by the other buttons.
-        Me.SendFile(_filebytes, "monitorizacaocriteriosalunos.xlsx", DownloadContentType.ExcelXLSX)
+        If _send Then
+            Me.SendFile(_filebytes, "monitorizacaocriteriosalunos.xlsx", DownloadContentType.ExcelXLSX)
+        Else
+            _pdf = _filebytes
+            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "monitorizacaocriteriosalunos", ".xlsx", DownloadContentType.ExcelXLSX))
+        End If
     End Sub
 
 End Class
