@@ -56,6 +56,7 @@ Public Class EXMonitorizacaoCriteriosDisciplinas
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -82,7 +83,12 @@ Public Class EXMonitorizacaoCriteriosDisciplinas
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
         Else
             ' The file name is fixed, so every download carries the same name.
-            SendFile(results.ExportToNewXLSXByteArrayExcel(False, ""), "monitorizacaocriteriosdisciplinas.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL)
+            If _send Then
+                SendFile(results.ExportToNewXLSXByteArrayExcel(False, ""), "monitorizacaocriteriosdisciplinas.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL)
+            Else
+                _pdf = results.ExportToNewXLSXByteArrayExcel(False, "")
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "monitorizacaocriteriosdisciplinas", ".xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL))
+            End If
         End If
     End Sub
 #End Region
