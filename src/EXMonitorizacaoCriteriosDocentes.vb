@@ -56,6 +56,7 @@ Public Class EXMonitorizacaoCriteriosDocentes
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -82,7 +83,12 @@ Public Class EXMonitorizacaoCriteriosDocentes
         If results Is Nothing Then
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
         Else
-            SendFile(results.ExportToNewXLSXByteArrayExcel(False, ""), "monitorizacaocriteriosdocentes.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL)
+            If _send Then
+                SendFile(results.ExportToNewXLSXByteArrayExcel(False, ""), "monitorizacaocriteriosdocentes.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL)
+            Else
+                _pdf = results.ExportToNewXLSXByteArrayExcel(False, "")
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "monitorizacaocriteriosdocentes", ".xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL))
+            End If
         End If
     End Sub
 #End Region
