@@ -58,6 +58,7 @@ Public Class EXPropostas
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -84,7 +85,12 @@ Public Class EXPropostas
         If results Is Nothing Then
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
         Else
-            SendFile(results.ExportToNewXLSXByteArrayExcel(False, ""), "Propostas.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL)
+            If _send Then
+                SendFile(results.ExportToNewXLSXByteArrayExcel(False, ""), "Propostas.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL)
+            Else
+                _pdf = results.ExportToNewXLSXByteArrayExcel(False, "")
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Propostas", ".xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL))
+            End If
         End If
     End Sub
 
