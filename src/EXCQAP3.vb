@@ -46,12 +46,13 @@ Public Class EXCQAP3 : Inherits InovarMais.Core.Web.UserControlBase : Implements
     End Property
 
     ''' <summary>
-    ''' The flag must be set before PerformClick because the click handler reads it; it keeps this
-    ''' value for later direct clicks.
+    ''' The flag must be set before PerformClick because the click handler reads it; it is set back
+    ''' to True afterwards for later direct clicks.
     ''' </summary>
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         btPrint.PerformClick()
+        _send = True
     End Sub
 
     Private Sub btPrint_Click(sender As Object, e As EventArgs) Handles btPrint.Click
