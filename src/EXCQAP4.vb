@@ -51,9 +51,10 @@ Public Class EXCQAP4
     End Property
 
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
-        ' This is never reset, so later user clicks reuse the last value.
+        ' Set back to True afterwards, so later user clicks download.
         _send = send
         btPrint.PerformClick()
+        _send = True
     End Sub
 
     Private _send As Boolean = True
