@@ -53,6 +53,7 @@ Public Class EXDisciplinasEscola
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         btPrint.PerformClick()
+        _send = True
     End Sub
 
     Private _send As Boolean = True
