@@ -52,9 +52,9 @@ Public Class EXEstatisticaDisciplina
 
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
-        ' This runs the same handler as a user click, and that click keeps reusing this flag until
-        ' it changes.
+        ' This runs the same handler as a user click; the flag is set back to True afterwards.
         btPrint.PerformClick()
+        _send = True
     End Sub
 
     Private _send As Boolean = True
