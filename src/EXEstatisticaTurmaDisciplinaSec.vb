@@ -51,10 +51,10 @@ Public Class EXEstatisticaTurmaDisciplinaSec
     End Property
 
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
-        ' The flag is not reset after the export. It applies to every later user click until Print
-        ' is called again.
+        ' The flag is set back to True after the export, so later user clicks download.
         _send = send
         Me.btPrint.PerformClick()
+        _send = True
     End Sub
 
     Private Sub btPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btPrint.Click
