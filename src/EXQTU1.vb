@@ -55,6 +55,7 @@ Public Class EXQTU1
       _send = send
       ' PerformClick reuses btPrint_Click rather than duplicating the export.
       btPrint.PerformClick()
+      _send = True
    End Sub
 #End Region
 
