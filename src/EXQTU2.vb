@@ -12,8 +12,7 @@ Public Class EXQTU2
    Implements IAmReportButton
 #Region "Globals"
    ''' <summary>
-   ''' Keeps its last value: after Print(False), a later user click also stores instead of
-   ''' downloading.
+   ''' Print sets it for its own click and then restores it, so a user click downloads.
    ''' </summary>
    Dim _send As Boolean = True
    Dim _pdf As Byte()
@@ -53,6 +52,7 @@ Public Class EXQTU2
    Public Sub Print(send As Boolean) Implements IAmReportButton.Print
       _send = send
       btPrint.PerformClick()
+      _send = True
    End Sub
 #End Region
 
