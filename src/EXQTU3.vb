@@ -52,6 +52,7 @@ Public Class EXQTU3
       _send = send
       ' Sets the mode first, because the click handler reads _send.
       btPrint.PerformClick()
+      _send = True
    End Sub
 #End Region
 
