@@ -70,9 +70,10 @@ Public Class EXQTU4
     End Property
 
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
-        ' _send keeps this value, so later clicks on the button follow the last value passed.
+        ' _send is set back to True afterwards, so later clicks on the button download.
         Me._send = send
         Me.btPrint.PerformClick()
+        Me._send = True
     End Sub
     Private Sub btPrint_Click(sender As Object, e As EventArgs) Handles btPrint.Click
 
