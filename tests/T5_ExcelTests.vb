@@ -91,6 +91,23 @@ Public Class T5_ExcelTests
                  Sub() Assert.Contains(Nome, LivroDe(CType(Activator.CreateInstance(botao), IAmReportButton), ficheiro)))
     End Sub
 
+    ''' <summary>After a print that keeps the bytes, the user's click on the button downloads the map again.</summary>
+    <Fact>
+    Public Sub EXQH2_depois_de_Print_False_o_clique_descarrega_o_mapa()
+        Dim report = SessionHelper.GetFromSession().Report
+        Dim pasta = InovarMais.Core.Web.Downloads.DownloadFolder()
+        ComValor(report, report.GetType(), "Reporting_DataTable_Mapa_QH2", Tabela(),
+                 Sub()
+                     Dim botao As New EXQH2()
+                     CType(botao, IAmReportButton).Print(False)
+                     Array.ForEach(IO.Directory.GetFiles(pasta, "MAPAQH2(*"), AddressOf IO.File.Delete)
+                     Descendentes(botao).OfType(Of Button)().First(Function(c) c.Name = "btPrint").PerformClick()
+                     Dim ficheiros = IO.Directory.GetFiles(pasta, "MAPAQH2(*")
+                     Array.ForEach(ficheiros, AddressOf IO.File.Delete)
+                     Assert.Single(ficheiros)
+                 End Sub)
+    End Sub
+
     ''' <summary>The exports whose table the statistics screens keep in the session through ReportingHelper.</summary>
     <Theory>
     <InlineData(GetType(EXDisciplinasEscola), "DisciplinasPrograma")>
