@@ -16,6 +16,28 @@ Public Class DadosTests
     End Sub
 
     <Fact>
+    Public Sub Zip_da_a_cada_nome_repetido_um_sufixo_seu()
+        Dim paginas = {"notas", "notas", "notas"}.Select(Function(n, i) Tuple.Create(n, CType(New MemoryStream({CByte(i)}), Stream))).ToList()
+
+        Using arquivo As New ZipArchive(New MemoryStream(EnsinoBasico.Zip.CompressStreamsToByteArray(paginas, ".pdf")))
+            Assert.Equal({"notas.pdf", "notas(1).pdf", "notas(2).pdf"}, arquivo.Entries.Select(Function(e) e.FullName))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Zip_com_password_cifra_o_json_e_guarda_os_acentos()
+        Dim zip As New EnsinoBasico.Zip()
+        zip.AddAsJsonToZip("{""Nome"":""Conceição""}", "aluno.json")
+
+        Using arquivo As New ICSharpCode.SharpZipLib.Zip.ZipFile(New MemoryStream(zip.RetornaZipComPassWord("segredo")))
+            arquivo.Password = "segredo"
+            Dim entrada = arquivo.GetEntry("aluno.json")
+            Assert.True(entrada.IsCrypted)
+            Assert.Equal("{""Nome"":""Conceição""}", New StreamReader(arquivo.GetInputStream(entrada), Text.Encoding.UTF8).ReadToEnd())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ProcessoValido_aceita_o_processo_de_um_aluno_e_avisa_de_um_que_ninguem_tem()
         Arranque.CriaContexto()
         Executa("INSERT INTO identaluno (pk_identaluno, nome, numeroprocesso) VALUES (@p0, 'Aluno de teste', @p1)", 9001, 90017)
