@@ -15,7 +15,7 @@ Public Class JOpcoesS02
 
         ' If neither option is checked, Extensao and Formato stay unassigned.
         If rbtDoc.Checked Then
-            reportets.Extensao = ".doc"
+            reportets.Extensao = ".docx"
             reportets.Formato = InovarMais.Core.Shared.DownloadContentType.DocX
         ElseIf rbtPDF.Checked Then
             reportets.Extensao = ".pdf"
