@@ -49,12 +49,12 @@ Partial Public Class JEscolhe_Periodo_Dominio
 
         End Select
 
-        Me.Close()
-
-        Me.Dispose()
         If SelecionouOpcoes IsNot Nothing Then
             SelecionouOpcoes.Invoke(periodo, Me.rbtnSim.Checked, Me.ckbSoMatriculados.Checked)
         End If
+        Me.Close()
+
+        Me.Dispose()
 
     End Sub
 End Class
