@@ -115,9 +115,8 @@ Public Class S14 : Inherits ButtonReport : Implements IAmReportButton
                     SendFile(_pdf, String.Concat(NomeReduzidoRelatorio, data.Extensao), DownloadContentType.Word)
                 End If
             Else
-                ' This message always carries ".pdf" and the PDF content type, whatever format was
-                ' chosen.
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeReduzidoRelatorio, ".pdf", DownloadContentType.PDF))
+                ' This message carries the same extension and content type as the download.
+                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeReduzidoRelatorio, data.Extensao, If(data.Formato = DownloadContentType.PDF, DownloadContentType.PDF, DownloadContentType.Word)))
             End If
         End If
 
