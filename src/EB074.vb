@@ -78,8 +78,8 @@ Public Class EB074
     End Sub
     Private Sub Generate(data As DTOReport)
         Dim l = data.MySession.Report.Matriculas.Values.ToList
-        ' The selected pupil is added only if absent, so no pupil gets two certificates.
-        If Not l.Contains(data.MySession.Report.FK_Aluno) Then
+        ' The selected pupil is added only if set and absent, so no pupil gets two certificates.
+        If data.MySession.Report.FK_Aluno <> 0 AndAlso Not l.Contains(data.MySession.Report.FK_Aluno) Then
             l.Add(data.MySession.Report.FK_Aluno)
         End If
         For Each a In l
