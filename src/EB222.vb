@@ -132,7 +132,7 @@ Public Class EB222
 
         Dim async As New ASyncTask
         Dim idsAlunos = r.MySession.Report.Matriculas.Values.ToList()
-        If Not idsAlunos.Contains(r.MySession.Report.FK_Aluno) Then
+        If r.MySession.Report.FK_Aluno <> 0 AndAlso Not idsAlunos.Contains(r.MySession.Report.FK_Aluno) Then
             idsAlunos.Add(r.MySession.Report.FK_Aluno)
         End If
 
