@@ -200,14 +200,13 @@ Public Class CRViewModelDataWareHousingTurmaBase
         result.Columns.Add("Media", GetType(String))
 
         ' Requires at least five grade ranges. Ranges 0 to 4 fill NotaUm to NotaCinco in that
-        ' order. The last column passes the full grade set as both arguments and takes no class
-        ' id.
+        ' order. The last column is the mean of all numeric grades for the period.
         result.Rows.Add(alunos.PercentagemNotas(Periodo, intervalosNotas(0).Gama.ToArray(), _todasNotas, idTurma).ToString("0.00"),
                         alunos.PercentagemNotas(Periodo, intervalosNotas(1).Gama.ToArray(), _todasNotas, idTurma).ToString("0.00"),
                         alunos.PercentagemNotas(Periodo, intervalosNotas(2).Gama.ToArray(), _todasNotas, idTurma).ToString("0.00"),
                         alunos.PercentagemNotas(Periodo, intervalosNotas(3).Gama.ToArray(), _todasNotas, idTurma).ToString("0.00"),
                         alunos.PercentagemNotas(Periodo, intervalosNotas(4).Gama.ToArray(), _todasNotas, idTurma).ToString("0.00"),
-                        alunos.PercentagemNotas(Periodo, _todasNotas, _todasNotas).ToString("0.00"))
+                        If(alunos.GetNotasNumericasToArray(Periodo).Any, Statistical.Average.Mean(alunos.GetNotasNumericasToArray(Periodo)), New Double).ToString("0.00"))
 
         Return result
     End Function
