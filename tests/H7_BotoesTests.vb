@@ -324,6 +324,14 @@ Public Class H7_BotoesTests
         T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome)
     End Sub
 
+    ''' <summary>A CEF enrolment not yet concluded has no completion date: the certificate warns and prints nothing.</summary>
+    <Fact>
+    Public Sub CEF003F_sem_data_de_conclusao_avisa_e_nao_imprime()
+        CursoCEF()
+        Executa("UPDATE matricula SET fk_situacaodamatricula = NULL, datasituacaodamatricula = NULL WHERE pk_matricula = @p0", AlunoNaTurma.Id)
+        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(CEF003F)), "não tem data(s) de conclusão preenchidas.")
+    End Sub
+
     ''' <summary>A concluded CEF course still lacks what these documents certify: the school certificate situation, a capitalised UFCD.</summary>
     <Theory>
     <InlineData(GetType(CEF002E), "não está com a situação Certificado Escolar.")>
