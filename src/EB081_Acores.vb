@@ -147,7 +147,7 @@ Public Class EB081_Acores
         ' When an error popup is shown, nothing is published.
         If UtilsNewLayout.ShowStackTracePopUp(_erro) Then Return
 
-        PublishWithFileName(_send, _tipo, _extensao, NomeReduzidoRelatorio, False)
+        _pdf = PublishWithFileName(_send, _tipo, _extensao, NomeReduzidoRelatorio, False)
     End Sub
 
     Private Sub GenerateReport(param As MyData)
