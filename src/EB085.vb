@@ -186,7 +186,7 @@ Public Class EB085
 
         oReport.AddSource(list)
         ' Any format other than PDF gets the ".xls" extension.
-        PublishWithFileName(oReport, _send, data.Formato, If(data.Formato = InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", ".xls"), NomeReduzidoRelatorio)
+        _pdf = PublishWithFileName(oReport, _send, data.Formato, If(data.Formato = InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", ".xls"), NomeReduzidoRelatorio)
 
         Me.Cursor = Cursors.Default
     End Sub
