@@ -108,7 +108,7 @@ Public Class EB087 : Inherits ButtonTelerik : Implements IAmReportButton
         relatorio.AddSource(formulas)
 
         ' Always PDF, whatever format could be chosen elsewhere.
-        PublishWithFileName(relatorio, Me._send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
+        _pdf = PublishWithFileName(relatorio, Me._send, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
     End Sub
 
 End Class
