@@ -152,7 +152,7 @@ Public Class EB104
 
                 report.SetToReport(dadosFormula)
 
-                PublishWithFileName(report, _send, DownloadContentType.pdf, ".pdf", NomeReduzidoRelatorio)
+                _pdf = PublishWithFileName(report, _send, DownloadContentType.pdf, ".pdf", NomeReduzidoRelatorio)
 
                 ' The access log is written only after PublishWithFileName returns. An exception
                 ' while publishing means no log entry.
