@@ -115,7 +115,7 @@ Public Class EB124
                 End Using
             End Using
         Next
-        PublishWithFileName(_send, DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio, False)
+        _pdf = PublishWithFileName(_send, DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio, False)
     End Sub
 
 #Region "Extra Print Needs"
