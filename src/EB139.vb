@@ -118,7 +118,7 @@ Public Class EB139
         Next
         ' The log is written only after all classes are paged and published, and covers only
         ' students whose rows were printed.
-        Publish(_send, data)
+        _pdf = Publish(_send, data)
 
         SaveRGPDLog(_idsAlunos)
 
