@@ -346,7 +346,7 @@ Public Class EB221
     End Sub
 
     Private Sub FinishPrinting(prePrint As PrePrintDTO)
-        Publish(_send, prePrint, True)
+        _pdf = Publish(_send, prePrint, True)
     End Sub
 
 #End Region
