@@ -209,11 +209,11 @@ Public Class P002
         objReport.AddSource(dt)
         ' Excel wins when both Excel and Word are chosen. PDF is used when neither is.
         If ImpExcel Then
-            PublishWithFileName(objReport, _send, DownloadContentType.Excel, "", "Pauta_Avaliacao_Modulo")
+            _pdf = PublishWithFileName(objReport, _send, DownloadContentType.Excel, "", "Pauta_Avaliacao_Modulo")
         ElseIf ImpWord Then
-            PublishWithFileName(objReport, _send, DownloadContentType.Word, "", "Pauta_Avaliacao_Modulo")
+            _pdf = PublishWithFileName(objReport, _send, DownloadContentType.Word, "", "Pauta_Avaliacao_Modulo")
         Else
-            PublishWithFileName(objReport, _send, DownloadContentType.Pdf, "", "Pauta_Avaliacao_Modulo")
+            _pdf = PublishWithFileName(objReport, _send, DownloadContentType.Pdf, "", "Pauta_Avaliacao_Modulo")
         End If
 
         Me.Cursor = Cursors.Default
