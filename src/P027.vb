@@ -306,7 +306,7 @@ Public Class P027
         Else
             ' Publishes every page added by GeraRelatorio under the name Sumarios_Por_Data,
             ' honouring the send flag from Print(send).
-            PublishWithFileName(_send, DownloadContentType._pdf, "", "Sumarios_Por_Data", False)
+            _pdf = PublishWithFileName(_send, DownloadContentType._pdf, "", "Sumarios_Por_Data", False)
         End If
     End Sub
 End Class
