@@ -262,7 +262,7 @@ Public Class P062
 
     Private Sub MostraPDFGerado()
         Me.Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
-        Me.PublishWithFileName(_send, _TipoRelatorio, "", "Pauta_Avaliacao_Final")
+        _pdf = Me.PublishWithFileName(_send, _TipoRelatorio, "", "Pauta_Avaliacao_Final")
         Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
     End Sub
 
