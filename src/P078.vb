@@ -176,7 +176,7 @@ Public Class P078
         Next
 
         ' _send is True unless the interface Print(send) set it otherwise.
-        PublishWithFileName(_send, tipo, "", "Registo_Percurso_Escolar", False)
+        _pdf = PublishWithFileName(_send, tipo, "", "Registo_Percurso_Escolar", False)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -221,7 +221,7 @@ Public Class P078
             Next
         Next
 
-        PublishWithFileName(_send, tipo, "", "Registo_Percurso_Escolar", False)
+        _pdf = PublishWithFileName(_send, tipo, "", "Registo_Percurso_Escolar", False)
         Me.Cursor = Cursors.Default
     End Sub
 
