@@ -379,7 +379,7 @@ Public Class P078T
             MyMsg.Print(_ErroBarraProgresso)
         Else
             ' The file name stays the same whichever student or format was chosen.
-            Me.PublishWithFileName(_send, GetTipo(), "", "Registo_Percurso_Escolar")
+            Me._pdf = Me.PublishWithFileName(_send, GetTipo(), "", "Registo_Percurso_Escolar")
         End If
     End Sub
     Private Sub SaveRGPD(LFKAlunos As List(Of Integer))
