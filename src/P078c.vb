@@ -142,7 +142,7 @@ Public Class P078c
         GerarMapa_P078c(_IDAluno, IDTurma, sessao.AnoLectivoProfissional.AnoLectivoInteiro, appHelper.Escola.ID, appHelper.Config_profissional.ConfigOrdemNAturalModulos, appHelper.Escola_Profissional.LogotiposRelatoriosDataTable, appHelper.Escola_Profissional.NomeImpressao, appHelper.Escola.TipoOrgaoGestao, appHelper.Config_profissional.LicenciadoNosRelatorios, appHelper.Config_profissional.NomeEmpresaNosRelatorios, appHelper.Config_profissional.MostraLicencaNosRelatorios, appHelper.Config_profissional.AnoCurricular123, Observacoes, Portaria, appHelper.Escola_Profissional.CodigoMISI, tipo, AssinaturaServicosAdministracaoEscolar, appHelper.Escola.TipoChefeServicosAdministrativos)
 
         ' Publishes the page added by GerarMapa_P078c under the given file name.
-        PublishWithFileName(_send, tipo, "", "Registo_Percurso_Escolar", False)
+        _pdf = PublishWithFileName(_send, tipo, "", "Registo_Percurso_Escolar", False)
 
         Cursor = Cursors.Default
     End Sub
