@@ -171,7 +171,7 @@ Public Class P105A : Inherits ButtonReport_Profissional_Telerik
         Next
         ' One file holds all subject pages. _send chooses between download and keeping it for
         ' later publication, as described on Print(send).
-        PublishWithFileName(_send, DownloadContentType.PDF, ".pdf", "Cronograma")
+        _pdf = PublishWithFileName(_send, DownloadContentType.PDF, ".pdf", "Cronograma")
         Cursor = Cursors.Default
     End Sub
 
