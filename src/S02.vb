@@ -592,7 +592,7 @@ Public Class S02 : Inherits ButtonReport : Implements IAmReportButton, IHaveDado
     End Sub
 
     Private Sub FinishPrinting(prePrint As PrePrintDTO)
-        Publish(_send, prePrint, True)
+        _pdf = Publish(_send, prePrint, True)
     End Sub
 
 #Region "RGPD"
