@@ -119,7 +119,7 @@ Public Class S13 : Inherits ButtonTelerik : Implements IAmReportButton
 
         ' Publishes together all pages added by ImprimeMapa013. A student whose data is missing
         ' gets a warning and adds no page.
-        PublishWithFileName(_send, data, NomeReduzidoRelatorio)
+        _pdf = PublishWithFileName(_send, data, NomeReduzidoRelatorio)
     End Sub
 
     ''' <summary>
