@@ -172,7 +172,7 @@ Public Class P068
             ' document is disposed.
             Me.AddPage(numero, prePrint.Formato)
 
-            Me.PublishWithFileName(_send, prePrint, "Dados_Pessoais_Aluno")
+            Me._pdf = Me.PublishWithFileName(_send, prePrint, "Dados_Pessoais_Aluno")
 
         End Using
 
