@@ -154,10 +154,18 @@ Public Class H2_BotoesTests
         DisciplinaDoAluno("Matemática H2")
         Linha("propostaavaliacao", "pk_propostaavaliacao", "fk_matricula, fk_disciplina, periodo, intercalar, nota", Id, AlunoNaTurma.Id, Id, 2, False, "Suficiente H2")
 
-        Dim impresso = Descarregado(GetType(EB162))
+        ' Print(False) hands the file to the host on the bus.
+        Dim entregue As New Impresso()
+        InovarMais.Core.Bus.MessageBus.Instance.Register(entregue)
+        Try
+            AoAbrir(Function(f) TypeOf f Is JEscolhePreImpressaoOpcoes, AddressOf T3_BotoesTests.Grava, Sub() JanelaPrincipal.NovoBotao(GetType(EB162)).Print(False))
+        Finally
+            InovarMais.Core.Bus.MessageBus.Instance.Unregister(entregue)
+        End Try
+        Dim texto = Impresso.TextoDoPdf(entregue.Ficheiro)
 
-        Assert.Contains(AlunoNaTurma.Nome, impresso)
-        Assert.Contains("Suficiente H2", impresso)
+        Assert.Contains(AlunoNaTurma.Nome, texto)
+        Assert.Contains("Suficiente H2", texto)
     End Sub
 
     ''' <summary>A school of the group (escolaagrupamento 82001) that holds the class.</summary>
