@@ -45,6 +45,7 @@ Public Class P008
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
 #Region "Implementations"
@@ -176,11 +177,14 @@ Public Class P008
             ' Word takes precedence over Excel when both are chosen. PDF is used when neither
             ' is chosen.
             If ImpWord Then
-                SendFile(rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Word)), "Plano_Formacao.doc", DownloadContentType.Word)
+                _pdf = rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Word)).ToByteArray
+                If _send Then SendFile(_pdf, "Plano_Formacao.doc", DownloadContentType.Word) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Plano_Formacao", ".doc", DownloadContentType.Word))
             ElseIf ImpExcel Then
-                SendFile(rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Excel)), "Plano_Formacao.xls", DownloadContentType.Excel)
+                _pdf = rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Excel)).ToByteArray
+                If _send Then SendFile(_pdf, "Plano_Formacao.xls", DownloadContentType.Excel) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Plano_Formacao", ".xls", DownloadContentType.Excel))
             Else
-                SendFile(rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)), "Plano_Formacao.pdf", DownloadContentType.Pdf)
+                _pdf = rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)).ToByteArray
+                If _send Then SendFile(_pdf, "Plano_Formacao.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Plano_Formacao", ".pdf", DownloadContentType.Pdf))
 
             End If
         End Using
