@@ -343,12 +343,14 @@ Public Class P012
     Private Sub MostrarPDFGerado()
         If Trim(_ErroBarraProgresso) <> "" Then
             MyMsg.Print(_ErroBarraProgresso)
+            _send = True
             Return
         End If
         ' Reached when no class was chosen or nothing was produced.
         If _LPDF.Count = 0 Then
             Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
+            _send = True
             Exit Sub
         End If
 
@@ -362,14 +364,18 @@ Public Class P012
         ' A single stream is sent as it is. Several spreadsheets are zipped, and several PDFs
         ' are merged into one document.
         If _LPDF.Count = 1 Then
-            SendFile(_LPDF(0), NomeFicheiro & Ext, DCT)
+            _pdf = _LPDF(0).ToByteArray
+            If _send Then SendFile(_pdf, NomeFicheiro & Ext, DCT) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeFicheiro, Ext, DCT))
         Else
             If _imprimirEmExcel Then
-                SendFile(Zip.CompressStreamsToByteArray(_LPDF, Ext), NomeFicheiro & ".zip", DCT)
+                _pdf = Zip.CompressStreamsToByteArray(_LPDF, Ext)
+                If _send Then SendFile(_pdf, NomeFicheiro & ".zip", DCT) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeFicheiro, ".zip", DCT))
             Else
-                SendFile(Utils.JuntarVariosPDFsNumSo(Me, _LPDF, False), NomeFicheiro & Ext, DCT)
+                _pdf = Utils.JuntarVariosPDFsNumSo(Me, _LPDF, False)
+                If _send Then SendFile(_pdf, NomeFicheiro & Ext, DCT) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeFicheiro, Ext, DCT))
             End If
         End If
+        _send = True
     End Sub
 
     ''' <summary>
