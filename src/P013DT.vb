@@ -622,10 +622,12 @@ Public Class P013DT
 
             ' All streams are merged into one file. _TodosAlunos is passed through with the
             ' list.
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, _TodosAlunos), "Registo_Individual.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, _TodosAlunos)
+            If _send Then SendFile(_pdf, "Registo_Individual.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Registo_Individual", ".pdf", InovarMais.Core.Shared.DownloadContentType.Pdf))
 
             Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
         End If
+        _send = True
     End Sub
 
     ''' <summary>
