@@ -56,6 +56,7 @@ Public Class P015
     Public Sub [Print](send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
     Public ReadOnly Property NomeExtensoRelatorio() As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
@@ -456,9 +457,10 @@ Public Class P015
 
             ' Word exports are always named ".doc". Other formats use the extension chosen in
             ' the options.
-            SendFile(rpt.ExportToStream(_Opcoes.Formato.ToCrystalFormat()),
+            _pdf = rpt.ExportToStream(_Opcoes.Formato.ToCrystalFormat()).ToByteArray
+            If _send Then SendFile(_pdf,
                      "Certidao_Concluido{0}".FormatWith(
-                         IIf(_Opcoes.Formato = DownloadContentType.Word, ".doc", _Opcoes.Extensao)), _Opcoes.Formato)
+                         IIf(_Opcoes.Formato = DownloadContentType.Word, ".doc", _Opcoes.Extensao)), _Opcoes.Formato) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Certidao_Concluido", IIf(_Opcoes.Formato = DownloadContentType.Word, ".doc", _Opcoes.Extensao), _Opcoes.Formato))
         End Using
         Me.Cursor = Cursors.Default
     End Sub
