@@ -44,6 +44,7 @@ Public Class P022
   Public Sub Print(send As Boolean) Implements IAmReportButton.Print
     _send = send
     Print()
+    _send = True
   End Sub
 
 #Region "IAmReportButton"
@@ -226,7 +227,8 @@ Public Class P022
                                                        DataNascimento, Nacionalidade, TipoAutorizacaoResidencia, ValidadeAutorizacaoResidencia, EmitidoPor, Residencia, Concelho, dadosMoradaNaturalidade.Naturalidade.Estrangeiro, is_autorizacao)
 
       ' The report is disposed when the Using block ends, once the file has been sent.
-      SendFileWithFilename(report, "Contrato_Formacao.pdf", DownloadContentType.PDF, data.FolhaEmBrancoSeparar)
+      _pdf = Export(report, DownloadContentType.PDF).ToByteArray
+      If _send Then SendFileWithFilename(report, "Contrato_Formacao.pdf", DownloadContentType.PDF, data.FolhaEmBrancoSeparar) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Contrato_Formacao", ".pdf", DownloadContentType.PDF))
     End Using
 
     Cursor = Cursors.Default
