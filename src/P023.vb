@@ -53,6 +53,7 @@ Public Class P023
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
 #Region "IHaveDadosSensiveis"
@@ -187,10 +188,12 @@ Public Class P023
             If ImprimirEmWord Then
                 ' Word output cannot be merged here, so each stream goes into the zip as a
                 ' separate .doc. PDF output is joined into a single file.
-                SendFile(Zip.CompressStreamsToByteArray(lLista, ".doc"), "Contrato_Formacao.zip", DownloadContentType.Doc)
+                _pdf = Zip.CompressStreamsToByteArray(lLista, ".doc")
+                If _send Then SendFile(_pdf, "Contrato_Formacao.zip", DownloadContentType.Doc) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Contrato_Formacao", ".zip", DownloadContentType.Doc))
             Else
 
-                SendFile(Utils.JuntarVariosPDFsNumSo(Me, lLista, False), "Contrato_Formacao.pdf", DownloadContentType.PDF)
+                _pdf = Utils.JuntarVariosPDFsNumSo(Me, lLista, False)
+                If _send Then SendFile(_pdf, "Contrato_Formacao.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Contrato_Formacao", ".pdf", DownloadContentType.PDF))
             End If
 
         Else
@@ -271,9 +274,11 @@ Public Class P023
         If lFKAlunosFCTEstagio.Count > 0 Then SaveRGPD(lFKAlunosFCTEstagio)
 
         If ImprimirEmWord Then
-            SendFile(Zip.CompressStreamsToByteArray(lLista, ".doc"), "Contrato_Formacao.zip", DownloadContentType.Doc)
+            _pdf = Zip.CompressStreamsToByteArray(lLista, ".doc")
+            If _send Then SendFile(_pdf, "Contrato_Formacao.zip", DownloadContentType.Doc) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Contrato_Formacao", ".zip", DownloadContentType.Doc))
         Else
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, lLista, False), "Contrato_Formacao.pdf", DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, lLista, False)
+            If _send Then SendFile(_pdf, "Contrato_Formacao.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Contrato_Formacao", ".pdf", DownloadContentType.PDF))
         End If
     End Sub
 
@@ -413,9 +418,11 @@ Public Class P023
                 End If
             Else
                 If ImprimirEmWord Then
-                    SendFile(wCr.ExportToStream(ExportFormatType.WordForWindows), "Contrato_Formacao.doc", DownloadContentType.Doc)
+                    _pdf = wCr.ExportToStream(ExportFormatType.WordForWindows).ToByteArray
+                    If _send Then SendFile(_pdf, "Contrato_Formacao.doc", DownloadContentType.Doc) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Contrato_Formacao", ".doc", DownloadContentType.Doc))
                 Else
-                    SendFile(wCr.ExportToStream(DownloadContentType.PDF.ToCrystalFormat), "Contrato_Formacao.pdf", DownloadContentType.PDF)
+                    _pdf = wCr.ExportToStream(DownloadContentType.PDF.ToCrystalFormat).ToByteArray
+                    If _send Then SendFile(_pdf, "Contrato_Formacao.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Contrato_Formacao", ".pdf", DownloadContentType.PDF))
                 End If
             End If
 
@@ -529,9 +536,11 @@ Public Class P023
                 End If
             Else
                 If ImprimirEmWord Then
-                    SendFile(wCr.ExportToStream(ExportFormatType.WordForWindows), "Contrato_Formacao.doc", DownloadContentType.Doc)
+                    _pdf = wCr.ExportToStream(ExportFormatType.WordForWindows).ToByteArray
+                    If _send Then SendFile(_pdf, "Contrato_Formacao.doc", DownloadContentType.Doc) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Contrato_Formacao", ".doc", DownloadContentType.Doc))
                 Else
-                    SendFile(wCr.ExportToStream(DownloadContentType.PDF.ToCrystalFormat), "Contrato_Formacao.pdf", DownloadContentType.PDF)
+                    _pdf = wCr.ExportToStream(DownloadContentType.PDF.ToCrystalFormat).ToByteArray
+                    If _send Then SendFile(_pdf, "Contrato_Formacao.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Contrato_Formacao", ".pdf", DownloadContentType.PDF))
                 End If
             End If
 
