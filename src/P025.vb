@@ -201,21 +201,26 @@ Public Class P025
 
         If Trim(_ErroBarraProgresso) <> "" Then
             MyMsg.Print(_ErroBarraProgresso)
+            _send = True
             Exit Sub
         End If
 
         If _ListaPDF.Count = 0 Then
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
+            _send = True
             Exit Sub
         End If
 
         ' Excel output is zipped with one .xls per class instead of merged. PDF output is always
         ' merged into one file, even for a single class.
         If _FormatoExcel Then
-            SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horas_Leccionadas_Docentes_Anual.zip", InovarMais.Core.Shared.DownloadContentType.GenericContent)
+            _pdf = Zip.CompressStreamsToByteArray(_ListaPDF, ".xls")
+            If _send Then SendFile(_pdf, "Horas_Leccionadas_Docentes_Anual.zip", InovarMais.Core.Shared.DownloadContentType.GenericContent) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horas_Leccionadas_Docentes_Anual", ".zip", InovarMais.Core.Shared.DownloadContentType.GenericContent))
         Else
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_Docentes_Anual.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+            If _send Then SendFile(_pdf, "Horas_Leccionadas_Docentes_Anual.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horas_Leccionadas_Docentes_Anual", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
         End If
+        _send = True
 
     End Sub
 
