@@ -239,16 +239,20 @@ Public Class P026
         Else
             If _ListaPDF.Count = 0 Then
                 MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
+                _send = True
                 Return
             End If
             If _FormatoExcel Then
                 ' Every stream gets the .xls extension inside the zip. In PDF mode the streams
                 ' are merged into a single file.
-                SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horas_Frequentadas_Alunos_Anual.zip", DownloadContentType._zip)
+                _pdf = Zip.CompressStreamsToByteArray(_ListaPDF, ".xls")
+                If _send Then SendFile(_pdf, "Horas_Frequentadas_Alunos_Anual.zip", DownloadContentType._zip) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horas_Frequentadas_Alunos_Anual", ".zip", DownloadContentType._zip))
             Else
-                SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Frequentadas_Alunos_Anual.pdf", DownloadContentType._pdf)
+                _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+                If _send Then SendFile(_pdf, "Horas_Frequentadas_Alunos_Anual.pdf", DownloadContentType._pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horas_Frequentadas_Alunos_Anual", ".pdf", DownloadContentType._pdf))
             End If
         End If
+        _send = True
 
     End Sub
 End Class
