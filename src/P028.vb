@@ -93,6 +93,7 @@ Public Class P028
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public Event ClicouBotao()
@@ -187,7 +188,8 @@ Public Class P028
             rep.Subreports.Item(1).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = "" & Application.Config_profissional.MostraLicencaNosRelatorios & ""
             rep.Subreports.Item(1).DataDefinition.FormulaFields.Item("MostraDataImpressao").Text = "" & MostraDataImpressao & ""
 
-            SendFile(rep.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat), "Sumarios_Por_Disciplina.pdf", DownloadContentType.Pdf)
+            _pdf = rep.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "Sumarios_Por_Disciplina.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Sumarios_Por_Disciplina", ".pdf", DownloadContentType.Pdf))
         End Using
         Cursor = Cursors.Default
     End Sub
