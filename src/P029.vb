@@ -50,6 +50,7 @@ Public Class P029
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio() As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -149,7 +150,8 @@ Public Class P029
             ' Unlike P028, this report sets no MostraDataImpressao formula.
             rep.Subreports.Item(1).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = "" & Application.Config_profissional.MostraLicencaNosRelatorios & ""
 
-            SendFile(rep.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat), "Comparativo_Medias.pdf", DownloadContentType.Pdf)
+            _pdf = rep.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "Comparativo_Medias.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Comparativo_Medias", ".pdf", DownloadContentType.Pdf))
         End Using
         Cursor = Cursors.Default
     End Sub
