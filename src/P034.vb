@@ -90,6 +90,7 @@ Public Class P034
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
     Private Sub Print()
 
@@ -143,11 +144,13 @@ Public Class P034
                 If SessionHelper.GetFromSession().User.E_INOVAR Then
                     GeraExcelV2()
                 Else
-                    SendFile(Zip.CompressStreamsToByteArray(_listaStreamsPDF, ".xls"), NomeFicheiroFinal & ".zip", DownloadContentType.Xlsx)
+                    _pdf = Zip.CompressStreamsToByteArray(_listaStreamsPDF, ".xls")
+                    If _send Then SendFile(_pdf, NomeFicheiroFinal & ".zip", DownloadContentType.Xlsx) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeFicheiroFinal, ".zip", DownloadContentType.Xlsx))
                 End If
 
             Else
-                SendFile(Utils.JuntarVariosPDFsNumSo(Me, _listaStreamsPDF, False), NomeFicheiroFinal & ".pdf", DownloadContentType.Pdf)
+                _pdf = Utils.JuntarVariosPDFsNumSo(Me, _listaStreamsPDF, False)
+                If _send Then SendFile(_pdf, NomeFicheiroFinal & ".pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, NomeFicheiroFinal, ".pdf", DownloadContentType.Pdf))
             End If
 
         Else
@@ -624,7 +627,8 @@ Public Class P034
         End If
 
         Dim _finalDT As DataTable = _dataTotal.Sort("Nome", True).ToTable
-        SendFile(_finalDT.ExportToNewXLSXByteArrayExcel(False, ""), "Horas_Leccionadas_Turmas.xlsx", DownloadContentType.Xlsx)
+        _pdf = _finalDT.ExportToNewXLSXByteArrayExcel(False, "")
+        If _send Then SendFile(_pdf, "Horas_Leccionadas_Turmas.xlsx", DownloadContentType.Xlsx) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horas_Leccionadas_Turmas", ".xlsx", DownloadContentType.Xlsx))
 
     End Sub
 #End Region
