@@ -286,6 +286,7 @@ Public Class P035
         ' produced.
         If Trim(_ErroBarraProgresso) <> "" Then
             MyMsg.Print(_ErroBarraProgresso)
+            _send = True
             Exit Sub
         End If
 
@@ -293,12 +294,15 @@ Public Class P035
         If _ListaPDF.Count = 0 Then
             ' Reached when no stream was produced, e.g. for a class with no students listed.
             MyMsg.W("Não existem dados para Imprimir.", "Impressões")
+            _send = True
             Exit Sub
         End If
 
         ' All streams become one PDF. WordInFrame is the content type this code pairs with PDF
         ' output.
-        SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Ficha_Habilitacoes.pdf", DownloadContentType.WordInFrame)
+        _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+        If _send Then SendFile(_pdf, "Ficha_Habilitacoes.pdf", DownloadContentType.WordInFrame) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ficha_Habilitacoes", ".pdf", DownloadContentType.WordInFrame))
+        _send = True
 
     End Sub
 
