@@ -36,6 +36,7 @@ Public Class P036
         _send = send
 
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -127,7 +128,8 @@ Public Class P036
             Relat.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" + App.Config_profissional.NomeEmpresaNosRelatorios + "'"
             Relat.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & App.Config_profissional.MostraLicencaNosRelatorios & ""
 
-            SendFile(Relat.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat), "Mapa_Faltas_Aluno.pdf", DownloadContentType.Pdf)
+            _pdf = Relat.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "Mapa_Faltas_Aluno.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Aluno", ".pdf", DownloadContentType.Pdf))
         End Using
         Me.Cursor = Cursors.Default
     End Sub
