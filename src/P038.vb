@@ -55,6 +55,7 @@ Public Class P038
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Me.Print()
+        _send = True
     End Sub
 
 
@@ -199,7 +200,8 @@ Public Class P038
                 ' This value gets no quotes, so the formula receives it as a raw value rather than
                 ' a string.
                 .Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & ah.Config_profissional.MostraLicencaNosRelatorios & ""
-                Me.SendFile(.ExportToStream(DownloadContentType.PDF.ToCrystalFormat), "Mapa_Faltas_Trianual.pdf", DownloadContentType.PDF)
+                _pdf = .ExportToStream(DownloadContentType.PDF.ToCrystalFormat).ToByteArray
+                If _send Then Me.SendFile(_pdf, "Mapa_Faltas_Trianual.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Trianual", ".pdf", DownloadContentType.PDF))
             End With
         End Using
         Cursor = Cursors.Default
