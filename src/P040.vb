@@ -300,17 +300,21 @@ Public Class P040
 		' A generation error takes precedence over the empty check.
 		If Trim(_ErroBarraProgresso) <> "" Then
 			MyMsg.Print(_ErroBarraProgresso)
+			_send = True
 			Return
 		End If
 
 		If _ListaPDF.Count = 0 Then
 			MyMsg.W("Não existem dados para Imprimir.", "Impressões")
+			_send = True
 			Return
 		End If
 
 		' Streams are merged in list order, which is subject order with each subject's modules 1
 		' to 7 before 8 to 14.
-		SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "MapaFaltasDisciplinaModulo.pdf", DownloadContentType.Pdf)
+		_pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+		If _send Then SendFile(_pdf, "MapaFaltasDisciplinaModulo.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "MapaFaltasDisciplinaModulo", ".pdf", DownloadContentType.Pdf))
+		_send = True
 
 	End Sub
 
