@@ -35,6 +35,7 @@ Public Class P041
 		_send = send
 
 		Print()
+		_send = True
 	End Sub
 
 
@@ -128,7 +129,8 @@ Public Class P041
 			Relat.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & App.Config_profissional.MostraLicencaNosRelatorios & ""
 			' The PDF is sent while the report is still open. The Using block disposes the report
 			' afterwards.
-			SendFile(Relat.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat), "Mapa_Faltas_Aluno_Modulo.pdf", DownloadContentType.Pdf)
+			_pdf = Relat.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
+			If _send Then SendFile(_pdf, "Mapa_Faltas_Aluno_Modulo.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Aluno_Modulo", ".pdf", DownloadContentType.Pdf))
 		End Using
 		Me.Cursor = Cursors.Default
 
