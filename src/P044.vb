@@ -21,6 +21,7 @@ Public Class P044
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
@@ -113,8 +114,8 @@ Public Class P044
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
             Exit Sub
         End If
-        ' This report is always downloaded, whatever the Print(send) value.
-        MyBase.SendFile(Utils.JuntarVariosPDFsNumSo(Me, ListaPdf, False), "Mapa_Estatistico_Faltas_Ano_Lectivo_Disciplina.pdf", [Shared].DownloadContentType.Pdf)
+        _pdf = Utils.JuntarVariosPDFsNumSo(Me, ListaPdf, False)
+        If _send Then MyBase.SendFile(_pdf, "Mapa_Estatistico_Faltas_Ano_Lectivo_Disciplina.pdf", [Shared].DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Estatistico_Faltas_Ano_Lectivo_Disciplina", ".pdf", [Shared].DownloadContentType.Pdf))
     End Sub
 
     ''' <summary>
