@@ -11,7 +11,7 @@ Imports InovarServices.CrystalReportsExtensions
 
 ''' <summary>
 ''' Report button for the yearly summarised hours of one teacher. The teacher comes from the
-''' session's report selection, and the report is always sent as a download.
+''' session's report selection, and the report is downloaded, or with Print(False) published for the caller.
 ''' </summary>
 Public Class P046
 
@@ -23,6 +23,7 @@ Public Class P046
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
@@ -117,7 +118,8 @@ Public Class P046
             crpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios & "'"
             crpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication().Config_profissional.MostraLicencaNosRelatorios
 
-            MyBase.SendFile(crpt.ExportToStream([Shared].DownloadContentType.Pdf.ToCrystalFormat), "Mapa_Horas_Sumariadas_Cargo.pdf", [Shared].DownloadContentType.Pdf)
+            _pdf = crpt.ExportToStream([Shared].DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
+            If _send Then MyBase.SendFile(_pdf, "Mapa_Horas_Sumariadas_Cargo.pdf", [Shared].DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Horas_Sumariadas_Cargo", ".pdf", [Shared].DownloadContentType.Pdf))
         End Using
         Me.Cursor = Cursors.Default
 
