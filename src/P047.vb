@@ -26,6 +26,7 @@ Public Class P047 : Inherits ButtonReport_Profissional : Implements IAmReportBut
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -104,7 +105,8 @@ Public Class P047 : Inherits ButtonReport_Profissional : Implements IAmReportBut
             Report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication().Config_profissional.MostraLicencaNosRelatorios
             ' The export runs inside Using, so the stream is produced before the report is
             ' disposed.
-            SendFile(Report.ExportToStream(DownloadContentType.PDF.ToCrystalFormat()), "Registo_Sumarios_Cargo.pdf", DownloadContentType.PDF)
+            _pdf = Report.ExportToStream(DownloadContentType.PDF.ToCrystalFormat()).ToByteArray
+            If _send Then SendFile(_pdf, "Registo_Sumarios_Cargo.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Registo_Sumarios_Cargo", ".pdf", DownloadContentType.PDF))
         End Using
         Cursor = Cursors.Default
     End Sub
