@@ -55,6 +55,7 @@ Public Class P050
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public Overridable ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -202,9 +203,11 @@ Public Class P050
             rpt.Subreports(3).DataDefinition.FormulaFields("MostraDataImpressao").Text = CStr(mostraData)
 
             If ehWord Then
-                SendFile(rpt.ExportToStream(DownloadContentType.WordDocument.ToCrystalFormat), "Ata.doc", DownloadContentType.WordDocument)
+                _pdf = rpt.ExportToStream(DownloadContentType.WordDocument.ToCrystalFormat).ToByteArray
+                If _send Then SendFile(_pdf, "Ata.doc", DownloadContentType.WordDocument) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ata", ".doc", DownloadContentType.WordDocument))
             Else
-                SendFile(rpt.ExportToStream(DownloadContentType.PortableDocumentFormat.ToCrystalFormat), "Ata.pdf", DownloadContentType.PortableDocumentFormat)
+                _pdf = rpt.ExportToStream(DownloadContentType.PortableDocumentFormat.ToCrystalFormat).ToByteArray
+                If _send Then SendFile(_pdf, "Ata.pdf", DownloadContentType.PortableDocumentFormat) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ata", ".pdf", DownloadContentType.PortableDocumentFormat))
             End If
         End Using
         Cursor = Cursors.Default
