@@ -48,6 +48,7 @@ Public Class P050b
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public Overridable ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
@@ -231,9 +232,11 @@ Public Class P050b
 
             ' Any type other than Word is exported as PDF.
             If BExportaWord Then
-                SendFile(ATA_Report.ExportToStream(DownloadContentType.Word.ToCrystalFormat), "Ata.doc", DownloadContentType.Word)
+                _pdf = ATA_Report.ExportToStream(DownloadContentType.Word.ToCrystalFormat).ToByteArray
+                If _send Then SendFile(_pdf, "Ata.doc", DownloadContentType.Word) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ata", ".doc", DownloadContentType.Word))
             Else
-                Me.SendFile(ATA_Report.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat), "Ata.pdf", DownloadContentType.Pdf)
+                _pdf = ATA_Report.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
+                If _send Then Me.SendFile(_pdf, "Ata.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ata", ".pdf", DownloadContentType.Pdf))
             End If
         End Using
         Me.Cursor = Cursors.Default
