@@ -45,6 +45,7 @@ Public Class P050c
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public Overridable ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
@@ -141,7 +142,8 @@ Public Class P050c
 
         ' When no student produced a report, a warning is shown instead of a file.
         If Ficheiros.Count <> 0 Then
-            Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, Ficheiros, False), "Ata_PAP.pdf", DownloadContentType.Pdf)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, Ficheiros, False)
+            If _send Then Me.SendFile(_pdf, "Ata_PAP.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ata_PAP", ".pdf", DownloadContentType.Pdf))
         Else
             MyMsg.W("Não existem dados para imprimir.", "Impressões")
         End If
