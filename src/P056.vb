@@ -223,6 +223,7 @@ Public Class P056
         ' sent.
         If Trim(_ErroBarraProgresso) <> "" Then
             MyMsg.Print(_ErroBarraProgresso)
+            _send = True
             Exit Sub
         End If
 
@@ -230,14 +231,17 @@ Public Class P056
         If _ListaPDF.Count = 0 Then
             Cursor = Cursors.Default
             MyMsg.W("Não existem dados para imprimir.", "Impressões")
+            _send = True
             Exit Sub
         End If
 
         Cursor = Cursors.WaitCursor
         ' All per-student PDFs go out as one merged download.
-        SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Pedido_Atualizacao_Dados.pdf", DownloadContentType.Pdf)
+        _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+        If _send Then SendFile(_pdf, "Pedido_Atualizacao_Dados.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pedido_Atualizacao_Dados", ".pdf", DownloadContentType.Pdf))
 
         Cursor = Cursors.Default
+        _send = True
     End Sub
 
     ''' <summary>
