@@ -182,18 +182,22 @@ Public Class P056a
     ' An error takes precedence, and no partial file is sent.
     If Trim(_ErroBarraProgresso) <> "" Then
       MyMsg.Print(_ErroBarraProgresso)
+      _send = True
       Exit Sub
     End If
     If _ListaPDF.Count = 0 Then
       Me.Cursor = Cursors.Default
       MyMsg.W("Não existem dados para Imprimir.", "Impressões")
+      _send = True
       Exit Sub
     End If
     Me.Cursor = Cursors.WaitCursor
 
     ' The PDFs are merged in the order they were added, which is the dictionary's order.
-    SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Pedido_Actualizacao_Dados.pdf", DownloadContentType.PDF)
+    _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+    If _send Then SendFile(_pdf, "Pedido_Actualizacao_Dados.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pedido_Actualizacao_Dados", ".pdf", DownloadContentType.PDF))
     Me.Cursor = Cursors.Default
+    _send = True
   End Sub
 
 
