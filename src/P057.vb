@@ -30,6 +30,7 @@ Public Class P057
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         Me._send = send
         Me.Print()
+        Me._send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio() As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -290,7 +291,8 @@ Public Class P057
             MyMsg.Print(_ErroBarraProgresso)
         Else
             If _ImpExcel Then
-                Me.SendFile(_DTExcel.ExportToNewXLSXByteArrayExcel(False, ""), "Empresas.xlsx", InovarMais.Core.Shared.DownloadContentType.Excel)
+                _pdf = _DTExcel.ExportToNewXLSXByteArrayExcel(False, "")
+                If _send Then Me.SendFile(_pdf, "Empresas.xlsx", InovarMais.Core.Shared.DownloadContentType.Excel) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Empresas", ".xlsx", InovarMais.Core.Shared.DownloadContentType.Excel))
             Else
                 ' The list is empty when no company was found.
                 If Me._ListaPDFS.Count = 0 Then
@@ -300,11 +302,14 @@ Public Class P057
                 Else
                     Me.Cursor = Cursors.WaitCursor
                     If _ImpWord Then
-                        Me.SendFile(Zip.CompressStreamsToByteArray(Me._ListaPDFS, ".doc"), "Ficha_Empresa.zip", InovarMais.Core.Shared.DownloadContentType.Word)
+                        _pdf = Zip.CompressStreamsToByteArray(Me._ListaPDFS, ".doc")
+                        If _send Then Me.SendFile(_pdf, "Ficha_Empresa.zip", InovarMais.Core.Shared.DownloadContentType.Word) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ficha_Empresa", ".zip", InovarMais.Core.Shared.DownloadContentType.Word))
                     ElseIf _ImpExcel Then
-                        Me.SendFile(Zip.CompressStreamsToByteArray(Me._ListaPDFS, ".xls"), "Ficha_Empresa.zip", InovarMais.Core.Shared.DownloadContentType.Excel)
+                        _pdf = Zip.CompressStreamsToByteArray(Me._ListaPDFS, ".xls")
+                        If _send Then Me.SendFile(_pdf, "Ficha_Empresa.zip", InovarMais.Core.Shared.DownloadContentType.Excel) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ficha_Empresa", ".zip", InovarMais.Core.Shared.DownloadContentType.Excel))
                     Else
-                        Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, Me._ListaPDFS, False), "Ficha_Empresa.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+                        _pdf = Utils.JuntarVariosPDFsNumSo(Me, Me._ListaPDFS, False)
+                        If _send Then Me.SendFile(_pdf, "Ficha_Empresa.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ficha_Empresa", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
                     End If
                     ' Disposed only after SendFile has received the built byte array; the
                     ' streams are its source.
