@@ -24,6 +24,7 @@ Public Class P058
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         Me._send = send
         Me.Print()
+        Me._send = True
     End Sub
 
     Private ServicoEmpresa As New EmpresaService
@@ -208,7 +209,8 @@ Public Class P058
 
             ' File extension and content type both follow _ImpWord. _FolhaEmBrancoSeparar is
             ' passed on unchanged.
-            SendFileWithFilename(report, "Protocolo_Empresas" & (If(_ImpWord, ".doc", ".pdf")), If(_ImpWord, InovarMais.Core.Shared.DownloadContentType.Word, InovarMais.Core.Shared.DownloadContentType.PDF), _FolhaEmBrancoSeparar)
+            Me._pdf = Export(report, If(_ImpWord, InovarMais.Core.Shared.DownloadContentType.Word, InovarMais.Core.Shared.DownloadContentType.PDF)).ToByteArray
+            If Me._send Then SendFileWithFilename(report, "Protocolo_Empresas" & (If(_ImpWord, ".doc", ".pdf")), If(_ImpWord, InovarMais.Core.Shared.DownloadContentType.Word, InovarMais.Core.Shared.DownloadContentType.PDF), _FolhaEmBrancoSeparar) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, Me._pdf, "Protocolo_Empresas", If(_ImpWord, ".doc", ".pdf"), If(_ImpWord, InovarMais.Core.Shared.DownloadContentType.Word, InovarMais.Core.Shared.DownloadContentType.PDF)))
 
         End Using
 
