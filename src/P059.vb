@@ -33,6 +33,7 @@ Public Class P059
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -215,7 +216,8 @@ Public Class P059
 
             ' There is no pre-print step here, so the report is exported straight to a stream with
             ' no blank-sheet separation.
-            MyBase.SendFile(Report.ExportToStream(InovarMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat), "Requerimento.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+            _pdf = Report.ExportToStream(InovarMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat).ToByteArray
+            If _send Then MyBase.SendFile(_pdf, "Requerimento.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Requerimento", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
 
         End Using
 
