@@ -59,6 +59,7 @@ Public Class P059a
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -271,7 +272,8 @@ Public Class P059a
             ' ("True"/"False") rather than a string literal.
             Rel.Subreports(1).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = helper.Config_profissional.MostraLicencaNosRelatorios & ""
 
-            SendFile(Rel.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat), "Requerimento.pdf", DownloadContentType.Pdf)
+            _pdf = Rel.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "Requerimento.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Requerimento", ".pdf", DownloadContentType.Pdf))
 
         End Using
 
