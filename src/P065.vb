@@ -62,6 +62,7 @@ Public Class P065
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Private Sub Print()
@@ -200,7 +201,8 @@ Public Class P065
 
         'send pdf
         If ListaMultiplosStreams.Count > 0 Then
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, ListaMultiplosStreams, False), "Registo_Presencas.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, ListaMultiplosStreams, False)
+            If _send Then SendFile(_pdf, "Registo_Presencas.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Registo_Presencas", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
         Else
             Me.Cursor = Cursors.Default
             MyMsg.W("Não existem dados para imprimir", "Impressões")
@@ -333,7 +335,8 @@ Public Class P065
 
         'send pdf
         If ListaMultiplosStreams.Count > 0 Then
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, ListaMultiplosStreams, False), "Registo_Presencas.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, ListaMultiplosStreams, False)
+            If _send Then SendFile(_pdf, "Registo_Presencas.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Registo_Presencas", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
         Else
             Me.Cursor = Cursors.Default
             MyMsg.W("Não existem dados para imprimir", "Impressões")
