@@ -67,6 +67,7 @@ Public Class P066
         ' Stores the flag, then runs the same interactive flow as the button click.
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property PDF() As Byte() Implements IAmReportButton.PDF
@@ -221,7 +222,8 @@ Public Class P066
 
             ' Pages are merged in the order they were generated, which follows the order of the
             ' summaries returned.
-            MyBase.SendFile(Utils.JuntarVariosPDFsNumSo(Me, ListaPDFs, False), "Registo_Presencas_Turno.pdf", InovarMais.Core.[Shared].DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, ListaPDFs, False)
+            If _send Then MyBase.SendFile(_pdf, "Registo_Presencas_Turno.pdf", InovarMais.Core.[Shared].DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Registo_Presencas_Turno", ".pdf", InovarMais.Core.[Shared].DownloadContentType.PDF))
 
         Else
             Me.Cursor = Cursors.Default
@@ -339,7 +341,8 @@ Public Class P066
 
         If ListaPDFs.Count > 0 Then
 
-            MyBase.SendFile(Utils.JuntarVariosPDFsNumSo(Me, ListaPDFs, False), "Registo_Presencas_Turno.pdf", InovarMais.Core.[Shared].DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, ListaPDFs, False)
+            If _send Then MyBase.SendFile(_pdf, "Registo_Presencas_Turno.pdf", InovarMais.Core.[Shared].DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Registo_Presencas_Turno", ".pdf", InovarMais.Core.[Shared].DownloadContentType.PDF))
 
         Else
             Me.Cursor = Cursors.Default
