@@ -22,6 +22,7 @@ Public Class P071
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 #Region "IAmReportButton"
 
@@ -278,9 +279,11 @@ Public Class P071
                 If Word Then
                     ' Word pages go out as separate files in a zip, while PDF pages are merged
                     ' into one file.
-                    SendFile(Zip.CompressStreamsToByteArray(ListaMS, ".doc"), "Mapa_Faltas_Medidas_Correctivas.zip", DownloadContentType.Word)
+                    _pdf = Zip.CompressStreamsToByteArray(ListaMS, ".doc")
+                    If _send Then SendFile(_pdf, "Mapa_Faltas_Medidas_Correctivas.zip", DownloadContentType.Word) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Medidas_Correctivas", ".zip", DownloadContentType.Word))
                 Else
-                    SendFile(Utils.JuntarVariosPDFsNumSo(Me, ListaMS, False), "Mapa_Faltas_Medidas_Correctivas.pdf", DownloadContentType.Pdf)
+                    _pdf = Utils.JuntarVariosPDFsNumSo(Me, ListaMS, False)
+                    If _send Then SendFile(_pdf, "Mapa_Faltas_Medidas_Correctivas.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Medidas_Correctivas", ".pdf", DownloadContentType.Pdf))
                 End If
             End If
 
@@ -391,9 +394,11 @@ Public Class P071
                     End If
                 Else
                     If Word = True Then
-                        SendFile(.ExportToStream(CrystalDecisions.Shared.ExportFormatType.WordForWindows), "Mapa_Faltas_Medidas_Correctivas.doc", DownloadContentType.Word)
+                        _pdf = .ExportToStream(CrystalDecisions.Shared.ExportFormatType.WordForWindows).ToByteArray
+                        If _send Then SendFile(_pdf, "Mapa_Faltas_Medidas_Correctivas.doc", DownloadContentType.Word) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Medidas_Correctivas", ".doc", DownloadContentType.Word))
                     Else
-                        SendFile(.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat), "Mapa_Faltas_Medidas_Correctivas.pdf", DownloadContentType.Pdf)
+                        _pdf = .ExportToStream(DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
+                        If _send Then SendFile(_pdf, "Mapa_Faltas_Medidas_Correctivas.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Medidas_Correctivas", ".pdf", DownloadContentType.Pdf))
                     End If
                 End If
 
