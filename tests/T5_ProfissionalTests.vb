@@ -211,7 +211,7 @@ Public Class T5_ProfissionalTests
 
     <Fact>
     Public Sub P015_descarrega_a_certidao_do_aluno()
-        Assert.Contains(Nome, Impresso.TextoDescarregado(Botao(GetType(P015)), "Certidao_Concluido.pdf"))
+        Assert.Contains(Nome, Impresso.TextoDe(Botao(GetType(P015))))
     End Sub
 
     <Theory>

@@ -73,7 +73,7 @@ Public Class T6_ProfissionalTests
     <InlineData(GetType(P059))>
     <InlineData(GetType(P059a))>
     Public Sub Requerimento_descarrega_o_aluno_selecionado(botao As Type)
-        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDescarregado(Cria(botao), "Requerimento.pdf"))
+        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDe(Cria(botao)))
     End Sub
 
     <Fact>
