@@ -27,6 +27,7 @@ Public Class P071b
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -223,9 +224,11 @@ Public Class P071b
                 If Word Then
                     ' Word parts are zipped as separate .doc files, while PDF parts are merged
                     ' into a single file.
-                    Me.SendFile(Zip.CompressStreamsToByteArray(listaStreams, ".doc"), "Mapa_Faltas_Medidas_Correctivas.zip", DownloadContentType.word)
+                    _pdf = Zip.CompressStreamsToByteArray(listaStreams, ".doc")
+                    If _send Then Me.SendFile(_pdf, "Mapa_Faltas_Medidas_Correctivas.zip", DownloadContentType.word) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Medidas_Correctivas", ".zip", DownloadContentType.word))
                 Else
-                    Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, listaStreams, False), "Mapa_Faltas_Medidas_Correctivas.pdf", DownloadContentType.pdf)
+                    _pdf = Utils.JuntarVariosPDFsNumSo(Me, listaStreams, False)
+                    If _send Then Me.SendFile(_pdf, "Mapa_Faltas_Medidas_Correctivas.pdf", DownloadContentType.pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Medidas_Correctivas", ".pdf", DownloadContentType.pdf))
                 End If
             End If
         End If
@@ -311,9 +314,11 @@ Public Class P071b
                 End If
             Else
                 If Word Then
-                    Me.SendFile(RelDoc.ExportToStream(CrystalDecisions.Shared.ExportFormatType.WordForWindows), "Mapa_Faltas_Medidas_Correctivas.doc", DownloadContentType.word)
+                    _pdf = RelDoc.ExportToStream(CrystalDecisions.Shared.ExportFormatType.WordForWindows).ToByteArray
+                    If _send Then Me.SendFile(_pdf, "Mapa_Faltas_Medidas_Correctivas.doc", DownloadContentType.word) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Medidas_Correctivas", ".doc", DownloadContentType.word))
                 Else
-                    Me.SendFile(RelDoc.ExportToStream(DownloadContentType.pdf.ToCrystalFormat), "Mapa_Faltas_Medidas_Correctivas.pdf", DownloadContentType.pdf)
+                    _pdf = RelDoc.ExportToStream(DownloadContentType.pdf.ToCrystalFormat).ToByteArray
+                    If _send Then Me.SendFile(_pdf, "Mapa_Faltas_Medidas_Correctivas.pdf", DownloadContentType.pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Medidas_Correctivas", ".pdf", DownloadContentType.pdf))
                 End If
             End If
         End Using
