@@ -49,6 +49,7 @@ Public Class P072b
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -136,11 +137,14 @@ Public Class P072b
         If LStreams.Count Then
             Select Case _Tipo
                 Case DownloadContentType.DOC
-                    SendFile(Zip.CompressStreamsToByteArray(LStreams, ".doc"), "Ficha_Identificacao.zip", DownloadContentType.DOC)
+                    _pdf = Zip.CompressStreamsToByteArray(LStreams, ".doc")
+                    If _send Then SendFile(_pdf, "Ficha_Identificacao.zip", DownloadContentType.DOC) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ficha_Identificacao", ".zip", DownloadContentType.DOC))
                 Case DownloadContentType.PDF
-                    SendFile(Utils.JuntarVariosPDFsNumSo(Me, LStreams, False), "Ficha_Identificacao.pdf", DownloadContentType.PDF)
+                    _pdf = Utils.JuntarVariosPDFsNumSo(Me, LStreams, False)
+                    If _send Then SendFile(_pdf, "Ficha_Identificacao.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ficha_Identificacao", ".pdf", DownloadContentType.PDF))
                 Case DownloadContentType.XLS
-                    SendFile(Zip.CompressStreamsToByteArray(LStreams, ".xls"), "Ficha_Identificacao.zip", DownloadContentType.XLS)
+                    _pdf = Zip.CompressStreamsToByteArray(LStreams, ".xls")
+                    If _send Then SendFile(_pdf, "Ficha_Identificacao.zip", DownloadContentType.XLS) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ficha_Identificacao", ".zip", DownloadContentType.XLS))
             End Select
         End If
         Me.Cursor = Cursors.Default
