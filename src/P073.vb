@@ -224,7 +224,9 @@ Public Class P073
             MyRPT.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & _MostraLicencaNosRelatorios & ""
 
             Dim stream = MyRPT.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat())
-            SendFile(stream, "Alunos_Horas_Medidas_Recuperacao.pdf", DownloadContentType.Pdf)
+            _pdf = stream.ToByteArray
+            If _send Then SendFile(_pdf, "Alunos_Horas_Medidas_Recuperacao.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Alunos_Horas_Medidas_Recuperacao", ".pdf", DownloadContentType.Pdf))
+            _send = True
         End Using
 
         Me.Cursor = Cursors.Default
