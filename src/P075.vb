@@ -34,6 +34,7 @@ Public Class P075
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public Sub New(ByVal nomeMenu As String)
@@ -218,7 +219,8 @@ Public Class P075
             ' Passed without quotes, so Crystal reads the value as a non-string expression;
             ' appending "" only converts it to text.
             Rel.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = Aplicacao.Config_profissional.MostraLicencaNosRelatorios & ""
-            SendFile(Rel.ExportToStream(InovarMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat), "Pauta_Avaliacao_Modulo.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+            _pdf = Rel.ExportToStream(InovarMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "Pauta_Avaliacao_Modulo.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Avaliacao_Modulo", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
         End Using
 
         Cursor = Gizmox.WebGUI.Forms.Cursors.Default
