@@ -29,6 +29,7 @@ Public Class P076
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public Sub New(ByVal nomeMenu As String)
@@ -122,7 +123,8 @@ Public Class P076
             Rel.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios & ""
 
 
-            SendFile(Rel.ExportToStream(InovarMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat), "Horario_Atendimento.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+            _pdf = Rel.ExportToStream(InovarMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "Horario_Atendimento.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horario_Atendimento", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
         End Using
 
         Cursor = Gizmox.WebGUI.Forms.Cursors.Default
