@@ -246,14 +246,18 @@ Public Class P077c
 
         Select Case _TipoR
             Case InovarMais.Core.Shared.DownloadContentType.ExcelBinary
-                Me.SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horario_Docente.zip", InovarMais.Core.Shared.DownloadContentType.ExcelBinary)
+                _pdf = Zip.CompressStreamsToByteArray(_ListaPDF, ".xls")
+                If _send Then Me.SendFile(_pdf, "Horario_Docente.zip", InovarMais.Core.Shared.DownloadContentType.ExcelBinary) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horario_Docente", ".zip", InovarMais.Core.Shared.DownloadContentType.ExcelBinary))
             Case InovarMais.Core.Shared.DownloadContentType.WordForWindows
-                Me.SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Horario_Docente.zip", InovarMais.Core.Shared.DownloadContentType.WordForWindows)
+                _pdf = Zip.CompressStreamsToByteArray(_ListaPDF, ".doc")
+                If _send Then Me.SendFile(_pdf, "Horario_Docente.zip", InovarMais.Core.Shared.DownloadContentType.WordForWindows) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horario_Docente", ".zip", InovarMais.Core.Shared.DownloadContentType.WordForWindows))
             Case Else
                 ' Only PDFs are merged into a single file. Excel and Word weeks are sent as
                 ' separate entries in a zip.
-                Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horario_Docente.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+                _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+                If _send Then Me.SendFile(_pdf, "Horario_Docente.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horario_Docente", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
         End Select
+        _send = True
 
     End Sub
 
