@@ -430,15 +430,18 @@ Public Class P079
             Else
                 If (ImpWord) Then
                     ' Each stream becomes one file with a ".doc" extension inside the zip.
-                    SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Pauta_Chamada_Epoca_Recuperacao.zip", DownloadContentType.ZIP)
+                    _pdf = Zip.CompressStreamsToByteArray(_ListaPDF, ".doc")
+                    If _send Then SendFile(_pdf, "Pauta_Chamada_Epoca_Recuperacao.zip", DownloadContentType.ZIP) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Chamada_Epoca_Recuperacao", ".zip", DownloadContentType.ZIP))
 
                 Else
                     ' The PDFs are merged in list order, which is discipline order and then
                     ' module order.
-                    SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Pauta_Chamada_Epoca_Recuperacao.pdf", DownloadContentType.PDF)
+                    _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+                    If _send Then SendFile(_pdf, "Pauta_Chamada_Epoca_Recuperacao.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Chamada_Epoca_Recuperacao", ".pdf", DownloadContentType.PDF))
                 End If
             End If
         End If
+        _send = True
 
     End Sub
 
