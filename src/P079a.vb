@@ -31,6 +31,7 @@ Public Class P079a
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Me.Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -141,9 +142,11 @@ Public Class P079a
             objReport.Subreports(1).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = "" & app.Config_profissional.MostraLicencaNosRelatorios & ""
 
             If ImpWord Then
-                SendFile(objReport.ExportToStream(InovarMais.Core.Shared.DownloadContentType.Word.ToCrystalFormat()), "Pauta_Chamada_Epoca_Recuperacao.doc", DownloadContentType.Word)
+                _pdf = objReport.ExportToStream(InovarMais.Core.Shared.DownloadContentType.Word.ToCrystalFormat()).ToByteArray
+                If _send Then SendFile(_pdf, "Pauta_Chamada_Epoca_Recuperacao.doc", DownloadContentType.Word) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Chamada_Epoca_Recuperacao", ".doc", DownloadContentType.Word))
             Else
-                SendFile(objReport.ExportToStream(InovarMais.Core.Shared.DownloadContentType.Pdf.ToCrystalFormat()), "Pauta_Chamada_Epoca_Recuperacao.pdf", DownloadContentType.Pdf)
+                _pdf = objReport.ExportToStream(InovarMais.Core.Shared.DownloadContentType.Pdf.ToCrystalFormat()).ToByteArray
+                If _send Then SendFile(_pdf, "Pauta_Chamada_Epoca_Recuperacao.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Chamada_Epoca_Recuperacao", ".pdf", DownloadContentType.Pdf))
             End If
 
         End Using
