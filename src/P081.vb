@@ -175,8 +175,10 @@ Public Class P081
             If _ListaPDF.Count = 0 Then
                 MyMsg.W("Não existem dados para imprimir.", "Impressões")
             Else
-                Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Calendario_Epoca_Recuperacao.pdf", DownloadContentType.Pdf)
+                _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+                If _send Then Me.SendFile(_pdf, "Calendario_Epoca_Recuperacao.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Calendario_Epoca_Recuperacao", ".pdf", DownloadContentType.Pdf))
             End If
         End If
+        _send = True
     End Sub
 End Class
