@@ -204,8 +204,10 @@ Public Class P082
             If _ListaPDF.Count = 0 Then
                 MyMsg.W("Não existem dados para imprimir.", "Impressões")
             Else
-                Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Boletim_Inscricao_EpocaRecuperacao.pdf", DownloadContentType.Pdf)
+                _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+                If _send Then Me.SendFile(_pdf, "Boletim_Inscricao_EpocaRecuperacao.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Boletim_Inscricao_EpocaRecuperacao", ".pdf", DownloadContentType.Pdf))
             End If
         End If
+        _send = True
     End Sub
 End Class
