@@ -220,10 +220,13 @@ Public Class P082xls
 
 
         If _ListaPDF.Count = 1 Then
-            SendFile(_ListaPDF(0), "Boletim_Inscricao_EpocaRecuperacao.xls", DownloadContentType.Excel)
+            _pdf = _ListaPDF(0).ToByteArray
+            If _send Then SendFile(_pdf, "Boletim_Inscricao_EpocaRecuperacao.xls", DownloadContentType.Excel) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Boletim_Inscricao_EpocaRecuperacao", ".xls", DownloadContentType.Excel))
         Else
-            SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Boletim_Inscricao_EpocaRecuperacao.zip", DownloadContentType.Excel)
+            _pdf = Zip.CompressStreamsToByteArray(_ListaPDF, ".xls")
+            If _send Then SendFile(_pdf, "Boletim_Inscricao_EpocaRecuperacao.zip", DownloadContentType.Excel) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Boletim_Inscricao_EpocaRecuperacao", ".zip", DownloadContentType.Excel))
         End If
+        _send = True
 
     End Sub
 
