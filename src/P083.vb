@@ -26,6 +26,7 @@ Public Class P083
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -121,7 +122,8 @@ Public Class P083
             rd.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" + CStr(Config.Config_profissional.MostraLicencaNosRelatorios) + ""
 
 
-            SendFile(rd.ExportToStream(DownloadContentType.PDF.ToCrystalFormat), "Calendario_Epoca_Recuperacao.pdf", DownloadContentType.PDF)
+            _pdf = rd.ExportToStream(DownloadContentType.PDF.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "Calendario_Epoca_Recuperacao.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Calendario_Epoca_Recuperacao", ".pdf", DownloadContentType.PDF))
 
         End Using
         Cursor = Cursors.Default
