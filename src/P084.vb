@@ -455,7 +455,8 @@ Public Class P084
 
     ''' <summary>
     ''' Runs after the background task. An error is shown first; a missing stream gives the no-data
-    ''' warning; otherwise the file is sent as Registo_Individual.pdf or .doc.
+    ''' warning; otherwise the file is kept in PDF and sent as Registo_Individual.pdf or .doc, or
+    ''' without send published with ImprimeRelatorio.
     ''' </summary>
     Private Sub MostraResultado()
         If Trim(_ErroBarraProgresso) <> "" Then
@@ -466,7 +467,9 @@ Public Class P084
             MyMsg.W("Não existem dados para imprimir.", "Impressões")
             Exit Sub
         End If
-        SendFile(_Result, "Registo_Individual{0}".FormatWith(_Opcoes.Extensao), _Opcoes.Formato)
+        _pdf = _Result.ToByteArray
+        If _send Then SendFile(_pdf, "Registo_Individual{0}".FormatWith(_Opcoes.Extensao), _Opcoes.Formato) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Registo_Individual", _Opcoes.Extensao, _Opcoes.Formato))
+        _send = True
 
     End Sub
 
