@@ -31,6 +31,7 @@ Public Class P086
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -100,9 +101,10 @@ Public Class P086
             Rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios & "'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = If(CStr(ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios), "")
-            ' The export is sent straight to the browser as Relacao_DT.pdf, whatever the send flag
-            ' holds.
-            Me.SendFile(Rpt.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)), "Relacao_DT.pdf", DownloadContentType.Pdf)
+            ' The export is kept in PDF and sent to the browser as Relacao_DT.pdf when the send
+            ' flag is set, otherwise published with ImprimeRelatorio.
+            _pdf = Rpt.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)).ToByteArray
+            If _send Then Me.SendFile(_pdf, "Relacao_DT.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Relacao_DT", ".pdf", DownloadContentType.Pdf))
         End Using
         Me.Cursor = Cursors.Default
     End Sub
