@@ -30,6 +30,7 @@ Public Class P087
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -122,8 +123,10 @@ Public Class P087
             Rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(APP.Config_profissional.LicenciadoNosRelatorios) & "'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & APP.Config_profissional.NomeEmpresaNosRelatorios & "'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = If(CStr(APP.Config_profissional.MostraLicencaNosRelatorios), "")
-            ' Always exported as PDF and sent as SumariosEmFalta.pdf.
-            Me.SendFile(Rpt.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)), "SumariosEmFalta.pdf", DownloadContentType.Pdf)
+            ' Always exported as PDF, kept in PDF and sent as SumariosEmFalta.pdf when the send flag is set,
+            ' otherwise published with ImprimeRelatorio.
+            _pdf = Rpt.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)).ToByteArray
+            If _send Then Me.SendFile(_pdf, "SumariosEmFalta.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "SumariosEmFalta", ".pdf", DownloadContentType.Pdf))
         End Using
         Me.Cursor = Cursors.Default
     End Sub
