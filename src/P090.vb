@@ -288,8 +288,10 @@ Public Class P090
             MyMsg.W("Não existem dados para imprimir", "Impressões")
         Else
             ' The same file name is used whether one class or all classes were printed.
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Sumarios_Em_Falta_Todas_Turmas.pdf", DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+            If _send Then SendFile(_pdf, "Sumarios_Em_Falta_Todas_Turmas.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Sumarios_Em_Falta_Todas_Turmas", ".pdf", DownloadContentType.PDF))
         End If
+        _send = True
 
         Cursor = Gizmox.WebGUI.Forms.Cursors.Default
 
