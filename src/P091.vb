@@ -22,6 +22,7 @@ Public Class P091
     Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
@@ -134,7 +135,8 @@ Public Class P091
             Relatorio.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & myApp.Config_profissional.MostraLicencaNosRelatorios & ""
 
             ' Export and send happen inside Using, before the report is disposed.
-            SendFile(Relatorio.ExportToStream(DownloadContentType.PDF.ToCrystalFormat), "RelacaoSumariosNaoElaborados.pdf", DownloadContentType.PDF)
+            _pdf = Relatorio.ExportToStream(DownloadContentType.PDF.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "RelacaoSumariosNaoElaborados.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "RelacaoSumariosNaoElaborados", ".pdf", DownloadContentType.PDF))
         End Using
 
         Cursor = Gizmox.WebGUI.Forms.Cursors.Default
