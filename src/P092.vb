@@ -77,6 +77,7 @@ Public Class P092
     Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
     ''' <summary>
     ''' A class must already be chosen in the session, because the dialog only selects the
@@ -157,7 +158,8 @@ Public Class P092
             Relatorio.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & myApp.Config_profissional.MostraLicencaNosRelatorios & ""
 
             ' The PDF is exported and sent before End Using disposes the report.
-            SendFile(Relatorio.ExportToStream(DownloadContentType.PDF.ToCrystalFormat), "RelacaoSumariosNaoElaborados.pdf", DownloadContentType.PDF)
+            _pdf = Relatorio.ExportToStream(DownloadContentType.PDF.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "RelacaoSumariosNaoElaborados.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "RelacaoSumariosNaoElaborados", ".pdf", DownloadContentType.PDF))
         End Using
 
         Cursor = Gizmox.WebGUI.Forms.Cursors.Default
