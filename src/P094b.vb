@@ -20,6 +20,7 @@ Public Class P094b
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
 #Region "IMPLEMENTAR INTERFACES"
@@ -152,13 +153,14 @@ Public Class P094b
             ' into its text, which the formula receives as a value rather than a string.
             report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = Application.Config_profissional.MostraLicencaNosRelatorios & ""
             ' The stream is exported inside the Using block so it exists before the report is
-            ' disposed. The Select only sends WORD, PDF and EXCEL, and any other format exports
-            ' but sends nothing.
+            ' disposed and kept in PDF. The Select only sends (or, without send, publishes with
+            ' ImprimeRelatorio) WORD, PDF and EXCEL, and any other format exports but sends nothing.
             Dim Elretorno As Stream = report.ExportToStream(_Tipo.ToCrystalFormat)
+            _pdf = Elretorno.ToByteArray
             Select Case _Tipo
-                Case DownloadContentType.WORD : SendFile(Elretorno, "PautaAvaliacaoFCT.doc", _Tipo)
-                Case DownloadContentType.PDF : SendFile(Elretorno, "PautaAvaliacaoFCT.pdf", _Tipo)
-                Case DownloadContentType.EXCEL : SendFile(Elretorno, "PautaAvaliacaoFCT.xls", _Tipo)
+                Case DownloadContentType.WORD : If _send Then SendFile(_pdf, "PautaAvaliacaoFCT.doc", _Tipo) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "PautaAvaliacaoFCT", ".doc", _Tipo))
+                Case DownloadContentType.PDF : If _send Then SendFile(_pdf, "PautaAvaliacaoFCT.pdf", _Tipo) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "PautaAvaliacaoFCT", ".pdf", _Tipo))
+                Case DownloadContentType.EXCEL : If _send Then SendFile(_pdf, "PautaAvaliacaoFCT.xls", _Tipo) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "PautaAvaliacaoFCT", ".xls", _Tipo))
             End Select
         End Using
 
