@@ -19,6 +19,7 @@ Public Class P096
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
 #Region "IMPLEMENTAR INTERFACES"
@@ -123,7 +124,8 @@ Public Class P096
             End If
 
             ' Always PDF on this path, whatever the format options elsewhere.
-            SendFile(GeraRelatorio(Dt, ""), "SumariosFCT.pdf", DownloadContentType.PDF)
+            _pdf = GeraRelatorio(Dt, "").ToByteArray
+            If _send Then SendFile(_pdf, "SumariosFCT.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "SumariosFCT", ".pdf", DownloadContentType.PDF))
 
             Cursor = Cursors.Default
         End If
@@ -178,7 +180,8 @@ Public Class P096
             Exit Sub
         Else
             ' The streams are merged in the order of Lista into a single PDF download.
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, Lista, False), "SumariosFCT.pdf", DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, Lista, False)
+            If _send Then SendFile(_pdf, "SumariosFCT.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "SumariosFCT", ".pdf", DownloadContentType.PDF))
         End If
 
         Cursor = Cursors.Default
