@@ -49,6 +49,7 @@ Public Class P099Dc
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public Overridable ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -167,9 +168,11 @@ Public Class P099Dc
 
             ' Any format other than DOC is exported as PDF.
             If data.Formato = DownloadContentType.DOC Then
-                SendFile(cr.ExportToStream(DownloadContentType.DOC.ToCrystalFormat()), "Convocatoria.doc", DownloadContentType.DOC)
+                _pdf = cr.ExportToStream(DownloadContentType.DOC.ToCrystalFormat()).ToByteArray
+                If _send Then SendFile(_pdf, "Convocatoria.doc", DownloadContentType.DOC) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Convocatoria", ".doc", DownloadContentType.DOC))
             Else
-                SendFile(cr.ExportToStream(DownloadContentType.PDF.ToCrystalFormat()), "Convocatoria.pdf", DownloadContentType.PDF)
+                _pdf = cr.ExportToStream(DownloadContentType.PDF.ToCrystalFormat()).ToByteArray
+                If _send Then SendFile(_pdf, "Convocatoria.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Convocatoria", ".pdf", DownloadContentType.PDF))
             End If
 
         End Using
