@@ -43,6 +43,7 @@ Public Class P100
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -140,7 +141,8 @@ Public Class P100
             ' ToCrystalFormat maps DownloadContentType.PDF to the Crystal export format.
             drExport = DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.PDF))
 
-            SendFile(drExport, "CartaoEstudante.pdf", DownloadContentType.PDF)
+            _pdf = drExport.ToByteArray
+            If _send Then SendFile(_pdf, "CartaoEstudante.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "CartaoEstudante", ".pdf", DownloadContentType.PDF))
 
 
         End Using
