@@ -39,6 +39,7 @@ Public Class P101
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -115,7 +116,8 @@ Public Class P101
         ' If no teacher had rows, warn instead of sending a file. Both modes send the file
         ' under the same name.
         If ListaPDFs.Count > 0 Then
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, ListaPDFs, False), "Horas_Leccionadas_Turmas.pdf", DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, ListaPDFs, False)
+            If _send Then SendFile(_pdf, "Horas_Leccionadas_Turmas.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horas_Leccionadas_Turmas", ".pdf", DownloadContentType.PDF))
         Else
             MyMsg.W("Não existem dados para imprimir", "Impressões")
         End If
