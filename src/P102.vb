@@ -234,16 +234,18 @@ Public Class P102
         End If
 
         Me.Cursor = Cursors.WaitCursor
+        _pdf = _ListaPDF(0).ToByteArray
         Select Case _TipoImpr
             Case DownloadContentType.Excel
                 ' The extension must match _TipoImpr: .xls for Excel, .pdf for PDF, .doc
                 ' otherwise.
-                SendFile(_ListaPDF(0), "FrequenciaFormadoresPeriodo.xls", DownloadContentType.Excel)
+                If _send Then SendFile(_pdf, "FrequenciaFormadoresPeriodo.xls", DownloadContentType.Excel) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "FrequenciaFormadoresPeriodo", ".xls", DownloadContentType.Excel))
             Case DownloadContentType.PDF
-                SendFile(_ListaPDF(0), "FrequenciaFormadoresPeriodo.pdf", DownloadContentType.PDF)
+                If _send Then SendFile(_pdf, "FrequenciaFormadoresPeriodo.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "FrequenciaFormadoresPeriodo", ".pdf", DownloadContentType.PDF))
             Case Else
-                SendFile(_ListaPDF(0), "FrequenciaFormadoresPeriodo.doc", DownloadContentType.Word)
+                If _send Then SendFile(_pdf, "FrequenciaFormadoresPeriodo.doc", DownloadContentType.Word) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "FrequenciaFormadoresPeriodo", ".doc", DownloadContentType.Word))
         End Select
+        _send = True
 
         Me.Cursor = Cursors.Default
     End Sub
