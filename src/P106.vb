@@ -19,6 +19,7 @@ Public Class P106 : Inherits ButtonReport_Profissional
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -94,7 +95,8 @@ Public Class P106 : Inherits ButtonReport_Profissional
             ' A Boolean joined with "" gives True or False, which Crystal reads as a Boolean
             ' literal, so no quotes are added here.
             r.Subreports.Item(1).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = h.Config_profissional.MostraLicencaNosRelatorios & ""
-            SendFile(r.ExportToStream(DownloadContentType.PDF.ToCrystalFormat()), "Relacao_DC.pdf", DownloadContentType.PDF)
+            _pdf = r.ExportToStream(DownloadContentType.PDF.ToCrystalFormat()).ToByteArray
+            If _send Then SendFile(_pdf, "Relacao_DC.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Relacao_DC", ".pdf", DownloadContentType.PDF))
         End Using
 
 
