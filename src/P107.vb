@@ -233,7 +233,9 @@ Public Class P107
             Exit Sub
         End If
 
-        Me.SendFile(_Relatorio, "RelacaoSumariosNaoElaborados.pdf", DownloadContentType.Pdf)
+        _pdf = _Relatorio.ToByteArray
+        If _send Then Me.SendFile(_pdf, "RelacaoSumariosNaoElaborados.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "RelacaoSumariosNaoElaborados", ".pdf", DownloadContentType.Pdf))
+        _send = True
 
     End Sub
 
