@@ -225,7 +225,9 @@ Public Class P111
         End If
 
         ' Sheets are merged in the order of _LDisciplinas into one file.
-        SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Pauta_Final_Disciplina.pdf", DownloadContentType.Pdf)
+        _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+        If _send Then SendFile(_pdf, "Pauta_Final_Disciplina.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Final_Disciplina", ".pdf", DownloadContentType.Pdf))
+        _send = True
         Me.Cursor = Cursors.Default
     End Sub
 
