@@ -22,6 +22,7 @@ Public Class P113
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -102,7 +103,8 @@ Public Class P113
             FillFooter(subRPT, Me.NomeReduzidoRelatorio)
             ' Export runs after every formula and data source is set and inside Using, before the
             ' report is disposed.
-            SendFile(cr.ExportToStream(ExportFormatType.PortableDocFormat), "MonitorizacaoIndisciplina.pdf", DownloadContentType.Pdf)
+            _pdf = cr.ExportToStream(ExportFormatType.PortableDocFormat).ToByteArray
+            If _send Then SendFile(_pdf, "MonitorizacaoIndisciplina.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "MonitorizacaoIndisciplina", ".pdf", DownloadContentType.Pdf))
         End Using
     End Sub
 
