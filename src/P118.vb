@@ -263,13 +263,16 @@ Public Class P118
                 If _ImpEmWord Then
                     ' Word streams are zipped with .doc entries, while PDFs are joined into a
                     ' single file.
-                    MyBase.SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".doc"), "Ficha_Progressao_Modular.zip", InovarMais.Core.Shared.DownloadContentType.Zip)
+                    _pdf = Zip.CompressStreamsToByteArray(_ListaPDF, ".doc")
+                    If _send Then MyBase.SendFile(_pdf, "Ficha_Progressao_Modular.zip", InovarMais.Core.Shared.DownloadContentType.Zip) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ficha_Progressao_Modular", ".zip", InovarMais.Core.Shared.DownloadContentType.Zip))
                 Else
-                    MyBase.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Ficha_Progressao_Modular.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+                    _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+                    If _send Then MyBase.SendFile(_pdf, "Ficha_Progressao_Modular.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ficha_Progressao_Modular", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
                 End If
                 Cursor = Gizmox.WebGUI.Forms.Cursors.Default
             End If
         End If
+        _send = True
     End Sub
 
 End Class
