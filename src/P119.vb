@@ -266,11 +266,13 @@ Public Class P119
                 Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
                 ' The plural file name is used on the menu path, which can hold several students;
                 ' the singular name is used otherwise.
-                Dim nome = If(_veioDoMenuRelatorios, "Boletins de Matricula.pdf", "Boletim de Matricula.pdf")
-                MyBase.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), nome, InovarMais.Core.Shared.DownloadContentType.PDF)
+                Dim nome = If(_veioDoMenuRelatorios, "Boletins de Matricula", "Boletim de Matricula")
+                _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+                If _send Then MyBase.SendFile(_pdf, nome & ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, nome, ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
                 Cursor = Gizmox.WebGUI.Forms.Cursors.Default
             End If
         End If
+        _send = True
     End Sub
 
     Private Sub SaveRGPD(lFKAlunos As List(Of Integer))
