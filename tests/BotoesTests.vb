@@ -116,7 +116,8 @@ Public Class BotoesTests
         Executa("INSERT INTO profissional.matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma) VALUES (@p0, @p1, @p2, 1)", Matricula, Aluno, Turma)
         SessionHelper.GetFromSession().AnoLectivoProfissional.AnoLectivoInteiro = 2024
         Try
-            Assert.Contains(Nome, Impresso.TextoDescarregado(CType(Activator.CreateInstance(botao, "BarraP"), IAmReportButton), ficheiro))
+            Dim b = CType(Activator.CreateInstance(botao, "BarraP"), IAmReportButton)
+            Assert.Contains(Nome, If(botao Is GetType(P100), Impresso.TextoDe(b), Impresso.TextoDescarregado(b, ficheiro)))
         Finally
             Executa("DELETE FROM profissional.matricula WHERE pk_matricula = @p0", Matricula)
             Executa("DELETE FROM profissional.turma WHERE pk_turma = @p0", Turma)

@@ -60,13 +60,13 @@ Public Class T6_ProfissionalTests
     End Function
 
     <Theory>
-    <InlineData(GetType(P076), "Horario_Atendimento.pdf", "fk_professordirectorturma")>
-    <InlineData(GetType(P086), "Relacao_DT.pdf", "fk_professordirectorturma")>
-    <InlineData(GetType(P106), "Relacao_DC.pdf", "fk_professordirectorcurso")>
-    Public Sub Relacao_de_directores_descarrega_o_director_da_turma(botao As Type, ficheiro As String, coluna As String)
+    <InlineData(GetType(P076), "fk_professordirectorturma")>
+    <InlineData(GetType(P086), "fk_professordirectorturma")>
+    <InlineData(GetType(P106), "fk_professordirectorcurso")>
+    Public Sub Relacao_de_directores_descarrega_o_director_da_turma(botao As Type, coluna As String)
         Executa("INSERT INTO professor (pk_professor, nome) VALUES (@p0, @p1)", Id, Professor)
         Executa($"UPDATE profissional.turma SET {coluna} = @p0 WHERE pk_turma = @p1", Id, AlunoNaTurma.Id)
-        Assert.Contains(Professor, Impresso.TextoDescarregado(Cria(botao), ficheiro))
+        Assert.Contains(Professor, Impresso.TextoDe(Cria(botao)))
     End Sub
 
     <Theory>
@@ -79,7 +79,7 @@ Public Class T6_ProfissionalTests
     <Fact>
     Public Sub P113_descarrega_os_alunos_com_ocorrencias_disciplinares()
         Executa("INSERT INTO profissional.processodisciplinar (pk_processodisciplinar, fk_turma, fk_aluno, dataocorrencia, descricao) VALUES (@p0, @p1, @p1, '2026-10-05', 'Ocorrência')", Id, AlunoNaTurma.Id)
-        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDescarregado(Cria(GetType(P113)), "MonitorizacaoIndisciplina.pdf"))
+        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDe(Cria(GetType(P113))))
     End Sub
 
     <Fact>
