@@ -33,6 +33,7 @@ Public Class ASE_M
     Public Shadows Sub Print(send As Boolean) Implements IAmReportButton.Print
         Me._send = send
         Me.Print()
+        Me._send = True
     End Sub
 
     Public Sub New()
@@ -69,7 +70,8 @@ Public Class ASE_M
 
         ' The path is relative to the physical web root, and the file must exist there. The
         ' user receives it as "Ação Social Escolar.pdf".
-        SendFile(Utils.GetPhysicalWebPath(Me) + "MUNICIPIOS_UTIL/ACAO_SOCIAL_ESCOLAR_21_22.pdf", "Ação Social Escolar.pdf", DownloadContentType.Pdf)
+        _pdf = IO.File.ReadAllBytes(Utils.GetPhysicalWebPath(Me) + "MUNICIPIOS_UTIL/ACAO_SOCIAL_ESCOLAR_21_22.pdf")
+        If _send Then SendFile(_pdf, "Ação Social Escolar.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Ação Social Escolar", ".pdf", DownloadContentType.Pdf))
         Me.Cursor = Cursors.Default
     End Sub
 
