@@ -40,6 +40,7 @@ Public Class CAF_M
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public Shadows ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() Implements IAmReportButton.NiveisEnsino
@@ -67,7 +68,8 @@ Public Class CAF_M
         ' The form is a fixed file under the web root, so the download is the same whatever school
         ' or student is selected. Replacing the form means replacing that file at this path and
         ' name.
-        Me.SendFile(Utils.GetPhysicalWebPath(Me) & "MUNICIPIOS_UTIL/COMPONENTE_APOIO_FAMILIAR_21_22.pdf", "Componente Apoio Familiar.pdf", DownloadContentType.PDF)
+        _pdf = IO.File.ReadAllBytes(Utils.GetPhysicalWebPath(Me) & "MUNICIPIOS_UTIL/COMPONENTE_APOIO_FAMILIAR_21_22.pdf")
+        If _send Then Me.SendFile(_pdf, "Componente Apoio Familiar.pdf", DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Componente Apoio Familiar", ".pdf", DownloadContentType.PDF))
 
         Me.Cursor = Cursors.Default
     End Sub
