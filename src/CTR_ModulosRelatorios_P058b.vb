@@ -30,6 +30,7 @@ Public Class P058b
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -136,7 +137,8 @@ Public Class P058b
 
             ' The output file name is fixed. The blank-sheet choice from the pre-print step
             ' decides whether a separator page is added.
-            SendFileWithFilename(report, "Regulamento_FCT.pdf", InovarMais.Core.Shared.DownloadContentType.PDF, data.FolhaEmBrancoSeparar)
+            _pdf = Export(report, InovarMais.Core.Shared.DownloadContentType.PDF).ToByteArray
+            If _send Then SendFileWithFilename(report, "Regulamento_FCT.pdf", InovarMais.Core.Shared.DownloadContentType.PDF, data.FolhaEmBrancoSeparar) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Regulamento_FCT", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
         End Using
 
         Cursor = Gizmox.WebGUI.Forms.Cursors.Default
@@ -164,6 +166,7 @@ Public Class P058c
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -254,7 +257,8 @@ Public Class P058c
             report.Subreports(1).DataDefinition.FormulaFields.Item("Empresa").Text = "'" & appHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
             report.Subreports(1).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = appHelper.Config_profissional.MostraLicencaNosRelatorios & ""
 
-            SendFileWithFilename(report, "Regulamento_PAP.pdf", InovarMais.Core.Shared.DownloadContentType.PDF, data.FolhaEmBrancoSeparar)
+            _pdf = Export(report, InovarMais.Core.Shared.DownloadContentType.PDF).ToByteArray
+            If _send Then SendFileWithFilename(report, "Regulamento_PAP.pdf", InovarMais.Core.Shared.DownloadContentType.PDF, data.FolhaEmBrancoSeparar) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Regulamento_PAP", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
         End Using
 
         Cursor = Gizmox.WebGUI.Forms.Cursors.Default
