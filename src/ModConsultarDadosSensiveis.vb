@@ -274,6 +274,9 @@ Public Class P006b
     End Sub
 
     Private Sub MostrarPDFGerado()
+        ' The send flag of this print is read once and set back, so a later click downloads again.
+        Dim send As Boolean = _send
+        _send = True
 
         ' Checked before the empty-list test. If GeraMapa failed partway, any PDFs already in
         ' _ListaPDF are dropped and only the exception text is shown.
@@ -287,7 +290,8 @@ Public Class P006b
         End If
 
         ' Merges one PDF per class into a single download, in the order of _LTurmas.
-        Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_FCT.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf)
+        _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+        If send Then Me.SendFile(_pdf, "Horas_Leccionadas_FCT.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horas_Leccionadas_FCT", ".pdf", InovarMais.Core.Shared.DownloadContentType.Pdf))
     End Sub
 
 #Region "RGPD"
@@ -563,6 +567,9 @@ Public Class P006c
     End Sub
 
     Private Sub MostrarPDFGerado()
+        ' The send flag of this print is read once and set back, so a later click downloads again.
+        Dim send As Boolean = _send
+        _send = True
         If Trim(_ErroBarraProgresso) <> "" Then
             MyMsg.Print(_ErroBarraProgresso)
             Exit Sub
@@ -573,7 +580,8 @@ Public Class P006c
             Exit Sub
         End If
 
-        Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_Curso.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf)
+        _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+        If send Then Me.SendFile(_pdf, "Horas_Leccionadas_Curso.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horas_Leccionadas_Curso", ".pdf", InovarMais.Core.Shared.DownloadContentType.Pdf))
     End Sub
 
 #Region "RGPD"
