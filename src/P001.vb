@@ -42,6 +42,7 @@ Public Class P001
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Call Print()
+        _send = True
     End Sub
 
     Public Sub New(nomeMenu As String)
@@ -111,9 +112,9 @@ Public Class P001
             ' expression rather than a string.
             r.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = myApp.Config_profissional.MostraLicencaNosRelatorios & ""
 
-            ' Always exported as PDF under a fixed file name and sent directly. This path never
-            ' assigns _pdf.
-            SendFile(r.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat), "Listagem_Alunos.pdf", DownloadContentType.Pdf)
+            ' Always exported as PDF under a fixed file name; sent when _send is True, else handed to the bus.
+            _pdf = r.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
+            If _send Then SendFile(_pdf, "Listagem_Alunos.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Listagem_Alunos", ".pdf", DownloadContentType.Pdf))
         End Using
 
         Me.Cursor = Cursors.Default
