@@ -62,6 +62,7 @@ Public Class P003b
 	Public Sub Print(send As Boolean) Implements IAmReportButton.Print
 		_send = send
 		Print()
+		_send = True
 	End Sub
 
 	Private ServicoProvasRecuperacao As New InovarProfissionalDAL.DAL.ProvasRecuperacaoService
@@ -212,9 +213,11 @@ Public Class P003b
 			If _ListaPDF.Count = 0 Then
 				MyMsg.W("Não existem dados para imprimir.", "Impressões")
 			ElseIf _ImpExcel Then
-				SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Pauta_Recuperacao_Modulo_Turma.zip", InovarMais.Core.Shared.DownloadContentType.Excel)
+				_pdf = Zip.CompressStreamsToByteArray(_ListaPDF, ".xls")
+				If _send Then SendFile(_pdf, "Pauta_Recuperacao_Modulo_Turma.zip", InovarMais.Core.Shared.DownloadContentType.Excel) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Recuperacao_Modulo_Turma", ".zip", InovarMais.Core.Shared.DownloadContentType.Excel))
 			Else
-				SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Pauta_Recuperacao_Modulo_Turma.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf)
+				_pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+				If _send Then SendFile(_pdf, "Pauta_Recuperacao_Modulo_Turma.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Recuperacao_Modulo_Turma", ".pdf", InovarMais.Core.Shared.DownloadContentType.Pdf))
 			End If
 
 			Me.Cursor = Cursors.Default
@@ -278,9 +281,11 @@ Public Class P003b
 		If _ListaPDF.Count = 0 Then
 			MyMsg.W("Não existem dados para imprimir.", "Impressões")
 		ElseIf _ImpExcel Then
-			SendFile(Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Pauta_Recuperacao_Modulo_Turma.zip", InovarMais.Core.Shared.DownloadContentType.Excel)
+			_pdf = Zip.CompressStreamsToByteArray(_ListaPDF, ".xls")
+			If _send Then SendFile(_pdf, "Pauta_Recuperacao_Modulo_Turma.zip", InovarMais.Core.Shared.DownloadContentType.Excel) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Recuperacao_Modulo_Turma", ".zip", InovarMais.Core.Shared.DownloadContentType.Excel))
 		Else
-			SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Pauta_Recuperacao_Modulo.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf)
+			_pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+			If _send Then SendFile(_pdf, "Pauta_Recuperacao_Modulo.pdf", InovarMais.Core.Shared.DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Pauta_Recuperacao_Modulo", ".pdf", InovarMais.Core.Shared.DownloadContentType.Pdf))
 		End If
 
 		Me.Cursor = Cursors.Default
