@@ -23,6 +23,7 @@ Public Class P003c
         ' Stores the flag and then runs the same path as a button click.
         _send = send
         Print()
+        _send = True
     End Sub
     Public ReadOnly Property NomeExtensoRelatorio() As String Implements IAmReportButton.NomeExtensoRelatorio
         Get
@@ -154,7 +155,8 @@ Public Class P003c
         ' When no module produced a PDF, the user is warned and nothing is downloaded.
         If files.Count Then
             ' Merges the per-module PDFs into the single downloaded file.
-            SendFile(Utils.JuntarVariosPDFsNumSo(Me, files, False), "Epoca_Recuperacao_Faltas.pdf", DownloadContentType.Pdf)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, files, False)
+            If _send Then SendFile(_pdf, "Epoca_Recuperacao_Faltas.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Epoca_Recuperacao_Faltas", ".pdf", DownloadContentType.Pdf))
         Else
             MyMsg.W("Não existem dados para imprimir.", "Impressões")
         End If
