@@ -39,6 +39,7 @@ Public Class P005
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
 
@@ -116,7 +117,8 @@ Public Class P005
             If LStreamsParaJuntar.Count = 0 Then
                 MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
             Else
-                Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, LStreamsParaJuntar, False), "Relacao_Horas_Ano_Modulos.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+                _pdf = Utils.JuntarVariosPDFsNumSo(Me, LStreamsParaJuntar, False)
+                If _send Then Me.SendFile(_pdf, "Relacao_Horas_Ano_Modulos.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Relacao_Horas_Ano_Modulos", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
             End If
 
         Else
@@ -172,7 +174,8 @@ Public Class P005
                 If GravarFicheiro = True Then
                     StreamPDF = rpt.ExportToStream(ExportFormatType.PortableDocFormat)
                 Else
-                    Me.SendFile(rpt.ExportToStream(InovarMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat()), "Relacao_Horas_Ano_Modulos.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+                    _pdf = rpt.ExportToStream(InovarMais.Core.Shared.DownloadContentType.PDF.ToCrystalFormat()).ToByteArray
+                    If _send Then Me.SendFile(_pdf, "Relacao_Horas_Ano_Modulos.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Relacao_Horas_Ano_Modulos", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
                 End If
             End Using
 
