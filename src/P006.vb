@@ -238,6 +238,9 @@ Public Class P006
     End Sub
 
     Private Sub MostrarPDFGerado()
+        ' The send flag of this print is read once and set back, so a later click downloads again.
+        Dim send As Boolean = _send
+        _send = True
         If Trim(_ErroBarraProgresso) <> "" Then
             MyMsg.Print(_ErroBarraProgresso)
             Exit Sub
@@ -246,7 +249,8 @@ Public Class P006
         If _ListaPDF.Count = 0 Then
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
         Else
-            Me.SendFile(Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Leccionadas_Docentes.pdf", InovarMais.Core.Shared.DownloadContentType.PDF)
+            _pdf = Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False)
+            If send Then Me.SendFile(_pdf, "Horas_Leccionadas_Docentes.pdf", InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Horas_Leccionadas_Docentes", ".pdf", InovarMais.Core.Shared.DownloadContentType.PDF))
         End If
     End Sub
 
