@@ -218,9 +218,10 @@ Public Class P007
             rep.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios & ""
 
             ' This report is always exported as PDF.
-            SendFile(rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)) _
-                     , "Relacao_Professores_Turma.pdf" _
-                             , DownloadContentType.Pdf)
+            _pdf = rep.ExportToStream(InovarServices.CrystalReportsExtensions.CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.Pdf)).ToByteArray
+            ' Print returns before this runs, so the flag is set back here, after use.
+            If _send Then SendFile(_pdf, "Relacao_Professores_Turma.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Relacao_Professores_Turma", ".pdf", DownloadContentType.Pdf))
+            _send = True
         End Using
 
         Me.Cursor = Cursors.Default
