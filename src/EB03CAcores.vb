@@ -53,6 +53,7 @@ Public Class EB03CAcores
         _send = send
         'Somente estava sendo enviado Report sem os dados, adicionei Me.Print() 12/02/2021
         Me.Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
@@ -100,7 +101,7 @@ Public Class EB03CAcores
         '' Adiciona o controlador ao pai
         Me.Controls.Add(sPrinter)
         '' Cria
-        sPrinter.Create("Certificado" & ss.Report.FK_Aluno & ".pdf")
+        _pdf = sPrinter.Create("Certificado" & ss.Report.FK_Aluno & ".pdf", _send)
     End Sub
 #End Region
 
