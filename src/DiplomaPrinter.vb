@@ -42,16 +42,16 @@ Public Class DiplomaPrinter
     End Sub
 
     ''' <summary>
-    ''' The PDF is built and sent before the RGPD log is saved. If building throws, no log entry is
-    ''' written.
+    ''' The PDF is built, sent (or, when send is False, handed to the bus) and returned; the RGPD log is saved after it.
+    ''' If building throws, no log entry is written.
     ''' </summary>
-    Public Sub Create(fileName As String, fkAluno As Integer, ip As String, modulo As String, vista As String, entUtilizador As MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade)
+    Public Function Create(fileName As String, fkAluno As Integer, ip As String, modulo As String, vista As String, entUtilizador As MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade, Optional send As Boolean = True) As Byte()
         'Build PDF
-        Create_Common(fileName)
+        Create = Create_Common(fileName, send)
 
         'Save RGPD log
         SaveRGPDLog(fkAluno, ip, modulo, vista, entUtilizador)
-    End Sub
+    End Function
 
     ''' <summary>
     ''' The student is looked up by id. If no entity is found, the log is skipped without an error.
@@ -73,7 +73,7 @@ Public Class DiplomaPrinter
         Create_Common(fileName)
     End Sub
 
-    Private Sub Create_Common(fileName As String)
+    Private Function Create_Common(fileName As String, Optional send As Boolean = True) As Byte()
 
         Dim byt As Byte() = Nothing
 
@@ -117,10 +117,13 @@ Public Class DiplomaPrinter
             End Using
         End Using
 
-        ' SendFile runs only after both Using blocks close, so the file is complete when
+        ' SendFile (or the bus) runs only after both Using blocks close, so the file is complete when
         ' delivered.
-        If byt IsNot Nothing Then SendFile(byt, fileName, DownloadContentType.application)
-    End Sub
+        If byt IsNot Nothing Then
+            If send Then SendFile(byt, fileName, DownloadContentType.application) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, byt, System.IO.Path.GetFileNameWithoutExtension(fileName), System.IO.Path.GetExtension(fileName), DownloadContentType.application))
+        End If
+        Return byt
+    End Function
 
     ''' <summary>
     ''' Null or empty text draws nothing, so fields left unset just stay blank on the form.

@@ -57,6 +57,7 @@ Public Class EB03D
         _send = send
         'Somente estava sendo enviado Report sem os dados, adicionei Me.Print() 12/02/2021
         Me.Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
@@ -126,7 +127,7 @@ Public Class EB03D
         Me.Controls.Add(sPrinter)
         '' create() como argumento deve conter o nome do ficheiro como é apresentado ao utilizador, na acção de "gerar PDF"
         '' As action name b/c na tabela de log é guardado o nome da funcionalidade que gerou o PDF (agrupando assim facilmente em RELs por nome da funcionalidade)
-        sPrinter.Create("Diploma" & ss.Report.FK_Aluno & ".pdf", ss.Report.FK_Aluno, General.GetCallerIP(Me), "LandaRia", Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio, RGPD_Helper.GetEntidadeUtilizador())
+        _pdf = sPrinter.Create("Diploma" & ss.Report.FK_Aluno & ".pdf", ss.Report.FK_Aluno, General.GetCallerIP(Me), "LandaRia", Me.NomeReduzidoRelatorio & " " & Me.NomeExtensoRelatorio, RGPD_Helper.GetEntidadeUtilizador(), _send)
 
     End Sub
 
