@@ -22,9 +22,9 @@ Partial Class DiplomaAcoresPrinter
 
     ''' <summary>
     ''' Writes a one-page diploma PDF with student, school and record details at the configured
-    ''' positions and sends it as fileName.
+    ''' positions and sends it as fileName (when send is False, hands it to the bus instead); returns the PDF.
     ''' </summary>
-    Public Sub Create(ByVal fileName As String)
+    Public Function Create(ByVal fileName As String, Optional ByVal send As Boolean = True) As Byte()
         Dim arr As Byte() = Nothing
         Using stream As New System.IO.MemoryStream
             Using pdf As New PdfSharp.Pdf.PdfDocument(stream)
@@ -73,9 +73,10 @@ Partial Class DiplomaAcoresPrinter
             End Using
         End Using
         If arr IsNot Nothing Then
-            Me.SendFile(arr, fileName, InovarMais.Core.Shared.DownloadContentType.PDF)
+            If send Then Me.SendFile(arr, fileName, InovarMais.Core.Shared.DownloadContentType.PDF) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, arr, IO.Path.GetFileNameWithoutExtension(fileName), IO.Path.GetExtension(fileName), InovarMais.Core.Shared.DownloadContentType.PDF))
         End If
-    End Sub
+        Return arr
+    End Function
     ''' <summary>
     ''' Null or empty text draws nothing, so a missing value leaves its position blank rather than
     ''' failing.

@@ -54,6 +54,7 @@ Public Class EB03DAcores
         _send = send
         'Somente estava sendo enviado Report sem os dados, adicionei Me.Print() 12/02/2021
         Me.Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
@@ -120,7 +121,7 @@ Public Class EB03DAcores
         Me.Controls.Add(sPrinter)
         '' create() como argumento deve conter o nome do ficheiro como é apresentado ao utilizador, na acção de "gerar PDF"
 
-        sPrinter.Create("Diploma" & ss.Report.FK_Aluno & ".pdf")
+        _pdf = sPrinter.Create("Diploma" & ss.Report.FK_Aluno & ".pdf", _send)
 
     End Sub
 #End Region
