@@ -53,6 +53,7 @@ Public Class EB03DAcoresOp
         _send = send
         'Somente estava sendo enviado Report sem os dados, adicionei Me.Print() 12/02/2021
         Me.Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NiveisEnsino As InovarServices.EnsinoBasico.NivelEnsino() _
@@ -122,7 +123,7 @@ Public Class EB03DAcoresOp
         Me.Controls.Add(sPrinter)
         '' create() como argumento deve conter o nome do ficheiro como é apresentado ao utilizador, na acção de "gerar PDF"
 
-        sPrinter.Create("Diploma" & ss.Report.FK_Aluno & ".pdf")
+        _pdf = sPrinter.Create("Diploma" & ss.Report.FK_Aluno & ".pdf", _send)
 
     End Sub
 #End Region
