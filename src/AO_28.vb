@@ -188,6 +188,7 @@ Public Class AO_28
         End If
 
         _pdf = Publish(_send, options)
+        _send = True
     End Sub
 
 
@@ -211,6 +212,7 @@ Public Class AO_28
 
     Private Sub SendReport(options As PrePrintDTO)
         _pdf = Publish(_send, options)
+        _send = True
     End Sub
 
 
