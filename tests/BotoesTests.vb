@@ -109,15 +109,15 @@ Public Class BotoesTests
     End Sub
 
     <Theory>
-    <InlineData(GetType(P001), "Listagem_Alunos.pdf")>
-    <InlineData(GetType(P100), "CartaoEstudante.pdf")>
-    Public Sub Botao_profissional_descarrega_o_ficheiro_com_o_aluno_da_turma(botao As Type, ficheiro As String)
+    <InlineData(GetType(P001))>
+    <InlineData(GetType(P100))>
+    Public Sub Botao_profissional_descarrega_o_ficheiro_com_o_aluno_da_turma(botao As Type)
         Executa("INSERT INTO profissional.turma (pk_turma, anolectivo, designacao) VALUES (@p0, 2024, 'TP')", Turma)
         Executa("INSERT INTO profissional.matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma) VALUES (@p0, @p1, @p2, 1)", Matricula, Aluno, Turma)
         SessionHelper.GetFromSession().AnoLectivoProfissional.AnoLectivoInteiro = 2024
         Try
             Dim b = CType(Activator.CreateInstance(botao, "BarraP"), IAmReportButton)
-            Assert.Contains(Nome, If(botao Is GetType(P100), Impresso.TextoDe(b), Impresso.TextoDescarregado(b, ficheiro)))
+            Assert.Contains(Nome, Impresso.TextoDe(b))
         Finally
             Executa("DELETE FROM profissional.matricula WHERE pk_matricula = @p0", Matricula)
             Executa("DELETE FROM profissional.turma WHERE pk_turma = @p0", Turma)

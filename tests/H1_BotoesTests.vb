@@ -281,7 +281,7 @@ Public Class H1_BotoesTests
     Public Sub EB03CAcores_descarrega_o_certificado_do_aluno()
         Executa("UPDATE identaluno SET nascimento = '2011-03-05' WHERE pk_identaluno = @p0", AlunoNaTurma.Id)
 
-        Dim texto = Impresso.TextoDescarregado(JanelaPrincipal.NovoBotao(GetType(EB03CAcores)), $"Certificado{AlunoNaTurma.Id}.pdf")
+        Dim texto = Impresso.TextoDe(JanelaPrincipal.NovoBotao(GetType(EB03CAcores)))
 
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("11", texto)

@@ -225,13 +225,14 @@ Public Class J5_BotoesTests
     <InlineData(GetType(ASE_M), "ACAO_SOCIAL_ESCOLAR_21_22.pdf", "Ação Social Escolar.pdf")>
     <InlineData(GetType(CAF_M), "COMPONENTE_APOIO_FAMILIAR_21_22.pdf", "Componente Apoio Familiar.pdf")>
     Public Sub Documento_do_municipio_e_enviado_tal_qual(tipo As Type, ficheiro As String, nome As String)
-        Dim enviado = IO.Path.Combine(InovarMais.Core.Web.Downloads.DownloadFolder(), nome)
-        IO.File.Delete(enviado)
+        Dim impresso As New Impresso()
+        InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
         Try
             JanelaPrincipal.NovoBotao(tipo).Print(False)
-            Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(Arranque.PastaSite(), "MUNICIPIOS_UTIL", ficheiro)), IO.File.ReadAllBytes(enviado))
+            Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(Arranque.PastaSite(), "MUNICIPIOS_UTIL", ficheiro)), impresso.Ficheiro)
+            Assert.Equal(IO.Path.GetExtension(nome), impresso.Extensao)
         Finally
-            IO.File.Delete(enviado)
+            InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
         End Try
     End Sub
 
