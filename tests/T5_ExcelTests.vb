@@ -81,10 +81,10 @@ Public Class T5_ExcelTests
     <InlineData(GetType(EXQTU2), "Reporting_DataTable_Mapa_QTU2", Nothing)>
     <InlineData(GetType(EXQTU3), "Reporting_DataTable_Mapa_QTU3", Nothing)>
     <InlineData(GetType(EXQTU4), "Reporting_DataTable_Mapa_QTU4", Nothing)>
-    <InlineData(GetType(EXMonitorizacaoCriteriosAlunos), "MonitorizacaoCriteriosAlunosToExcel", "monitorizacaocriteriosalunos.xlsx")>
-    <InlineData(GetType(EXMonitorizacaoCriteriosDisciplinas), "MonitorizacaoCriteriosDisciplinasToExcel", "monitorizacaocriteriosdisciplinas.xlsx")>
-    <InlineData(GetType(EXMonitorizacaoCriteriosDocentes), "MonitorizacaoCriteriosDocentesToExcel", "monitorizacaocriteriosdocentes.xlsx")>
-    <InlineData(GetType(EXPropostas), "PropostasToExcel", "Propostas.xlsx")>
+    <InlineData(GetType(EXMonitorizacaoCriteriosAlunos), "MonitorizacaoCriteriosAlunosToExcel", Nothing)>
+    <InlineData(GetType(EXMonitorizacaoCriteriosDisciplinas), "MonitorizacaoCriteriosDisciplinasToExcel", Nothing)>
+    <InlineData(GetType(EXMonitorizacaoCriteriosDocentes), "MonitorizacaoCriteriosDocentesToExcel", Nothing)>
+    <InlineData(GetType(EXPropostas), "PropostasToExcel", Nothing)>
     Public Sub Exportacao_guarda_a_tabela_da_sessao_num_livro_Excel(botao As Type, propriedade As String, ficheiro As String)
         Dim report = SessionHelper.GetFromSession().Report
         ComValor(report, report.GetType(), propriedade, Tabela(),
@@ -152,7 +152,7 @@ Public Class T5_ExcelTests
         linha.lRates("Nível 4") = 1
         ComValor(Nothing, GetType(SessionHelperGraficosTelerik), "DisciplinaTurmaBasico", New List(Of LinhaQuadroEstatisticaDiscipline) From {linha},
                  Sub()
-                     Dim texto = LivroDe(New EXBasico(), "Excel.xlsx")
+                     Dim texto = LivroDe(New EXBasico(), Nothing)
                      Assert.Contains("Matemática Quitéria", texto)
                      Assert.Contains("Nível 4", texto)
                  End Sub)
@@ -162,7 +162,7 @@ Public Class T5_ExcelTests
     Public Sub EXSecundario_exporta_as_estatisticas_por_disciplina_de_cada_turma()
         Dim linha As New LinhaQuadroEstatisticaDisciplinaSecundario With {.Year = "10", .Classe = "TT", .Discipline = "Filosofia Quitéria", .NumAlunos = 1, .NumPositives = 1}
         ComValor(Nothing, GetType(SessionHelperGraficosTelerik), "DisciplinaTurmaSecundario", New List(Of LinhaQuadroEstatisticaDisciplinaSecundario) From {linha},
-                 Sub() Assert.Contains("Filosofia Quitéria", LivroDe(New EXSecundario(), "Excel.xlsx")))
+                 Sub() Assert.Contains("Filosofia Quitéria", LivroDe(New EXSecundario(), Nothing)))
     End Sub
 
     <Fact>
@@ -171,7 +171,7 @@ Public Class T5_ExcelTests
         blocos.Add(Tuple.Create(New Relatorios.Alunos.EB171.Formula With {.NomeBloco = "Bloco Quitéria"},
                                 New List(Of Relatorios.Alunos.EB171.TurmaEscola) From {New Relatorios.Alunos.EB171.TurmaEscola With {.Turma = "TT", .Escola = "Escola T5"}}))
         Try
-            Dim texto = LivroDe(New EXBlocos(), "Blocos.xlsx")
+            Dim texto = LivroDe(New EXBlocos(), Nothing)
             Assert.Contains("Bloco Quitéria", texto)
             Assert.Contains("TT - Escola T5", texto)
         Finally

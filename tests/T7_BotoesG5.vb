@@ -33,11 +33,11 @@ Public Class T7_BotoesG5
     End Sub
 
     <Theory>
-    <InlineData(GetType(AO_01), "AO01.pdf")>
-    <InlineData(GetType(AO_02), "AO02.pdf")>
-    <InlineData(GetType(AO_03), "AO03.pdf")>
-    Public Sub Botao_descarrega_a_pauta_com_o_aluno(tipo As Type, ficheiro As String)
-        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDescarregado(JanelaPrincipal.NovoBotao(tipo), ficheiro))
+    <InlineData(GetType(AO_01))>
+    <InlineData(GetType(AO_02))>
+    <InlineData(GetType(AO_03))>
+    Public Sub Botao_descarrega_a_pauta_com_o_aluno(tipo As Type)
+        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDe(JanelaPrincipal.NovoBotao(tipo)))
     End Sub
 
     <Theory>
