@@ -175,4 +175,26 @@ Public Class T7_BotoesG5
         End Try
     End Sub
 
+    ''' <summary>A subject with two domains of one graded parameter each: the map heads both parameters, the second domain's does not take the first's place.</summary>
+    <Fact>
+    Public Sub AO_13_imprime_os_parametros_de_cada_dominio()
+        Executa("INSERT INTO ofertacurricular (pk_ofertacurricular, fk_turma, fk_matrizcurricular) VALUES (@p0, @p0, @p0)", AlunoNaTurma.Id)
+        Executa("INSERT INTO ofertaturno (pk_ofertaturno, fk_ofertacurricular) VALUES (@p0, @p0)", AlunoNaTurma.Id)
+        Executa("INSERT INTO areaparametrocurriculodisciplina (pk_areaparametrocurriculodisciplina, nome, ordem) VALUES (@p0, 'Oralidade', 1), (@p0 + 1, 'Escrita', 2)", AlunoNaTurma.Id)
+        Executa("INSERT INTO parametrocurriculodisciplina (pk_parametrocurriculodisciplina, fk_matrizcurricular, fk_areaparametrocurriculodisciplina, parametro, ordem) " &
+                "VALUES (@p0, @p0, @p0, 'Escuta com atenção', 1), (@p0 + 1, @p0, @p0 + 1, 'Escreve frases', 1)", AlunoNaTurma.Id)
+        Executa("INSERT INTO avaliacaoparametro (fk_matricula, fk_parametrocurriculodisciplina, periodo, nota) VALUES (@p0, @p0, 1, 'B'), (@p0, @p0 + 1, 1, 'S')", AlunoNaTurma.Id)
+        Try
+            Dim texto = T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_13)), AddressOf Primeiras)
+            Assert.Contains("Escuta com atenção", texto)
+            Assert.Contains("Escreve frases", texto)
+        Finally
+            Executa("DELETE FROM avaliacaoparametro WHERE fk_matricula = @p0", AlunoNaTurma.Id)
+            Executa("DELETE FROM parametrocurriculodisciplina WHERE fk_matrizcurricular = @p0", AlunoNaTurma.Id)
+            Executa("DELETE FROM areaparametrocurriculodisciplina WHERE pk_areaparametrocurriculodisciplina IN (@p0, @p0 + 1)", AlunoNaTurma.Id)
+            Executa("DELETE FROM ofertaturno WHERE pk_ofertaturno = @p0", AlunoNaTurma.Id)
+            Executa("DELETE FROM ofertacurricular WHERE pk_ofertacurricular = @p0", AlunoNaTurma.Id)
+        End Try
+    End Sub
+
 End Class
