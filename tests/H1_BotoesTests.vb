@@ -27,7 +27,7 @@ Public Class H1_BotoesTests
         For Each t In {"sumario pk_sumario", "horario pk_horario", "professor pk_professor", "ofertacurricular pk_ofertacurricular", "matrizcurricular pk_matrizcurricular",
                        "disciplina pk_disciplina", "nomeanoescolar pk_nomeanoescolar", "encarregadoeducacao pk_encarregadoeducacao", "monitorempresa pk_monitorempresa",
                        "empresa pk_empresa", "actividadenaolectiva pk_actividadenaolectiva", "relatorioapoio pk_relatorioapoio", "fichaapoio pk_fichaapoio", "sumarioapoio pk_sumarioapoio", "estagioalunoclausula pk_estagioalunoclausula", "matriculaalunocefect pk_matriculaalunocefect", "protocoloestagio pk_protocoloestagio", "manualescolar pk_manualescolar", "reuniaoencarregadoeducacaobloco pk_reuniaoencarregadoeducacaobloco",
-                       "reuniaoencarregadoeducacao pk_reuniaoencarregadoeducacao", "matricula pk_matricula", "turma pk_turma"}
+                       "reuniaoencarregadoeducacao pk_reuniaoencarregadoeducacao", "matricula pk_matricula", "identaluno pk_identaluno", "turma pk_turma"}
             Dim partes = t.Split(" "c)
             Executa($"DELETE FROM {partes(0)} WHERE {partes(1)} BETWEEN 81000 AND 81999")
         Next
@@ -134,6 +134,30 @@ Public Class H1_BotoesTests
         AnoComDisciplina(Id, ano)
 
         T1_BotoesTests.ImprimeCom(tipo, Disciplina)
+    End Sub
+
+    ''' <summary>The same button printed again for another student: the consultation log (RGPD) of the second print names that student only.</summary>
+    <Fact>
+    Public Sub EB094_regista_so_o_aluno_de_cada_impressao()
+        AnoComDisciplina(Id, "6º Ano")
+        Executa("INSERT INTO identaluno (pk_identaluno, nome) VALUES (@p0, 'Colega H1 Teste')", Id)
+        Executa("INSERT INTO matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma) VALUES (@p0, @p0, @p1, 2)", Id, AlunoNaTurma.Id)
+        Dim logs = "SELECT pk_rgpd_log FROM rgpd_log WHERE vista LIKE 'EB094 %'"
+        Dim apaga = {$"DELETE FROM rgpd_log_entidade WHERE fk_rgpd_log IN ({logs})", $"DELETE FROM rgpd_log WHERE pk_rgpd_log IN ({logs})"}
+        Dim q = Function(sql As String) InovarMais.Core.SQL.Q(InovarMais.Core.Shared.BdItem.Inovar, sql).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
+        For Each c In apaga : Executa(c) : Next
+        Try
+            Dim b = JanelaPrincipal.NovoBotao(GetType(EB094)), avisos As String = Nothing
+            T1_BotoesTests.Imprime(b, avisos)
+            SessionHelper.GetFromSession().Report.FK_Aluno = Id
+            SessionHelper.GetFromSession().Report.Matriculas = New Dictionary(Of Integer, Integer) From {{Id, Id}}
+            T1_BotoesTests.Imprime(b, avisos)
+            Aguarda(20, Function() q(logs).Length = 2)
+
+            Assert.Equal({Id}, q($"SELECT identidade FROM rgpd_log_entidade WHERE NOT consultou AND fk_rgpd_log = (SELECT max(pk_rgpd_log) FROM ({logs}) l)"))
+        Finally
+            For Each c In apaga : Executa(c) : Next
+        End Try
     End Sub
 
     ''' <summary>The list of the filtered students under the title typed in its dialog.</summary>
