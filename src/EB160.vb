@@ -446,23 +446,13 @@ Public Class EB162
 
             data.FillFooter(report.Subreports(1), ButtonText)
 
-            ' True sends the file to the client. False keeps the bytes in PDF and publishes them
-            ' with ImprimeRelatorio for the caller to handle.
+            ' PDF or Word, the two formats offered. True sends the file to the client. False keeps the
+            ' bytes in PDF and publishes them with ImprimeRelatorio for the caller to handle.
+            Dim ext = If(data.Config.Formato = DownloadContentType.WORD, ".doc", ".pdf")
+            _pdf = report.ExportToStream(If(ext = ".doc", ExportFormatType.WordForWindows, ExportFormatType.PortableDocFormat)).ToByteArray()
             If (_send) Then
-                If data.Config.Formato = DownloadContentType.PDF Then
-                    SendFile(report.ExportToStream(ExportFormatType.PortableDocFormat).ToByteArray(), NomeReduzidoRelatorio & ".pdf", DownloadContentType.PDF)
-                ElseIf data.Config.Formato = DownloadContentType.WORD Then
-                    SendFile(report.ExportToStream(ExportFormatType.WordForWindows).ToByteArray(), NomeReduzidoRelatorio & ".doc", DownloadContentType.WORD)
-                End If
+                SendFile(_pdf, NomeReduzidoRelatorio & ext, data.Config.Formato)
             Else
-                Dim ext As String = ""
-                If data.Config.Formato = DownloadContentType.PDF Then
-                    ext = ".pdf"
-                    _pdf = report.ExportToStream(ExportFormatType.PortableDocFormat).ToByteArray()
-                ElseIf data.Config.Formato = DownloadContentType.WORD Then
-                    ext = ".doc"
-                    _pdf = report.ExportToStream(ExportFormatType.WordForWindows).ToByteArray()
-                End If
                 Bus.Publish(New ImprimeRelatorio(Me.SessionId, _pdf, NomeReduzidoRelatorio, ext, data.Config.Formato))
             End If
             report.Close()

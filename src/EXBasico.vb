@@ -140,12 +140,8 @@ Public Class EXBasico : Inherits ButtonReport : Implements IAmReportButton
             Next
 
             ' AsByteArray runs inside the Using, before the workbook is disposed.
-            If _send Then
-                SendFile(pretty.AsByteArray, "Excel.xlsx")
-            Else
-                _pdf = pretty.AsByteArray
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Excel", ".xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx))
-            End If
+            _pdf = pretty.AsByteArray
+            If _send Then SendFile(_pdf, "Excel.xlsx") Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Excel", ".xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx))
         End Using
     End Sub
 

@@ -99,12 +99,8 @@ Public Class EXBlocos : Inherits ButtonTelerik : Implements IAmReportButton
         ' the CQAP exports.
         Using xlsx As New PrettyXLSX()
             xlsx.AddShet(rowsArr, "Blocos", w, 0)
-            If _send Then
-                SendFile(xlsx.AsByteArray, "Blocos.xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx)
-            Else
-                _pdf = xlsx.AsByteArray
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Blocos", ".xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx))
-            End If
+            _pdf = xlsx.AsByteArray
+            If _send Then SendFile(_pdf, "Blocos.xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Blocos", ".xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx))
         End Using
     End Sub
 

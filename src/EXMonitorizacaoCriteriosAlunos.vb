@@ -72,12 +72,8 @@ Public Class EXMonitorizacaoCriteriosAlunos
 
         Dim _filebytes As Byte() = _dt.ExportToNewXLSXByteArrayExcel()
         ' The file name is fixed here, unlike the generic "Excel.xlsx" used by the other buttons.
-        If _send Then
-            Me.SendFile(_filebytes, "monitorizacaocriteriosalunos.xlsx", DownloadContentType.ExcelXLSX)
-        Else
-            _pdf = _filebytes
-            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "monitorizacaocriteriosalunos", ".xlsx", DownloadContentType.ExcelXLSX))
-        End If
+        _pdf = _filebytes
+        If _send Then Me.SendFile(_pdf, "monitorizacaocriteriosalunos.xlsx", DownloadContentType.ExcelXLSX) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "monitorizacaocriteriosalunos", ".xlsx", DownloadContentType.ExcelXLSX))
     End Sub
 
 End Class

@@ -83,12 +83,8 @@ Public Class EXMonitorizacaoCriteriosDisciplinas
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
         Else
             ' The file name is fixed, so every download carries the same name.
-            If _send Then
-                SendFile(results.ExportToNewXLSXByteArrayExcel(False, ""), "monitorizacaocriteriosdisciplinas.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL)
-            Else
-                _pdf = results.ExportToNewXLSXByteArrayExcel(False, "")
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "monitorizacaocriteriosdisciplinas", ".xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL))
-            End If
+            _pdf = results.ExportToNewXLSXByteArrayExcel(False, "")
+            If _send Then SendFile(_pdf, "monitorizacaocriteriosdisciplinas.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "monitorizacaocriteriosdisciplinas", ".xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL))
         End If
     End Sub
 #End Region

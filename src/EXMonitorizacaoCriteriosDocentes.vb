@@ -83,12 +83,8 @@ Public Class EXMonitorizacaoCriteriosDocentes
         If results Is Nothing Then
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
         Else
-            If _send Then
-                SendFile(results.ExportToNewXLSXByteArrayExcel(False, ""), "monitorizacaocriteriosdocentes.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL)
-            Else
-                _pdf = results.ExportToNewXLSXByteArrayExcel(False, "")
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "monitorizacaocriteriosdocentes", ".xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL))
-            End If
+            _pdf = results.ExportToNewXLSXByteArrayExcel(False, "")
+            If _send Then SendFile(_pdf, "monitorizacaocriteriosdocentes.xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "monitorizacaocriteriosdocentes", ".xlsx", InovarMais.Core.Shared.DownloadContentType.EXCEL))
         End If
     End Sub
 #End Region

@@ -128,13 +128,8 @@ Public Class EXSecundario : Inherits ButtonReport : Implements IAmReportButton
             Next
 
             ' The bytes are taken inside the Using, before the workbook is disposed.
-            Dim bytes As Byte() = pretty.AsByteArray
-            If _send Then
-                SendFile(bytes, "Excel.xlsx")
-            Else
-                _pdf = bytes
-                Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Excel", ".xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx))
-            End If
+            _pdf = pretty.AsByteArray
+            If _send Then SendFile(_pdf, "Excel.xlsx") Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Excel", ".xlsx", InovarMais.Core.Shared.DownloadContentType.xlsx))
         End Using
     End Sub
 

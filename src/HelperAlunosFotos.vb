@@ -15,16 +15,11 @@ Public Class HelperAlunosFotos
     Private Shared lock As New Object()
 
     Public Shared Function GetFotoAlunoAsResourceHandle(id As Integer, Optional defaultImageIfEmpty As Boolean = True) As ResourceHandle
-        AddToCacheFotosAlunos(New Integer() {id})
+        ' Read under the cache's lock, as GetFotosAlunos reads it.
+        Dim fotos = GetFotosAlunos({id})
 
-        Dim foto As Byte() = Nothing
-        Dim found As Boolean
-        SyncLock (lock)
-            found = AlunosFotos.TryGetValue(id, foto)
-        End SyncLock
-
-        If found Then
-            Return New ImageResourceHandle(foto, "")
+        If fotos.ContainsKey(id) Then
+            Return New ImageResourceHandle(fotos(id), "")
         End If
 
         If defaultImageIfEmpty Then
@@ -35,16 +30,10 @@ Public Class HelperAlunosFotos
     End Function
 
     Public Shared Function GetFotoAluno(id As Integer) As Byte()
-        AddToCacheFotosAlunos(New Integer() {id})
+        Dim fotos = GetFotosAlunos({id})
 
-        Dim foto As Byte() = Nothing
-        Dim found As Boolean
-        SyncLock (lock)
-            found = AlunosFotos.TryGetValue(id, foto)
-        End SyncLock
-
-        If found Then
-            Return foto
+        If fotos.ContainsKey(id) Then
+            Return fotos(id)
         End If
 
         ' An empty array, not Nothing, when the student has no photo.
