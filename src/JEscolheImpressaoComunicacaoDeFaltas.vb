@@ -101,9 +101,9 @@ Public Class JEscolheImpressaoComunicacaoDeFaltas
 
     Private Sub Aplicar()
         ' Copies the selected row's note to every row, including the selected row itself.
-        Dim selectedText = TryCast(GetControlInSubControlItem(lvAlunos.SelectedItem, 1), TextBox).Text
+        Dim selectedText = TryCast(GetControlInSubControlItem(lvAlunos.SelectedItem, 2), TextBox).Text
         For Each item As ListViewItem In lvAlunos.Items
-            item.SubItems(1).Text = selectedText
+            TryCast(GetControlInSubControlItem(item, 2), TextBox).Text = selectedText
             item.Update()
         Next
         lvAlunos.Update()
@@ -272,7 +272,7 @@ Public Class JEscolheImpressaoComunicacaoDeFaltas
         For Each item As ListViewItem In Me.lvAlunos.Items
             Dim dat As DTOAlunoTurmaParaEmail = TryCast(item.Tag, DTOAlunoTurmaParaEmail)
             dat.Selected = item.Checked
-            dat.Observacoes = item.SubItems(1).Text
+            dat.Observacoes = TryCast(GetControlInSubControlItem(item, 2), TextBox).Text
             l.Add(dat)
 
         Next
