@@ -34,7 +34,7 @@ Public Class JEscolhePreImpressaoOpcoes
 
         ' Once content reaches the maximum height the panel auto-scrolls; the extra width leaves
         ' room for its scroll bar.
-        If Me.pnlContent.Height + Me.pnlButtom.Height >= Me.MaximumSize.Height Then
+        If posY + Me.pnlButtom.Height >= Me.MaximumSize.Height Then
             Me.Width += 20
         End If
     End Sub
