@@ -118,8 +118,4 @@ Public Class JEscolheTurmas
 
     End Sub
 
-    Private Sub JEscolheTurmas_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
-        Me.Dispose()
-    End Sub
-
 End Class
