@@ -26,6 +26,7 @@ Public Class JEscolhe_EB085
         'valida o formato
         If Not Me.rbtExcel.Checked AndAlso Not Me.rbtPDF.Checked Then
             MyMsg.W("Tem que selecionar um formato.")
+            Exit Sub
         End If
         'obtem o formato
         Dim formato As InovarMais.Core.Shared.DownloadContentType = InovarMais.Core.Shared.DownloadContentType.PDF
