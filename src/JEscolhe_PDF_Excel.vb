@@ -30,6 +30,7 @@ Public Class JEscolhe_PDF_Excel
 
         If Not rbtExcel.Checked AndAlso Not rbtPDF.Checked Then
             MyMsg.W("Tem que selecionar um formato.")
+            Exit Sub
         End If
 
 
