@@ -39,9 +39,6 @@ Public Class JEscolherDadosP003
     End Sub
 
     Private Sub BtImprimir_Click(ByVal sender As System.Object, e As EventArgs) Handles BtImprimir.Click
-        Me.Dispose()
-        Me.Close()
-
         ' Without a handler, the click only closes.
         If Not Me.PodeImprimir Is Nothing Then
             Me.PodeImprimir.Invoke(
@@ -54,6 +51,9 @@ Public Class JEscolherDadosP003
                     Me.chkImprimeDataImpressao.Checked
                  )
         End If
+
+        Me.Close()
+        Me.Dispose()
     End Sub
 
     Private Sub chkTodasDisciplinas_CheckedChanged(sender As Object, e As EventArgs) Handles chkTodasDisciplinas.CheckedChanged
