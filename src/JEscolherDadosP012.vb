@@ -87,21 +87,32 @@ Partial Public Class JEscolherDadosP012
             End If
         End If
 
+        ' The chosen values are read before the form is closed and disposed.
+        Dim mesValor As Object = Me.cmbNomeMes.SelectedValue
+        Dim mesTexto As String = cmbNomeMes.GetItemText(cmbNomeMes.SelectedItem)
+        Dim faltasRecuperadas As Boolean = CkbFaltasRecuperadas.Checked
+        Dim numHoras As Boolean = chkNumHoras.Checked
+        Dim todasTurmas As Boolean = chkTodasTurmas.Checked
+        Dim excel As Boolean = chkExcel.Checked
+        Dim horasFCT As Boolean = chkHorasFCTSumariosNormais.Checked
+        Dim recupPelaDataFalta As Boolean = chkRecupPelaDataFalta.Checked
+        Dim assiduidadeFCT As Boolean = chkAssiduidadeFCT.Checked
+
         ' The handler is removed first so Close does not run it, and Dispose is then called here.
         RemoveHandler FormClosing, AddressOf JEscolherMes_FormClosing
         Me.Close()
         Me.Dispose()
 
         If PodeImprimir IsNot Nothing Then
-            PodeImprimir.Invoke(Me.cmbNomeMes.SelectedValue,
-                                cmbNomeMes.GetItemText(cmbNomeMes.SelectedItem),
-                                CkbFaltasRecuperadas.Checked,
-                                chkNumHoras.Checked,
-                                chkTodasTurmas.Checked,
-                                chkExcel.Checked,
-                                chkHorasFCTSumariosNormais.Checked,
-                                chkRecupPelaDataFalta.Checked,
-                                chkAssiduidadeFCT.Checked,
+            PodeImprimir.Invoke(mesValor,
+                                mesTexto,
+                                faltasRecuperadas,
+                                numHoras,
+                                todasTurmas,
+                                excel,
+                                horasFCT,
+                                recupPelaDataFalta,
+                                assiduidadeFCT,
                                 listaAlunos)
         End If
     End Sub
