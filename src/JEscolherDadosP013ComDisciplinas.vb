@@ -1,3 +1,4 @@
+Imports System.Collections.Generic
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
 Imports InovarProfissionalDAL
@@ -12,8 +13,7 @@ Public Partial Class JEscolherDadosP013ComDisciplinas
     <System.ComponentModel.Browsable(False)>
     Public Property lDiscHabilitacoes As DataSet
     ''' <summary>
-    ''' Points to the same DataSet as lDiscHabilitacoes, not a copy, so rows removed when printing
-    ''' are also gone from it.
+    ''' Points to the same DataSet as lDiscHabilitacoes, not a copy.
     ''' </summary>
     Dim _lDiscHabilitacoesInicial As New DataSet
     Dim _FkTurma As Integer = 0
@@ -64,16 +64,20 @@ Public Partial Class JEscolherDadosP013ComDisciplinas
             End If
         End If
         Me.DGDisciplinas.Update()
-        ' This loops over the grid rows, not the table, so removing DataRows from the table does
-        ' not disturb the loop.
+        ' Unticked subjects are removed from a copy, so lDiscHabilitacoes keeps every row.
+        Dim dsImprimir As DataSet = Me.lDiscHabilitacoes.Copy()
+        Dim remover As New List(Of DataRow)
         For Each r As DataGridViewRow In DGDisciplinas.Rows
             ' A cell with no value converts to False, so that subject is dropped.
             If Not CType(r.Cells(dgtUsar.Name).Value, Boolean) Then
-                Me.lDiscHabilitacoes.Tables(0).Rows.Remove(r.Tag)
+                remover.Add(dsImprimir.Tables(0).Rows(Me.lDiscHabilitacoes.Tables(0).Rows.IndexOf(CType(r.Tag, DataRow))))
             End If
         Next
-        lDiscHabilitacoes.AcceptChanges()
-        If lDiscHabilitacoes.Tables(0).Rows.Count = 0 Then
+        For Each dr As DataRow In remover
+            dsImprimir.Tables(0).Rows.Remove(dr)
+        Next
+        dsImprimir.AcceptChanges()
+        If dsImprimir.Tables(0).Rows.Count = 0 Then
             MyMsg.W("Não indicou nenhuma disciplina.", "Impressões")
             Exit Sub
         End If
@@ -91,7 +95,7 @@ Public Partial Class JEscolherDadosP013ComDisciplinas
                                                  chkEntreDatas.Checked,
                                                  Me.DTPDataInicio.Value,
                                                  Me.DTPDataFim.Value,
-                                                 Me.lDiscHabilitacoes,
+                                                 dsImprimir,
                                                  Me.chkAssinaturaDC.Checked,
                                                  Me.chkWord.Checked,
                                                  Me.chkImprimirPaginacao.Checked,
