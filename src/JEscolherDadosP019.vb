@@ -70,11 +70,16 @@ Public Class JEscolherDadosP019
 
         ' The callback runs only after the form is closed. Everything it gets is read from the
         ' controls in this handler.
-        Me.Dispose()
+        Dim mediaDecLei139 As Boolean = Me.chkMediaCursoDecLei139.Checked
+        Dim modulosSemNotas As Boolean = ComModulosSemNotas()
+        Dim novoModelo As Boolean = Me.chkNovoModelo.Checked
+        Dim novoModeloPAFC As Boolean = Me.chkNovoModeloPAFC.Checked
+
         Me.Close()
+        Me.Dispose()
 
         If Me.PodeImprimir IsNot Nothing Then
-            Me.PodeImprimir(DTO, Me.chkMediaCursoDecLei139.Checked, ComModulosSemNotas, Me.chkNovoModelo.Checked, Me.chkNovoModeloPAFC.Checked)
+            Me.PodeImprimir(DTO, mediaDecLei139, modulosSemNotas, novoModelo, novoModeloPAFC)
         End If
     End Sub
 
