@@ -91,8 +91,9 @@ Public Class JEscolherDadosP024
             Me.DG.Rows.Add(Professor.Nome)
             Me.DG.LastRow.Tag = Professor
         Next
-        ' Pre-ticks the first row when the service returns exactly one teacher.
-        If Professores.Count = 1 Then Me.DG.Rows(0).Cells(ckbProfessor.Name).Value = True
+        ' Pre-ticks the first row when the grid holds exactly one teacher (LastRow skips the blank
+        ' row for a new entry).
+        If Me.DG.LastRow IsNot Nothing AndAlso Me.DG.LastRow.Index = 0 Then Me.DG.Rows(0).Cells(ckbProfessor.Name).Value = True
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -102,9 +103,9 @@ Public Class JEscolherDadosP024
         ' An empty _DataInicial means PopulateForm has not run, since it always stores a non-empty
         ' date string; only then does Load choose default dates.
         If _DataInicial = "" Then
-            ' Both comparisons are strict and Date.Now carries the time of day, so a Data_Maxima
-            ' at midnight of today fails and both dates fall back to Data_Minima.
-            If Date.Now > Data_Minima And Date.Now < Data_Maxima Then
+            ' Both comparisons are inclusive and use today's date without the time of day;
+            ' outside the range both dates fall back to Data_Minima.
+            If Date.Today >= Data_Minima And Date.Today <= Data_Maxima Then
                 Me.DTPDataInicio.Value = Date.Now
                 Me.DTPDataFim.Value = Date.Now
             Else
