@@ -35,7 +35,7 @@ Public Class JEscolherDadosP042
                 Exit Sub
             End If
 
-            If CDate(DTPDataInicio.Value) > CDate(Data_Maxima) Then
+            If CDate(DTPDataInicio.Value).Date > CDate(Data_Maxima).Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.",
                            "Validação de informação")
                 Exit Sub
@@ -47,7 +47,7 @@ Public Class JEscolherDadosP042
                 Exit Sub
             End If
 
-            If CDate(DTPDataFim.Value) > CDate(Data_Maxima) Then
+            If CDate(DTPDataFim.Value).Date > CDate(Data_Maxima).Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.",
                            "Validação de informação")
                 Exit Sub
@@ -95,10 +95,9 @@ Public Class JEscolherDadosP042
         End If
 
         If _DataInicial = "" Then
-            ' Both comparisons are strict and Date.Now carries the time of day. If Data_Maxima is
-            ' 30-06 at 00:00, opening the form at 10:00 on 30-06 falls to the else branch and both
-            ' pickers start at Data_Minima.
-            If Date.Now > Data_Minima And Date.Now < Data_Maxima Then
+            ' Both comparisons are inclusive and use today's date without the time of day;
+            ' outside the range both pickers start at Data_Minima.
+            If Date.Today >= Data_Minima And Date.Today <= Data_Maxima Then
                 DTPDataInicio.Value = Date.Now
 
                 DTPDataFim.Value = Date.Now
