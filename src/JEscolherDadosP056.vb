@@ -25,11 +25,17 @@ Public Class JEscolherDadosP056
 
         Else
 
+            Dim todosAlunos As Boolean = CkbTodosAlunos.Checked
+            Dim observacoes As String = Me.txtObservacoes.Text
+            Dim horaSaida As Boolean = Me.chkHoraSaida.Checked
+            Dim consentimentosEE As Boolean = Me.chkIncluirConsentimentosEE.Checked
+            Dim enquadramentosEE As Boolean = Me.chkIncluirEnquadramentosEE.Checked
+            Dim legendaFolhaSeparada As Boolean = Me.chkLegendaFolhaSeparada.Checked
             Me.Dispose()
             Me.Close()
             ' Only the all-students flag is passed; False means the selected student, which the
             ' check above guarantees.
-            PodeImprimir?.Invoke(CkbTodosAlunos.Checked, Me.txtObservacoes.Text, Me.chkHoraSaida.Checked, Me.chkIncluirConsentimentosEE.Checked, Me.chkIncluirEnquadramentosEE.Checked, Me.chkLegendaFolhaSeparada.Checked)
+            PodeImprimir?.Invoke(todosAlunos, observacoes, horaSaida, consentimentosEE, enquadramentosEE, legendaFolhaSeparada)
 
         End If
 
