@@ -43,12 +43,12 @@ Public Class JEscolherDadosP069
             Exit Sub
         End If
 
-        MyBase.Dispose()
-        MyBase.Close()
-
         If PodeImprimir IsNot Nothing Then
             PodeImprimir.Invoke(CInt(Me.cmbNomeMes.SelectedValue), Me.cmbNomeMes.GetItemText(Me.cmbNomeMes.SelectedItem), Me.chkOrdemNaTurma.Checked, Me.chkFI.Checked, Me.chkFJ.Checked)
         End If
+
+        MyBase.Dispose()
+        MyBase.Close()
     End Sub
 
 End Class
