@@ -44,12 +44,12 @@ Public Class JEscolherDadosP078
             Exit Sub
         End If
 
-        Me.Dispose()
-        Me.Close()
-
         If PodeImprimir IsNot Nothing Then
             PodeImprimir.Invoke(Utils.CInteger(Me.cmbTurmas.SelectedValue), chkWord.Checked, chkExcel.Checked, txtObservacoes.Text, chkDatasMatricula.Checked, chkAssinaCoordenadoraTecnica.Checked)
         End If
+
+        Me.Dispose()
+        Me.Close()
 
     End Sub
 
