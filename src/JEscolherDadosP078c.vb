@@ -50,7 +50,7 @@ Public Class JEscolherDadosP078c
 
         ' A single course is preselected, which also fills its portaria through
         ' SelectedValueChanged.
-        If _listaC.Count = 1 Then
+        If _listaC.Count = 1 AndAlso cmbTurmas.Items.Count > 0 Then
             cmbTurmas.SelectedIndex = 0
         End If
     End Sub
