@@ -20,9 +20,6 @@ Public Class JEscolherDadosP079
       Exit Sub
     End If
 
-    Me.Dispose()
-    Me.Close()
-
     Dim DataSeleccionada As String = ""
     ' The date is sent only for the day scope; otherwise it is an empty string.
     If chkDia.Checked = True Then
@@ -35,6 +32,9 @@ Public Class JEscolherDadosP079
     End If
 
     PodeImprimir?.Invoke(chkDiscModuloSeleccionado.Checked, chkTodosModulosDiciplina.Checked, chkTodos.Checked, DataSeleccionada, IDTur, chkWord.Checked)
+
+    Me.Dispose()
+    Me.Close()
 
   End Sub
 
