@@ -30,13 +30,17 @@ Public Class JEscolherDadosP079a
 
         Dim L As New List(Of Integer)
         L = cmbDisciplina.SelectedValue
+        Dim sDia As String = cmbDia.SelectedValue
+        Dim sHora As String = cmbHora.SelectedValue
+        Dim sDisciplina As String = cmbDisciplina.GetItemText(cmbDisciplina.SelectedItem)
+        Dim bWord As Boolean = chkWord.Checked
 
         Me.Dispose()
         Me.Close()
         ' The choices reach the caller only through this callback; with none assigned the window
         ' just closes.
         If PodeImprimir IsNot Nothing Then
-            PodeImprimir.Invoke(cmbDia.SelectedValue, cmbHora.SelectedValue, L, cmbDisciplina.GetItemText(cmbDisciplina.SelectedItem), chkWord.Checked)
+            PodeImprimir.Invoke(sDia, sHora, L, sDisciplina, bWord)
         End If
     End Sub
     Public Sub PopulateForm()
