@@ -54,7 +54,7 @@ Public Class JEscolherDadosP093
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
-            If Me.DTPDataInicio.Value > Data_Maxima Then
+            If Me.DTPDataInicio.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
@@ -62,7 +62,7 @@ Public Class JEscolherDadosP093
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
-            If Me.DTPDataFim.Value > Data_Maxima Then
+            If Me.DTPDataFim.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
@@ -81,10 +81,10 @@ Public Class JEscolherDadosP093
         ' PopulateForm sets _DataInicial, so calling it before Load keeps its dates from being
         ' overwritten here.
         If _DataInicial = "" Then
-            ' The comparisons are strict, so today equal to either limit falls back to
-            ' Data_Minima. If the limits were never set, both are Date.MinValue and both pickers
-            ' get that value.
-            If Date.Now > Data_Minima And Date.Now < Data_Maxima Then
+            ' The comparisons are inclusive and use today's date without the time of day; outside
+            ' the limits both pickers get Data_Minima. If the limits were never set, both are
+            ' Date.MinValue and both pickers get that value.
+            If Date.Today >= Data_Minima And Date.Today <= Data_Maxima Then
                 DTPDataInicio.Value = Date.Now
                 DTPDataFim.Value = Date.Now
             Else
