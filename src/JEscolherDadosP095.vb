@@ -46,6 +46,8 @@ Public Class JEscolherDadosP095
         If chkEntreDatas.Checked Then
             chkSemRegistos.Checked = False
             pnlDatas.Visible = True
+        Else
+            pnlDatas.Visible = False
         End If
     End Sub
 
