@@ -107,6 +107,10 @@ Public Class JEscolherDadosP118
         ' On a failed load the date combo keeps its previous contents.
         If Trim(_ErroBarraProgresso) <> "" Then
             MyMsg.Print(_ErroBarraProgresso)
+            ' The module selection is cleared so printing waits for a module that loads, and
+            ' selecting it again retries the load.
+            cmbModulos.Tag = -1000
+            cmbModulos.SelectedItem = Nothing
             Exit Sub
         End If
 
