@@ -35,14 +35,14 @@ Public Class JEscolherDadosP125
       downloadType = DownloadContentType.Pdf
     End If
 
-    Me.Dispose()
-    Me.Close()
-
     If Imprime IsNot Nothing Then
       ' The flag is True when counting from the start of the school year, False from the start of
       ' the training cycle.
       Imprime(CInt(cmbNomeMes.SelectedValue), downloadType, rbtInicioAnoLetivo.Checked, txtNotas.Text)
     End If
+
+    Me.Close()
+    Me.Dispose()
 
   End Sub
 
