@@ -66,12 +66,14 @@ Public Class JEscolherDatas
       Exit Sub
     End If
 
+    data = CStr(cmbDatas.SelectedValue)
+    Dim usarWord As Boolean = chkWord.Checked
+
     Me.Close()
     Me.Dispose()
 
     If PodeImprimir IsNot Nothing Then
-      data = CStr(cmbDatas.SelectedValue)
-      PodeImprimir(data, chkWord.Checked)
+      PodeImprimir(data, usarWord)
     End If
 
 
