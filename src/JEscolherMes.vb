@@ -37,13 +37,13 @@ Public Class JEscolherMes
             Return
         End If
 
-        Me.Dispose()
-
-        Me.Close()
-
         If Not PodeImprimir Is Nothing Then
             PodeImprimir(Me.cmbNomeMes.SelectedValue, Me.cmbNomeMes.GetItemText(Me.cmbNomeMes.SelectedItem), Me.CkbFaltasRecuperadas.Checked, Me.chkNumHoras.Checked, Me.chkTodasTurmas.Checked, Me.chkExcel.Checked)
         End If
+
+        Me.Dispose()
+
+        Me.Close()
 
     End Sub
 
