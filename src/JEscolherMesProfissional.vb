@@ -67,14 +67,14 @@ Public Class JEscolherMesProfissional
            Exit Sub
         End If
 
+        If Not PodeImprimir Is Nothing Then
+            PodeImprimir(cmbNomeMes.SelectedValue, cmbNomeMes.GetItemText(cmbNomeMes.SelectedItem), CkbFaltasRecuperadas.Checked, chkNumHoras.Checked, chkTodasTurmas.Checked, chkExcel.Checked, chkHorasFCTSumariosNormais.Checked, chkRecupPelaDataFalta.Checked, chkOrdemAlfabetica.Checked, chkAssiduidadeFCT.Checked)
+        End If
+
         ' The handler is removed so closing does not run a second Dispose.
         RemoveHandler FormClosing, AddressOf Me.JEscolherMes_FormClosing
         Me.Close()
         Me.Dispose()
-
-        If Not PodeImprimir Is Nothing Then
-            PodeImprimir(cmbNomeMes.SelectedValue, cmbNomeMes.GetItemText(cmbNomeMes.SelectedItem), CkbFaltasRecuperadas.Checked, chkNumHoras.Checked, chkTodasTurmas.Checked, chkExcel.Checked, chkHorasFCTSumariosNormais.Checked, chkRecupPelaDataFalta.Checked, chkOrdemAlfabetica.Checked, chkAssiduidadeFCT.Checked)
-        End If
 
     End Sub
 
