@@ -486,8 +486,8 @@ Public Class JEscolherModuloData
         Dim DataImpressao As Date = Date.Now.Date
 
         If Not _mapa075 Then
-            ' Parsed from the text shown in the date combo.
-            DataImpressao = CDateMinha(cmbDatas.GetItemText(cmbDatas.SelectedItem))
+            ' Parsed from the bare date kept in DataID of the date combo.
+            DataImpressao = CDateMinha(CStr(cmbDatas.SelectedValue))
         End If
 
 
