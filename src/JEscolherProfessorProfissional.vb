@@ -69,7 +69,7 @@ Public Class JEscolherProfessorProfissional
                     "Validação de Informação")
             Exit Sub
         End If
-        If DTPDataInicio.Value > Data_Maxima Then
+        If DTPDataInicio.Value.Date > Data_Maxima.Date Then
             MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.",
                     "Validação de Informação")
             Exit Sub
@@ -80,18 +80,18 @@ Public Class JEscolherProfessorProfissional
                     "Validação de Informação")
             Exit Sub
         End If
-        If DTPDataFim.Value > Data_Maxima Then
+        If DTPDataFim.Value.Date > Data_Maxima.Date Then
             MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.",
                     "Validação de Informação")
             Exit Sub
         End If
 
-        Me.Dispose()
-        Me.Close()
         If Not PodeImprimir Is Nothing Then
             PodeImprimir.Invoke(CInt(cmbProfessor.SelectedValue), cmbProfessor.GetItemText(cmbProfessor.SelectedItem),
                                 DTPDataInicio.Value, DTPDataFim.Value)
         End If
+        Me.Dispose()
+        Me.Close()
 
     End Sub
 
