@@ -61,9 +61,9 @@ Public Class JEscolherDadosP006
     Private Sub EscolherIntervaloDatas_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' A non-empty value means PopulateForm already set the dates, so they are kept.
         If _DataInicial = "" Then
-            ' These strict comparisons use the current time: if Data_Maxima is today at midnight,
+            ' Today's date is compared inclusively with both bounds; outside them,
             ' both pickers get Data_Minima.
-            If Date.Now > Data_Minima And Date.Now < Data_Maxima Then
+            If Date.Today >= Data_Minima And Date.Today <= Data_Maxima Then
                 DTPDataInicio.Value = Date.Now
                 DTPDataFim.Value = Date.Now
             Else
