@@ -63,9 +63,9 @@ Public Class JInsereIntervaloData
 			Dim dadosAvaliacaoTurma = CType(New InovarServices.DadosExtraTurmaService, InovarServices.IDadosExtraTurmaService).Get(Of InovarDal.DataStructRegular.ConfigTurmaAvaliacaoSemestres)(Me.myIdTurma)
 			Dim semestres = (From x In dadosAvaliacaoTurma.Periodos Select x.Inicio).ToList
 			' Start dates in year 1900 are dropped so they cannot become the minimum; if every
-			' start is dropped, Min throws on the empty list.
+			' start is dropped, the first calendar keeps its current value.
 			semestres.RemoveAll(Function(x) x.Year = 1900)
-			Me.calendar1.Value = semestres.Min
+			If semestres.Count > 0 Then Me.calendar1.Value = semestres.Min
 			Me.txtData1.Text = Me.calendar1.Value.To_ddmmyyyy_ZeroPadded
 			Me.calendar2.Value = (From x In dadosAvaliacaoTurma.Periodos Select x.Fim).Max
 			Me.txtData2.Text = Me.calendar2.Value.To_ddmmyyyy_ZeroPadded
