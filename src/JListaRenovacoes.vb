@@ -49,9 +49,9 @@ Public Class JListaRenovacoes
 
     Private Sub DG_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DG.CellClick
 
-        If e.ColumnIndex <> dgtFile.Index Then Return
+        If e.ColumnIndex <> dgtFile.Index OrElse e.RowIndex < 0 Then Return
 
-        Dim submissao As LogRenovacaoMatricula = DG.CurrentRow.Tag
+        Dim submissao As LogRenovacaoMatricula = DG.Rows(e.RowIndex).Tag
         ' The access is logged before the file is sent, so the log entry exists even if the send
         ' fails.
         SaveRGPDLog(submissao.Codigo)
