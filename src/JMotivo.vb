@@ -32,9 +32,8 @@ Public Class JMotivo
         ' controls.
         Dim motivoAtualizado As String = txtMotivo.Text
 
-        ' An empty box is refused and the pop-up stays open. Whitespace-only text passes this
-        ' check.
-        If motivoAtualizado Is Nothing OrElse String.IsNullOrEmpty(motivoAtualizado) Then
+        ' An empty or whitespace-only box is refused and the pop-up stays open.
+        If motivoAtualizado Is Nothing OrElse String.IsNullOrEmpty(motivoAtualizado.Trim()) Then
             MyMsg.W("Não indicou o motivo.")
             Return
         End If
