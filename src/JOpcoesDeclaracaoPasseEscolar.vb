@@ -98,12 +98,6 @@ Public Class JOpcoesDeclaracaoPasseEscolar
             Exit Sub
         End If
 
-        ' FormClosing would dispose the form, so its handler is removed first so that Close does
-        ' not trigger it and Dispose runs only here.
-        RemoveHandler Me.FormClosing, AddressOf JMe_FormClosing
-        Me.Close()
-        Me.Dispose()
-
         Dim alunos As New List(Of DadosAmbitoServicoTransporteEscolar)
         For Each row As DataGridViewRow In DG.Rows
             If Not CBool(Not row.Cells(colSelect.Index).Value) Then
@@ -118,10 +112,17 @@ Public Class JOpcoesDeclaracaoPasseEscolar
             End If
         Next
 
+        Dim formatoDoc As Boolean = rbtDoc.Checked
+
+        ' FormClosing would dispose the form, so its handler is removed first so that Close does
+        ' not trigger it and Dispose runs only here.
+        RemoveHandler Me.FormClosing, AddressOf JMe_FormClosing
+        Me.Close()
+        Me.Dispose()
 
         ' The callback runs only if set, after the form has been closed.
         If OpccoesEscolhidas IsNot Nothing Then
-            OpccoesEscolhidas(If(rbtDoc.Checked, ".zip", ".pdf"), If(rbtDoc.Checked, DownloadContentType.Word, DownloadContentType.Pdf), alunos)
+            OpccoesEscolhidas(If(formatoDoc, ".zip", ".pdf"), If(formatoDoc, DownloadContentType.Word, DownloadContentType.Pdf), alunos)
         End If
 
     End Sub
