@@ -50,10 +50,12 @@ Public Class JOpcoesS17
         If ckbModeloAPartir2022.Checked Then
             rbtnSim.Checked = True
             rbtnNao.Checked = False
-            ' Choosing the official template forces Word output and including the records;
-            ' unchecking it re-enables the group but keeps these choices.
-            rbtDoc.Checked = True
-            rbtPDF.Checked = False
+            ' Choosing the official template forces including the records, and Word output when
+            ' Word printing is allowed; unchecking it re-enables the group but keeps these choices.
+            If rbtDoc.Enabled Then
+                rbtDoc.Checked = True
+                rbtPDF.Checked = False
+            End If
         End If
 
     End Sub
