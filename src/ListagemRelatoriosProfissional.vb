@@ -77,7 +77,7 @@ Public Class ListagemRelatoriosProfissional
 
         For Each Relatorio In Lista
 
-            Dim bt As New DTORelatorio(0, Relatorio.Codigo, nomeBarraImpressao, True, "")
+            Dim bt As New DTORelatorio(0, Relatorio.NomeOriginal, nomeBarraImpressao, True, "")
 
             Dim nomeRelatorio = Relatorio.NomeOriginal
             ' Saved settings are matched by report name and print bar. With no match, the row
@@ -175,7 +175,7 @@ Public Class ListagemRelatoriosProfissional
 
         Dim bt = DirectCast(row.Tag, DTORelatorio)
 
-        Dim relatorioEscolhido = Lista.FirstOrDefault(Function(x) x.Codigo = bt._NomeRelatorio)
+        Dim relatorioEscolhido = Lista.FirstOrDefault(Function(x) x.NomeOriginal = bt._NomeRelatorio)
 
         If relatorioEscolhido Is Nothing Then
             MyMsg.W("Não foi possivel gerar o relatório", "Erro")
