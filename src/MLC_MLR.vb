@@ -200,8 +200,8 @@ Public Class MLC : Inherits ButtonTelerik : Implements IAmReportButton
 
 
     Public Sub New(ByVal _candidatos As List(Of CandidaturaCab), ByVal _codigoAgrupamento As Integer, ByVal _ano As String, ByVal mostrarTardio As Boolean)
-        ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "MLR")
-        ButtonToolTip = "Lista de candidatos redutores de turma "
+        ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "MLC")
+        ButtonToolTip = "Lista de candidatos"
         candidatos = _candidatos
         codigoAgrupamento = _codigoAgrupamento
         ano = _ano
