@@ -238,9 +238,9 @@ Public Class P006b
                     ' Formula texts are wrapped in single quotes so Crystal reads them as string
                     ' literals.
                     Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-                    Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NCurso & "'"
+                    Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NCurso) & "'"
                     Relatorio.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(TurmaExaminar) & "'"
-                    Relatorio.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NTurma & "'"
+                    Relatorio.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NTurma) & "'"
                     Relatorio.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
                     Relatorio.DataDefinition.FormulaFields("DataDeXaY").Text = "'De " & _DataInicio.ToShortDateString & " Até " & _DataFim.ToShortDateString & "'"
                     ' An empty literal keeps the formula defined while printing nothing.
@@ -249,7 +249,7 @@ Public Class P006b
 
                     Relatorio.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P006b'"
                     Relatorio.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-                    Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                    Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
                     ' A Boolean concatenated with "" gives "True" or "False". It is left unquoted
                     ' so Crystal reads it as a Boolean literal, not a string.
                     Relatorio.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
@@ -536,7 +536,7 @@ Public Class P006c
                     Relatorio.Subreports(1).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
 
                     Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-                    Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NCurso & "'"
+                    Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NCurso) & "'"
                     Relatorio.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
                     ' Class name and school year are left blank because one page covers classes
                     ' from several years.
@@ -547,7 +547,7 @@ Public Class P006c
 
                     Relatorio.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P006c'"
                     Relatorio.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-                    Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                    Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
                     Relatorio.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
 
                     PDF = Relatorio.ExportToStream(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat)
