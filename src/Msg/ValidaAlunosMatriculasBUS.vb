@@ -26,7 +26,7 @@ Namespace Msg
         ''' and idAluno. Positional calls that swap any of these still compile, so argument order
         ''' must match this list exactly.
         ''' </summary>
-        Public Sub New(ByVal source As String, ByVal pkDisciplina As Integer, ByVal disciplina As String, ByVal pkMatricula As Integer, ByVal pkLinhaMatricula As Integer, ByVal aluno As String, ByVal disciplinaDoProf As Boolean, ByVal pkAno As Boolean, ByVal fkGrupoOpcaoDisciplinar As Integer, ByVal pkTurma As Integer, ByVal fkSituacaoDaMatricula As Integer, ByVal idProfessor As Integer, ByVal grupo As String, ByVal idAluno As Integer)
+        Public Sub New(ByVal source As String, ByVal pkDisciplina As Integer, ByVal disciplina As String, ByVal pkMatricula As Integer, ByVal pkLinhaMatricula As Integer, ByVal aluno As String, ByVal disciplinaDoProf As Boolean, ByVal pkAno As Integer, ByVal fkGrupoOpcaoDisciplinar As Integer, ByVal pkTurma As Integer, ByVal fkSituacaoDaMatricula As Integer, ByVal idProfessor As Integer, ByVal grupo As String, ByVal idAluno As Integer)
             MyBase.New(source)
             Me._PK_Disciplina = pkDisciplina
             Me._Disciplina = disciplina
