@@ -5,8 +5,8 @@ Imports InovarMais.Core.Extensions
 
 
 ''' <summary>
-''' One pending yes/no pair is kept per Ty/Tn combination in shared fields, so a second dialog
-''' opened before the first is answered replaces the actions the first would run.
+''' Each dialog runs the yes/no actions and parameters it was opened with, so a second dialog
+''' opened before the first is answered does not replace the actions the first would run.
 ''' </summary>
 Public Class MyMsg(Of Ty, Tn)
 
@@ -25,7 +25,7 @@ Public Class MyMsg(Of Ty, Tn)
 
         Dim y As New MyPrintYN.UI(subject)
         y.PopulateForm(body)
-        y.AddHandlerTo(AddressOf InvokeYes, AddressOf InvokeNo)
+        y.AddHandlerTo(Sub() yes.Invoke(yes_param), Sub() no.Invoke(no_param))
         y.ShowDialog()
     End Sub
 
@@ -66,12 +66,6 @@ Public Class MyMsg(Of Ty, Tn)
     ''' </summary>
     Public Shared Sub YN(body As String, subject As String, showCloseButton As Boolean, yes As Action(Of Ty), yes_param As Ty, no As Action(Of Tn), no_param As Tn, width As Integer, height As Integer, objForm As Form)
 
-        yes_action = yes
-        no_action = no
-
-        yes_action_param = yes_param
-        no_action_param = no_param
-
         Dim msg As MyYesOrNoMessageBox = New MyYesOrNoMessageBox()
         msg._ConteudoMensagem = body
         msg._TituloMensagem = subject
@@ -80,14 +74,14 @@ Public Class MyMsg(Of Ty, Tn)
         msg.Width = width
         msg.Height = height
 
-        ' Handlers are attached only for actions that were supplied, so InvokeYes and InvokeNo
-        ' never run with no action.
+        ' Handlers are attached only for actions that were supplied, and each one runs the
+        ' action and parameter given for this dialog.
         If Not yes Is Nothing Then
-            AddHandler msg.BotaoSimClicked, AddressOf InvokeYes
+            AddHandler msg.BotaoSimClicked, Sub() yes.Invoke(yes_param)
         End If
 
         If Not no Is Nothing Then
-            AddHandler msg.BotaoNaoClicked, AddressOf InvokeNo
+            AddHandler msg.BotaoNaoClicked, Sub() no.Invoke(no_param)
         End If
 
         ' With no owner form, the dialog is shown without an owner.
