@@ -232,24 +232,22 @@ Public Class MyMsg
     End Sub
     'Para dar suporte a metodos padrão Action(Of Object)
     Public Shared Sub Op(ByVal body As String, ByVal subject As String, ByVal opOne As String, ByVal opTwo As String, ByVal one As Action(Of Object), one_param As Object, ByVal two As Action(Of Object), two_param As Object)
-        ' The fields are assigned before the form is built so that they are already set when
-        ' the handlers wired below fire.
+        ' The fields are assigned before the form is built. The handlers wired below use
+        ' this call's own actions and parameters.
         _opOne = one
         _opTwo = two
         _opOne_param = one_param
         _opTwo_param = two_param
         With New JEscolheUmaDeDuasOpcoes()
-            If one IsNot Nothing Then AddHandler .OpcaoUm, New JEscolheUmaDeDuasOpcoes.OpcaoUmEventHandler(AddressOf InvokeOpOneMethod)
-            If two IsNot Nothing Then AddHandler .OpcaoDois, New JEscolheUmaDeDuasOpcoes.OpcaoDoisEventHandler(AddressOf InvokeOpTwoMethod)
+            If one IsNot Nothing Then AddHandler .OpcaoUm, New JEscolheUmaDeDuasOpcoes.OpcaoUmEventHandler(Sub() one.Invoke(one_param))
+            If two IsNot Nothing Then AddHandler .OpcaoDois, New JEscolheUmaDeDuasOpcoes.OpcaoDoisEventHandler(Sub() two.Invoke(two_param))
             .PopulateForm(subject, body, opOne, opTwo)
             .ShowDialog()
         End With
     End Sub
     ''' <summary>
-    ''' InvokeOpOneMethod and InvokeOpTwoMethod read these Shared fields when an option is
-    ''' clicked, not when Op was called. The action and parameter used are whatever the most
-    ''' recent Op(Action(Of Object)) call stored, and they are common to every request in the
-    ''' application domain.
+    ''' The most recent Op(Action(Of Object)) call's actions and parameters. The dialog's
+    ''' handlers run the actions and parameters of the call that opened it.
     ''' </summary>
     Private Shared _opOne As Action(Of Object)
     Private Shared _opTwo As Action(Of Object)
@@ -427,16 +425,15 @@ Public Class MyMsg
         With New MyTimerBox
             ._TituloMensagem = subject
             ._MostraBotaoFechar = showCloseButton
-            If timeOver IsNot Nothing Then AddHandler .TimeOver, New MyTimerBox.TimeOverEventHandler(AddressOf InvokeTimeOverMethod)
-            If cancel IsNot Nothing Then AddHandler .Cancelou, New MyTimerBox.CancelouEventHandler(AddressOf InvokeTimerCancelMethod)
+            If timeOver IsNot Nothing Then AddHandler .TimeOver, New MyTimerBox.TimeOverEventHandler(Sub() timeOver.Invoke(timeOver_param))
+            If cancel IsNot Nothing Then AddHandler .Cancelou, New MyTimerBox.CancelouEventHandler(Sub() cancel.Invoke(cancel_param))
             .Show()
             .StartCountDown(duration)
         End With
     End Sub
     ''' <summary>
-    ''' As with the Op fields, these are read when the countdown ends or is cancelled. They
-    ''' therefore hold the values from the latest Timer(Action(Of Object)) call, and the fields
-    ''' are never cleared.
+    ''' As with the Op fields, these hold the values from the latest Timer(Action(Of Object))
+    ''' call; the countdown's handlers run the values of the call that started it.
     ''' </summary>
     Private Shared _timeOver As Action(Of Object)
     Private Shared _timerCancel As Action(Of Object)
@@ -462,7 +459,7 @@ Public Class MyMsg
         YN(body, subject, showCloseButton, yes, Nothing, W_WIDTH, W_HEIGHT)
     End Sub
     Public Shared Sub YN(ByVal body As String, ByVal showCloseButton As Boolean, ByVal yes As Action)
-        YN(body, SUBJECT, False, yes, Nothing, W_WIDTH, W_HEIGHT)
+        YN(body, SUBJECT, showCloseButton, yes, Nothing, W_WIDTH, W_HEIGHT)
     End Sub
     Public Shared Sub YN(ByVal body As String, ByVal subject As String, ByVal yes As Action)
         YN(body, subject, False, yes, Nothing, W_WIDTH, W_HEIGHT)
@@ -518,7 +515,7 @@ Public Class MyMsg
     End Sub
 
     Public Shared Sub YN(ByVal body As String, ByVal showCloseButton As Boolean, ByVal yes As Action(Of Object), yes_param As Object)
-        YN(body, SUBJECT, False, yes, yes_param, Nothing, Nothing, W_WIDTH, W_HEIGHT)
+        YN(body, SUBJECT, showCloseButton, yes, yes_param, Nothing, Nothing, W_WIDTH, W_HEIGHT)
     End Sub
 
     Public Shared Sub YN(ByVal body As String, ByVal subject As String, ByVal yes As Action(Of Object), yes_param As Object)
@@ -555,15 +552,15 @@ Public Class MyMsg
             .Width = width
             .Height = height
 
-            If yes IsNot Nothing Then AddHandler .BotaoSimClicked, New MyYesOrNoMessageBox.BotaoSimClickedEventHandler(AddressOf InvokeYesMethod)
-            If no IsNot Nothing Then AddHandler .BotaoNaoClicked, New MyYesOrNoMessageBox.BotaoNaoClickedEventHandler(AddressOf InvokeNoMethod)
+            If yes IsNot Nothing Then AddHandler .BotaoSimClicked, New MyYesOrNoMessageBox.BotaoSimClickedEventHandler(Sub() yes.Invoke(yes_param))
+            If no IsNot Nothing Then AddHandler .BotaoNaoClicked, New MyYesOrNoMessageBox.BotaoNaoClickedEventHandler(Sub() no.Invoke(no_param))
 
             .ShowDialog()
         End With
     End Sub
     ''' <summary>
-    ''' As with the Op and Timer fields, InvokeYesMethod and InvokeNoMethod read these when a
-    ''' button is clicked. They hold the latest YN(Action(Of Object)) call's values.
+    ''' As with the Op and Timer fields, these hold the latest YN(Action(Of Object)) call's
+    ''' values; the buttons' handlers run the values of the call that opened the dialog.
     ''' </summary>
     Private Shared _yes As Action(Of Object)
     Private Shared _no As Action(Of Object)
@@ -626,16 +623,14 @@ Public Class MyMsg(Of Ty)
                 .PopulateForm(body)
                 ' Only the yes button gets an action. Nothing is passed for no, so that choice
                 ' runs no caller code.
-                .AddHandlerTo(AddressOf InvokeYes, Nothing)
+                .AddHandlerTo(Sub() yes.Invoke(yes_param), Nothing)
                 .ShowDialog()
             End With
         End If
     End Sub
     ''' <summary>
-    ''' Shared fields of a generic class exist once per closed type. MyMsg(Of Integer) and
-    ''' MyMsg(Of String) keep separate pending actions, but all callers using the same Ty share
-    ''' this one pair. Because the fields are Shared, every request in the application domain
-    ''' shares them too.
+    ''' The latest PrintYN call's action and parameter for this Ty. The yes button runs the
+    ''' action and parameter of the call that opened its dialog.
     ''' </summary>
     Private Shared yes_action As Action(Of Ty)
     Private Shared yes_action_param As Ty
