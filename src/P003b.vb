@@ -273,6 +273,7 @@ Public Class P003b
 		End If
 		If Trim(_ErroBarraProgresso) <> "" Then
 			MyMsg.Print(_ErroBarraProgresso)
+			Me.Cursor = Cursors.Default
 			Exit Sub
 		End If
 
@@ -438,7 +439,7 @@ Public Class P003b
 
 		Dim tempS As IO.Stream = Nothing
 
-		Dim Doc As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+		Dim Doc As CrystalDecisions.CrystalReports.Engine.ReportDocument
 
 		' Both layouts must have the same formula fields and two subreports that each take the
 		' logo table.
@@ -468,7 +469,7 @@ Public Class P003b
 
 			Doc.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P003b'"
 			Doc.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-			Doc.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+			Doc.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
 			' Booleans go in without quotes, so the formula receives True or False as a
 			' boolean.
 			Doc.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = CStr(_MostraLicencaNosRelatorios)
