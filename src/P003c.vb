@@ -117,9 +117,10 @@ Public Class P003c
             ' The same table is refilled for each module, so the previous module's rows must be
             ' removed first.
             DT.Clear()
+            Disciplina = ""
             For Each Disc In DicMods(Modulo)
-                ' Disciplina is filled only while empty and is never cleared, so every module's
-                ' report uses the name of the first discipline read.
+                ' Disciplina is cleared for each module and filled only while empty, so each module's
+                ' report uses the name of the first discipline read for that module.
                 If Trim(Disciplina) = "" Then
                     Disciplina = New InovarProfissionalDAL.DAL.Disciplina(Disc).NomeExtenso
                 End If
@@ -168,7 +169,7 @@ Public Class P003c
         Dim sh As SessionHelper = SessionHelper.GetFromSession(), ah As ApplicationHelper = ApplicationHelper.GetFromApplication
 
         Dim Ms As System.IO.Stream = Nothing
-        Dim Report As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+        Dim Report As CrystalDecisions.CrystalReports.Engine.ReportDocument
 
         Report = New P03c_Epoca_Recuperacao_Faltaram
 
@@ -189,14 +190,14 @@ Public Class P003c
             Report.DataDefinition.FormulaFields("DataProfessor").Text = "'" & DataProva & "'"
             Report.DataDefinition.FormulaFields("NomeModulo").Text = "'" & UtilsProfissional.FazTexto(Modulo) & "'"
 
-            Report.DataDefinition.FormulaFields("NomePresidente").Text = "'" & ah.Escola.NomeOrgaoGestao & "'"
+            Report.DataDefinition.FormulaFields("NomePresidente").Text = "'" & UtilsProfissional.FazTexto(ah.Escola.NomeOrgaoGestao) & "'"
             Report.DataDefinition.FormulaFields("CargoDireccao").Text = "'" & ah.Escola.TipoOrgaoGestao & "'"
 
 
             Report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P003c'"
 
             Report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ah.Config_profissional.LicenciadoNosRelatorios) & "'"
-            Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ah.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ah.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' Concatenating with an empty string turns the Boolean into the text "True" or "False"
             ' for the formula.
             Report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = (ah.Config_profissional.MostraLicencaNosRelatorios & "")
