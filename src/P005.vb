@@ -160,16 +160,16 @@ Public Class P005
                 rpt.Subreports(1).Database.Tables(0).SetDataSource(app.Escola_Profissional.LogotiposRelatoriosDataTable)
 
                 rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(app.Escola.NomeImpressao) & "'"
-                rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+                rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
                 rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & AnoInicioFim & "'"
-                rpt.DataDefinition.FormulaFields("NomeDisciplina").Text = "'" & NomeDisciplina & "'"
+                rpt.DataDefinition.FormulaFields("NomeDisciplina").Text = "'" & UtilsProfissional.FazTexto(NomeDisciplina) & "'"
                 rpt.DataDefinition.FormulaFields("Ano10").Text = "'" & Ano1 & "'"
                 rpt.DataDefinition.FormulaFields("Ano11").Text = "'" & Ano2 & "'"
                 rpt.DataDefinition.FormulaFields("Ano12").Text = "'" & Ano3 & "'"
 
                 rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P005'"
                 rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
-                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & app.Config_profissional.NomeEmpresaNosRelatorios & "'"
+                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(app.Config_profissional.NomeEmpresaNosRelatorios) & "'"
                 rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = app.Config_profissional.MostraLicencaNosRelatorios & ""
                 If GravarFicheiro = True Then
                     StreamPDF = rpt.ExportToStream(ExportFormatType.PortableDocFormat)
