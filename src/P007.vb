@@ -193,7 +193,7 @@ Public Class P007
                ("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Escola_Profissional.NomeImpressao) & "'"
             ' The single quotes make each value a Crystal string literal in the formula.
             rep.Subreports(0).DataDefinition.FormulaFields _
-              ("NomeCurso").Text = "'" & NomeCurso & "'"
+              ("NomeCurso").Text = "'" & NomeCurso.Replace("'", "''") & "'"
             rep.Subreports(0).DataDefinition.FormulaFields _
                ("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
@@ -203,7 +203,7 @@ Public Class P007
             Dim directorCurso As New Professor(turma.Fk_ProfessorDirectorCurso)
 
 
-            rep.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+            rep.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma.Replace("'", "''") & "'"
             rep.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto & "'"
             rep.DataDefinition.FormulaFields("DirectorTurma").Text = "'" & UtilsProfissional.FazTexto(directorTurma.Nome) & "'"
             rep.DataDefinition.FormulaFields("DirectorCurso").Text = "'" & UtilsProfissional.FazTexto(directorCurso.Nome) & "'"
@@ -212,7 +212,7 @@ Public Class P007
             'Classificação documental
             rep.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P007'"
             rep.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
-            rep.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            rep.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' Unlike the other fields, there are no quotes here. The value's text (for example
             ' True) is written into the formula as is.
             rep.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios & ""
