@@ -153,7 +153,7 @@ Public Class P008
             ' The course start/end years and the course name are both taken from the year-1
             ' class.
             rep.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" + ServicoTurma.DaAnoInicioFimCurso(Sessao.ReportProfissional.Cursos_IDTurma1) + "'"
-            rep.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + ServicoCurso.DaNomeCursoPelaTurma(Sessao.ReportProfissional.Cursos_IDTurma1) + "'"
+            rep.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + (ServicoCurso.DaNomeCursoPelaTurma(Sessao.ReportProfissional.Cursos_IDTurma1) & "").Replace("'", "''") + "'"
 
             rep.DataDefinition.FormulaFields("NomeTurma").Text = "'" + STituloTurma + "'"
 
@@ -169,7 +169,7 @@ Public Class P008
 
             rep.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P008'"
             rep.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(AppHelper.Config_profissional.LicenciadoNosRelatorios) & "'"
-            rep.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & AppHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            rep.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(AppHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' There are no quotes here. The value's text (for example True) goes into the
             ' formula as is.
             rep.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = AppHelper.Config_profissional.MostraLicencaNosRelatorios & ""
