@@ -328,9 +328,9 @@ Public Class P009
 
             ' Values are wrapped in single quotes so Crystal reads them as string literals.
             EscolaReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-            EscolaReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            EscolaReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             EscolaReportDocument.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & AnoInicioFimCurso & "'"
-            EscolaReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+            EscolaReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
 
             EscolaReportDocument.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
             EscolaReportDocument.DataDefinition.FormulaFields("DatadeXaY").Text = "'De " & _DataInicio.ToShortDateString & " Até " & _DataFim.ToShortDateString & "'"
@@ -387,7 +387,7 @@ Public Class P009
                 End If
             Else
                 If _FormatoExcel Then
-                    Bus.Publish(New Msg.ImprimeRelatorio(Me.SessionId, Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horas_Frequentadas_Alunos", ".zip", DownloadContentType.Excel))
+                    Bus.Publish(New Msg.ImprimeRelatorio(Me.SessionId, Zip.CompressStreamsToByteArray(_ListaPDF, ".xls"), "Horas_Frequentadas_Alunos", ".zip", DownloadContentType.Zip))
                 Else
                     Bus.Publish(New Msg.ImprimeRelatorio(Me.SessionId, Utils.JuntarVariosPDFsNumSo(Me, _ListaPDF, False), "Horas_Frequentadas_Alunos", ".pdf", DownloadContentType.Pdf))
                 End If
