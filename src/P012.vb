@@ -313,9 +313,9 @@ Public Class P012
             rpt.Subreports(1).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
             ' Crystal formula text takes strings as literals inside single quotes.
             rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-            rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & AnoInicioFim & "'"
-            rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+            rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             rpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
             rpt.DataDefinition.FormulaFields("Mês").Text = "'" & NomeMes & "'"
             ' The double is turned into text in the current culture. A culture that writes
@@ -327,7 +327,7 @@ Public Class P012
             Next
             rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P012'"
             rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
             ' The Boolean is concatenated as the text True or False, which the formula reads
             ' as a Boolean literal.
             rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
@@ -464,7 +464,7 @@ Public Class P012
     ''<summary>Devolve o Nível de Ensino nos quais este relatório pode ser usado</summary>
     Public ReadOnly Property NiveisEnsino As NivelEnsino() Implements IAmReportButton.NiveisEnsino
         Get
-            Return {NivelEnsino.Universitario}
+            Return {NivelEnsino.Profissional}
         End Get
     End Property
 
