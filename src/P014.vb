@@ -237,8 +237,9 @@ Public Class P014
             Exit Sub
         End If
 
+        _ErroBarraProgresso = ""
+        Dim TurmaComDados As Boolean = False
         For Each Turma As Int32 In _Turmas
-            _ErroBarraProgresso = ""
             ' Period dates are read per class because each class has its own period configuration.
             _AnoLectivoInicio1Periodo = _session.ConfigTurmaProfissional.Inicio1P(Turma)
             _AnoLectivoInicio2Periodo = _session.ConfigTurmaProfissional.Inicio2P(Turma)
@@ -333,8 +334,9 @@ Public Class P014
                                                                        _MostraAverbamento, _ModulosFinaisNaoAvaliados,
                                                                        _EscondeNomeAluno)
                 If DT.Rows.Count = 0 Then
-                    Exit Sub
+                    Continue For
                 End If
+                TurmaComDados = True
 
                 ' The table is created with both columns even when annotations are off, so
                 ' TrataAverbamento always gets the same shape.
@@ -397,7 +399,7 @@ Public Class P014
                 Else
                     ' Split across pages. Example: 60 grade columns and NMods 46 gives 2 pages.
                     ' Page 1 drops Campo49..Campo62 and keeps 48 columns, so ExtraDR = 48 and
-                    ' Nmods5 = 97. Page 2 drops Campo3..Campo48 and keeps 2 + 14 columns. Those
+                    ' Nmods5 = 95. Page 2 drops Campo3..Campo48 and keeps 2 + 14 columns. Those
                     ' are renamed Campo3..Campo16, and Campo17..Campo48 are padded.
                     Dim NFiles As Int32 = Utils.CInteger(Math.Ceiling(NColumns / NMods))
                     Dim Nmods5 As Int32 = NMods3
@@ -420,9 +422,9 @@ Public Class P014
                             NewDT.Columns.Remove("Campo" & b)
                         Next
                         NewDT.AcceptChanges()
-                        ' Counts include the two leading columns, since they appear on every page.
-                        ExtraDR += NewDT.Columns.Count
-                        Nmods5 += NewDT.Columns.Count
+                        ' The two leading columns appear on every page, so only grade columns are counted.
+                        ExtraDR = Nmods5 - 1
+                        Nmods5 += NewDT.Columns.Count - 2
                         ' Renumbers the remaining grade columns from Campo3, so the report layout
                         ' always binds to the same names.
                         If a <> 1 Then
@@ -471,6 +473,9 @@ Public Class P014
             End Try
 
         Next
+        If Not TurmaComDados AndAlso Trim(_ErroBarraProgresso) = "" Then
+            _ErroBarraProgresso = "Não existem dados para imprimir."
+        End If
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -480,8 +485,9 @@ Public Class P014
     ''' instead of the class period configuration.
     ''' </summary>
     Private Sub GeraMapaSemestres(ByVal _LFaltas As Object)
+        _ErroBarraProgresso = ""
+        Dim TurmaComDados As Boolean = False
         For Each Turma As Int32 In _Turmas
-            _ErroBarraProgresso = ""
             Dim _LFaltasPorTurma As List(Of Int32) = CType(_LFaltas, List(Of Int32))
             Try
                 Me.Cursor = Cursors.WaitCursor
@@ -534,13 +540,13 @@ Public Class P014
                                                                                         _LFaltasPorTurma, _MostraAverbamento,
                                                                                         _ModulosFinaisNaoAvaliados,
                                                                                         _EscondeNomeAluno)
-                ' An empty table stops generation and leaves a message for MostrarPDFGerado to
-                ' show instead of publishing.
+                ' An empty table skips the class. A message is left for MostrarPDFGerado to
+                ' show instead of publishing only when no class has data.
                 If DT.Rows.Count = 0 Then
                     Me.Cursor = Cursors.Default
-                    _ErroBarraProgresso = "Não existem dados para imprimir."
-                    Exit Sub
+                    Continue For
                 End If
+                TurmaComDados = True
 
                 Dim DTAverbamento As New DataTable
                 DTAverbamento.Columns.Add("NumProcesso", GetType(Int32))
@@ -604,8 +610,8 @@ Public Class P014
                             NewDT.Columns.Remove("Campo" & b)
                         Next
                         NewDT.AcceptChanges()
-                        ExtraDR += NewDT.Columns.Count
-                        Nmods5 += NewDT.Columns.Count
+                        ExtraDR = Nmods5 - 1
+                        Nmods5 += NewDT.Columns.Count - 2
                         If a <> 1 Then
                             For i As Integer = 2 To NewDT.Columns.Count - 1
                                 NewDT.Columns(i).ColumnName = "Campo" & (i + 1)
@@ -644,6 +650,9 @@ Public Class P014
                 SetAsyncTaskAsFinished()
             End Try
         Next
+        If Not TurmaComDados AndAlso Trim(_ErroBarraProgresso) = "" Then
+            _ErroBarraProgresso = "Não existem dados para imprimir."
+        End If
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -777,7 +786,7 @@ Public Class P014
 
         footer.TituloDocente = If(Not String.IsNullOrWhiteSpace(ConfigTurma.DT),
                                   ConfigTurma.DT,
-                                  "O(A) Diretor(a) de Turma")
+                                  _TituloDT.TrimEnd(":"c))
 
         footer.OrgaoGestao = If(Not String.IsNullOrWhiteSpace(ConfigTurma.Diretor),
                                 ConfigTurma.Diretor,
