@@ -248,14 +248,13 @@ Public Class P014b
                 Dim evaluation As String = dr.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(dr.NomeAbreviado) & "#" & dr.ID_ComponenteFormacao
                 If _IncluirFCT Then
                     ' Each key has the form "Pk#Sigla#Componente". A later year only adds a key
-                    ' that is not already contained in an existing one, so the first year's Ordem
-                    ' wins.
-                    If ParesNomeOrders.Where(Function(x) x.Item1.Contains(evaluation)).Count = 0 Then
+                    ' that is not already listed, so the first year's Ordem wins.
+                    If ParesNomeOrders.Where(Function(x) x.Item1 = evaluation).Count = 0 Then
                         ParesNomeOrders.Add(Tuple.Create(evaluation, dr.Ordem))
                     End If
                 Else
                     If dr.Pk_Disciplina <> 323 Then
-                        If ParesNomeOrders.Where(Function(x) x.Item1.Contains(evaluation)).Count = 0 Then
+                        If ParesNomeOrders.Where(Function(x) x.Item1 = evaluation).Count = 0 Then
                             ParesNomeOrders.Add(Tuple.Create(evaluation, dr.Ordem))
                         End If
                     End If
@@ -268,12 +267,12 @@ Public Class P014b
             For Each dr As InovarProfissionalDAL.DALDTOs.DTODisciplinasTurma In ServicoTurma.DaListaDisciplinasTurma(IDTurma3Ano, 1, False)
                 Dim evaluation As String = dr.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(dr.NomeAbreviado) & "#" & dr.ID_ComponenteFormacao
                 If _IncluirFCT Then
-                    If ParesNomeOrders.Where(Function(x) x.Item1.Contains(evaluation)).Count = 0 Then
+                    If ParesNomeOrders.Where(Function(x) x.Item1 = evaluation).Count = 0 Then
                         ParesNomeOrders.Add(Tuple.Create(evaluation, dr.Ordem))
                     End If
                 Else
                     If dr.Pk_Disciplina <> 323 Then
-                        If ParesNomeOrders.Where(Function(x) x.Item1.Contains(evaluation)).Count = 0 Then
+                        If ParesNomeOrders.Where(Function(x) x.Item1 = evaluation).Count = 0 Then
                             ParesNomeOrders.Add(Tuple.Create(evaluation, dr.Ordem))
                         End If
                     End If
@@ -358,10 +357,10 @@ Public Class P014b
                     _ListaNotas.RemoveAll(Function(x) x.Contains("#Flts#"))
                 End If
                 Dim DT As DataTable = ServicoImpressoes.ImprimirPautaAvaliacaoPeriodica_014b(_ListaDisciplinas, _ListaNotas, _ListaTFinal, _DataInicio, _DataFim, _DataInicioFaltas.Date, _DataFimFaltas.Date, _ConfigOrdemNAturalModulos, _IDDaEscola, _OrdemPautaAlfabetica, _NumPautaTurmaProcesso, _LFaltas, _IncluirNotasEquivalencia, _MostraAverbamento, False, _ImpModulosFinaisSemNotas, _EscondeNomeAluno, 0)
-                ' An empty table ends the whole loop for every remaining class. No error text is
-                ' set, so pages already added are still published.
+                ' An empty table skips this class and the loop goes on with the remaining ones.
+                ' No error text is set, so pages already added are still published.
                 If DT.Rows.Count = 0 Then
-                    Exit Sub
+                    Continue For
                 End If
 
                 ' Tratar aqui se vai mostrar todos ou só os da turma, visto aqui se ainda ter o total de colunas pendente e actual.
@@ -649,7 +648,7 @@ Public Class P014b
         ' Blank configured titles fall back to the default text. The management body's title uses
         ' the school's TipoOrgaoGestao.
         ret.TituloSecretario = If(Not String.IsNullOrWhiteSpace(ConfigTurmaImpressao.Secretario), "O(A) " & ConfigTurmaImpressao.Secretario, "O(A) Secretário(a)")
-        ret.TituloDocente = If(Not String.IsNullOrWhiteSpace(ConfigTurmaImpressao.DT), ConfigTurmaImpressao.DT, "O(A) Diretor(a) de Turma")
+        ret.TituloDocente = If(Not String.IsNullOrWhiteSpace(ConfigTurmaImpressao.DT), ConfigTurmaImpressao.DT, _TituloDT.TrimEnd(":"c))
         ret.OrgaoGestao = If(Not String.IsNullOrWhiteSpace(ConfigTurmaImpressao.Diretor), ConfigTurmaImpressao.Diretor, "O(A) " & _MyApp.Escola.TipoOrgaoGestao)
         ret.NomeOrgaoGestao = ServicoUtils.ReduzNomeEColocaPriLetraMaiuscula(_MyApp.Escola.NomeOrgaoGestao)
 
