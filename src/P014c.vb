@@ -262,15 +262,15 @@ Public Class P014c
             For Each Disciplina As DTODisciplinasTurma In ListaDisciplinasTurma2Ano
                 Dim code As String = Disciplina.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(Disciplina.NomeAbreviado) & "#" & Disciplina.ID_ComponenteFormacao
                 If _IncluirFCT Then
-                    ' Later years add a discipline only when no listed key already contains
+                    ' Later years add a discipline only when no listed key already equals
                     ' its code. A discipline taught in several years therefore appears once,
                     ' with the Ordem of the first year that has it.
-                    If vListaTemp.Where(Function(x) x.Item1.Contains(code)).Count = 0 Then
+                    If vListaTemp.Where(Function(x) x.Item1 = code).Count = 0 Then
                         vListaTemp.Add(Tuple.Create(code, Disciplina.Ordem))
                     End If
                 Else
                     If Disciplina.Pk_Disciplina <> 323 Then
-                        If vListaTemp.Where(Function(x) x.Item1.Contains(code)).Count = 0 Then
+                        If vListaTemp.Where(Function(x) x.Item1 = code).Count = 0 Then
                             vListaTemp.Add(Tuple.Create(code, Disciplina.Ordem))
                         End If
                     End If
@@ -285,12 +285,12 @@ Public Class P014c
             For Each Disciplina As DTODisciplinasTurma In ListaDisciplinasTurma3Ano
                 Dim code As String = Disciplina.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(Disciplina.NomeAbreviado) & "#" & Disciplina.ID_ComponenteFormacao
                 If _IncluirFCT Then
-                    If vListaTemp.Where(Function(x) x.Item1.Contains(code)).Count = 0 Then
+                    If vListaTemp.Where(Function(x) x.Item1 = code).Count = 0 Then
                         vListaTemp.Add(Tuple.Create(code, Disciplina.Ordem))
                     End If
                 Else
                     If Disciplina.Pk_Disciplina <> 323 Then
-                        If vListaTemp.Where(Function(x) x.Item1.Contains(code)).Count = 0 Then
+                        If vListaTemp.Where(Function(x) x.Item1 = code).Count = 0 Then
                             vListaTemp.Add(Tuple.Create(code, Disciplina.Ordem))
                         End If
                     End If
@@ -312,6 +312,7 @@ Public Class P014c
     Private Sub GeraMapa()
         _ErroBarraProgresso = ""
         Dim ServicoWebTurma As New TurmaWebService()
+        Dim TemDados As Boolean = False
         Try
             Dim DTGrid As DataTable = Nothing
 
@@ -340,14 +341,13 @@ Public Class P014c
                     If Not ServicoWebTurma.CheckTurmaPertenceAsDatas(IDTurma3ano, _DataInicio, _DataFim) Then IDTurma3ano = Nothing
                 End If
 
-                ' Nothing here means 0, the ID of a year with no class. When no year is left
-                ' for one class, the error ends the whole run. MostraResultados then shows it
-                ' instead of publishing pages already built for earlier classes.
+                ' Nothing here means 0, the ID of a year with no class. A class with no year
+                ' left is skipped; the error is left for MostraResultados only when no class has one.
                 If IDTurma1ano = Nothing And IDTurma2ano = Nothing And IDTurma3ano = Nothing Then
                     Me.Cursor = Cursors.Default
-                    _ErroBarraProgresso = "Não existem dados para este intervalo de datas."
-                    Exit Sub
+                    Continue For
                 Else
+                    TemDados = True
                     GetListaDisciplinas(IDTurma1ano, IDTurma2ano, IDTurma3ano)
 
                     Dim AnoInicioFim As String = ServicoTurma.DaAnoInicioFimCurso(IDTurma)
@@ -362,10 +362,10 @@ Public Class P014c
                     End If
                     DTGrid = ServicoImpressoes.ImprimirPautaAvaliacaoPeriodica_014b(_ListaDisciplinas, _ListaNotas, _ListaTFinal, _DataInicio, _DataFim, _DataInicio, _DataFim, _ConfigOrdemNAturalModulos, _IDDaEscola, _OrdemPautaAlfabetica, _NumPautaTurmaProcesso, _LFaltas, _IncluirNotasEquivalencia, _MostraAverbamento, _SoNotasNoIntervalo, False, _EscondeNomeAluno, IDTurma)
 
-                    ' An empty grid also ends the loop, but without an error, so pages built
-                    ' for earlier classes are still published.
+                    ' An empty grid skips this class without an error, so the remaining
+                    ' classes are still processed and built pages are published.
                     If DTGrid.Rows.Count = 0 Then
-                        Exit Sub
+                        Continue For
                     End If
 
                     ' The averbamento text is set aside per NumProcesso and Campo1 is removed,
@@ -492,6 +492,9 @@ Public Class P014c
                     End If
                 End If
             Next
+            If Not TemDados Then
+                _ErroBarraProgresso = "Não existem dados para este intervalo de datas."
+            End If
 
         Catch ex As Exception
             _ErroBarraProgresso = ex.ToString
@@ -605,7 +608,7 @@ Public Class P014c
             End If
 
             result.TituloSecretario = If(Not String.IsNullOrWhiteSpace(cfgImpr.Secretario), "O(A) " & cfgImpr.Secretario, "O(A) Secretário(a)")
-            result.TituloDocente = If(Not String.IsNullOrWhiteSpace(cfgImpr.DT), cfgImpr.DT, "O(A) Diretor(a) de Turma")
+            result.TituloDocente = If(Not String.IsNullOrWhiteSpace(cfgImpr.DT), cfgImpr.DT, _TituloDT.TrimEnd(":"c))
             result.OrgaoGestao = If(Not String.IsNullOrWhiteSpace(cfgImpr.Diretor), cfgImpr.Diretor, "O(A) " & _MyApp.Escola.TipoOrgaoGestao)
             result.NomeOrgaoGestao = serviceUtil.ReduzNomeEColocaPriLetraMaiuscula(_MyApp.Escola.NomeOrgaoGestao)
             result.EscondeData = Not cfgImpr.DataAtiva
