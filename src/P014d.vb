@@ -241,14 +241,14 @@ Public Class P014d
             For Each Disc In ServicoTurma.DaListaDisciplinasTurma(IDTurma2Ano, 1, False)
                 Dim IdeCodDisc = Disc.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(Disc.NomeAbreviado) & "#" & Disc.ID_ComponenteFormacao
                 If _IncluirFCT Then
-                    ' A subject from a later year is skipped when its key text is found within a
+                    ' A subject from a later year is skipped when its key text equals a
                     ' key already listed. So a subject shared by several years appears once, with
                     ' the Ordem of the first year that has it.
-                    If ListaDisciplinas.Where(Function(x) x.Item1.Contains(IdeCodDisc)).Count = 0 Then
+                    If ListaDisciplinas.Where(Function(x) x.Item1 = IdeCodDisc).Count = 0 Then
                         ListaDisciplinas.Add(Tuple.Create(Of String, Integer)(IdeCodDisc, Disc.Ordem))
                     End If
                 ElseIf Disc.Pk_Disciplina <> 323 Then
-                    If ListaDisciplinas.Where(Function(x) x.Item1.Contains(IdeCodDisc)).Count = 0 Then
+                    If ListaDisciplinas.Where(Function(x) x.Item1 = IdeCodDisc).Count = 0 Then
                         ListaDisciplinas.Add(Tuple.Create(Of String, Integer)(IdeCodDisc, Disc.Ordem))
                     End If
                 End If
@@ -260,11 +260,11 @@ Public Class P014d
             For Each Disc In ServicoTurma.DaListaDisciplinasTurma(IDTurma3Ano, 1, False)
                 Dim IdeCodDisc = Disc.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(Disc.NomeAbreviado) & "#" & Disc.ID_ComponenteFormacao
                 If _IncluirFCT Then
-                    If ListaDisciplinas.Where(Function(x) x.Item1.Contains(IdeCodDisc)).Count = 0 Then
+                    If ListaDisciplinas.Where(Function(x) x.Item1 = IdeCodDisc).Count = 0 Then
                         ListaDisciplinas.Add(Tuple.Create(Of String, Integer)(IdeCodDisc, Disc.Ordem))
                     End If
                 ElseIf Disc.Pk_Disciplina <> 323 Then
-                    If ListaDisciplinas.Where(Function(x) x.Item1.Contains(IdeCodDisc)).Count = 0 Then
+                    If ListaDisciplinas.Where(Function(x) x.Item1 = IdeCodDisc).Count = 0 Then
                         ListaDisciplinas.Add(Tuple.Create(Of String, Integer)(IdeCodDisc, Disc.Ordem))
                     End If
 
@@ -286,6 +286,7 @@ Public Class P014d
     Private Sub GeraRelatorio()
         _ErroBarraProgresso = ""
         Dim serT As New TurmaWebService
+        Dim TemDados As Boolean = False
         Try
             For Each Turma In _Turmas
                 ' These lists are shared fields, so they are cleared for each class to keep
@@ -311,9 +312,9 @@ Public Class P014d
                 'Ter atenção que esta listagem de disciplinas será igual para todas as turmas do mesmo curso.
                 If IDTurma1Ano = 0 And IDTurma2Ano = 0 And IDTurma3Ano = 0 Then
                     Cursor = Cursors.Default
-                    _ErroBarraProgresso = "Não existem dados para este intervalo de datas."
-                    Return
+                    Continue For
                 End If
+                TemDados = True
                 GetListaDisciplinas(IDTurma1Ano, IDTurma2Ano, IDTurma3Ano)
 
                 Dim AnoInicioFimCurso As String = ServicoTurma.DaAnoInicioFimCurso(Turma)
@@ -330,9 +331,9 @@ Public Class P014d
                                                                                _DataInicio, _DataFim,
                                                                                _ConfigOrdemNAturalModulos, _IDDaEscola, _OrdemPautaAlfabetica, _NumPautaTurmaProcesso, _JuntarFDcomFJ, _JuntarFIcomFD,
                                                                                _MostraAverbamento, _SoNotasNoIntervalo, _EscondeNomeAluno)
-                ' An empty table ends the run without an error. Pages already added for earlier
+                ' An empty table skips this class without an error. Pages added for other
                 ' classes are still published.
-                If DT.Rows.Count = 0 Then Return
+                If DT.Rows.Count = 0 Then Continue For
 
                 ' Campo1 holds the averbamento text. It is set aside by NumProcesso and removed
                 ' from DT, so only the two leading columns and the subject columns remain for the
@@ -394,7 +395,7 @@ Public Class P014d
                     P_CorrigeComeco.Add(2, If(_MostraAverbamento, 47, 49))
                     P_CorrigeComeco.Add(3, If(_MostraAverbamento, 91, 95))
                     P_CorrigeComeco.Add(4, If(_MostraAverbamento, 135, 141))
-                    P_CorrigeComeco.Add(5, If(_MostraAverbamento, 181, 187))
+                    P_CorrigeComeco.Add(5, If(_MostraAverbamento, 179, 187))
                     P_CorrigeComeco.Add(6, If(_MostraAverbamento, 223, 233))
                     For Each Pagina In P_CorrigeComeco.Keys
                         If Pagina <= NumPagCurso Then
@@ -449,12 +450,15 @@ Public Class P014d
                     Next
                 End If
             Next
+            If Not TemDados Then
+                _ErroBarraProgresso = "Não existem dados para este intervalo de datas."
+            End If
         Catch ex As Exception
             ' The full exception text is kept so that MostraResultado shows it instead of
             ' publishing.
             _ErroBarraProgresso = ex.ToString
         Finally
-            ' Runs on every path, including the early Returns above.
+            ' Runs on every path.
             SetAsyncTaskAsFinished()
         End Try
     End Sub
@@ -557,7 +561,7 @@ Public Class P014d
         ' Blank config titles fall back to default wording. The director title falls back to the
         ' school's management body type.
         R1.TituloSecretario = If(Not String.IsNullOrWhiteSpace(config.Secretario), "O(A) " + config.Secretario, "O(A) Secretário(a)")
-        R1.TituloDocente = If(Not String.IsNullOrWhiteSpace(config.DT), config.DT, "O(A) Diretor(a) de Turma")
+        R1.TituloDocente = If(Not String.IsNullOrWhiteSpace(config.DT), config.DT, _TituloDT.TrimEnd(":"c))
         R1.OrgaoGestao = If(Not String.IsNullOrWhiteSpace(config.Diretor), config.Diretor, "O(A) " + _MyApp.Escola.TipoOrgaoGestao)
         R1.NomeOrgaoGestao = U.ReduzNomeEColocaPriLetraMaiuscula(_MyApp.Escola.NomeOrgaoGestao)
         ' The config stores what is active, while the footer stores what is hidden, hence the
