@@ -126,7 +126,7 @@ Public Class P014e
                 If disc.Pk_Disciplina <> 323 Then
                     ' A subject whose key already appears from an earlier year is skipped, so the
                     ' earliest year's Ordem is the one that is kept.
-                    If lstDisciplinasOrdenadas.Where(Function(i) i.Item1.Contains(x)).Count = 0 Then
+                    If lstDisciplinasOrdenadas.Where(Function(i) i.Item1 = x).Count = 0 Then
                         lstDisciplinasOrdenadas.Add(Tuple.Create(x, disc.Ordem))
 
                     End If
@@ -142,7 +142,7 @@ Public Class P014e
                 Dim x = disc.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(disc.NomeAbreviado) & "#" & disc.ID_ComponenteFormacao
 
                 If disc.Pk_Disciplina <> 323 Then
-                    If lstDisciplinasOrdenadas.Where(Function(i) i.Item1.Contains(x)).Count = 0 Then
+                    If lstDisciplinasOrdenadas.Where(Function(i) i.Item1 = x).Count = 0 Then
                         lstDisciplinasOrdenadas.Add(Tuple.Create(x, disc.Ordem))
 
                     End If
