@@ -242,7 +242,7 @@ Public Class P014f
         Dim Disciplinas As New List(Of Tuple(Of String, Integer))
 
         ' First-year subjects are added without a duplicate check. Later years add a subject only
-        ' if no earlier key already contains it.
+        ' if no earlier key is equal to it.
         If IDTurma1Ano <> 0 Then
 
             _ListaTFinal.Add(IDTurma1Ano)
@@ -268,13 +268,13 @@ Public Class P014f
 
 
                 If Me._IncluirFCT = True Then
-                    ' The duplicate test uses String.Contains. A key found anywhere inside an
-                    ' existing key counts as present, not only an exact match.
-                    If Disciplinas.Where(Function(x) x.Item1.Contains(SiglaDisciplinaTreatada)).Count = 0 Then
+                    ' The duplicate test compares whole keys. Only an exact match counts as
+                    ' present.
+                    If Disciplinas.Where(Function(x) x.Item1 = SiglaDisciplinaTreatada).Count = 0 Then
                         Disciplinas.Add(Tuple.Create(Of String, Integer)(SiglaDisciplinaTreatada, Disciplina.Ordem))
                     End If
                 ElseIf Disciplina.Pk_Disciplina <> 323 Then
-                    If Disciplinas.Where(Function(x) x.Item1.Contains(SiglaDisciplinaTreatada)).Count = 0 Then
+                    If Disciplinas.Where(Function(x) x.Item1 = SiglaDisciplinaTreatada).Count = 0 Then
                         Disciplinas.Add(Tuple.Create(Of String, Integer)(SiglaDisciplinaTreatada, Disciplina.Ordem))
                     End If
                 End If
@@ -288,11 +288,11 @@ Public Class P014f
                 Dim SiglaDisciplinaTreatada As String = Disciplina.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(Disciplina.NomeAbreviado) & "#" & Disciplina.ID_ComponenteFormacao
 
                 If Me._IncluirFCT = True Then
-                    If Disciplinas.Where(Function(x) x.Item1.Contains(SiglaDisciplinaTreatada)).Count = 0 Then
+                    If Disciplinas.Where(Function(x) x.Item1 = SiglaDisciplinaTreatada).Count = 0 Then
                         Disciplinas.Add(Tuple.Create(Of String, Integer)(SiglaDisciplinaTreatada, Disciplina.Ordem))
                     End If
                 ElseIf Disciplina.Pk_Disciplina <> 323 Then
-                    If Disciplinas.Where(Function(x) x.Item1.Contains(SiglaDisciplinaTreatada)).Count = 0 Then
+                    If Disciplinas.Where(Function(x) x.Item1 = SiglaDisciplinaTreatada).Count = 0 Then
                         Disciplinas.Add(Tuple.Create(Of String, Integer)(SiglaDisciplinaTreatada, Disciplina.Ordem))
                     End If
                 End If
@@ -309,10 +309,11 @@ Public Class P014f
     ''' <summary>
     ''' Runs as the async task. Each selected class adds one or more pages through AddPage. Errors
     ''' are stored in _ErroBarraProgresso for MostraResultados, and Finally always releases the
-    ''' menu, even after Exit Sub.
+    ''' menu.
     ''' </summary>
     Private Sub GeraMapa()
         _ErroBarraProgresso = ""
+        Dim TemDados As Boolean = False
         Try
 
 
@@ -332,14 +333,14 @@ Public Class P014f
                 Dim IDTurma2Ano As Integer = ListaPreparadaTurmas.Item(1)
                 Dim IDTurma3Ano As Integer = ListaPreparadaTurmas.Item(2)
 
-                ' This check runs before the earlier-years filter below. Exit Sub stops the
-                ' remaining classes as well, not just this one.
+                ' This check runs before the earlier-years filter below. It skips only this
+                ' class; the message is left only when no class has a year.
                 If IDTurma1Ano = 0 And IDTurma2Ano = 0 And IDTurma3Ano = 0 Then
                     Me.Cursor = Cursors.Default
-                    _ErroBarraProgresso = "Não existem dados para este intervalo de datas."
-                    Exit Sub
+                    Continue For
 
                 End If
+                TemDados = True
 
 
                 ' Keeps only year classes whose id is lower than the class being printed. Example:
@@ -385,11 +386,11 @@ Public Class P014f
                 End If
 
                 ' DT starts with two fixed columns, followed by one column per subject/module
-                ' named Campo3 onward. An empty table ends the whole run, so later classes are
-                ' skipped while pages already added are still published.
+                ' named Campo3 onward. An empty table skips only this class, and pages added for
+                ' other classes are still published.
                 Dim DT As DataTable = ServicoImpressoes.ImprimirPautaAvaliacaoPeriodica_014f(_ListaDisciplinas, _ListaNotas, _ListaTFinal, _DataInicio, _DataFim, _ConfigOrdemNAturalModulos, _IDDaEscola, _OrdemPautaAlfabetica, _NumPautaTurmaProcesso, _LFaltas, _IncluirNotasEquivalencia, _MostraAverbamento, _Turma, AlunosTurma, Me._EscondeNomeAluno)
                 If DT.Rows.Count = 0 Then
-                    Exit Sub
+                    Continue For
                 End If
 
                 ' Keeps NumProcesso with Campo1 so that Campo1 can be dropped before columns are
@@ -473,7 +474,7 @@ Public Class P014f
                     dic.Add(2, If(_MostraAverbamento, 47, 49))
                     dic.Add(3, If(_MostraAverbamento, 91, 95))
                     dic.Add(4, If(_MostraAverbamento, 135, 141))
-                    dic.Add(5, If(_MostraAverbamento, 181, 187))
+                    dic.Add(5, If(_MostraAverbamento, 179, 187))
                     dic.Add(6, If(_MostraAverbamento, 223, 233))
 
 
@@ -566,6 +567,9 @@ Public Class P014f
                 End If
 
             Next
+            If Not TemDados Then
+                _ErroBarraProgresso = "Não existem dados para este intervalo de datas."
+            End If
 
         Catch _exc As Exception
             ' The full exception text is stored and shown to the user by MostraResultados.
@@ -702,7 +706,7 @@ Public Class P014f
         End If
 
         fDPF.TituloSecretario = If(Not String.IsNullOrWhiteSpace(configTurmaImpressao.Secretario), "O(A) " & configTurmaImpressao.Secretario, "O(A) Secretário(a)")
-        fDPF.TituloDocente = If(Not String.IsNullOrWhiteSpace(configTurmaImpressao.DT), configTurmaImpressao.DT, "O(A) Diretor(a) de Turma")
+        fDPF.TituloDocente = If(Not String.IsNullOrWhiteSpace(configTurmaImpressao.DT), configTurmaImpressao.DT, _TituloDT.TrimEnd(":"c))
         fDPF.OrgaoGestao = If(Not String.IsNullOrWhiteSpace(configTurmaImpressao.Diretor), configTurmaImpressao.Diretor, "O(A) " & Me._MyApp.Escola.TipoOrgaoGestao)
         fDPF.NomeOrgaoGestao = servicoUtil.ReduzNomeEColocaPriLetraMaiuscula(Me._MyApp.Escola.NomeOrgaoGestao)
 
