@@ -161,11 +161,11 @@ Public Class P016
             ' Crystal formula text must be a quoted string literal, hence the single quotes around
             ' each value.
             F_Report.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(App.Escola_Profissional.NomeImpressao) & "'"
-            F_Report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            F_Report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
 
             F_Report.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
-            F_Report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+            F_Report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             F_Report.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & Sessao.AnoLectivoProfissional.AnoLectivoTexto & "'"
             F_Report.DataDefinition.FormulaFields("RelatorioExcel").Text = ImpExcel
 
@@ -175,7 +175,7 @@ Public Class P016
             For N_Modulos = 1 To 16
                 If N_Modulos <= ListaChavesMediasCursoSelecionado.Count Then
                     Dim LC() As String = Split(ListaChavesMediasCursoSelecionado(N_Modulos - 1), "#")
-                    F_Report.DataDefinition.FormulaFields("Disc" & N_Modulos).Text = "'" & LC(1) & "'"
+                    F_Report.DataDefinition.FormulaFields("Disc" & N_Modulos).Text = "'" & UtilsProfissional.FazTexto(LC(1)) & "'"
                     F_Report.DataDefinition.FormulaFields("MediaDisc" & N_Modulos).Text = "'" & GetMediaDisciplina(DT, N_Modulos) & "'"
                 Else
                     F_Report.DataDefinition.FormulaFields("Disc" & N_Modulos).Text = "''"
@@ -185,7 +185,7 @@ Public Class P016
 
             F_Report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P016'"
             F_Report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
-            F_Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & App.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            F_Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(App.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             F_Report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = App.Config_profissional.MostraLicencaNosRelatorios
 
             ' The export stays inside the Using block because the report is disposed at End Using.
