@@ -147,10 +147,11 @@ Public Class P017
 
             Dim NomeCurso As String = ServicoCurso.DaNomeCursoPelaTurma(_IDTurma)
             Dim TextoRel As String = ""
-            ' The title is only filled for the per-subject average. With MediaPorModulos it stays
-            ' empty.
+            ' The title depends on whether the average is per subject or per module.
             If Not _MediaPorModulos Then
                 TextoRel = "Média das Classificações das Disciplinas Concluídas"
+            Else
+                TextoRel = "Média das Classificações dos Módulos Concluídos"
             End If
 
             Dim Cabecalho As New P17.Construtor With {
@@ -216,7 +217,7 @@ Public Class P017
         ' _send chooses between download and printing. The result is kept in _pdf and returned by
         ' the PDF property.
         _pdf = PublishWithFileName(_send, DownloadContentType.pdf, ".pdf", "Media_Alunos_Modulos_Concluidos", False)
-        Me.Cursor = Cursors.WaitCursor
+        Me.Cursor = Cursors.Default
     End Sub
 
 End Class
