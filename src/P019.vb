@@ -192,7 +192,7 @@ Public Class P019
                 If MediaCursoDL139 AndAlso hab.MediaCurso_DecLei139HasValue AndAlso hab.MediaCurso_DecLei139 <> 0 Then
                     Imprime2022(myDto, MediaCursoDL139, ComModulosMasSemAsNotas, NovoModeloImpresso, NovoModeloPAFC, IDCurso, NomeCurso, PortariaCurso,
                              __item.Key, __item.Value, IDTurma)
-                ElseIf hab.MediaCursoHasValue AndAlso hab.MediaCurso <> 0 Then
+                ElseIf Not MediaCursoDL139 AndAlso hab.MediaCursoHasValue AndAlso hab.MediaCurso <> 0 Then
                     Imprime2022(myDto, MediaCursoDL139, ComModulosMasSemAsNotas, NovoModeloImpresso, NovoModeloPAFC, IDCurso, NomeCurso, PortariaCurso,
                              __item.Key, __item.Value, IDTurma)
                 Else
@@ -396,7 +396,7 @@ Public Class P019
 
                 ' Crystal formula text must be a literal, so the Boolean is wrapped in single
                 ' quotes as 'True' or 'False'.
-                Rep.DataDefinition.FormulaFields("MostraAreasExperienciasDesenvolvidasPIT").Text = "'" & Not String.IsNullOrWhiteSpace(hab.AreaExperienciasDesenvolvidasPIT) & "'"
+                Rep.DataDefinition.FormulaFields("MostraAreasExperienciasDesenvolvidasPIT").Text = "'" & (Not String.IsNullOrWhiteSpace(hab.AreaExperienciasDesenvolvidasPIT)) & "'"
                 Rep.DataDefinition.FormulaFields("IsPDF").Text = $"'{PrePrintCFG.Formato = DownloadContentType.PDF}'"
 
                 Rep.SetFormula("IsMadeira", EnsinoBasico.Vars.SingularCases.IsMELVAREN(app.Escola.NIF))
@@ -684,7 +684,7 @@ Public Class P019
                 Rep.SetFormula("PasseJovem", hab.PasseJovemCertificado)
 
 
-                Rep.DataDefinition.FormulaFields("MostraAreasExperienciasDesenvolvidasPIT").Text = "'" & Not String.IsNullOrWhiteSpace(hab.AreaExperienciasDesenvolvidasPIT) & "'"
+                Rep.DataDefinition.FormulaFields("MostraAreasExperienciasDesenvolvidasPIT").Text = "'" & (Not String.IsNullOrWhiteSpace(hab.AreaExperienciasDesenvolvidasPIT)) & "'"
                 Rep.DataDefinition.FormulaFields("IsPDF").Text = $"'{PrePrintCFG.Formato = DownloadContentType.PDF}'"
                 Rep.SetFormula("DL54", CertificadosDiplomasReportsHelper.TemDL54(IDAluno, Utils.CInteger(hab.AnoLectivoConclusao), hab.CertificadoDiplomaDL54))
 
@@ -998,8 +998,8 @@ Public Class P019
                 "",
                 "Técnico de ",
                 "Curso Tecnológico de ",
-                "Técnico ",
-                "Técnico em "
+                "Técnico em ",
+                "Técnico "
             )
         End If
         Return Resultado
