@@ -241,17 +241,17 @@ Public Class P019a
                 Report.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & FazTexto(NomeImpressao) & "'"
 
                 Report.DataDefinition.FormulaFields("NomeEscola").Text = "'" & FazTexto(NomeImpressao) & "'"
-                Report.DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+                Report.DataDefinition.FormulaFields("NomeCurso").Text = "'" & FazTexto(NomeCurso) & "'"
                 Report.DataDefinition.FormulaFields("Nome").Text = "'" & FazTexto(dadosAluno_ident.Nome) & "'"
                 Report.DataDefinition.FormulaFields("NumeroProcesso").Text = "'" & CStr(dadosAluno_ident.NumeroProcesso) & "'"
                 ' Formatted with the server's current culture.
                 Report.DataDefinition.FormulaFields("DataNascimento").Text = "'" & dadosAluno_ident.Nascimento.ToShortDateString() & "'"
                 Report.DataDefinition.FormulaFields("TipoIdentificacao").Text = "'" & TipoDocIdentificacao & "'"
-                Report.DataDefinition.FormulaFields("NumeroIdentificacao").Text = "'" & NumeroDocIdentificacao & "'"
+                Report.DataDefinition.FormulaFields("NumeroIdentificacao").Text = "'" & FazTexto(NumeroDocIdentificacao) & "'"
                 Report.DataDefinition.FormulaFields("NomePai").Text = "'" & FazTexto(dadosAluno_ident.Pai) & "'"
                 Report.DataDefinition.FormulaFields("NomeMae").Text = "'" & FazTexto(dadosAluno_ident.Mae) & "'"
                 Report.DataDefinition.FormulaFields("FreguesiaConcelhoPais").Text = "'" & FazTexto(strConcelhoFreguesiaPais) & "'"
-                Report.DataDefinition.FormulaFields("NomeServicos").Text = "'" & Chefe & "'"
+                Report.DataDefinition.FormulaFields("NomeServicos").Text = "'" & FazTexto(Chefe) & "'"
                 Report.DataDefinition.FormulaFields("DesignacaoServicos").Text = "'" & DesignacaoChefeServicos & "'"
                 Report.DataDefinition.FormulaFields("DataAssinatura").Text = "'" & DataAssinatura & "'"
                 ' Left unquoted, so the formula receives the Boolean True or False rather than
@@ -260,7 +260,7 @@ Public Class P019a
 
                 Report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P019a'"
                 Report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(EscolaLicenciada) & "'"
-                Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & Empresa & "'"
+                Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(Empresa) & "'"
                 Report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = CStr(MostraLicenciamento) & ""
 
                 AddPage(Report, _Opcoes.Formato)
