@@ -143,11 +143,15 @@ Public Class P021
         ' Passed as the first argument to PublishWithFileName. This path only needs the bytes left
         ' in _pdf.
         _send = False
+        _pdf = Nothing
 
         ImprimeMapa021(DataDe, DataAte, IncluirFaltasRecuperadas, False, GerarWord, IncluirDiscApoio, SeparaPorModulos, False, ColunasFaltaFJ)
 
-        ' Wraps the bytes from the last publish. If the code exits before it publishes, these are
-        ' the bytes of an earlier run or Nothing.
+        ' Wraps the bytes from this run's publish. If the code exits before it publishes, the
+        ' function returns Nothing.
+        If _pdf Is Nothing Then
+            Return Nothing
+        End If
         Return New IO.MemoryStream(_pdf)
     End Function
 
