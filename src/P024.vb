@@ -201,7 +201,7 @@ Public Class P024
                         ' Formula text is a Crystal expression, so string values are wrapped in
                         ' single quotes.
                         report.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & FazTexto(_EscolaNomeEscolaImpressao) & "'"
-                        report.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & NomeCurso & "'"
+                        report.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & FazTexto(NomeCurso) & "'"
                         report.Subreports.Item(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(fkturma) & "'"
                         report.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
 
