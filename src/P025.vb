@@ -158,10 +158,10 @@ Public Class P025
 
                     'escola e ano lectivo
                     Report.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & FazTexto(_EscolaNomeEscolaImpressao) & "'"
-                    Report.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & NomeCurso & "'"
+                    Report.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & FazTexto(NomeCurso) & "'"
                     Report.Subreports.Item(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(fkturma) & "'"
 
-                    Report.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & NomeTurma & "'"
+                    Report.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & FazTexto(NomeTurma) & "'"
                     Report.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
 
                     ' Tells the report which format it is rendered for. It is set before the
