@@ -229,9 +229,9 @@ Public Class P030
         Dim ServicoCurso As New CursoService
         Dim ServicoTurma As New TurmaService
 
-        ' The end is moved to DataAte's day plus one day minus one hour, so any time on day D
-        ' becomes D at 23:00. The time of day on DataDe is dropped.
-        Dim _dt As DataTable = ServicoImpressoes.ImprimirComportamentoAluno(LIdsMatricula, IDTurma, DataDe.Date, DateAdd(DateInterval.Hour, -1, DateAdd(DateInterval.Day, 1, DataAte.Date)))
+        ' The end is moved to DataAte's day plus one day minus one second, so any time on day D
+        ' becomes D at 23:59:59. The time of day on DataDe is dropped.
+        Dim _dt As DataTable = ServicoImpressoes.ImprimirComportamentoAluno(LIdsMatricula, IDTurma, DataDe.Date, DateAdd(DateInterval.Second, -1, DateAdd(DateInterval.Day, 1, DataAte.Date)))
 
         If _dt.Rows.Count = 0 Then
             Return res
@@ -256,10 +256,10 @@ Public Class P030
             rep.Subreports.Item(1).Database.Tables(0).SetDataSource(LogotiposRelatoriosDataTable)
 
             rep.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(NomeEscolaImpressao) & "'"
-            rep.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & NomeCurso & "'"
+            rep.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             rep.Subreports.Item(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & AnoInicioFimCurso & "'"
 
-            rep.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & NomeTurma & "'"
+            rep.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             rep.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & AnoLectivoTexto & "'"
 
             rep.Subreports.Item(1).DataDefinition.FormulaFields.Item("NomeMod").Text = "'Mod. P030'"
