@@ -417,12 +417,14 @@ Public Class P032
             ' Template priority is the PAFC model first, then the newer printed model, then
             ' the original diploma.
             If NovoModeloImpresso Then
+                repOne.Dispose()
                 repOne = New P032_N_Diploma
 
             End If
 
 
             If NovoModeloPAFC Then
+                repOne.Dispose()
                 repOne = New P032_N_2020_Diploma
 
             End If
@@ -443,14 +445,14 @@ Public Class P032
                 repOne.DataDefinition.FormulaFields("Aluno").Text = String.Concat("'", UtilsProfissional.FazTexto(nome), "'")
 
                 ' Carrega Dados para imprensão do diploma
-                repOne.DataDefinition.FormulaFields("Doc_Aluno").Text = String.Concat("'", TipoDoctIdent, "'")
+                repOne.DataDefinition.FormulaFields("Doc_Aluno").Text = String.Concat("'", UtilsProfissional.FazTexto(TipoDoctIdent), "'")
                 repOne.DataDefinition.FormulaFields("Num_Doc_Aluno").Text = String.Concat("'", NumDoctIdent, "'")
                 repOne.DataDefinition.FormulaFields("ValidadeBI").Text = String.Concat("'", ValidadeBI, "'")
                 repOne.DataDefinition.FormulaFields("Ano_Conclusao").Text = String.Concat("'", anoconc, "'")
 
-                repOne.DataDefinition.FormulaFields("Curso").Text = String.Concat("'", nomeCurso, "'")
-                repOne.DataDefinition.FormulaFields("PortariaCurso").Text = String.Concat("'", portariaCurso, "'")
-                repOne.DataDefinition.FormulaFields("SaidaProfissional").Text = String.Concat("'", nomeCurso, "'")
+                repOne.DataDefinition.FormulaFields("Curso").Text = String.Concat("'", UtilsProfissional.FazTexto(nomeCurso), "'")
+                repOne.DataDefinition.FormulaFields("PortariaCurso").Text = String.Concat("'", UtilsProfissional.FazTexto(portariaCurso), "'")
+                repOne.DataDefinition.FormulaFields("SaidaProfissional").Text = String.Concat("'", UtilsProfissional.FazTexto(nomeCurso), "'")
                 repOne.DataDefinition.FormulaFields("Classif_Final").Text = String.Concat("'", mediaDezenaFinal, "'")
 
                 repOne.DataDefinition.FormulaFields("Localidade").Text = String.Concat("'", UtilsProfissional.FazTexto(MyApp.Escola_Profissional.EscolaConcelhoFreguesiaImprimir), "'")
@@ -603,9 +605,9 @@ Public Class P032
             End If
 
             If habil.DataCartaCursoHasValue Then
-                Dim DiaConclusaoCurso As Integer = habil.DataCartaCurso.Day
-                Dim MesConclusaoCurso As Integer = habil.DataCartaCurso.Month
-                Dim AnoConclusaoCurso As Integer = habil.DataCartaCurso.Year
+                DD = habil.DataCartaCurso.Day
+                MM = habil.DataCartaCurso.Month
+                AA = habil.DataCartaCurso.Year
             End If
 
         Else
@@ -642,7 +644,7 @@ Public Class P032
                 repOne.SetFormula("Curso", nomeCurso)
                 ' The dashes in the formatted date are replaced with slashes, so "05-07-2023"
                 ' prints as "05/07/2023".
-                repOne.SetFormula("DataConclusaoCurso", habil.DataCartaCurso.To_ddmmyyyy_ZeroPadded.Replace("-", "/"))
+                repOne.SetFormula("DataConclusaoCurso", New Date(AA, MM, DD).To_ddmmyyyy_ZeroPadded.Replace("-", "/"))
                 repOne.SetFormula("DataEmissao", Now.Date.To_ddmmyyyy_ZeroPadded.Replace("-", "/"))
                 repOne.SetFormula("DataNascimento", daluno.Nascimento.To_ddmmyyyy_ZeroPadded.Replace("-", "/"))
                 repOne.SetFormula("Escola", MyApp.Escola_Profissional.NomeImpressao)
