@@ -143,11 +143,11 @@ Public Class P033
 
             ' Values are wrapped in single quotes so Crystal reads them as string literals.
             documento.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" + UtilsProfissional.FazTexto(_HelperContextoWeb.Escola_Profissional.NomeImpressao) + "'"
-            documento.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" + NomeCurso + "'"
+            documento.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" + UtilsProfissional.FazTexto(NomeCurso) + "'"
             ' The course's start and end years are looked up by class id.
             documento.Subreports.Item(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" + ServicoTurma.DaAnoInicioFimCurso(IDTurma) + "'"
             documento.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" + _SessionInfo.AnoLectivoProfissional.AnoLectivoTexto + "'"
-            documento.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" + NomeTurma + "'"
+            documento.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" + UtilsProfissional.FazTexto(NomeTurma) + "'"
             documento.Subreports.Item(1).DataDefinition.FormulaFields.Item("NomeMod").Text = "'Mod. P033'"
             documento.Subreports.Item(1).DataDefinition.FormulaFields.Item("EscolaLicenciada").Text = "'" + UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) + "'"
             documento.Subreports.Item(1).DataDefinition.FormulaFields.Item("Empresa").Text = "'" & _HelperContextoWeb.Config_profissional.NomeEmpresaNosRelatorios & "'"
