@@ -273,14 +273,14 @@ Public Class P034
             rpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionVars.AnoLectivoProfissional.AnoLectivoTexto & "'"
             rpt.DataDefinition.FormulaFields("DataDeXaY").Text = "'" & "De " & DataDe.ToShortDateString & " Até " & DataAte.ToShortDateString & "'"
             For i = 0 To 18
-                rpt.DataDefinition.FormulaFields("Turma" & (i + 1) & "").Text = "'" & ListaTurmas(i) & "'"
+                rpt.DataDefinition.FormulaFields("Turma" & (i + 1) & "").Text = "'" & Replace(ListaTurmas(i), "'", "''") & "'"
             Next
             If Trim(TituloReport) <> "" Then
                 rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & TituloReport & "'"
             End If
             rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P034'"
             rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(AppVars.Config_profissional.LicenciadoNosRelatorios) & "'"
-            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & AppVars.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(AppVars.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' This value is passed without quotes so the formula receives the value itself, not a
             ' string.
             rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = AppVars.Config_profissional.MostraLicencaNosRelatorios & ""
@@ -553,6 +553,8 @@ Public Class P034
                             ' ctr_col follows the name's position in the chunk, so the third name
                             ' reads HorasTurma3.
                             rowTotal(_linha) = CDbl(res(0)("HorasTurma" & ctr_col))
+                        Else
+                            rowTotal(_linha) = 0
                         End If
                     Next
                 End If
