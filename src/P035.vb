@@ -261,14 +261,14 @@ Public Class P035
 
             ' Formula texts are Crystal string literals, hence the surrounding single quotes.
             rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(NomeEscolaImpressao) & "'"
-            rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
             rpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & AnoLectivoTexto & "'"
-            rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+            rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
 
             rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P035'"
             rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(LicenciadoNosRelatorios) & "'"
-            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & NomeEmpresaNosRelatorios & "'"
+            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(NomeEmpresaNosRelatorios) & "'"
             ' Concatenating a Boolean with "" yields True or False unquoted, so the formula
             ' receives a boolean rather than a string.
             rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = MostraLicencaNosRelatorios & ""
