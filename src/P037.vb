@@ -38,7 +38,7 @@ Public Class P037
     Private _send As Boolean = True
 
     ''' <summary>
-    ''' Stores the send flag, which reaches Publish on the Telerik path, then opens the dialog.
+    ''' Stores the send flag, which both the Telerik and the Crystal path read, then opens the dialog.
     ''' </summary>
     Public Sub [Print](send As Boolean) Implements IAmReportButton.Print
         _send = send
@@ -223,8 +223,8 @@ Public Class P037
 
             Next
 
-            ' All pages added by GeraTelerik are published together. _pdf is set only on this
-            ' path.
+            ' All pages added by GeraTelerik are published together. The Crystal path sets _pdf
+            ' only when not sending.
             _pdf = PublishWithFileName(_send, _tipo, _extensao, NomeReduzidoRelatorio, False)
 
         Else
@@ -248,9 +248,9 @@ Public Class P037
                 rpt.Subreports(1).Database.Tables(0).SetDataSource(AppVars.Escola_Profissional.LogotiposRelatoriosDataTable)
 
                 rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(AppVars.Escola_Profissional.NomeImpressao) & "'"
-                rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+                rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
                 rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & AnoInicioFim & "'"
-                rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeAnoTurma & "'"
+                rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeAnoTurma) & "'"
 
                 rpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionVars.AnoLectivoProfissional.AnoLectivoTexto & "'"
 
@@ -263,20 +263,24 @@ Public Class P037
                 ' 0 to 14.
                 For c = 0 To 14
                     Dim dd = Split(ListaDisciplinas(c), "#")
-                    rpt.DataDefinition.FormulaFields("Disc" & c + 1 & "").Text = "'" & dd(1) & "'"
+                    rpt.DataDefinition.FormulaFields("Disc" & c + 1 & "").Text = "'" & UtilsProfissional.FazTexto(dd(1)) & "'"
                 Next
                 rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P037'"
                 rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(AppVars.Config_profissional.LicenciadoNosRelatorios) & "'"
-                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & AppVars.Config_profissional.NomeEmpresaNosRelatorios & "'"
+                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(AppVars.Config_profissional.NomeEmpresaNosRelatorios) & "'"
                 rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = AppVars.Config_profissional.MostraLicencaNosRelatorios & ""
 
                 ' CStr gives True or False unquoted, a boolean formula that is true for any
                 ' organization type other than DSGOrganizacaoAssitidaModular.
                 rpt.DataDefinition.FormulaFields("IsClassica").Text = CStr(Not (tpDsgOrg.Item1 = InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.DSGOrganizacaoAssitidaModular))
 
-                ' Crystal output is sent straight to the browser, as .xls for Excel and as PDF
-                ' otherwise.
-                If ExpExcel Then
+                ' When sending, Crystal output goes straight to the browser, as .xls for Excel and
+                ' as PDF otherwise; when not sending, the exported bytes are kept in _pdf and
+                ' handed to the host.
+                If Not _send Then
+                    _pdf = rpt.ExportToStream(_tipo.ToCrystalFormat).ToByteArray
+                    Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Faltas_Anual", If(ExpExcel, ".xls", ".pdf"), _tipo))
+                ElseIf ExpExcel Then
                     SendFile(rpt.ExportToStream(DownloadContentType.Excel.ToCrystalFormat), "Mapa_Faltas_Anual.xls", DownloadContentType.Excel)
                 Else
                     SendFile(rpt.ExportToStream(DownloadContentType.WordInFrame.ToCrystalFormat), "Mapa_Faltas_Anual.pdf", DownloadContentType.WordInFrame)
