@@ -143,9 +143,9 @@ Public Class P039
             Dim listaDirectorTurma = ServicoTurma.DaListaAlunosTurma(pkTurma)
 
             dt = ServicoImpressoes.ImprimirMapa039(listaDirectorTurma, numPautaTurmaProcesso, ordenarPautaAlfabeticamente)
-            ' A class with no rows exits the whole Sub, so the classes after it in the dictionary
-            ' are not printed. Pages already added are still published by Finish.
-            If dt.Rows.Count = 0 Then Exit Sub
+            ' A class with no rows is skipped, so the classes after it in the dictionary
+            ' are still printed. Pages added are published by Finish.
+            If dt.Rows.Count = 0 Then Continue For
 
             ' This only runs after the class has rows. One log entry covers the distinct students
             ' of the class, recording that the "Foto" field was viewed.
@@ -179,10 +179,10 @@ Public Class P039
                 RelacaoTurma.Subreports(0).Database.Tables(0).SetDataSource(lo)
                 ' Crystal formula text must be a literal, so strings are wrapped in single quotes.
                 RelacaoTurma.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & FazTexto(nomeImpressao) & "'"
-                RelacaoTurma.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & ServicoCurso.DaNomeCursoPelaTurma(pkTurma) & "'"
+                RelacaoTurma.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & FazTexto(ServicoCurso.DaNomeCursoPelaTurma(pkTurma)) & "'"
                 RelacaoTurma.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(pkTurma) & "'"
                 RelacaoTurma.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & anoLetivoTexto & "'"
-                RelacaoTurma.DataDefinition.FormulaFields("Turma").Text = "'" & NomeTurma & "'"
+                RelacaoTurma.DataDefinition.FormulaFields("Turma").Text = "'" & FazTexto(NomeTurma) & "'"
                 RelacaoTurma.DataDefinition.FormulaFields("Ano").Text = "''"
                 RelacaoTurma.DataDefinition.FormulaFields("Cargo").Text = "'" & UtilsProfissional.FazTexto(Cargo) & "'"
                 RelacaoTurma.DataDefinition.FormulaFields("Delegado").Text = "'" & FazTexto(Delegado) & "'"
@@ -193,7 +193,7 @@ Public Class P039
                 RelacaoTurma.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P039'"
 
                 RelacaoTurma.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(licenciado) & "'"
-                RelacaoTurma.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & nomeEmpresa & "'"
+                RelacaoTurma.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(nomeEmpresa) & "'"
                 RelacaoTurma.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = mostraLicenca & ""
 
                 AddPage(RelacaoTurma, _Tipo)
@@ -247,8 +247,8 @@ Public Class P039
         Dim Delegado = Representantes.FirstOrDefault(Function(x) x.E_Delegado)
         Dim SubDelegado = Representantes.FirstOrDefault(Function(x) x.E_SubDelegado)
 
-        ' DaDadosDirectorTurma must return at least one entry, because First throws
-        ' InvalidOperationException on an empty sequence.
+        ' Only the first entry of DaDadosDirectorTurma is used. A class with no director
+        ' gets "".
         Dim ConstrutorEB019 As New Construtor With {.IDRelatorio = nomeReduzido,
                                                     .Escola = _servTurma.GetEscolaDaTurma(pkTurma),
                                                     .AnoLetivo = textoAnoLectivo,
@@ -256,7 +256,7 @@ Public Class P039
                                                     .CargoAssinatura = cargoAssinatura,
                                                     .Cargo = cargoAssinatura,
                                                     .Delegado = If(Delegado Is Nothing, "", Delegado.NomeAluno),
-                                                    .DiretorTurma = _servTurma.DaDadosDirectorTurma(pkTurma).First.Nome,
+                                                    .DiretorTurma = If(_servTurma.DaDadosDirectorTurma(pkTurma).Select(Function(x) x.Nome).FirstOrDefault(), ""),
                                                     .SubDelegado = If(SubDelegado Is Nothing, "", SubDelegado.NomeAluno),
                                                     .Ano = Ano}
 
