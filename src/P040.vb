@@ -266,8 +266,8 @@ Public Class P040
 			' Crystal formula text is a literal, so string values are wrapped in single quotes.
 			Relat.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" + _EscolaNomeEscolaImpressao + "'"
 			Relat.DataDefinition.FormulaFields("AnoLectivo").Text = "'" + _AnoLectivoTexto + "'"
-			Relat.DataDefinition.FormulaFields("NomeTurma").Text = "'" + _NomeAnoDoProfissional + " " + _NomeTurma + "'"
-			Relat.DataDefinition.FormulaFields("Disciplina").Text = "'" + NomeDisciplina + "'"
+			Relat.DataDefinition.FormulaFields("NomeTurma").Text = "'" + UtilsProfissional.FazTexto(_NomeAnoDoProfissional + " " + _NomeTurma) + "'"
+			Relat.DataDefinition.FormulaFields("Disciplina").Text = "'" + UtilsProfissional.FazTexto(NomeDisciplina) + "'"
 			If _SumariosPorHoraInicioFim Then
 				Relat.DataDefinition.FormulaFields("FormulaMinutos").Text = "1"
 			Else
@@ -280,11 +280,11 @@ Public Class P040
 			For i As Integer = 1 To 7
 				' Module headers are taken from the first row only, so every row is expected to
 				' carry the same module names.
-				Relat.DataDefinition.FormulaFields("Mod_" & i & "").Text = "'" & CStr(DT.Rows(0)("NomeM" & i & "")) & "'"
+				Relat.DataDefinition.FormulaFields("Mod_" & i & "").Text = "'" & UtilsProfissional.FazTexto(CStr(DT.Rows(0)("NomeM" & i & ""))) & "'"
 			Next
 			Relat.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P040'"
 			Relat.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & _LicenciadoNosRelatorios & "'"
-			Relat.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+			Relat.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
 			' The Boolean is concatenated as "True" or "False", which is read as a boolean
 			' literal.
 			Relat.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & _MostraLicencaNosRelatorios & ""
