@@ -165,12 +165,16 @@ Public Class P042
         ' Any non-zero subsidy absence limit switches the footer model name to "Mod. P042a".
         If NumeroFaltasPerdeDireitoSubsidio <> 0 Then
             _NomeReport = "Mod. P042a"
+        Else
+            _NomeReport = "Mod. P042"
         End If
 
         ' From school year 2011 the minimum is 3 hours instead of 2. Turning off validation lowers
         ' it to 0.1 whatever the year.
         If ASH.AnoLectivoProfissional.AnoLectivoInteiro >= 2011 Then
             _HorasMinimo = 3
+        Else
+            _HorasMinimo = 2
         End If
 
         If Not ValidarMinimoHoras Then
@@ -179,6 +183,8 @@ Public Class P042
 
         If IncluirFaltasRecuperadas Then
             _Titulo = " (Com Faltas Recuperadas)"
+        Else
+            _Titulo = ""
         End If
 
         _DataInicio = DataDe.Date
