@@ -118,10 +118,10 @@ Public Class P045
             ' The year text and role name are wrapped in single quotes to form Crystal string
             ' literals.
             crpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.AnoLectivoProfissional.AnoLectivoTexto & "'"
-            crpt.DataDefinition.FormulaFields("NomeCargo").Text = "'" & NomeCargo & "'"
+            crpt.DataDefinition.FormulaFields("NomeCargo").Text = "'" & FazTexto(NomeCargo) & "'"
             crpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P045'"
             crpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(ApplicationHelper.Config_profissional.LicenciadoNosRelatorios) & "'"
-            crpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            crpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             crpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.Config_profissional.MostraLicencaNosRelatorios
             _pdf = crpt.ExportToStream([Shared].DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
             If _send Then MyBase.SendFile(_pdf, "Mapa_Horas_Sumariadas_Cargo.pdf", [Shared].DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Mapa_Horas_Sumariadas_Cargo", ".pdf", [Shared].DownloadContentType.Pdf))
