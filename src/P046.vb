@@ -112,10 +112,10 @@ Public Class P046
             crpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & FazTexto(ApplicationHelper.GetFromApplication().Escola_Profissional.NomeImpressao) & "'"
             crpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto & "'" ' AnoLectivo
             ' The name is wrapped in single quotes to form a Crystal string literal.
-            crpt.DataDefinition.FormulaFields("NomeDocente").Text = "'" & NomeProfessor & "'" ' NomeDocente
+            crpt.DataDefinition.FormulaFields("NomeDocente").Text = "'" & FazTexto(NomeProfessor) & "'" ' NomeDocente
             crpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P046'"
             crpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.LicenciadoNosRelatorios) & "'"
-            crpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios & "'"
+            crpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios) & "'"
             crpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication().Config_profissional.MostraLicencaNosRelatorios
 
             _pdf = crpt.ExportToStream([Shared].DownloadContentType.Pdf.ToCrystalFormat).ToByteArray
