@@ -78,7 +78,7 @@ Public Class P047 : Inherits ButtonReport_Profissional : Implements IAmReportBut
     End Sub
 
     Private Sub ImprimeMapa047(IDCargo As Integer)
-        Cursor = Cursors.Default
+        Cursor = Cursors.WaitCursor
         Dim dt = New DataTable()
         Dim IDTurma = SessionHelper.GetFromSession().Report.FK_Turma
         Dim NomeTurma = SessionHelper.GetFromSession().Report.Nome_Turma
@@ -93,13 +93,13 @@ Public Class P047 : Inherits ButtonReport_Profissional : Implements IAmReportBut
             Report.Subreports(1).Database.Tables(0).SetDataSource(ApplicationHelper.GetFromApplication().Escola_Profissional.LogotiposRelatoriosDataTable)
             ' Formula text is a Crystal string literal, so each value is wrapped in single quotes.
             Report.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication().Escola_Profissional.NomeImpressao) & "'"
-            Report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & ServicoCurso.DaNomeCursoPelaTurma(IDTurma) & "'"
+            Report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(ServicoCurso.DaNomeCursoPelaTurma(IDTurma)) & "'"
             Report.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
             Report.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.GetFromSession().AnoLectivoProfissional.AnoLectivoTexto & "'"
-            Report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+            Report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             Report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P047'"
             Report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.LicenciadoNosRelatorios) & "'"
-            Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' Left unquoted because it is a Boolean formula. VB turns the value into True or
             ' False, which Crystal reads as a Boolean literal.
             Report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication().Config_profissional.MostraLicencaNosRelatorios
