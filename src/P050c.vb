@@ -168,8 +168,7 @@ Public Class P050c
         Dim texto As String = DT.Rows(0)(2)
         Dim servico As New InovarProfissionalDAL.DAL.ImpressoesServiceNew()
         servico.CheckTamanhoTextoAta(texto, AssuntosTratadosTable)
-        Dim Report As New CrystalDecisions.CrystalReports.Engine.ReportDocument
-        Report = New P050c_Acta_PAP
+        Dim Report As CrystalDecisions.CrystalReports.Engine.ReportDocument = New P050c_Acta_PAP
         Using Report
             RedimensionaPictureBoxsSubReports(Report)
             Dim CrDs As DataTable = RedimensionaLogosSubReportsProfissional(Report, App.Escola_Profissional.LogotiposRelatoriosDataTable, DefaultPictureBoxHeight, DefaultPictureBoxWidth, DefaultPictureBoxHeightPOPH, DefaultPictureBoxWidthPOPH)
@@ -185,14 +184,14 @@ Public Class P050c
 
             Report.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & Sessao.AnoLectivoProfissional.AnoLectivoTexto & "'"
             Report.DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
-            Report.DataDefinition.FormulaFields("Turma").Text = "'" & NomeTurma & "'"
+            Report.DataDefinition.FormulaFields("Turma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             Report.DataDefinition.FormulaFields("NomeAluno").Text = "'" & UtilsProfissional.FazTexto(NomeAluno) & "'"
             Report.DataDefinition.FormulaFields("Processo").Text = "'" & Processo & "'"
             Report.DataDefinition.FormulaFields("CargoDireccao").Text = "'" & App.Escola.TipoOrgaoGestao & "'"
 
             Report.Subreports(2).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P050c'"
             Report.Subreports(2).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(App.Config_profissional.LicenciadoNosRelatorios) & "'"
-            Report.Subreports(2).DataDefinition.FormulaFields("Empresa").Text = "'" & App.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Report.Subreports(2).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(App.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             Report.Subreports(2).DataDefinition.FormulaFields("MostraLicenciamento").Text = App.Config_profissional.MostraLicencaNosRelatorios & ""
             ' The stream is exported inside Using and is still returned after the report is
             ' disposed.
