@@ -343,7 +343,7 @@ Public Class P051
                                    _ConfigOrdemNAturalModulos, Not _UsarDatasDoInicioPercurso, ListaDisc,
                                    _ValorFormulaParaMinutosTempoLectivo, _MostraApenasModulosComNotas, _AnoCurricular123, _MostraObservacoesDocente, _MostraFCTPAP, _MostraEstrategias, _MostraDificuldades, _momento, _anoLetivo, _CodigoEscolaMISI, mostraDominiosParametros, idAno)
             dtSinteses = dados.Sinteses
-            If dtSinteses.Rows.Count = 0 Then Exit Sub
+            If dtSinteses.Rows.Count = 0 Then Cursor = Cursors.Default : Exit Sub
             dtParams = dados.Parametros
             Observacoes = dados.Observacoes
         Else
@@ -351,7 +351,7 @@ Public Class P051
                                    _ConfigOrdemNAturalModulos, Not _UsarDatasDoInicioPercurso, ListaDisc,
                                    _ValorFormulaParaMinutosTempoLectivo, _MostraApenasModulosComNotas, _AnoCurricular123, _MostraObservacoesDocente, _MostraFCTPAP, _MostraEstrategias, _MostraDificuldades, _CodigoEscolaMISI, mostraDominiosParametros, idAno)
             dtSinteses = dados.Sinteses
-            If dtSinteses.Rows.Count = 0 Then Exit Sub
+            If dtSinteses.Rows.Count = 0 Then Cursor = Cursors.Default : Exit Sub
             dtParams = dados.Parametros
             Observacoes = dados.Observacoes
         End If
