@@ -197,6 +197,7 @@ Public Class P051b
         _MostraApenasModulosComNotas = True
         _MostraEstrategias = True
         _MostraDificuldades = True
+        _MostraFCTPAP = True
 
         _IDDaEscola = appHelper.Escola.ID
         _AnoLectivoTexto = AnoLectivoTexto
@@ -249,9 +250,10 @@ Public Class P051b
         ' years.
         Dim mostraReferenciaAnoLetivoCorrente = _anoLetivo < 2021
 
-        ' This path passes 0 for idCurso and idAno even though domains and global evaluation
-        ' are switched on, so those lookups receive no course or year.
-        ImprimeSinteses(IDTurma, NomeTurma, IDAluno, IDMatricula, DataDe, DataAte, False, True, mostraReferenciaAnoLetivoCorrente, True, 0, 0, True, True)
+        ' Domains and global evaluation are switched on here, so the course and year ids are
+        ' looked up for the class.
+        Dim dadosAnosNome = GLOBAL_.Profissional.ProfisionalService.GetDadosAnosNomeEscolarTurma(IDTurma, 0, True)
+        ImprimeSinteses(IDTurma, NomeTurma, IDAluno, IDMatricula, DataDe, DataAte, False, True, mostraReferenciaAnoLetivoCorrente, True, dadosAnosNome.IdCurso, dadosAnosNome.IdAno, True, True)
 
         ' _send stays False on this instance after the e-mail path, until Print sets it again.
         _send = False
@@ -393,6 +395,7 @@ Public Class P051b
 
             ' A student with no synthesis rows gets no page and is skipped silently.
             If Sinteses.Rows.Count = 0 Then
+                Me.Cursor = Cursors.Default
                 Exit Sub
             End If
 
@@ -407,6 +410,7 @@ Public Class P051b
 
             ' A student with no synthesis rows gets no page and is skipped silently.
             If Sinteses.Rows.Count = 0 Then
+                Me.Cursor = Cursors.Default
                 Exit Sub
             End If
 
