@@ -208,7 +208,7 @@ Public Class P051d
                                                                               _ConfigOrdemNAturalModulos, _ValorFormulaParaMinutosTempoLectivo, _AnoCurricular123, _MostraFCTPAP, _CodigoEscolaMISI, idPeriodo, mostraDominiosParametros, idAno)
 
         ' A student with no qualifying modules gets no page in the combined file.
-        If dtb.Rows.Count = 0 Then Exit Sub
+        If dtb.Rows.Count = 0 Then Me.Cursor = Cursors.Default : Exit Sub
 
         Dim _NomeDiretorTurma As String = InovarServices.Profissional.RelatoriosHelper.GetNomeDiretorTurma(IDTurma)
 
