@@ -330,10 +330,10 @@ Public Class P052
                                                                           _IDDaEscola, _OrdemPautaAlfabetica, _NumPautaTurmaProcesso, _LFaltas,
                                                                           _MostraAverbamento, _ModulosFinaisNaoAvaliados, _EscondeNomeAluno, _NotasNoPeriodo)
 
-                ' Exit Sub leaves GeraRelatorio altogether. A class with no rows ends the run, and
-                ' classes after it in _Turmas get no pages. Finally still marks the task finished.
+                ' A class with no rows gets no pages, and the loop moves on to the next class in
+                ' _Turmas. Finally still marks the task finished.
                 If DT.Rows.Count = 0 Then
-                    Exit Sub
+                    Continue For
                 End If
 
                 'Inicio da TabelaAux com a coluna do Averbamento
@@ -451,12 +451,13 @@ Public Class P052
                         Next
                         DT_Copia.AcceptChanges()
 
-                        ' Both counters grow by the columns left on this page plus two, so the
-                        ' next page starts where this one ended. They must be updated after both
-                        ' removals, because they read the reduced Count.
-                        _QntDisciplinasAbaixoRemove = _QntDisciplinasAbaixoRemove + DT_Copia.Columns.Count + 2
+                        ' The removal limit moves to the last column of this page, and the tail
+                        ' start grows by the grade columns left on this page, so the next page
+                        ' starts where this one ended. They must be updated after both removals,
+                        ' because they read the reduced Count.
+                        _QntDisciplinasAbaixoRemove = _QntDisciplinasAux - 1
 
-                        _QntDisciplinasAux = _QntDisciplinasAux + DT_Copia.Columns.Count + 2
+                        _QntDisciplinasAux = _QntDisciplinasAux + DT_Copia.Columns.Count - 2
 
                         ' Renames the remaining grade columns to Campo5 onwards, so every page
                         ' reaches the report with the same names as the first page. Columns 0 and
