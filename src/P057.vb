@@ -221,6 +221,7 @@ Public Class P057
             ' Catches failures before or while starting the task, such as loading the company
             ' list.
             _ErroBarraProgresso = ex.ToString()
+            MostraResultados()
         End Try
 
     End Sub
@@ -259,7 +260,7 @@ Public Class P057
 
             report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P057'"
             report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & Me._LicenciadoNosRelatorios & "'"
-            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & Me._NomeEmpresaNosRelatorios & "'"
+            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(Me._NomeEmpresaNosRelatorios) & "'"
             ' Left unquoted: a VB Boolean concatenates as True or False, which Crystal reads
             ' as a Boolean rather than a string.
             report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & Me._MostraLicencaNosRelatorios & ""
