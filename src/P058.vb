@@ -194,16 +194,16 @@ Public Class P058
             report.DataDefinition.FormulaFields("SegundoOutorgante").Text = "'" & FazTexto(SegundoOutorgante) & "'"
             report.DataDefinition.FormulaFields("NomeEscola").Text = "'" & FazTexto(App.Escola_Profissional.NomeImpressao) & "'"
             report.DataDefinition.FormulaFields("MoradaEscola").Text = "'" & FazTexto(App.Escola_Profissional.Morada) & "'"
-            report.DataDefinition.FormulaFields("Cod_Postal_Escola").Text = "'" & App.Escola_Profissional.CodigoPostal & "'"
-            report.DataDefinition.FormulaFields("RepresentanteEscola").Text = "'" & App.Escola.NomeOrgaoGestao & "'"
-            report.DataDefinition.FormulaFields("Cargo_RepresentanteEscola").Text = "'" & App.Escola.TipoOrgaoGestao & "'"
-            report.DataDefinition.FormulaFields("Localidade").Text = "'" & App.Escola_Profissional.EscolaConcelhoFreguesiaImprimir & "'"
+            report.DataDefinition.FormulaFields("Cod_Postal_Escola").Text = "'" & FazTexto(App.Escola_Profissional.CodigoPostal) & "'"
+            report.DataDefinition.FormulaFields("RepresentanteEscola").Text = "'" & FazTexto(App.Escola.NomeOrgaoGestao) & "'"
+            report.DataDefinition.FormulaFields("Cargo_RepresentanteEscola").Text = "'" & FazTexto(App.Escola.TipoOrgaoGestao) & "'"
+            report.DataDefinition.FormulaFields("Localidade").Text = "'" & FazTexto(App.Escola_Profissional.EscolaConcelhoFreguesiaImprimir) & "'"
             ' Printed as blanks so the date can be filled in by hand at signing.
             report.DataDefinition.FormulaFields("Data").Text = "'___ /___ /_____'"
 
             report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P058'"
             report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(App.Config_profissional.LicenciadoNosRelatorios) & "'"
-            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & App.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(App.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' Unquoted Boolean literal, as in P057.
             report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & App.Config_profissional.MostraLicencaNosRelatorios & ""
 
