@@ -199,7 +199,7 @@ Public Class P062
         ' Reset so an error from a previous run is not carried over.
         _ErroBarraProgresso = ""
         ' An exception stops the loop, and its text is kept in _ErroBarraProgresso instead of
-        ' being rethrown. Pages already added for earlier classes stay in the report.
+        ' being rethrown. MostraPDFGerado then shows it and publishes nothing.
         Try
             For Each IDTurma As Integer In _LIDTurma
 
@@ -261,6 +261,10 @@ Public Class P062
     End Sub
 
     Private Sub MostraPDFGerado()
+        If Trim(_ErroBarraProgresso) <> "" Then
+            MyMsg.Print(_ErroBarraProgresso)
+            Exit Sub
+        End If
         Me.Cursor = Gizmox.WebGUI.Forms.Cursors.WaitCursor
         _pdf = Me.PublishWithFileName(_send, _TipoRelatorio, "", "Pauta_Avaliacao_Final")
         Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
