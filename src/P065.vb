@@ -295,8 +295,8 @@ Public Class P065
                 Dim c As New P065A_Registo_Presencas_SemNumMatric()
 
                 ' A single page shows the lesson count. On multi-page runs, full pages show an
-                ' empty total.
-                Dim stream As Stream = GeraMapa065(c, DT_Final, ListaAulas, ListaDias, ListaModulos, NomeCurso, AnoInicioFimCurso, NomeTurma, NomeDisciplina, If(ListaSumariosWeb.Count <= 12, CStr(ListaSumariosWeb.Count), ""))
+                ' empty total, except the last page when there is no remainder page.
+                Dim stream As Stream = GeraMapa065(c, DT_Final, ListaAulas, ListaDias, ListaModulos, NomeCurso, AnoInicioFimCurso, NomeTurma, NomeDisciplina, If(ListaSumariosWeb.Count <= 12 OrElse (NumPags = 0 AndAlso TotalPagsSimuladas = ContadorPags), CStr(ListaSumariosWeb.Count), ""))
 
                 If stream IsNot Nothing Then ListaMultiplosStreams.Add(stream)
 
@@ -363,12 +363,12 @@ Public Class P065
             crReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Escola_Profissional.NomeImpressao) & "'"
             ' Values are wrapped in single quotes to become string literals in the Crystal
             ' formula.
-            crReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            crReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             crReportDocument.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & AnoInicioFim & "'"
             'main report
             crReportDocument.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.GetFromSession().AnoLectivoProfissional.AnoLectivoTexto & "'"
-            crReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
-            crReportDocument.DataDefinition.FormulaFields("Disciplina").Text = "'" & Disciplina & "'"
+            crReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
+            crReportDocument.DataDefinition.FormulaFields("Disciplina").Text = "'" & UtilsProfissional.FazTexto(Disciplina) & "'"
 
             crReportDocument.DataDefinition.FormulaFields("Mes").Text = "'" & NomeMesImp & "'"
             ' "-1" means the TotalDadas formula is left as defined in the report. An empty string
@@ -387,7 +387,7 @@ Public Class P065
             'sub report licenciamento
             crReportDocument.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P065'"
             crReportDocument.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
-            crReportDocument.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            crReportDocument.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' The Boolean is concatenated with "" to give its "True"/"False" text as the formula.
             crReportDocument.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios & ""
 
