@@ -218,13 +218,14 @@ Public Class P065b
 
                 dtOriginal = ServicoImpressoes.ImprimirMapa065b(_IDTurma, DataInicio, DataInicio, LDatas, DictTemposLectivos(i), _OrdenarPautaAlfabeticamente)
 
-                ' Page 0 gets only its own count. Later pages first add their own marks into
-                ' TotalPresencasAlunos and then write the stored total plus this page's marks.
+                ' Page 0 gets only its own count. Later pages write the stored total plus this
+                ' page's marks. Every page then adds its own marks into TotalPresencasAlunos.
                 If i = 0 Then
                     UpdateTotalPresencasAlunos(dtOriginal)
-                Else
                     PreenchePresencasAlunosAcumul(dtOriginal, TotalPresencasAlunos)
+                Else
                     UpdateTotalPresencasAlunos(dtOriginal, TotalPresencasAlunos)
+                    PreenchePresencasAlunosAcumul(dtOriginal, TotalPresencasAlunos)
                 End If
 
                 ' One report page is added per slot page, in day order and then page order,
