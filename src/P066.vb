@@ -301,10 +301,10 @@ Public Class P066
                 End If
 
                 Dim Report = New P066A_Registo_Presencas_Turno_SemNumMatric()
-                ' TotalDadas shows the month's lesson count (ListAulas, not the page list) only
-                ' when the month fits on one page. Full pages of a longer month get an empty
-                ' value.
-                Dim pdf As IO.Stream = GeraMapa066(Report, Dt, ListaAulas, ListaDias, ListaModulos, NomeCurso, AnoInicioFim, NomeTurma, NomeDisciplinaSigla, If(ListAulas.Count <= 12, CStr(ListAulas.Count), ""))
+                ' TotalDadas shows the month's lesson count (ListAulas, not the page list) when
+                ' the month fits on one page, and on the last full page when no partial page
+                ' follows. Other full pages of a longer month get an empty value.
+                Dim pdf As IO.Stream = GeraMapa066(Report, Dt, ListaAulas, ListaDias, ListaModulos, NomeCurso, AnoInicioFim, NomeTurma, NomeDisciplinaSigla, If(ListAulas.Count <= 12 OrElse (NrFolhas = 0 AndAlso NrFolhasEfetivo = ContFolhas), CStr(ListAulas.Count), ""))
                 If pdf IsNot Nothing Then ListaPDFs.Add(pdf)
                 ListaAulas.Clear()
                 ListaDias.Clear()
@@ -444,12 +444,12 @@ Public Class P066
 
             'TOP SUBREPORT
             crReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication().Escola_Profissional.NomeImpressao) & "'"
-            crReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            crReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & Replace(NomeCurso, "'", "''") & "'"
             crReportDocument.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & AnoInicioFim & "'"
 
             crReportDocument.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto & "'"
-            crReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
-            crReportDocument.DataDefinition.FormulaFields("Disciplina").Text = "'" & Disciplina & "'"
+            crReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" & Replace(NomeTurma, "'", "''") & "'"
+            crReportDocument.DataDefinition.FormulaFields("Disciplina").Text = "'" & Replace(Disciplina, "'", "''") & "'"
             crReportDocument.DataDefinition.FormulaFields("Mes").Text = "'" & NomeMesImp & "'"
 
             ' "-1" means TotalDadas is left as defined in the report.
@@ -466,7 +466,7 @@ Public Class P066
             'BOTTOM SUBREPORT
             crReportDocument.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P066'"
             crReportDocument.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.LicenciadoNosRelatorios) & "'"
-            crReportDocument.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios & "'"
+            crReportDocument.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' Unlike the other fields, this value is not wrapped in quotes, so the formula
             ' receives it as a raw expression rather than a string literal.
             crReportDocument.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication().Config_profissional.MostraLicencaNosRelatorios & ""
