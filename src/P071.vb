@@ -96,6 +96,7 @@ Public Class P071
         f.PodeImprimir = AddressOf ImprimeMapa071
         f.PopulateForm()
         f.ShowDialog()
+        f.Dispose()
     End Sub
 
     Private Sub ImprimeMapa071(DataDe As DateTime, DataAte As DateTime, PercFJNumero As Decimal, PercFJTexto As String, Word As Boolean, NumeroOrdemTurma As Boolean, apenasAlunoTurmaCorrenteAnoLetivo As Boolean)
@@ -341,10 +342,10 @@ Public Class P071
 
                 ' Values are wrapped in single quotes so Crystal reads them as string literals.
                 .Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(AppH.Escola_Profissional.NomeImpressao) & "'"
-                .Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+                .Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
                 .Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & AnoInicioFim & "'"
 
-                .DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+                .DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
                 .DataDefinition.FormulaFields("AnoLectivo").Text = "'" & Session.AnoLectivoProfissional.AnoLectivoTexto & "'"
                 .DataDefinition.FormulaFields("DataDeXaY").Text = "'de " & DataDe.ToShortDateString & " até " & DataAte.ToShortDateString & "'"
 
@@ -354,7 +355,7 @@ Public Class P071
                 ' must have at least 15 entries.
                 For CT As Integer = 0 To 14
                     Dim s = Split(ListaDisciplinas(CT), "#")
-                    .DataDefinition.FormulaFields("Disc" & CT + 1 & "").Text = "'" & s(1) & "'"
+                    .DataDefinition.FormulaFields("Disc" & CT + 1 & "").Text = "'" & UtilsProfissional.FazTexto(s(1)) & "'"
 
                     Dim TotalTemposDisciplina As Double = ServicoCurso.DaTotalTemposDisciplinaTurma(_IDTurma,
                             CInt(s(0)),
@@ -381,7 +382,7 @@ Public Class P071
 
                 .Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P071'"
                 .Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(AppH.Config_profissional.LicenciadoNosRelatorios) & "'"
-                .Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & AppH.Config_profissional.NomeEmpresaNosRelatorios & "'"
+                .Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(AppH.Config_profissional.NomeEmpresaNosRelatorios) & "'"
                 ' This value is inserted without quotes, so the formula reads it as written rather
                 ' than as a string.
                 .Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = AppH.Config_profissional.MostraLicencaNosRelatorios & ""
