@@ -274,10 +274,10 @@ Public Class P071b
             ' Wrapping values in single quotes makes each formula a Crystal string literal.
             ' MostraLicenciamento below is left unquoted and is passed as an expression.
             RelDoc.Subreports(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(app.Escola_Profissional.NomeImpressao) & "'"
-            RelDoc.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & NomeCurso & "'"
+            RelDoc.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & Replace(NomeCurso, "'", "''") & "'"
             RelDoc.Subreports(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
-            RelDoc.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & NomeTurma & "'"
+            RelDoc.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & Replace(NomeTurma, "'", "''") & "'"
             RelDoc.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & sessao.AnoLectivoProfissional.AnoLectivoTexto & "'"
             RelDoc.DataDefinition.FormulaFields.Item("DataDeXaY").Text = "'de " & DataDe.ToShortDateString & " até " & DataAte.ToShortDateString & "'"
 
