@@ -240,12 +240,15 @@ Public Class P072
             Dim lista_Alunos As New List(Of Integer)
 
             ' Matriculas values are student ids. Distinct prints and logs a student once even when
-            ' several enrolments point to them. An empty dictionary produces no sheets, so
-            ' MostrarPDFGerado shows the no-data warning.
+            ' several enrolments point to them. An empty dictionary falls back to the single
+            ' selected student, if there is one.
             If matriculas.Any() Then
                 lista_Alunos = matriculas.Values.Distinct.ToList
                 ' The access is logged once for the whole batch, before any sheet is generated. It
                 ' stays logged even if a later sheet fails.
+                SaveRGPD(lista_Alunos, _entidadeUtilizadorRGPD)
+            ElseIf data.MySession.Report.FK_Aluno <> 0 Then
+                lista_Alunos.Add(data.MySession.Report.FK_Aluno)
                 SaveRGPD(lista_Alunos, _entidadeUtilizadorRGPD)
             End If
 
@@ -514,7 +517,7 @@ Public Class P072
                     Case 16
                         aluno_AnoTurmaNumOrdem_1 = "12º - " & turmaAno_1.Designacao
                 End Select
-                Dim m As New Matricula(aluno_IDMatricula)
+                Dim m As New Matricula(ServicoMatricula.DaIDMatriculaAluno(idAluno, aux(0), ""))
                 If Not m.IsNew Then
                     If m.NumeroOrdemTurmaHasValue Then
                         aluno_AnoTurmaNumOrdem_1 &= " (nº " & m.NumeroOrdemTurma & ")"
@@ -532,7 +535,7 @@ Public Class P072
                     Case 16
                         aluno_AnoTurmaNumOrdem_2 = "12º - " & turmaAno_2.Designacao
                 End Select
-                Dim m As New Matricula(aluno_IDMatricula)
+                Dim m As New Matricula(ServicoMatricula.DaIDMatriculaAluno(idAluno, aux(1), ""))
                 If Not m.IsNew Then
                     If m.NumeroOrdemTurmaHasValue Then
                         aluno_AnoTurmaNumOrdem_2 &= " (nº " & m.NumeroOrdemTurma & ")"
@@ -550,7 +553,7 @@ Public Class P072
                     Case 16
                         aluno_AnoTurmaNumOrdem_3 = "12º - " & turmaAno_3.Designacao
                 End Select
-                Dim m As New Matricula(aluno_IDMatricula)
+                Dim m As New Matricula(ServicoMatricula.DaIDMatriculaAluno(idAluno, aux(2), ""))
                 If Not m.IsNew Then
                     If m.NumeroOrdemTurmaHasValue Then
                         aluno_AnoTurmaNumOrdem_3 &= " (nº " & m.NumeroOrdemTurma & ")"
@@ -664,9 +667,9 @@ Public Class P072
             report.DataDefinition.FormulaFields("Sexo").Text = "'" & If(Trim(aluno.Sexo) = "F", "Feminino", "Masculino") & "'"
             report.DataDefinition.FormulaFields("DataNascimento").Text = "'" & aluno_DataNascimento & "'"
 
-            report.DataDefinition.FormulaFields("AnoTurmaNumOrdem_1").Text = "'" & aluno_AnoTurmaNumOrdem_1 & "'"
-            report.DataDefinition.FormulaFields("AnoTurmaNumOrdem_2").Text = "'" & aluno_AnoTurmaNumOrdem_2 & "'"
-            report.DataDefinition.FormulaFields("AnoTurmaNumOrdem_3").Text = "'" & aluno_AnoTurmaNumOrdem_3 & "'"
+            report.DataDefinition.FormulaFields("AnoTurmaNumOrdem_1").Text = "'" & FazTexto(aluno_AnoTurmaNumOrdem_1) & "'"
+            report.DataDefinition.FormulaFields("AnoTurmaNumOrdem_2").Text = "'" & FazTexto(aluno_AnoTurmaNumOrdem_2) & "'"
+            report.DataDefinition.FormulaFields("AnoTurmaNumOrdem_3").Text = "'" & FazTexto(aluno_AnoTurmaNumOrdem_3) & "'"
 
             report.DataDefinition.FormulaFields("TelefoneAluno").Text = "'" & aluno.TELEFONE1 & "'"
             report.DataDefinition.FormulaFields("TelemovelAluno").Text = "'" & aluno.Telemovel & "'"
@@ -738,7 +741,7 @@ Public Class P072
             ' This is the fixed model label shown in the footer subreport.
             report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P072'"
             report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(_licenciadoNosRelatorios) & "'"
-            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _nomeEmpresaNosRelatorios & "'"
+            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(_nomeEmpresaNosRelatorios) & "'"
             ' This value is not quoted. The Boolean becomes the text True or False, which the
             ' formula reads as a Boolean, not a string.
             report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _mostraLicencaNosRelatorios & ""
@@ -765,15 +768,34 @@ Public Class P072
             Else
                 Select Case _Tipo
                     Case [Shared].DownloadContentType.Doc
-                        SendFile(report.ExportToStream(ToCrystalFormat(_Tipo)), "Ficha_Identificacao.doc", _Tipo)
+                        If _send Then
+                            SendFile(report.ExportToStream(ToCrystalFormat(_Tipo)), "Ficha_Identificacao.doc", _Tipo)
+                        Else
+                            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, LeBytes(report.ExportToStream(ToCrystalFormat(_Tipo))), "Ficha_Identificacao", ".doc", _Tipo))
+                        End If
                     Case [Shared].DownloadContentType.Pdf_Normal
-                        SendFile(report.ExportToStream(ToCrystalFormat(_Tipo)), "Ficha_Identificacao.pdf", _Tipo)
+                        If _send Then
+                            SendFile(report.ExportToStream(ToCrystalFormat(_Tipo)), "Ficha_Identificacao.pdf", _Tipo)
+                        Else
+                            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, LeBytes(report.ExportToStream(ToCrystalFormat(_Tipo))), "Ficha_Identificacao", ".pdf", _Tipo))
+                        End If
                     Case [Shared].DownloadContentType.Excel
-                        SendFile(report.ExportToStream(ToCrystalFormat(_Tipo)), "Ficha_Identificacao.xls", _Tipo)
+                        If _send Then
+                            SendFile(report.ExportToStream(ToCrystalFormat(_Tipo)), "Ficha_Identificacao.xls", _Tipo)
+                        Else
+                            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, LeBytes(report.ExportToStream(ToCrystalFormat(_Tipo))), "Ficha_Identificacao", ".xls", _Tipo))
+                        End If
                 End Select
             End If
         End Using
     End Sub
+
+    Private Function LeBytes(ByVal s As IO.Stream) As Byte()
+        Using ms As New IO.MemoryStream
+            s.CopyTo(ms)
+            Return ms.ToArray()
+        End Using
+    End Function
 
     Private Sub SaveRGPD(LFKAlunos As List(Of Integer), entidadeUtilizador As RGPD_LOG_Entidade)
         ' These are the personal fields recorded as accessed. Keep them in step with the formula
@@ -782,6 +804,10 @@ Public Class P072
                     "Nome",
                     "Sexo",
                     "Data Nascimento",
+                    "Fotografia",
+                    "Número Processo",
+                    "Passaporte",
+                    "Cédula",
                     "Telefone",
                     "Telemóvel",
                     "Email",
@@ -818,6 +844,7 @@ Public Class P072
                     "Profissão (Mãe)",
                     "Situação Emprego (Mãe)",
                     "Nome (EE)",
+                    "Parentesco (EE)",
                     "Email (EE)",
                     "Morada (EE)",
                     "Código Postal (EE)",
