@@ -163,10 +163,11 @@ Public Class P074
         For Each row As DataRow In myModulos.Tables(0).Rows
             dt.Clear()
             nomeProfProva = "-1"
+            NomeDisc = ""
             'Aqui recolhemos a Disciplina e Data Prova (Feita lá na secretaria...
             Dim IDDisc As Integer = row("FK_Disciplina")
-            ' The discipline name is read once, from the first module processed, and reused on
-            ' every page.
+            ' The discipline name is read for each module, so every page shows its own
+            ' discipline.
             If Trim(NomeDisc) = "" Then
                 NomeDisc = New InovarProfissionalDAL.DAL.Disciplina(IDDisc).NomeExtenso
             End If
@@ -328,8 +329,7 @@ Public Class P074
             Professor = NomeProfessorDaProva
         Else
             For Each incdt In servicoProfessor.DaListaProfessoresTurmaDisciplina(IDOfertaCurricular)
-                ' IDs are recorded whether active or not, so the first entry for each professor
-                ' decides whether that professor is shown.
+                ' Only active IDs are recorded, so each active professor is shown once.
                 If Not LstIDProf.Contains(incdt.FK_Professor) And incdt.Activo Then
                     Dim NovoProfessor = New InovarProfissionalDAL.DALIDENT.Professor(incdt.FK_Professor)
                     If Trim(Professor) = "" Then
@@ -338,7 +338,7 @@ Public Class P074
                         Professor += vbCrLf & NovoProfessor.Nome
                     End If
                 End If
-                LstIDProf.Add(incdt.FK_Professor)
+                If incdt.Activo Then LstIDProf.Add(incdt.FK_Professor)
             Next
         End If
 
