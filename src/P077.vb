@@ -100,6 +100,7 @@ Public Class P077
         ' The list is cleared because the same button object is reused across clicks, and old
         ' streams would otherwise be sent again.
         _ListaPDF.Clear()
+        _ErroBarraProgresso = ""
 
         _IDEscola = app.Escola.ID
         _AnoLectivoInicio1Periodo = session.AnoLectivoProfissional.AnoLectivoInicio1Periodo
@@ -221,6 +222,7 @@ Public Class P077
                 ' If any row has a non-empty Saturday subject, the layout with a Saturday column
                 ' is used instead. Otherwise the Monday to Friday layout is kept.
                 If dadosHorario.Select("Disciplina_Sabado <> ''").Length > 0 Then
+                    report.Dispose()
                     report = New P077_Horario_Turma_Sab
                 End If
 
@@ -241,10 +243,10 @@ Public Class P077
                     ' Formula texts are wrapped in single quotes so that the report reads each
                     ' value as a string literal.
                     report.Subreports(1).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_NomeImpressao) & "'"
-                    report.Subreports(1).DataDefinition.FormulaFields("NomeCurso").Text = "'" & nomeCurso & "'"
+                    report.Subreports(1).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(nomeCurso) & "'"
                     report.Subreports(1).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(turmaID) & "'"
 
-                    report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & ServicoTurma.DaNomeDaTurma(turmaID, _AnoCurricular123) & "'"
+                    report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(ServicoTurma.DaNomeDaTurma(turmaID, _AnoCurricular123)) & "'"
                     report.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
 
 
