@@ -404,6 +404,7 @@ Public Class P077a
         ' Disciplina_Sabado. Otherwise the weekday-only layout is kept. The choice is made per
         ' student, so one merged file can mix both layouts.
         If DTHorario.Select("Disciplina_Sabado <> ''").Length > 0 Then
+            rptDoc.Dispose()
             rptDoc = New P077a_Horario_Turma_Sab
         End If
 
@@ -419,10 +420,10 @@ Public Class P077a
             rptDoc.Subreports(0).Database.Tables(0).SetDataSource(DTProfessores)
 
             ' Each formula is set as a Crystal string literal, so every value is wrapped in
-            ' single quotes. Names go through FazTexto first, while course, class and
-            ' school-body values are inserted as they are.
+            ' single quotes. Names, the course and the company go through FazTexto first, while
+            ' class and school-body values are inserted as they are.
             rptDoc.Subreports(1).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(app.Escola_Profissional.NomeImpressao) & "'"
-            rptDoc.Subreports(1).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & NomeCurso & "'"
+            rptDoc.Subreports(1).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
 
             rptDoc.Subreports(1).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & ServiceT.DaAnoInicioFimCurso(_IDTurma) & "'"
             rptDoc.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & ServiceT.DaNomeDaTurma(_IDTurma, app.Config_profissional.AnoCurricular123) & "'"
@@ -442,7 +443,7 @@ Public Class P077a
             rptDoc.Subreports(2).DataDefinition.FormulaFields.Item("NomeMod").Text = "'Mod. P077a'"
 
             rptDoc.Subreports(2).DataDefinition.FormulaFields.Item("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(app.Config_profissional.LicenciadoNosRelatorios) & "'"
-            rptDoc.Subreports(2).DataDefinition.FormulaFields.Item("Empresa").Text = "'" & app.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            rptDoc.Subreports(2).DataDefinition.FormulaFields.Item("Empresa").Text = "'" & UtilsProfissional.FazTexto(app.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' This formula is set without quotes, so Crystal evaluates the text as an
             ' expression rather than a string literal.
             rptDoc.Subreports(2).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = If(CStr(app.Config_profissional.MostraLicencaNosRelatorios), "")
