@@ -252,16 +252,16 @@ Public Class P077b
                     End If
                 End If
 
+                Dim UtilServicoSemanas As New InovarProfissionalDAL.DAL.UtilService
                 Dim dataDeTrabalho As Date = _DataInicio
-                While dataDeTrabalho <= _DataFim
+                While UtilServicoSemanas.DaDatasSemana(dataDeTrabalho, True)(0) <= _DataFim
                     Dim PDFDaTurma = GeraMapa(dataDeTrabalho, IDTurma)
                     If PDFDaTurma IsNot Nothing Then
                         _ListaPDF.Add(PDFDaTurma)
                     End If
                     ' Each week is reached by stepping seven days from the start date. The
-                    ' loop stops once the stepped date passes _DataFim. For example, start on
-                    ' the 4th and end on the 16th gives the 4th and the 11th only, because the
-                    ' 18th is past the end.
+                    ' loop stops once the week holding the stepped date begins after _DataFim,
+                    ' so the week that holds the end date is always printed.
                     dataDeTrabalho = DateAdd(DateInterval.Day, 7, dataDeTrabalho)
                 End While
 
@@ -312,6 +312,7 @@ Public Class P077b
         ' layout gets the "Sabado" formula below.
         If HorarioLectivo.Select("Disciplina_Sabado <> ''").Length > 0 Then
             MostraSabado = True
+            Mapa.Dispose()
             Mapa = New P077b_Horario_Turma_Sab
         End If
         Using Mapa
@@ -326,10 +327,10 @@ Public Class P077b
             ' Formula text is Crystal formula syntax, so each value goes in wrapped in single
             ' quotes as a string literal.
             Mapa.Subreports(1).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-            Mapa.Subreports(1).DataDefinition.FormulaFields("NomeCurso").Text = "'" & _NomeCurso & "'"
+            Mapa.Subreports(1).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(_NomeCurso) & "'"
             Mapa.Subreports(1).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & _AnoInicioFimCurso & "'"
 
-            Mapa.DataDefinition.FormulaFields("NomeTurma").Text = "'" & _NomeDaTurma & "'"
+            Mapa.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(_NomeDaTurma) & "'"
             Mapa.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
 
             Mapa.DataDefinition.FormulaFields("DiaXaDiaY_Mes_Ano").Text = "'" & Semana & "'"
@@ -348,7 +349,7 @@ Public Class P077b
 
             Mapa.Subreports(2).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P077b'"
             Mapa.Subreports(2).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-            Mapa.Subreports(2).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+            Mapa.Subreports(2).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
             ' This is passed as the Boolean's text, "True" or "False", unquoted, rather than
             ' as a quoted string.
             Mapa.Subreports(2).DataDefinition.FormulaFields("MostraLicenciamento").Text = CStr(_MostraLicencaNosRelatorios)
