@@ -88,6 +88,8 @@ Public Class P078
         ' dialog then calls the DTOReport overload of Imprime.
         If _veioDoMenuRelatorios Then
 
+            Me.Cursor = Cursors.Default
+
             If MySession.Report.FK_Turma = 0 Then
                 MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma, "Impressões")
                 Exit Sub
@@ -181,8 +183,9 @@ Public Class P078
     End Sub
 
     ''' <summary>
-    ''' Only the values of Report.Matriculas are used, deduplicated, as student IDs. If the
-    ''' dictionary is empty, nothing is logged or generated, but PublishWithFileName still runs.
+    ''' The values of Report.Matriculas are used, deduplicated, as student IDs. If the
+    ''' dictionary is empty, Report.FK_Aluno is used instead; if that is also 0, nothing is
+    ''' logged or generated, but PublishWithFileName still runs.
     ''' </summary>
     Private Sub Imprime(tipo As DownloadContentType, observacoes As String, mostraDataMatricula As Boolean, data As DTOReport, AssinaturaServicosAdministracaoEscolar As Boolean)
         Me.Cursor = Cursors.WaitCursor
@@ -195,6 +198,9 @@ Public Class P078
         Dim ListaAlunos As New List(Of Integer)
         If MatriculasOutras.Any Then
             ListaAlunos = MatriculasOutras.Values.Distinct.ToList
+            SaveRGPD(ListaAlunos)
+        ElseIf mysession.Report.FK_Aluno <> 0 Then
+            ListaAlunos.Add(mysession.Report.FK_Aluno)
             SaveRGPD(ListaAlunos)
         End If
 
