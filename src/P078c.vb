@@ -324,9 +324,9 @@ Public Class P078c
                             vMediaCausa = Split(habilitacao.MediaCurso_DecLei139, ".")
                         End If
                         If vMediaCausa.Length = 1 Then
-                            Dim t = habilitacao.MediaCurso_DecLei139 & " ( " & OutrosServices.PorExtenso2(habilitacao.MediaCurso_DecLei139) & " ) valores"
+                            ClassificacaoFinalCursoPorExtenso = habilitacao.MediaCurso_DecLei139 & " ( " & OutrosServices.PorExtenso2(habilitacao.MediaCurso_DecLei139) & " ) valores"
                         Else
-                            Dim t = habilitacao.MediaCurso_DecLei139 & " ( " & OutrosServices.PorExtenso2(vMediaCausa(0)) & " vírgula " & OutrosServices.PorExtenso2(vMediaCausa(1)) & " ) valores"
+                            ClassificacaoFinalCursoPorExtenso = habilitacao.MediaCurso_DecLei139 & " ( " & OutrosServices.PorExtenso2(vMediaCausa(0)) & " vírgula " & OutrosServices.PorExtenso2(vMediaCausa(1)) & " ) valores"
                         End If
 
                     End If
