@@ -266,6 +266,9 @@ Public Class P079
                             ' receives the whole key list of the discipline.
                             KeyCalendarioProvaRecuperacao = ServicoEpRecup.DAIDCalendarioProvaRecuperacao(epoca.PK_EpocaRecuperacao, modulo.FK_Disciplina, Reporting_FK_Modulo_EpocaRecuperacao)
                             DocenteResponsavel = ""
+                            DataProva = ""
+                            HoraProva = ""
+                            Sala = ""
                             If KeyCalendarioProvaRecuperacao <> 0 Then
                                 CALP = New CalendarioEpocaRecuperacao(KeyCalendarioProvaRecuperacao)
                                 If CALP.DataProvaHasValue Then
@@ -310,6 +313,9 @@ Public Class P079
                                 End If
                                 KeyCalendarioProvaRecuperacao = ServicoEpRecup.DAIDCalendarioProvaRecuperacao(epoca.PK_EpocaRecuperacao, modulo.FK_Disciplina, Reporting_FK_Modulo_EpocaRecuperacao)
                                 DocenteResponsavel = ""
+                                DataProva = ""
+                                HoraProva = ""
+                                Sala = ""
                                 If KeyCalendarioProvaRecuperacao <> 0 Then
                                     CALP = New CalendarioEpocaRecuperacao(KeyCalendarioProvaRecuperacao)
                                     If CALP.DataProvaHasValue Then
@@ -490,20 +496,20 @@ Public Class P079
             rptChamada.Subreports(1).Database.Tables(0).SetDataSource(_EscolaProfissional.LogotiposRelatoriosDataTable)
 
             ' Each value is wrapped in single quotes so Crystal reads it as a string literal.
-            ' Names pass through FazTexto first.
+            ' Names, the season, the time and the room pass through FazTexto first.
             rptChamada.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaProfissional.NomeImpressao) & "'"
             rptChamada.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoProfissional.AnoLectivoTexto & "'"
-            rptChamada.DataDefinition.FormulaFields("NumEpocaRecuperacao").Text = "'" & NomeEpocaRecuperacao & "'"
+            rptChamada.DataDefinition.FormulaFields("NumEpocaRecuperacao").Text = "'" & UtilsProfissional.FazTexto(NomeEpocaRecuperacao) & "'"
             rptChamada.DataDefinition.FormulaFields("NomeDisciplina").Text = "'" & UtilsProfissional.FazTexto(NomeDisciplina) & "'"
             rptChamada.DataDefinition.FormulaFields("NomeModulo").Text = "'" & UtilsProfissional.FazTexto(NomeModulo) & "'"
             rptChamada.DataDefinition.FormulaFields("DocenteResponsavel").Text = "'" & UtilsProfissional.FazTexto(DocenteResponsavel) & "'"
             rptChamada.DataDefinition.FormulaFields("Data").Text = "'" & DataProva & "'"
-            rptChamada.DataDefinition.FormulaFields("Hora").Text = "'" & HoraProva & "'"
-            rptChamada.DataDefinition.FormulaFields("Sala").Text = "'" & Sala & "'"
+            rptChamada.DataDefinition.FormulaFields("Hora").Text = "'" & UtilsProfissional.FazTexto(HoraProva) & "'"
+            rptChamada.DataDefinition.FormulaFields("Sala").Text = "'" & UtilsProfissional.FazTexto(Sala) & "'"
 
             rptChamada.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P079'"
             rptChamada.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_ConfigProfissional.LicenciadoNosRelatorios) & "'"
-            rptChamada.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _ConfigProfissional.NomeEmpresaNosRelatorios & "'"
+            rptChamada.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_ConfigProfissional.NomeEmpresaNosRelatorios) & "'"
             ' This value is not quoted, so it enters the formula as raw formula text rather
             ' than a string.
             rptChamada.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _ConfigProfissional.MostraLicencaNosRelatorios & ""
