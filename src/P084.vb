@@ -396,7 +396,7 @@ Public Class P084
                 ' String formula fields must be Crystal string literals, hence the surrounding
                 ' single quotes. Free-text values go through FazTexto first.
                 doc.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(NomeEscola) & "'"
-                doc.DataDefinition.FormulaFields("NomeCurso").Text = "'" & Curso & "'"
+                doc.DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(Curso) & "'"
                 doc.DataDefinition.FormulaFields("Nome").Text = "'" & UtilsProfissional.FazTexto(ident.Nome) & "'"
                 doc.DataDefinition.FormulaFields("DataNascimento").Text = "'" & ident.Nascimento & "'"
                 doc.DataDefinition.FormulaFields("NumBI").Text = "'" & NumeroDocIdent & "'"
@@ -429,7 +429,7 @@ Public Class P084
 
                 doc.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P084'"
                 doc.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(LicenciadoNosRelatorios) & "'"
-                doc.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & Empresa & "'"
+                doc.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(Empresa) & "'"
                 doc.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & MostraLicencaNosRelatorios & ""
 
                 ' The extension is set again from the format so the file name always matches the
