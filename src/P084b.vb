@@ -213,6 +213,11 @@ Public Class P084b
             ' every enrolment, so a student with two enrolments yields two entries. Enrolments
             ' whose number has no identity record are dropped silently.
             Dim lNumerosMec As List(Of Integer) = If(matriculas.Any, matriculas.Values.Distinct.ToList, New List(Of Integer))
+            If Not lNumerosMec.Any AndAlso data.MySession.Report.FK_Aluno <> 0 Then
+                Dim fkAlunoSelecionado As Integer = data.MySession.Report.FK_Aluno
+                GeraMapa_P084b(sTurma.DaListaAlunosTurma(_IDTurma).Where(Function(x) x.FK_Aluno = fkAlunoSelecionado).ToList)
+                Return
+            End If
             If Not lNumerosMec.Any Then Return
             Dim dicAlunos As Dictionary(Of Integer, InovarDal.DALIDENT.IdentAluno) = InovarServices.EnsinoBasico.UtilService.DaIdentAlunos(lNumerosMec)
             Dim listaAlunos As New List(Of DTOListaAlunosDirectorTurma)
@@ -439,14 +444,14 @@ Public Class P084b
                 reportDocument.Subreports(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
                 ' Text formulas are wrapped in single quotes so Crystal treats them as string
                 ' literals.
-                reportDocument.DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & _NomeCurso & "'"
+                reportDocument.DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(_NomeCurso) & "'"
                 reportDocument.DataDefinition.FormulaFields.Item("Nome").Text = "'" & UtilsProfissional.FazTexto(ai.Nome) & "'"
                 reportDocument.DataDefinition.FormulaFields.Item("DataNascimento").Text = "'" & CStr(ai.Nascimento) & "'"
 
 
-                reportDocument.DataDefinition.FormulaFields.Item("NumBI").Text = "'" & DocIdentificacao & "'"
+                reportDocument.DataDefinition.FormulaFields.Item("NumBI").Text = "'" & UtilsProfissional.FazTexto(DocIdentificacao) & "'"
                 reportDocument.DataDefinition.FormulaFields.Item("DataEmissao").Text = "'" & DataDocIdentificacao & "'"
-                reportDocument.DataDefinition.FormulaFields.Item("Arquivo").Text = "'" & ArquivoIdentificacao & "'"
+                reportDocument.DataDefinition.FormulaFields.Item("Arquivo").Text = "'" & UtilsProfissional.FazTexto(ArquivoIdentificacao) & "'"
 
 
                 reportDocument.DataDefinition.FormulaFields.Item("NomePai").Text = "'" & UtilsProfissional.FazTexto(ai.Pai) & "'"
@@ -479,7 +484,7 @@ Public Class P084b
 
                 reportDocument.Subreports(1).DataDefinition.FormulaFields.Item("NomeMod").Text = "'Mod. P084b'"
                 reportDocument.Subreports(1).DataDefinition.FormulaFields.Item("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-                reportDocument.Subreports(1).DataDefinition.FormulaFields.Item("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                reportDocument.Subreports(1).DataDefinition.FormulaFields.Item("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
                 reportDocument.Subreports(1).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = CStr(_MostraLicencaNosRelatorios) & ""
 
                 exportedPdfAsStream = reportDocument.ExportToStream(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat)
