@@ -166,15 +166,15 @@ Public Class P085
             ' Formula values are wrapped in single quotes so Crystal reads them as string
             ' literals.
             Rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(APP.Escola_Profissional.NomeImpressao) & "'"
-            Rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            Rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             Rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
             Rpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto & "'"
-            Rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+            Rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
 
             Rpt.DataDefinition.FormulaFields("CargoDireccao").Text = "'" & APP.Escola.TipoOrgaoGestao & "'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P085'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(APP.Config_profissional.LicenciadoNosRelatorios) & "'"
-            Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & APP.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(APP.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' This value is set as raw formula text, without quotes.
             Rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = If(CStr(APP.Config_profissional.MostraLicencaNosRelatorios), "")
             ' The Word choice sets both the content type and the file extension. The result is
