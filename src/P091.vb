@@ -120,16 +120,16 @@ Public Class P091
 
             'Cabeçalho
             Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(myApp.Escola_Profissional.NomeImpressao) & "'"
-            Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & nome & "'"
+            Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(nome) & "'"
             Relatorio.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(_IDTurma) & "'"
             ' The header shows the date text as entered, not reformatted.
             Relatorio.DataDefinition.FormulaFields("DataDeXaY").Text = "'" & Data & "'"
-            Relatorio.DataDefinition.FormulaFields("NomeTurma").Text = "'" & ServicoTurma.DaNomeDaTurma(_IDTurma, myApp.Config_profissional.AnoCurricular123) & "'"
+            Relatorio.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(ServicoTurma.DaNomeDaTurma(_IDTurma, myApp.Config_profissional.AnoCurricular123)) & "'"
 
             'Rodapé
             Relatorio.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P091'"
             Relatorio.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(myApp.Config_profissional.LicenciadoNosRelatorios) & "'"
-            Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & myApp.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(myApp.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' Concatenating the Boolean gives True or False without quotes, unlike the string
             ' formulas.
             Relatorio.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & myApp.Config_profissional.MostraLicencaNosRelatorios & ""
