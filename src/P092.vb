@@ -141,18 +141,18 @@ Public Class P092
 
             'Cabeçalho
             Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(myApp.Escola_Profissional.NomeImpressao) & "'"
-            Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & nome & "'"
+            Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(nome) & "'"
             Relatorio.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
             Relatorio.DataDefinition.FormulaFields("DataDeXaY").Text = "'De " & DataInicio.ToShortDateString & " até " & DataFim.ToShortDateString & "'"
             ' Only this report has a Professor formula, filled with the name returned by the
             ' dialog.
-            Relatorio.DataDefinition.FormulaFields("Professor").Text = "'" & NomeProfessor & "'"
-            Relatorio.DataDefinition.FormulaFields("NomeTurma").Text = "'" & ServicoTurma.DaNomeDaTurma(IDTurma, myApp.Config_profissional.AnoCurricular123) & "'"
+            Relatorio.DataDefinition.FormulaFields("Professor").Text = "'" & UtilsProfissional.FazTexto(NomeProfessor) & "'"
+            Relatorio.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(ServicoTurma.DaNomeDaTurma(IDTurma, myApp.Config_profissional.AnoCurricular123)) & "'"
 
             'Rodapé
             Relatorio.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P092'"
             Relatorio.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(myApp.Config_profissional.LicenciadoNosRelatorios) & "'"
-            Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & myApp.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(myApp.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' The Boolean is concatenated without quotes, so the formula receives True or
             ' False.
             Relatorio.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & myApp.Config_profissional.MostraLicencaNosRelatorios & ""
