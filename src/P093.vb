@@ -122,7 +122,8 @@ Public Class P093
         Dim data_minima As Date = Utils.CDateMinha("01-09-" & session.AnoLectivoProfissional.AnoLectivoInteiro)
 
         ' Kept in a field because the non-menu path in ImprimeMapa093 reuses this list.
-        _LTurma = New DAL.TurmaService().DaLista3TurmasCurso(session.Report.FK_Turma, 1)
+        Dim idTurmaBase As Integer = If(session.Report.FK_Turma <> 0, session.Report.FK_Turma, session.Report.Turmas.Keys.First())
+        _LTurma = New DAL.TurmaService().DaLista3TurmasCurso(idTurmaBase, 1)
 
         ' The school year comes from the first class in the list, and an empty list throws
         ' here.
@@ -165,7 +166,10 @@ Public Class P093
 
         Me.Cursor = Cursors.WaitCursor
 
-        ' Cleared so that streams from an earlier print are not sent again.
+        ' Disposed and cleared so that streams from an earlier print are not sent again.
+        For Each s As Stream In _ListaPDF
+            s.Dispose()
+        Next
         _ListaPDF.Clear()
 
         If _VeioDoMenuRelatorios Then
@@ -262,7 +266,7 @@ Public Class P093
             ' quotes.
             myReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" + UtilsProfissional.FazTexto(application.Escola_Profissional.NomeImpressao) + "'"
 
-            myReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + NomeCurso + "'"
+            myReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + UtilsProfissional.FazTexto(NomeCurso) + "'"
 
             myReportDocument.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" + ServicoTurma.DaAnoInicioFimCurso(IDTurma) + "'"
 
@@ -458,7 +462,7 @@ Public Class P093a
 
             myReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" + UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Escola_Profissional.NomeImpressao) + "'"
 
-            myReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + NomeCurso + "'"
+            myReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + UtilsProfissional.FazTexto(NomeCurso) + "'"
 
             myReportDocument.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" + ServicoTurma.DaAnoInicioFimCurso(_IDTurma) + "'"
 
