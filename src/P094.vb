@@ -153,7 +153,7 @@ Public Class P094
 
             myReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" + UtilsProfissional.FazTexto(aplicacao.Escola_Profissional.NomeImpressao) + "'"
 
-            myReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + NomeCurso + "'"
+            myReportDocument.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + UtilsProfissional.FazTexto(NomeCurso) + "'"
 
             myReportDocument.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" + ServicoTurma.DaAnoInicioFimCurso(_FK_Turma) + "'"
 
@@ -161,9 +161,9 @@ Public Class P094
             myReportDocument.DataDefinition.FormulaFields("AnoLectivo2").Text = "'" & AnoLectivo2 & "'"
             myReportDocument.DataDefinition.FormulaFields("AnoLectivo3").Text = "'" & AnoLectivo3 & "'"
 
-            myReportDocument.DataDefinition.FormulaFields("Turma1").Text = "'" & Turma1 & "'"
-            myReportDocument.DataDefinition.FormulaFields("Turma2").Text = "'" & Turma2 & "'"
-            myReportDocument.DataDefinition.FormulaFields("Turma3").Text = "'" & Turma3 & "'"
+            myReportDocument.DataDefinition.FormulaFields("Turma1").Text = "'" & UtilsProfissional.FazTexto(Turma1) & "'"
+            myReportDocument.DataDefinition.FormulaFields("Turma2").Text = "'" & UtilsProfissional.FazTexto(Turma2) & "'"
+            myReportDocument.DataDefinition.FormulaFields("Turma3").Text = "'" & UtilsProfissional.FazTexto(Turma3) & "'"
 
             ' CargoDireccao shows the school's TipoOrgaoGestao.
             myReportDocument.DataDefinition.FormulaFields("CargoDireccao").Text = "'" & aplicacao.Escola.TipoOrgaoGestao & "'"
