@@ -116,13 +116,13 @@ Public Class P100
             ' Formula text is a Crystal formula, so values are wrapped in single quotes to
             ' make string literals; a class named 10A becomes '10A'.
             DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Escola_Profissional.NomeImpressao) & "'"
-            DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
 
             DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto & "'"
             DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Escola_Profissional.NomeImpressao) & "'"
-            DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).DataDefinition.FormulaFields("Turma").Text = "'" & NomeTurma & "'"
+            DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).DataDefinition.FormulaFields("Turma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             ' An empty literal makes the Ano formula print nothing.
             DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).DataDefinition.FormulaFields("Ano").Text = "''"
             DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).DataDefinition.FormulaFields("NomeChefeServicosAdministrativos").Text = "'O(A) " & ApplicationHelper.GetFromApplication.Escola.TipoChefeServicosAdministrativos & "'"
@@ -131,7 +131,7 @@ Public Class P100
             'MODELO
             DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P100'"
             DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
-            DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' A Boolean joined with "" gives "True" or "False". Crystal reads that as a
             ' boolean formula, so it takes no quotes.
             DirectCast(relatorio, CrystalDecisions.CrystalReports.Engine.ReportDocument).Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = CStr(ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios & "")
