@@ -179,10 +179,10 @@ Public Class P102
                 rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_NomeEscolaImpressao) & "'"
 
                 Dim NomeCurso As String = ServicoCurso.DaNomeCursoPelaTurma(_IDTurma)
-                rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+                rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
                 rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(_IDTurma) & "'"
 
-                rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & ServicoTurma.DaNomeDaTurma(_IDTurma, _AnoCurricular123) & "'"
+                rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(ServicoTurma.DaNomeDaTurma(_IDTurma, _AnoCurricular123)) & "'"
                 rpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLetivoTexto & "'"
                 ' Tells the template whether the export is Excel, as "True" or "False".
                 rpt.DataDefinition.FormulaFields("RelatorioExcel").Text = CStr((_TipoImpr = DownloadContentType.Excel) & "")
@@ -190,7 +190,7 @@ Public Class P102
                 'MODELO
                 rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P102'"
                 rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
                 rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = CStr(_MostraLicencaNosRelatorios & "")
 
 
