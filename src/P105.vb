@@ -318,7 +318,7 @@ Public Class P105B : Inherits ButtonReport_Profissional_Telerik
         Dim p As New Relatorios.Profissional.P105_CronogramaDisciplinas.Relatorio(cons, MostraAulasCriar)
         p.AddSource(dt)
         p.SetToReport()
-        PublishWithFileName(p, , DownloadContentType.PDF, ".pdf", "Cronograma")
+        _pdf = PublishWithFileName(p, _send, DownloadContentType.PDF, ".pdf", "Cronograma")
         Cursor = Cursors.Default
     End Sub
 End Class
