@@ -160,27 +160,27 @@ Public Class P112
 
         _ErroBarraProgresso = ""
 
-        Dim NomeCurso As String = sCurso.DaNomeCursoPelaTurma(_FKTurma)
-        Dim NomeTurma As String = sTurma.DaNomeDaTurma(_FKTurma, _AnoCurricular123)
-        Dim InicioFimCurso As String = sTurma.DaAnoInicioFimCurso(_FKTurma)
-
-        Dim AnoTurma As Integer = sTurma.DaAnoDaTurmas(_FKTurma)
-
-        Dim LAluno As List(Of DALDTOs.DTOListaAlunosDirectorTurma) = sTurma.DaListaAlunosTurma(_FKTurma)
-
-        Dim su As New DAL.UtilService
-        LAluno.ForEach(Function(c) c.NomeAluno = su.DaNomeReduzido(c.NomeAluno))
-        ' Lista de Alunos da Turma + Enturmados.
-
-        Dim idsAlunos As List(Of Integer) = If(Not LAluno.Any, New List(Of Integer), LAluno.Select(Function(x) x.FK_Aluno).Distinct.ToList())
-
-        ' Only these enrolment situation ids are fetched. A student is marked only when one of
-        ' them is found.
-        Dim idsSituacoes As List(Of Integer) = {2, 3, 4, 5, 6}.ToList()
-
         ' Any exception is kept as text for MostrarPDFGerado instead of escaping the background
         ' task. Finally marks the task finished on both paths.
         Try
+            Dim NomeCurso As String = sCurso.DaNomeCursoPelaTurma(_FKTurma)
+            Dim NomeTurma As String = sTurma.DaNomeDaTurma(_FKTurma, _AnoCurricular123)
+            Dim InicioFimCurso As String = sTurma.DaAnoInicioFimCurso(_FKTurma)
+
+            Dim AnoTurma As Integer = sTurma.DaAnoDaTurmas(_FKTurma)
+
+            Dim LAluno As List(Of DALDTOs.DTOListaAlunosDirectorTurma) = sTurma.DaListaAlunosTurma(_FKTurma)
+
+            Dim su As New DAL.UtilService
+            LAluno.ForEach(Sub(c) c.NomeAluno = su.DaNomeReduzido(c.NomeAluno))
+            ' Lista de Alunos da Turma + Enturmados.
+
+            Dim idsAlunos As List(Of Integer) = If(Not LAluno.Any, New List(Of Integer), LAluno.Select(Function(x) x.FK_Aluno).Distinct.ToList())
+
+            ' Only these enrolment situation ids are fetched. A student is marked only when one of
+            ' them is found.
+            Dim idsSituacoes As List(Of Integer) = {2, 3, 4, 5, 6}.ToList()
+
             ' Only situations dated up to today count.
             Dim dadosSituacao As List(Of DadosSituacaoMatricula) = DaDadosSituacaoMatriculaAlunos(_FKTurma, idsAlunos, idsSituacoes, Now.Date)
 
