@@ -203,7 +203,7 @@ Public Class P118
     Private Function GeraMapa(Aluno As String, Disciplina As String, Modulo As String, Classificacao As String, DataNota As String,
                               Faltas As Integer, FaltasRecup As Integer, ConteudoLecionado As String) As Stream
         Dim impdocument As Stream = Nothing
-        Dim cr As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+        Dim cr As CrystalDecisions.CrystalReports.Engine.ReportDocument
         cr = New P118_FichaProgressaoModular
 
         Using cr
@@ -217,14 +217,14 @@ Public Class P118
 
             ' Each value is wrapped in single quotes so the formula evaluates as a string literal.
             cr.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" + UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) + "'"
-            cr.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + _NomeCurso + "'"
+            cr.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + UtilsProfissional.FazTexto(_NomeCurso) + "'"
             cr.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" + _AnoInicioFim + "'"
-            cr.DataDefinition.FormulaFields("NomeTurma").Text = "'" + _NomeTurma + "'"
+            cr.DataDefinition.FormulaFields("NomeTurma").Text = "'" + UtilsProfissional.FazTexto(_NomeTurma) + "'"
             cr.DataDefinition.FormulaFields("AnoLectivo").Text = "'" + _AnoLectivoTexto + "'"
             cr.DataDefinition.FormulaFields("Aluno").Text = "'" + UtilsProfissional.FazTexto(Aluno) + "'"
             cr.DataDefinition.FormulaFields("Disciplina").Text = "'" + UtilsProfissional.FazTexto(Disciplina) + "'"
             cr.DataDefinition.FormulaFields("Modulo").Text = "'" + UtilsProfissional.FazTexto(Modulo) + "'"
-            cr.DataDefinition.FormulaFields("Classificacao").Text = "'" + Classificacao + "'"
+            cr.DataDefinition.FormulaFields("Classificacao").Text = "'" + UtilsProfissional.FazTexto(Classificacao) + "'"
             ' Integers are joined with & and passed as text, so 4 becomes '4'.
             cr.DataDefinition.FormulaFields("FaltasTotais").Text = "'" & Faltas & "'"
             cr.DataDefinition.FormulaFields("FaltasRepostas").Text = "'" & FaltasRecup & "'"
@@ -234,7 +234,7 @@ Public Class P118
             ' DADOS DO RODAPÉ
             cr.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P118'"
             cr.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" + UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) + "'"
-            cr.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" + _NomeEmpresaNosRelatorios + "'"
+            cr.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" + UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) + "'"
             ' The Boolean is left unquoted: & "" gives True or False, which the formula reads as a
             ' Boolean rather than a string.
             cr.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
