@@ -241,7 +241,7 @@ Public Class P119
             ' DADOS DO RODAPÉ
             cr.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P119'"
             cr.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" + UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) + "'"
-            cr.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" + _NomeEmpresaNosRelatorios + "'"
+            cr.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" + UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) + "'"
             cr.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
 
             ' This report always exports PDF and has no Word option.
