@@ -217,6 +217,7 @@ Public Class P135aWH
         If (Not String.IsNullOrEmpty(_erros)) Then
 
             MyMsg.Print("Não foi possível gerar o relatório." & Environment.NewLine & "Por favor, tente novamente." & Environment.NewLine & Environment.NewLine & Environment.NewLine & _erros, "Erro")
+            _lpdf.Clear()
             Return
 
         End If
