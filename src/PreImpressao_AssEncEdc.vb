@@ -22,9 +22,10 @@ Public Class PreImpressao_AssEncEdc
     Public Sub OpcionalMethod(ByVal param() As Object) Implements ImPrePrintable.OpcionalMethod
         If param.HasItems Then
             If param.Length > 0 AndAlso param(0).GetType Is GetType(Boolean) Then
-                ' Assigning False only unchecks Sim and leaves Não as it was, so neither may end
+                ' Both buttons are set from the value, so exactly one of Sim or Não ends
                 ' up picked.
                 rbtnSim.Checked = CBool(param(0))
+                rbtnNao.Checked = Not CBool(param(0))
             Else
                 ' Any non-Boolean first item falls back to Não.
                 rbtnNao.Checked = True
