@@ -29,6 +29,7 @@ Public Class PreImpressao_AssinaturaServicosAdministracaoEscolar
             ' choice stays.
             If param.Length > 0 AndAlso param(0).GetType Is GetType(Boolean) Then
                 Me.rbtnSim.Checked = param(0)
+                Me.rbtnNao.Checked = Not CBool(param(0))
             Else
                 rbtnNao.Checked = True
             End If
