@@ -62,7 +62,9 @@ Partial Public Class PreImpressao_ComboGenerica
         cmbDados.TrySetAutoDropDownWidthAccurate(0)
         ' Preselecting the first item lets a filled list pass the required-selection check
         ' untouched.
-        cmbDados.SelectedIndex = 0
+        If cmbDados.Items.Count > 0 Then
+            cmbDados.SelectedIndex = 0
+        End If
     End Sub
 
     Public Sub OpcionalMethod(ByVal param() As Object) Implements ImPrePrintable.OpcionalMethod
