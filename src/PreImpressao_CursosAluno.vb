@@ -13,15 +13,14 @@ Partial Public Class PreImpressao_CursosAluno
         Dim _service = New UtilService
         _fkNiveis = New List(Of Integer)
         For Each item In param
-            If Not IsNothing(param) AndAlso param.Any() AndAlso IsNumeric(param(0)) Then
-                Dim niveis As NivelEnsino = CInteger(param(0), 0)
+            If Not IsNothing(param) AndAlso param.Any() AndAlso IsNumeric(item) Then
+                Dim niveis As NivelEnsino = CInteger(item, 0)
                 If [Enum].IsDefined(GetType(NivelEnsino), niveis) Then
                     _fkNiveis.AddRange(_service.GetPKsNiveisEnsino(niveis))
                 End If
             End If
         Next
-        ' Every item in the loop adds the keys for the same first element, so duplicate keys
-        ' collapse here.
+        ' Levels may share keys, so duplicate keys collapse here.
         _fkNiveis = _fkNiveis.Distinct().ToList()
     End Sub
 
@@ -79,10 +78,12 @@ Partial Public Class PreImpressao_CursosAluno
                 End If
                 Me.cmbCursos.Enabled = True
                 _doValidations = True
+                _temCursos = True
             Else
                 Me.cmbCursos.DataSource = Nothing
                 Me.cmbCursos.Enabled = False
                 _doValidations = False
+                _temCursos = False
             End If
         End With
     End Sub
@@ -93,9 +94,10 @@ Partial Public Class PreImpressao_CursosAluno
     End Sub
 
     Private _doValidations As Boolean = True
+    Private _temCursos As Boolean = False
     Public Sub React(message As PreImpressao_TodasDisciplinasEModulos.OpcoesAlteradas) Implements IHandle(Of PreImpressao_TodasDisciplinasEModulos.OpcoesAlteradas).React
-        Me.cmbCursos.Enabled = message.Todas
-        _doValidations = message.Todas
+        Me.cmbCursos.Enabled = message.Todas AndAlso _temCursos
+        _doValidations = message.Todas AndAlso _temCursos
     End Sub
 
     Public Function BadDataOn() As System.Collections.Generic.List(Of String) Implements ImPrePrintable.BadDataOn
