@@ -13,6 +13,8 @@ Public Class PreImpressao_DataInicio_DataTermo
 
     Private _validateMinMaxDates As Boolean = True
 
+    Private _todasSelecionadas As Boolean = False
+
     Private _validateMinMaxDatesPeloAnoLetivo As Boolean = True
     Private _minDate As Date
     Private _maxDate As Date
@@ -28,8 +30,8 @@ Public Class PreImpressao_DataInicio_DataTermo
             res.Add("A data de início não pode ser maior do que a data de termo")
         End If
 
-        ' With this off, only the start-after-end check is reported.
-        If Not _validateMinMaxDates Then
+        ' With this off, or with all options selected, only the start-after-end check is reported.
+        If Not _validateMinMaxDates OrElse _todasSelecionadas Then
             Return res
         End If
 
@@ -45,10 +47,10 @@ Public Class PreImpressao_DataInicio_DataTermo
             End If
 
         Else
-            If Not dtpInicio.Value.IsBetween(_minDate, _maxDate) Then
+            If Not dtpInicio.Value.Date.IsBetween(_minDate.Date, _maxDate.Date) Then
                 res.Add("A data de início deve estar entre {0} e {1}.".FormatWith(_minDate.To_ddmmyyyy_ZeroPadded, _maxDate.To_ddmmyyyy_ZeroPadded))
             End If
-            If Not dtpTermo.Value.IsBetween(_minDate, _maxDate) Then
+            If Not dtpTermo.Value.Date.IsBetween(_minDate.Date, _maxDate.Date) Then
                 res.Add("A data de termo deve estar entre {0} e {1}.".FormatWith(_minDate.To_ddmmyyyy_ZeroPadded, _maxDate.To_ddmmyyyy_ZeroPadded))
             End If
         End If
@@ -130,7 +132,7 @@ Public Class PreImpressao_DataInicio_DataTermo
         gb.Enabled = Not message.Todas
         ' Selecting all options disables the pickers and turns off the limit checks; the order
         ' check still runs.
-        _validateMinMaxDates = Not message.Todas
+        _todasSelecionadas = message.Todas
     End Sub
 
     Public Class DatasAlteradas
