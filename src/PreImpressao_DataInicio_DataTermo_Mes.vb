@@ -36,6 +36,12 @@ Public Class PreImpressao_DataInicio_DataTermo_Mes
 
             End If
 
+            If dtpInicio.Value.Date > dtpTermo.Value.Date Then
+
+                lstErr.Add("A data de início não pode ser maior que a data de termo.")
+
+            End If
+
 
         Else
 
