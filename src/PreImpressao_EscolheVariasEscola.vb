@@ -39,7 +39,7 @@ Public Class PreImpressao_EscolheVariasEscola
     Private Sub Fill()
         For Each e As ConfiguracaoAnoLectivo In New InovarServices.GLOBAL_.EscolaService().DaListaEscolaAgrupamento(ApplicationHelper.GetFromApplication.Escola.ID, True)
             Dim listitem As New ListViewItem
-            listitem.SubItems.Add(e.NomeEscola)
+            listitem.Text = e.NomeEscola
             listitem.Tag = e
             ListView1.Items.Add(listitem)
         Next
