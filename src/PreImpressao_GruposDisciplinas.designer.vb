@@ -67,7 +67,7 @@ Partial Class PreImpressao_GruposDisciplinas
         Me.lbDisciplinasDoGrupo.CustomTemplate = "TemporarioListBox"
         Me.lbDisciplinasDoGrupo.Location = New System.Drawing.Point(4, 71)
         Me.lbDisciplinasDoGrupo.Name = "lbDisciplinasDoGrupo"
-        Me.lbDisciplinasDoGrupo.SelectionMode = Gizmox.WebGUI.Forms.SelectionMode.One
+        Me.lbDisciplinasDoGrupo.SelectionMode = Gizmox.WebGUI.Forms.SelectionMode.MultiSimple
         Me.lbDisciplinasDoGrupo.Size = New System.Drawing.Size(303, 186)
         Me.lbDisciplinasDoGrupo.TabIndex = 3
         '

@@ -164,6 +164,7 @@ Namespace Gizmox.WebGUI.Forms
 
     Public Enum SelectionMode
         One = 1
+        MultiSimple = 2
         MultiExtended = 3
     End Enum
 
