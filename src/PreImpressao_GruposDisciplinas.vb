@@ -128,5 +128,7 @@ Public Class PreImpressao_GruposDisciplinas
         Dim gruo As String = Me.cbxGrupo.SelectedItem
         grupos.RemoveAll(Function(x) x.Nome = gruo)
         config.SaveGrupos(grupos)
+        FillCombo()
+        FillListBox()
     End Sub
 End Class
