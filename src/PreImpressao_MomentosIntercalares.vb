@@ -111,8 +111,10 @@ Public Class PreImpressao_MomentosIntercalares
 
 
                 'Todas as turmas são da mesma organização
-                Dim org = PeriodosLetivosConfiguraveisService.GetById(lOrganizacoes.First, True)
-                AddMomentosToDT(dt, org.Periodos, False) 'Todos os períodos
+                If lOrganizacoes.Count > 0 Then
+                    Dim org = PeriodosLetivosConfiguraveisService.GetById(lOrganizacoes.First, True)
+                    AddMomentosToDT(dt, org.Periodos, False) 'Todos os períodos
+                End If
             End If
         End If
 
