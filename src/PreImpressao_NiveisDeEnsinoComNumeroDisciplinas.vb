@@ -10,8 +10,8 @@ Public Class PreImpressao_NiveisDeEnsinoComNumeroDisciplinas
     Implements ImPrePrintable
 
     ''' <summary>
-    ''' Fails when no level is ticked or a ticked level has a blank subject count. An empty list
-    ''' means the choices are accepted.
+    ''' Fails when no level is ticked or a ticked level has a blank or non-numeric subject count. An
+    ''' empty list means the choices are accepted.
     ''' </summary>
     Public Function BadDataOn() As List(Of String) Implements ImPrePrintable.BadDataOn
         Dim thereAtLeastOne As Boolean = False
@@ -23,7 +23,7 @@ Public Class PreImpressao_NiveisDeEnsinoComNumeroDisciplinas
                 Dim CorrectDisciplinas As Boolean = False
 
                 ' Nothing is tested first so ToString is never called on an empty cell.
-                If Not IsNothing(row.Cells(dgtDisciplinas.Index).Value) AndAlso Not StringExt.NullOrEmpty(row.Cells(dgtDisciplinas.Index).Value.ToString) Then
+                If Not IsNothing(row.Cells(dgtDisciplinas.Index).Value) AndAlso Not StringExt.NullOrEmpty(row.Cells(dgtDisciplinas.Index).Value.ToString) AndAlso Integer.TryParse(row.Cells(dgtDisciplinas.Index).Value.ToString, Nothing) Then
                     CorrectDisciplinas = True
                 End If
 
