@@ -94,7 +94,7 @@ Public Class PreImpressao_PeriodosVarios
         For Each idTurma As KeyValuePair(Of Integer, String) In turm
           Dim config = InovarServices.DadosExtraTurmaFactory.GetService(sDada.AppItemTurma).Get(Of ConfigTurmaAvaliacaoSemestres)(idTurma.Key)
 
-          If config IsNot Nothing AndAlso config.IsOrganizacaoValida() Then
+          If config IsNot Nothing AndAlso config.IsOrganizacaoValida() AndAlso Not _momentos.Any(Function(m) m.Id = config.IdOrganizacao) Then
             Dim org As Organizacao = OrganizacaoFactory.GetById(config.IdOrganizacao)
             Dim periodos As List(Of OrganizacaoPeriodo) = OrganizacaoFactory.GetPeriodosSemIntercalares(org.Id)
             org.Periodos = periodos
