@@ -44,6 +44,7 @@ Public Class PreImpressao_Salas
 
     Public Sub Print(ByRef opcoes As PrePrintDTO) Implements ImPrePrintable.Print
         Dim i As Integer
+        ListaSalasAtransportar = New Dictionary(Of Integer, String)
 
         ' Index 0 is the "<Todas>" row added by RefreshList. When it is checked, every room from
         ' index 1 on is sent and any other checks are ignored. Row 0 itself is never sent.
