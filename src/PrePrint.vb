@@ -228,6 +228,7 @@ Public Class PrePrint
     ''' twice makes the first Open fail.
     ''' </summary>
     Private Shared Sub SetChildren()
+        SyncLock Children
         ' The map is Shared, so this early return makes the fill happen once per process.
         If Children.Count > 0 Then Return
         Children.Add(Opcao.InfoMsg, GetType(PreImpressao_InfoMsg))
@@ -422,6 +423,7 @@ Public Class PrePrint
         ' Same panel type as SimNao; these keys differ only in the option they report under.
         Children.Add(Opcao.IncluirSintesesDisciplinas, GetType(PreImpressao_SimNao))
         Children.Add(Opcao.IncluirSintesesGlobais, GetType(PreImpressao_SimNao))
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -440,8 +442,10 @@ Public Class PrePrint
 
         ' Using disposes the dialog once the modal ShowDialog call returns.
         Using v As New JEscolhePreImpressaoOpcoes(jsOptions)
-            v.Printed = AddressOf SaveOptions
-            v.Printed = AddressOf action.Invoke
+            v.Printed = Sub(op)
+                            SaveOptions(op)
+                            action.Invoke(op)
+                        End Sub
             v.ShowDialog()
         End Using
     End Sub
@@ -462,8 +466,10 @@ Public Class PrePrint
         Dim validOptions = jsOptions.Where(Function(x) x.Item1 IsNot Nothing)
 
         Using v As New JEscolhePreImpressaoOpcoes(validOptions)
-            v.Printed = AddressOf SaveOptions
-            v.Printed = AddressOf action.Invoke
+            v.Printed = Sub(op)
+                            SaveOptions(op)
+                            action.Invoke(op)
+                        End Sub
             v.ShowDialog()
         End Using
     End Sub
