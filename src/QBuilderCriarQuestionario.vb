@@ -61,12 +61,12 @@ Public Class QBuilderCriarQuestionario
 
         If Not nomequests.Contains(newName) Then
             txtNome.Text = newName
-            FillCbxOpcoes()
-
-            txtNome.SelectAll()
-            Me.Cursor = Cursors.Default
-
         End If
+
+        FillCbxOpcoes()
+
+        txtNome.SelectAll()
+        Me.Cursor = Cursors.Default
 
     End Sub
 
