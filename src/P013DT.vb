@@ -266,7 +266,7 @@ Public Class P013DT
     ''' class loop, AbreProgressTodos marks the task finished once, after every enrolment.
     ''' </summary>
     Private Sub ImprimeMapa013(ByVal SoUmAluno As Object)
-        _ErroBarraProgresso = ""
+        If CBool(SoUmAluno) Then _ErroBarraProgresso = ""
 
         Try
             Dim tabelamestra_IDENT As New DataTable
@@ -544,7 +544,7 @@ Public Class P013DT
                 ' single quotes.
                 rDocument.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
 
-                rDocument.DataDefinition.FormulaFields("NomeCurso").Text = "'" & _NomeCurso & "'"
+                rDocument.DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(_NomeCurso) & "'"
 
                 rDocument.DataDefinition.FormulaFields("Nome").Text = "'" & UtilsProfissional.FazTexto(obj_IdentAluno.Nome) & "'"
                 rDocument.DataDefinition.FormulaFields("DataNascimento").Text = "'" & obj_IdentAluno.Nascimento & "'"
@@ -592,7 +592,7 @@ Public Class P013DT
 
                 rDocument.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P013'"
                 rDocument.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-                rDocument.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                rDocument.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
                 rDocument.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios
 
                 mstream = rDocument.ExportToStream(ExportFormatType.PortableDocFormat)
