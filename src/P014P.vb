@@ -236,14 +236,14 @@ Public Class P014P
             For Each DisciplinaTurma In ServicoTurma.DaListaDisciplinasTurma(IDTurma2Ano, 1, False)
                 Dim Sigla = DisciplinaTurma.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(DisciplinaTurma.NomeAbreviado) & "#" & DisciplinaTurma.ID_ComponenteFormacao
                 If _IncluirFCT Then
-                    ' A later year's subject is skipped when its key already appears inside an
+                    ' A later year's subject is skipped when its key already equals an
                     ' earlier key, so a subject taught in several years is listed once, under the
                     ' first year's Ordem.
-                    If ListaDisciplinas.Where(Function(x) x.Item1.Contains(Sigla)).Count = 0 Then
+                    If ListaDisciplinas.Where(Function(x) x.Item1 = Sigla).Count = 0 Then
                         ListaDisciplinas.Add(Tuple.Create(Sigla, DisciplinaTurma.Ordem))
                     End If
                 Else
-                    If DisciplinaTurma.Pk_Disciplina <> 323 AndAlso ListaDisciplinas.Where(Function(x) x.Item1.Contains(Sigla)).Count = 0 Then ' SRF-2019/00113
+                    If DisciplinaTurma.Pk_Disciplina <> 323 AndAlso ListaDisciplinas.Where(Function(x) x.Item1 = Sigla).Count = 0 Then ' SRF-2019/00113
                         ListaDisciplinas.Add(Tuple.Create(Sigla, DisciplinaTurma.Ordem))
                     End If
                 End If
@@ -259,11 +259,11 @@ Public Class P014P
             For Each DisciplinaTurma In ServicoTurma.DaListaDisciplinasTurma(IDTurma3Ano, 1, False)
                 Dim Sigla = DisciplinaTurma.Pk_Disciplina & "#" & ReportingHelper.TreatSiglaDisciplinaParaPautasProfissional(DisciplinaTurma.NomeAbreviado) & "#" & DisciplinaTurma.ID_ComponenteFormacao
                 If _IncluirFCT Then
-                    If ListaDisciplinas.Where(Function(x) x.Item1.Contains(Sigla)).Count = 0 Then
+                    If ListaDisciplinas.Where(Function(x) x.Item1 = Sigla).Count = 0 Then
                         ListaDisciplinas.Add(Tuple.Create(Sigla, DisciplinaTurma.Ordem))
                     End If
                 Else
-                    If DisciplinaTurma.Pk_Disciplina <> 323 AndAlso ListaDisciplinas.Where(Function(x) x.Item1.Contains(Sigla)).Count = 0 Then
+                    If DisciplinaTurma.Pk_Disciplina <> 323 AndAlso ListaDisciplinas.Where(Function(x) x.Item1 = Sigla).Count = 0 Then
                         ListaDisciplinas.Add(Tuple.Create(Sigla, DisciplinaTurma.Ordem))
                     End If
                 End If
@@ -286,6 +286,7 @@ Public Class P014P
         _ErroBarraProgresso = ""
 
         Dim ServicoTurmaWEB As New InovarProfissionalDAL.DAL.TurmaWebService
+        Dim TemDados As Boolean = False
 
         Try
 
@@ -328,14 +329,13 @@ Public Class P014P
                     _ListaNotas.RemoveAll(Function(x) x.Contains("#Flts#"))
                 End If
 
-                ' Exit Sub stops the loop over all remaining classes, not just this one. Finally
-                ' still marks the task as finished, and MostraResultados then shows the message
-                ' instead of publishing any pages already added.
+                ' A class without entries is skipped. MostraResultados shows the message instead
+                ' of publishing only when no class has entries.
                 If _ListaNotas.Count = 0 Then
                     Me.Cursor = Cursors.Default
-                    _ErroBarraProgresso = "Não existem dados para este intervalo de datas."
-                    Exit Sub
+                    Continue For
                 End If
+                TemDados = True
 
                 Dim DT = ServicoImpressoes.ImprimirPautaAvaliacaoPeriodica_014P(_ListaDisciplinas,
                                                                                       _ListaNotas,
@@ -354,10 +354,10 @@ Public Class P014P
                                                                                       Turma)
 
 
-                ' Also leaves the whole loop, but without setting an error, so pages added for
-                ' earlier classes are still published.
+                ' Also skips the class, but without setting an error, so pages added for other
+                ' classes are still published.
                 If DT.Rows.Count = 0 Then
-                    Exit Sub
+                    Continue For
                 End If
 
                 Dim Reporte As Integer = 46
@@ -462,6 +462,9 @@ Public Class P014P
                 End If
 
             Next
+            If Not TemDados Then
+                _ErroBarraProgresso = "Não existem dados para este intervalo de datas."
+            End If
 
         Catch ex As Exception
             _ErroBarraProgresso = ex.ToString
