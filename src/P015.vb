@@ -422,7 +422,7 @@ Public Class P015
             rpt.DataDefinition.FormulaFields("FreguesiaConcelhoPais").Text = "'" & UtilsProfissional.FazTexto(sFreguesiaConcelhoPais) & "'"
             rpt.DataDefinition.FormulaFields("BI").Text = "'" & CStr(sNumeroIdentificacoa) & "'"
             rpt.DataDefinition.FormulaFields("Frequencia").Text = "'" & _Frequenta & "'"
-            rpt.DataDefinition.FormulaFields("NomeCurso").Text = "'" & sNomeCurso & "'"
+            rpt.DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(sNomeCurso) & "'"
             rpt.DataDefinition.FormulaFields("PAP").Text = "'" & sPAP & "'"
             rpt.DataDefinition.FormulaFields("IdentificacaoPAP").Text = "'" & UtilsProfissional.FazTexto(sNomeProjectoPAP) & "'"
             rpt.DataDefinition.FormulaFields("FCT").Text = "'" & sFCT & "'"
