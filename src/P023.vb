@@ -405,7 +405,7 @@ Public Class P023
 
             wCr.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P023'"
             wCr.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(wApplicationHelper.Config_profissional.LicenciadoNosRelatorios) & "'"
-            wCr.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & wApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            wCr.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(wApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             wCr.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = wApplicationHelper.Config_profissional.MostraLicencaNosRelatorios & ""
 
             ' GravarFicheiro True returns the stream for the caller to zip or merge. False sends
@@ -427,6 +427,12 @@ Public Class P023
             End If
 
         End Using
+
+        'guardar os logs do RGPD
+        If GravarFicheiro = False Then
+            Dim lFKAlunosFCTEstagio = (New FCTService).GetIDAlunosFCTEstagio({dto._FKMatriculaAlunoFCT}.ToList)
+            If lFKAlunosFCTEstagio.Count > 0 Then SaveRGPD(lFKAlunosFCTEstagio)
+        End If
 
         Cursor = Cursors.Default
         Return wReturn
@@ -525,7 +531,7 @@ Public Class P023
 
             wCr.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P023'"
             wCr.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(wApplicationHelper.Config_profissional.LicenciadoNosRelatorios) & "'"
-            wCr.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & wApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            wCr.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(wApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             wCr.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = wApplicationHelper.Config_profissional.MostraLicencaNosRelatorios & ""
 
             If GravarFicheiro Then
@@ -545,6 +551,12 @@ Public Class P023
             End If
 
         End Using
+
+        'guardar os logs do RGPD
+        If GravarFicheiro = False Then
+            Dim lFKAlunosFCTEstagio = (New FCTService).GetIDAlunosFCTEstagio({dto._FKMatriculaAlunoFCT}.ToList)
+            If lFKAlunosFCTEstagio.Count > 0 Then SaveRGPD(lFKAlunosFCTEstagio)
+        End If
 
         Cursor = Cursors.Default
         Return wReturn
