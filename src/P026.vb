@@ -189,10 +189,10 @@ Public Class P026
                     ' Crystal formula text literals are wrapped in single quotes. For example,
                     ' a class named 12A becomes the formula '12A'.
                     report.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-                    report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & nomeCurso & "'"
+                    report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(nomeCurso) & "'"
                     report.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(idTurma) & "'"
 
-                    report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & nomeTurma & "'"
+                    report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(nomeTurma) & "'"
                     report.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
                     ' Booleans are concatenated without quotes, so the formula receives True
                     ' or False as a Boolean literal rather than a string.
@@ -201,7 +201,7 @@ Public Class P026
                     report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P026'"
                     report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
 
-                    report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                    report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
                     report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & _MostraLicencaNosRelatorios & ""
                     ' Each class is exported to its own stream. Merging or zipping happens
                     ' only after all classes are done.
