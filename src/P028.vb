@@ -176,10 +176,10 @@ Public Class P028
             ' Formula text is read as a Crystal expression, so string values are wrapped in single
             ' quotes.
             rep.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(Application.Escola_Profissional.NomeImpressao) & "'"
-            rep.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & Nome_Curso & "'"
+            rep.Subreports.Item(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(Nome_Curso) & "'"
             rep.Subreports.Item(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(ID_Turma) & "'"
             rep.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & Session.AnoLectivoProfissional.AnoLectivoTexto & "'"
-            rep.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & NomeTurma & "'"
+            rep.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             rep.Subreports.Item(1).DataDefinition.FormulaFields.Item("NomeMod").Text = "'Mod. P028'"
             rep.Subreports.Item(1).DataDefinition.FormulaFields.Item("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
             rep.Subreports.Item(1).DataDefinition.FormulaFields.Item("Empresa").Text = "'" & Application.Config_profissional.NomeEmpresaNosRelatorios & "'"
