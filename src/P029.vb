@@ -108,7 +108,7 @@ Public Class P029
                                                                               Application.Config_profissional.AnoCurricular123)
 
             'Eliminar as turmas que não pertencem ao Director
-            For Each row As DataRow In _dt.Rows
+            For Each row As DataRow In _dtCursos.Select()
                 Dim SelectDT As Boolean = False
                 For Each row1Rel As DataRow In dRel.Tables(0).Rows
                     If CInt(row1Rel("IDTurma")) = CInt(row("PK_Turma1")) _
@@ -122,7 +122,7 @@ Public Class P029
                     row.Delete()
                 End If
             Next row
-            _dt.AcceptChanges()
+            _dtCursos.AcceptChanges()
         End If
 
         ' DataSet.Tables.Add throws if the table already belongs to another DataSet. The course
