@@ -202,6 +202,20 @@ Public Class T5_ProfissionalTests
         Assert.Contains("TP Quitéria", Imprime(Botao(tipo), dialogo))
     End Sub
 
+    ''' <summary>P029 for a course director: the classes of courses the director does not run are left out.</summary>
+    <Fact>
+    Public Sub P029_do_diretor_de_curso_deixa_as_outras_turmas()
+        Executa("UPDATE profissional.turma SET designacao = 'TP Quitéria' WHERE pk_turma = @p0", Id)
+        Dim utilizador = SessionHelper.GetFromSession().User
+        Dim turmas = utilizador.IDsTurmaDirectorCursoProfissional
+        utilizador.IDsTurmaDirectorCursoProfissional = New List(Of Integer) From {Id + 1}
+        Try
+            Assert.DoesNotContain("TP Quitéria", Imprime(Botao(GetType(P029)), Nothing))
+        Finally
+            utilizador.IDsTurmaDirectorCursoProfissional = turmas
+        End Try
+    End Sub
+
     <Theory>
     <InlineData(GetType(P010))>
     <InlineData(GetType(P011))>
