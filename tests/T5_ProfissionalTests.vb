@@ -280,6 +280,25 @@ Public Class T5_ProfissionalTests
         Assert.Contains(Modulo, Imprime(Botao(tipo), dialogo, Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = escolha).Checked = True))
     End Sub
 
+    ''' <summary>P023 for a student with one placement contract (the shipped one): the contract's consultation is logged (RGPD).</summary>
+    <Fact>
+    Public Sub P023_contrato_do_aluno_regista_a_consulta()
+        Dim logs = "SELECT pk_rgpd_log FROM rgpd_log WHERE vista LIKE 'P023-%'"
+        Dim apaga = {$"DELETE FROM rgpd_log_entidade WHERE fk_rgpd_log IN ({logs})", $"DELETE FROM rgpd_log WHERE pk_rgpd_log IN ({logs})"}
+        Dim q = Function(sql As String) InovarMais.Core.SQL.Q(InovarMais.Core.Shared.BdItem.Inovar, sql).Rows.Count
+        For Each c In apaga : Executa(c) : Next
+        Dim sessao = SessionHelper.GetFromSession().ReportProfissional
+        sessao.Reporting_FK_MatriculaAlunoFCT = 1
+        Try
+            Imprime(Botao(GetType(P023)), GetType(JEscolherDadosP023))
+            Aguarda(10, Function() q(logs) > 0)
+            Assert.Equal(1, q(logs))
+        Finally
+            sessao.Reporting_FK_MatriculaAlunoFCT = 0
+            For Each c In apaga : Executa(c) : Next
+        End Try
+    End Sub
+
     ''' <summary>The dialog answered with its defaults refuses (or finds nothing) and says why; the dialog stays open for the user.</summary>
     <Theory>
     <InlineData(GetType(P013), GetType(JEscolherDadosP013ComDisciplinas), "Não indicou o tipo de impressão")>
