@@ -271,6 +271,14 @@ Public Class T5_ProfissionalTests
         Assert.Contains(esperado, Imprime(Botao(tipo), dialogo))
     End Sub
 
+    ''' <summary>P016 for a course whose name has an apostrophe: the name is printed as it is written.</summary>
+    <Fact>
+    Public Sub P016_imprime_o_nome_do_curso_com_apostrofo()
+        Curso()
+        Executa("UPDATE profissional.curso SET designacao = 'Curso d''Artes T5' WHERE pk_curso = 95001")
+        Assert.Contains("NomeCurso: Curso d'Artes T5", Imprime(Botao(GetType(P016)), GetType(JEscolherDadosP016)))
+    End Sub
+
     ''' <summary>Dialogs that print on the choice ticked (the selected subject, the selected student).</summary>
     <Theory>
     <InlineData(GetType(P005), GetType(JEscolherDisciplina_Todas_SeleccionadaProfissional), "CkDisciplinaSeleccionada")>
