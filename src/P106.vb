@@ -91,7 +91,7 @@ Public Class P106 : Inherits ButtonReport_Profissional
             r.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & s.AnoLectivoProfissional.AnoLectivoTexto & "'"
             r.Subreports.Item(1).DataDefinition.FormulaFields.Item("NomeMod").Text = "'Mod. P106'"
             r.Subreports.Item(1).DataDefinition.FormulaFields.Item("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
-            r.Subreports.Item(1).DataDefinition.FormulaFields.Item("Empresa").Text = "'" & h.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            r.Subreports.Item(1).DataDefinition.FormulaFields.Item("Empresa").Text = "'" & UtilsProfissional.FazTexto(h.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' A Boolean joined with "" gives True or False, which Crystal reads as a Boolean
             ' literal, so no quotes are added here.
             r.Subreports.Item(1).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = h.Config_profissional.MostraLicencaNosRelatorios & ""
