@@ -193,7 +193,7 @@ Public Class P107
 
                 _Reports.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P107'"
                 _Reports.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-                _Reports.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                _Reports.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
                 ' Concatenating the Boolean with an empty string gives True or False, left
                 ' unquoted so the formula reads it as a Boolean rather than as text.
                 _Reports.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
