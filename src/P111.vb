@@ -150,16 +150,16 @@ Public Class P111
         ' This is cleared first so an error from a previous run does not block this one.
         _ErroBarraProgresso = ""
 
-        ' Course, class and course years are read once and shared by every subject's sheet,
-        ' since all of them belong to the same class.
-        Dim NomeCurso = sCurso.DaNomeCursoPelaTurma(_FKTurma)
-
-        Dim NomeTurma = sTurma.DaNomeDaTurma(_FKTurma, _AnoCurricular123)
-        Dim InicioFimCurso = sTurma.DaAnoInicioFimCurso(_FKTurma)
-
         ' Any exception stops the whole loop. Sheets already in _ListaPDF stay there, but
         ' MostrarPDFGerado shows the error instead of sending them.
         Try
+            ' Course, class and course years are read once and shared by every subject's sheet,
+            ' since all of them belong to the same class.
+            Dim NomeCurso = sCurso.DaNomeCursoPelaTurma(_FKTurma)
+
+            Dim NomeTurma = sTurma.DaNomeDaTurma(_FKTurma, _AnoCurricular123)
+            Dim InicioFimCurso = sTurma.DaAnoInicioFimCurso(_FKTurma)
+
             For Each Disciplina In _LDisciplinas
                 Dim DT = sImpressoes.ImprimirMapa111(_FKTurma, Disciplina.Pk_Disciplina, Disciplina.ID_ComponenteFormacao, _NumPautaTurmaProcesso, _OrdemPautaAlfabetica)
                 Dim byteStream As IO.Stream = GeraPDF(DT, NomeTurma, NomeCurso, InicioFimCurso, Disciplina.NomeExtenso)
@@ -192,16 +192,16 @@ Public Class P111
             ' literal. Subreport 0 takes the school, course and years, and subreport 1 takes
             ' the model and licence fields.
             rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-            rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & InicioFimCurso & "'"
             rpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
-            rpt.DataDefinition.FormulaFields("Disciplina").Text = "'" & Disciplina & "'"
-            rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+            rpt.DataDefinition.FormulaFields("Disciplina").Text = "'" & UtilsProfissional.FazTexto(Disciplina) & "'"
+            rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             rpt.DataDefinition.FormulaFields("CargoDireccao").Text = "'" & _EscolaNomeCargoOrgaoGestao & "'"
             rpt.DataDefinition.FormulaFields("TituloDT").Text = "'" & _TituloDT & "'"
             rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P111'"
             rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
             ' A Boolean joined with "" becomes "True" or "False", which the formula reads as a
             ' boolean constant and not as a quoted string.
             rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
