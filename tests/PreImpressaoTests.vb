@@ -28,6 +28,27 @@ Public Class PreImpressaoTests
         Assert.False(opcoes.ComFaltas)
     End Sub
 
+    ''' <summary>With the school's GravaPrePrint setting on, the options chosen are logged (logimpressao) and still handed to the button.</summary>
+    <Fact>
+    Public Sub Open_regista_as_opcoes_com_GravaPrePrint()
+        Arranque.CriaContexto()
+        Dim registos = Function() CInt(InovarMais.Core.SQL.Q(InovarMais.Core.Shared.BdItem.Inovar, "SELECT count(*) FROM logimpressao WHERE chave = '2A32F408-22C3-4DA1-B5B4-CF0F00B28F2B'").Rows(0)(0))
+        Dim antes = registos()
+        Dim opcoes As PrePrintDTO = Nothing
+
+        ApplicationHelper.GetFromApplication().GravaPrePrint = True
+        Try
+            NoDialogo(PrePrint.Opcao.ComFaltas,
+                      Sub(dialogo, paineis) Descendentes(dialogo).OfType(Of Button)().Single(Function(b) b.Name = "btnSave").PerformClick(),
+                      Sub(o) opcoes = o)
+        Finally
+            ApplicationHelper.GetFromApplication().GravaPrePrint = False
+        End Try
+
+        Assert.NotNull(opcoes)
+        Assert.Equal(antes + 1, registos())
+    End Sub
+
     <Theory>
     <InlineData(PrePrint.Opcao.LegendaFolhaSeparada, "PreImpressao_SimNao")>
     <InlineData(PrePrint.Opcao.ComAnexos, "")>
