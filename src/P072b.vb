@@ -463,9 +463,9 @@ Public Class P072b
             ' prints Masculino.
             rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("Sexo").Text = "'" & If(Trim(IdentAluno.Sexo) = "F", "Feminino", "Masculino") & "'"
             rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("DataNascimento").Text = "'" & sDataN & "'"
-            rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("AnoTurmaNumOrdem_1").Text = "'" & sTurmaNumOrd1 & "'"
-            rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("AnoTurmaNumOrdem_2").Text = "'" & sTurmaNumOrd2 & "'"
-            rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("AnoTurmaNumOrdem_3").Text = "'" & sTurmaNumOrd3 & "'"
+            rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("AnoTurmaNumOrdem_1").Text = "'" & UtilsProfissional.FazTexto(sTurmaNumOrd1) & "'"
+            rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("AnoTurmaNumOrdem_2").Text = "'" & UtilsProfissional.FazTexto(sTurmaNumOrd2) & "'"
+            rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("AnoTurmaNumOrdem_3").Text = "'" & UtilsProfissional.FazTexto(sTurmaNumOrd3) & "'"
             rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("TelefoneAluno").Text = "'" & IdentAluno.TELEFONE1 & "'"
             rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("TelemovelAluno").Text = "'" & IdentAluno.Telemovel & "'"
             rptdocP072_Ficha_Identificacao_Aluno.DataDefinition.FormulaFields("EmailAluno").Text = "'" & UtilsProfissional.FazTexto(IdentAluno.Email) & "'"
@@ -521,7 +521,7 @@ Public Class P072b
 
             rptdocP072_Ficha_Identificacao_Aluno.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P072'"
             rptdocP072_Ficha_Identificacao_Aluno.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
-            rptdocP072_Ficha_Identificacao_Aluno.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            rptdocP072_Ficha_Identificacao_Aluno.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' No quotes here. CStr of the Boolean gives True or False, which the formula reads
             ' as a Boolean rather than as text.
             rptdocP072_Ficha_Identificacao_Aluno.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = CStr(ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios) & ""
@@ -551,6 +551,7 @@ Public Class P072b
     ''' </summary>
     Private Sub SaveRGPD(LFKAlunos As List(Of Integer))
         Dim LCampos = ({"Nome", "Sexo", "Data Nascimento",
+                        "Fotografia", "Número Processo", "Passaporte", "Cédula",
                         "Telefone", "Telemóvel", "Email",
                         "Tipo Identificação", "Número Identificação", "Validade Identificação",
                         "NIF", "NIB", "NISS",
@@ -562,7 +563,7 @@ Public Class P072b
                         "Formação Académica (Pai)", "Profissão (Pai)", "Situação Emprego (Pai)",
                         "Nome (Mãe)", "Naturalidade (Mãe)", "Nacionalidade (Mãe)", "Contacto (Mãe)",
                         "Formação Académica (Mãe)", "Profissão (Mãe)", "Situação Emprego (Mãe)",
-                        "Nome (EE)", "Email (EE)", "Morada (EE)", "Código Postal (EE)",
+                        "Nome (EE)", "Parentesco (EE)", "Email (EE)", "Morada (EE)", "Código Postal (EE)",
                         "Naturalidade (EE)", "Nacionalidade (EE)", "Contacto (EE)",
                         "Formação Académica (EE)", "Profissão (EE)", "Situação Emprego (EE)"}).ToList
 
