@@ -171,65 +171,66 @@ Public Class P073
         End If
 
         Me.Cursor = Cursors.WaitCursor
+        Try
+            ' The cursor is reset here so that the message shows with the normal cursor.
+            If _DT.Rows.Count = 0 Then
+                Me.Cursor = Cursors.Default
+                MyMsg.W("Não existem Alunos para imprimir.", "Impressões")
+                Exit Sub
+            End If
 
-        ' The cursor is reset here because this early exit skips the reset at the end.
-        If _DT.Rows.Count = 0 Then
+            ' The dialog choice sorts by class order number or alphabetically by student name.
+            If _NumeroOrdemTurma Then ' Ordenação Numérica (Ordem da Turma)
+                _DT.OrderBy("NumOrdemTurma", True)
+            Else ' Ordenação Alfabética
+
+                _DT.OrderBy("Aluno", True)
+            End If
+
+
+            Dim CursoNome As String = ServicoCurso.DaNomeCursoPelaTurma(_IDTurma)
+
+            Dim MyRPT As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
+            ' The same SumariosPorHoraInicioFim flag was passed to the data query. This keeps the
+            ' table and the chosen layout in step.
+            If Not _SumariosPorHoraInicioFim Then
+                MyRPT = New P073_Relacao_Horas_Frequentadas_Alunos_Anual_MedidasRecuperacao
+            Else
+                MyRPT = New P073_HorasFrequentAlunosAnualMedRecupSemTempo
+            End If
+
+            Using MyRPT
+                MyRPT.Database.Tables(0).SetDataSource(_DT)
+
+                ' Both layouts must keep the same subreport order, because the formula names below are
+                ' set by index.
+                MyRPT.Subreports(0).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
+                MyRPT.Subreports(1).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
+
+                ' Crystal text formulas must be string literals, so each value is wrapped in single
+                ' quotes.
+                MyRPT.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
+                MyRPT.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(CursoNome) & "'"
+                MyRPT.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(_IDTurma) & "'"
+
+                MyRPT.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
+                MyRPT.DataDefinition.FormulaFields("NomeTurma").Text = "'" & SessionHelper.GetFromSession().ReportProfissional.NomeAnoDoProfissional & " " & UtilsProfissional.FazTexto(_NomeTurma) & "'"
+
+                MyRPT.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P073'"
+                MyRPT.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
+                MyRPT.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
+                ' This value is not quoted, so the formula receives the Boolean itself rather than a
+                ' string.
+                MyRPT.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & _MostraLicencaNosRelatorios & ""
+
+                Dim stream = MyRPT.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat())
+                _pdf = stream.ToByteArray
+                If _send Then SendFile(_pdf, "Alunos_Horas_Medidas_Recuperacao.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Alunos_Horas_Medidas_Recuperacao", ".pdf", DownloadContentType.Pdf))
+                _send = True
+            End Using
+        Finally
             Me.Cursor = Cursors.Default
-            MyMsg.W("Não existem Alunos para imprimir.", "Impressões")
-            Exit Sub
-        End If
-
-        ' The dialog choice sorts by class order number or alphabetically by student name.
-        If _NumeroOrdemTurma Then ' Ordenação Numérica (Ordem da Turma)
-            _DT.OrderBy("NumOrdemTurma", True)
-        Else ' Ordenação Alfabética
-
-            _DT.OrderBy("Aluno", True)
-        End If
-
-
-        Dim CursoNome As String = ServicoCurso.DaNomeCursoPelaTurma(_IDTurma)
-
-        Dim MyRPT As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
-        ' The same SumariosPorHoraInicioFim flag was passed to the data query. This keeps the
-        ' table and the chosen layout in step.
-        If Not _SumariosPorHoraInicioFim Then
-            MyRPT = New P073_Relacao_Horas_Frequentadas_Alunos_Anual_MedidasRecuperacao
-        Else
-            MyRPT = New P073_HorasFrequentAlunosAnualMedRecupSemTempo
-        End If
-
-        Using MyRPT
-            MyRPT.Database.Tables(0).SetDataSource(_DT)
-
-            ' Both layouts must keep the same subreport order, because the formula names below are
-            ' set by index.
-            MyRPT.Subreports(0).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
-            MyRPT.Subreports(1).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
-
-            ' Crystal text formulas must be string literals, so each value is wrapped in single
-            ' quotes.
-            MyRPT.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-            MyRPT.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & CursoNome & "'"
-            MyRPT.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(_IDTurma) & "'"
-
-            MyRPT.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
-            MyRPT.DataDefinition.FormulaFields("NomeTurma").Text = "'" & SessionHelper.GetFromSession().ReportProfissional.NomeAnoDoProfissional & " " & _NomeTurma & "'"
-
-            MyRPT.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P073'"
-            MyRPT.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-            MyRPT.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
-            ' This value is not quoted, so the formula receives the Boolean itself rather than a
-            ' string.
-            MyRPT.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & _MostraLicencaNosRelatorios & ""
-
-            Dim stream = MyRPT.ExportToStream(DownloadContentType.Pdf.ToCrystalFormat())
-            _pdf = stream.ToByteArray
-            If _send Then SendFile(_pdf, "Alunos_Horas_Medidas_Recuperacao.pdf", DownloadContentType.Pdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Alunos_Horas_Medidas_Recuperacao", ".pdf", DownloadContentType.Pdf))
-            _send = True
-        End Using
-
-        Me.Cursor = Cursors.Default
+        End Try
     End Sub
 
 
