@@ -9,13 +9,13 @@ Public Class P103
         NomeOriginalBotao = "P103"
         ButtonText = New InovarProfissionalDAL.DAL.EscolaService().DevolveNomeRelatorioComCertificado(nomeMenu, NomeOriginalBotao, "P103")
         ButtonToolTip = "Controlo de frequência (formadores) anual"
-        Me.SetActionToPrintClick(New System.Action(AddressOf Print))
+        Me.SetActionToPrintClick(Sub() Print(True))
     End Sub
     Private _send As Boolean = True
     Private _pdf As Byte()
     Public Sub Print(ByVal send As Boolean) Implements IAmReportButton.Print
-        ' True downloads the file. False publishes it on the bus for printing. The parameterless
-        ' click keeps the default True.
+        ' True downloads the file. False publishes it on the bus for printing. A click passes
+        ' True, so it downloads even after an earlier Print(False).
         _send = send
         Print()
     End Sub
@@ -117,7 +117,7 @@ Public Class P103
         _AnoCurricular123 = CInt(ApplicationHelper.GetFromApplication.Config_profissional.AnoCurricular123)
         _AnoLectivoTexto = SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto
         _LicenciadoNosRelatorios = UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios)
-        _NomeEmpresaNosRelatorios = ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios
+        _NomeEmpresaNosRelatorios = UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios)
         _MostraLicencaNosRelatorios = ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios
         _SumariosInicioFim = ApplicationHelper.GetFromApplication.Config_profissional.SumariosPorHoraInicioFim
 
@@ -218,10 +218,10 @@ Public Class P103
 
                 'Cabeçalho(0)
                 RPT.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & _NomeImpressao & "'"
-                RPT.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & ServicoCurso.DaNomeCursoPelaTurma(IDTurma) & "'"
+                RPT.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(ServicoCurso.DaNomeCursoPelaTurma(IDTurma)) & "'"
                 RPT.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
-                RPT.DataDefinition.FormulaFields("NomeTurma").Text = "'" & ServicoTurma.DaNomeDaTurma(IDTurma, _AnoCurricular123) & "'"
+                RPT.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(ServicoTurma.DaNomeDaTurma(IDTurma, _AnoCurricular123)) & "'"
                 RPT.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
 
                 ' Column labels are fixed: Mes1 is Setembro through Mes12 Agosto.
