@@ -158,7 +158,7 @@ Public Class P104
         _AnoLectivoTexto = SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto
 
         _LicenciadoNosRelatorios = UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios)
-        _NomeEmpresaNosRelatorios = ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios
+        _NomeEmpresaNosRelatorios = UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios)
         _MostraLicencaNosRelatorios = ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios
 
         _LPKSTurmas.Clear()
@@ -311,10 +311,10 @@ Public Class P104
                 ' Formula text is parsed by Crystal Reports as a formula, so string values are
                 ' wrapped in single quotes to make them string literals.
                 r.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & _NomeImpressao & "'"
-                r.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & ServicoCurso.DaNomeCursoPelaTurma(IDTurma) & "'"
+                r.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(ServicoCurso.DaNomeCursoPelaTurma(IDTurma)) & "'"
                 r.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
-                r.DataDefinition.FormulaFields("NomeTurma").Text = "'" & ServicoTurma.DaNomeDaTurma(IDTurma, _AnoCurricular123) & "'"
+                r.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(ServicoTurma.DaNomeDaTurma(IDTurma, _AnoCurricular123)) & "'"
                 r.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
 
                 For f As Integer = 1 To 12
@@ -489,7 +489,7 @@ Public Class P105
                     r.AddSource(dtc)
                     r.SetToReport()
 
-                    Me.PublishWithFileName(r, True, DownloadContentType.PDF, ".pdf", "Cronograma")
+                    _pdf = Me.PublishWithFileName(r, _send, DownloadContentType.PDF, ".pdf", "Cronograma")
                 End If
             End If
         End If
