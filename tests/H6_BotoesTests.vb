@@ -127,26 +127,23 @@ Public Class H6_BotoesTests
         ComNotaDeHoje(Sub() Assert.Matches("Programação H6 100\s", Imprime(GetType(P098), "JEscolherIntervaloDatasProfissional")))
     End Sub
 
-    ''' <summary>P105B shows (in the preview) the timetable of the course's subjects (each with its curricular time).</summary>
+    ''' <summary>P105B prints the timetable of the course's subjects (each with its curricular time).</summary>
     <Fact>
     Public Sub P105B_mostra_o_cronograma_das_disciplinas_do_curso()
         ComNotaDeHoje(Sub() Assert.Contains("Programação H6", Mostrado(GetType(P105B))))
     End Sub
 
-    ''' <summary>The text of the PDF that the button shows in the preview window (JShowFile keeps it in the session's FilePreview while open), its dialog printed with its defaults.</summary>
+    ''' <summary>The text of the PDF that the button, printed without sending (Print(False)), hands to the host on the bus, its dialog printed with its defaults.</summary>
     Friend Shared Function Mostrado(tipo As Type) As String
-        Dim texto As String = "(sem pré-visualização)"
+        Dim texto As String = Nothing
         Dim botao = JanelaPrincipal.NovoBotao(tipo)
-        AoAbrir(Function(f) TypeOf f Is JShowFile,
-                Sub(f)
-                    texto = Impresso.TextoDoPdf(SessionHelper.GetFromSession().FilePreview)
-                    f.Close()
-                End Sub,
-                Sub() AoAbrir(Function(f) TypeOf f Is JEscolherDadosP105, Sub(f) Descendentes(f).OfType(Of Button)().First(Function(b) b.Name = "BtImprimir").PerformClick(), Sub() botao.Print(False)))
+        ' A preview (the file sent, not handed on) is closed, so that the test fails rather than waits.
+        AoAbrir(Function(f) TypeOf f Is JShowFile, Sub(f) f.Close(),
+                Sub() AoAbrir(Function(f) TypeOf f Is JEscolherDadosP105, Sub(f) Descendentes(f).OfType(Of Button)().First(Function(b) b.Name = "BtImprimir").PerformClick(), Sub() texto = Impresso.TextoDe(botao)))
         Return texto
     End Function
 
-    ''' <summary>P105 shows (in the preview) the module timetable that the cronograma screen left in the session (subject, teacher, modules).</summary>
+    ''' <summary>P105 prints the module timetable that the cronograma screen left in the session (subject, teacher, modules).</summary>
     <Fact>
     Public Sub P105_imprime_o_cronograma_que_o_ecra_deixou_na_sessao()
         Dim rp = SessionHelper.GetFromSession().ReportProfissional

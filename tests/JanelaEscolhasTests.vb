@@ -165,7 +165,7 @@ Public Class JanelaEscolhasTests
         Assert.Contains("M1 - Algoritmia 14 20-11-2026", texto)
     End Sub
 
-    ''' <summary>TPI1's subject chosen: its module schedule (P105, in the preview) and its final sheet (P111) print.</summary>
+    ''' <summary>TPI1's subject chosen: its module schedule (P105) and its final sheet (P111) print.</summary>
     <Fact>
     Public Sub Disciplina_profissional_escolhida_imprime_o_cronograma_e_a_pauta()
         Turma("Ensino Profissional", "10.º Ano", "TPI1")
