@@ -197,6 +197,19 @@ Public Class T6_ProfissionalTests
         Assert.StartsWith("sem ficheiro: " & aviso, ImprimeComDialogo(Cria(botao), dialogo, "nenhum.pdf"))
     End Sub
 
+    ''' <summary>From a Thursday to the next Monday, P077b prints the Monday's week too, not only the Thursday's.</summary>
+    <Fact>
+    Public Sub P077b_imprime_a_semana_da_data_final()
+        Executa("INSERT INTO profissional.horario (pk_horario, fk_turma, dia, horainicio, horatermo, disciplina) VALUES (@p0, @p1, 1, '08:30', '09:20', 'Horta Semanal Teste')", Id, AlunoNaTurma.Id)
+        Dim texto = ImprimeComDialogo(Cria(GetType(P077b)), "JEscolherIntervaloDatasProfissional", "P077b.pdf",
+                                      Sub(f)
+                                          Controlo(Of DateTimePicker)(f, "DTPDataInicio").Value = New Date(2026, 10, 15)
+                                          Controlo(Of DateTimePicker)(f, "DTPDataFim").Value = New Date(2026, 10, 19)
+                                      End Sub)
+        Assert.Contains("Semana de 12 a 16", texto)
+        Assert.Contains("Semana de 19 a 23", texto)
+    End Sub
+
     ''' <summary>P077b's week (the dialog's default: this week) shows the class's Monday lesson of the timetable.</summary>
     <Fact>
     Public Sub P077b_imprime_o_horario_da_semana_da_turma()
