@@ -10,7 +10,7 @@ Public Class H5_BotoesTests
     Private Const Id As Integer = 85000, Empresa As String = "Empresa Quitéria Teste"
     Private Const Disciplina As String = "Robótica Quitéria", Modulo As String = "Sensores Quitéria", Professor As String = "Teodósio Docente Quitéria"
     Private Shared ReadOnly TabelasCurso As String() = {"calendarioepocarecuperacao", "horario", "tempotipofalta", "linhamatriculafalta", "tipofalta", "provarecuperacao", "epocarecuperacao", "professorsumario", "linhamatriculamodulo",
-        "linhamatricula", "distribuicaomodulo", "modulocurricular", "ofertaturno", "ofertacurricular", "distribuicaocurricular", "matrizcurricular", "disciplina", "componenteformacao", "curso"}
+        "linhamatricula", "distribuicaomodulo", "modulocurricular", "ofertaturno", "ofertacurricular", "distribuicaocurricular", "matrizcurricular", "disciplina", "componenteformacao", "curso", "habilitacao"}
     Private ReadOnly _turma As New AlunoNaTurma()
     Private _ano As Object()
 
@@ -181,6 +181,14 @@ Public Class H5_BotoesTests
     Public Sub Curso_da_turma_imprime_o_aluno(tipo As Type, dialogo As String, escolha As String)
         Curso()
         Assert.Contains(AlunoNaTurma.Nome, Imprime(tipo, dialogo, Marca(escolha)))
+    End Sub
+
+    ''' <summary>The school record (P078c) of a student whose course average under decree-law 139 is set shows it, by extenso, in the final classification.</summary>
+    <Fact>
+    Public Sub P078c_imprime_a_media_do_curso_do_DL139()
+        Curso()
+        Executa("INSERT INTO profissional.habilitacao (pk_habilitacao, fk_matricula, mediacurso, mediacurso_declei139) VALUES (@p0, @p1, 15, 16)", Id, AlunoNaTurma.Id)
+        Assert.Contains("dezasseis", Imprime(GetType(P078c), "JEscolherDadosP078c"))
     End Sub
 
     ''' <summary>The class's synthesis sheets of the 1st term, all students, show the module's grade.</summary>
