@@ -203,9 +203,9 @@ Public Class P075
             Rel.Subreports(1).Database.Tables(0).SetDataSource(Aplicacao.Escola_Profissional.LogotiposRelatoriosDataTable)
             ' Wrapping each value in single quotes turns it into a Crystal string literal.
             Rel.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & FazTexto(Aplicacao.Escola_Profissional.NomeImpressao) & "'"
-            Rel.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            Rel.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & FazTexto(NomeCurso) & "'"
             Rel.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTURMA) & "'"
-            Rel.DataDefinition.FormulaFields("NomeTurma").Text = "'" & Sessao.ReportProfissional.NomeAnoDoProfissional & " " & NomeTurma & "'"
+            Rel.DataDefinition.FormulaFields("NomeTurma").Text = "'" & Sessao.ReportProfissional.NomeAnoDoProfissional & " " & FazTexto(NomeTurma) & "'"
             Rel.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & Sessao.AnoLectivoProfissional.AnoLectivoTexto & "'"
             Rel.DataDefinition.FormulaFields("NomeDisciplina").Text = "'" & FazTexto(NomeDisciplina) & "'"
             Rel.DataDefinition.FormulaFields("NomeModulo").Text = "'" & FazTexto(NomeModulo) & "'"
@@ -215,7 +215,7 @@ Public Class P075
             Rel.DataDefinition.FormulaFields("DirectorCurso").Text = "'" & FazTexto(NomeDCurso) & "'"
             Rel.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P075'"
             Rel.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(Aplicacao.Config_profissional.LicenciadoNosRelatorios) & "'"
-            Rel.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & Aplicacao.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Rel.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(Aplicacao.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' Passed without quotes, so Crystal reads the value as a non-string expression;
             ' appending "" only converts it to text.
             Rel.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = Aplicacao.Config_profissional.MostraLicencaNosRelatorios & ""
