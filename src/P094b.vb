@@ -130,10 +130,10 @@ Public Class P094b
             report.Subreports(1).Database.Tables(0).SetDataSource(Application.Escola_Profissional.LogotiposRelatoriosDataTable)
 
             ' Crystal formula text must be a string literal, so each value is wrapped in single
-            ' quotes. Only NomeEscola passes through FazTexto first, and NomeCurso and
-            ' AnoInicioFim go in as returned.
+            ' quotes. NomeEscola and NomeCurso pass through FazTexto first, and AnoInicioFim
+            ' goes in as returned.
             report.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(Application.Escola_Profissional.NomeImpressao) & "'"
-            report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             report.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
             ' The M1 to M12 formula values are read from the first row only, so all rows are
@@ -148,7 +148,7 @@ Public Class P094b
 
             report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P094b'"
             report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(Application.Config_profissional.LicenciadoNosRelatorios) & "'"
-            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & Application.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(Application.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' Unlike the other formulas this one is not quoted. Appending "" turns the setting
             ' into its text, which the formula receives as a value rather than a string.
             report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = Application.Config_profissional.MostraLicencaNosRelatorios & ""
