@@ -115,11 +115,11 @@ Public Class P041
 			Relat.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" + UtilsProfissional.FazTexto(App.Escola_Profissional.NomeImpressao) + "'"
 			' Course name and start/end years are looked up by class ID and shown in the header
 			' subreport.
-			Relat.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + ServicoCurso.DaNomeCursoPelaTurma(IDTurma) + "'"
+			Relat.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + UtilsProfissional.FazTexto(ServicoCurso.DaNomeCursoPelaTurma(IDTurma)) + "'"
 			Relat.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" + ServicoTurma.DaAnoInicioFimCurso(IDTurma) + "'"
 
 			Relat.DataDefinition.FormulaFields("AnoLectivo").Text = "'" + sessao.AnoLectivoProfissional.AnoLectivoTexto + "'"
-			Relat.DataDefinition.FormulaFields("NomeTurma").Text = "'" + sessao.ReportProfissional.NomeAnoDoProfissional + " " + NomeTurma + "'"
+			Relat.DataDefinition.FormulaFields("NomeTurma").Text = "'" + UtilsProfissional.FazTexto(sessao.ReportProfissional.NomeAnoDoProfissional + " " + NomeTurma) + "'"
 
 			Relat.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P041'"
 			Relat.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" + UtilsProfissional.FazTexto(App.Config_profissional.LicenciadoNosRelatorios) + "'"
