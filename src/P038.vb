@@ -136,8 +136,8 @@ Public Class P038
         End While
 
         dt = ServicoImpressoes.ImprimirMapaFaltasTriAnual(ListaDisciplinas, NumeroTurma, ListaTurmasIDs, SumariosPorHora)
-        ' The empty check runs before the class filter, so the filter can leave no rows and the
-        ' PDF is still exported.
+        ' The empty check runs before the class filter and again after it, so a filter that
+        ' leaves no rows exports nothing.
         If dt.Rows.Count = 0 Then
             ' The cursor is reset here because the early exit skips the reset at the end of the
             ' method.
@@ -160,6 +160,11 @@ Public Class P038
                 Call dt.Rows.Remove(listaRem(i))
             Next
             dt.AcceptChanges()
+            If dt.Rows.Count = 0 Then
+                Cursor = Cursors.Default
+                MyMsg.W("Não existem faltas para Imprimir", "Impressões")
+                Exit Sub
+            End If
         End If
 
         Dim curso As String = ServicoCurso.DaNomeCursoPelaTurma(NumeroTurma)
@@ -183,20 +188,20 @@ Public Class P038
                 ' Text formula values are wrapped in single quotes so Crystal reads them as string
                 ' literals.
                 .Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ah.Escola_Profissional.NomeImpressao) & "'"
-                .Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & curso & "'"
+                .Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(curso) & "'"
                 .Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & AnoInicioFim & "'"
-                .DataDefinition.FormulaFields("NomeTurma").Text = "'" & sh.ReportProfissional.NomeAnoDoProfissional & " " & NameTurma & "'"
+                .DataDefinition.FormulaFields("NomeTurma").Text = "'" & sh.ReportProfissional.NomeAnoDoProfissional & " " & UtilsProfissional.FazTexto(NameTurma) & "'"
                 .DataDefinition.FormulaFields("AnoLectivo").Text = "'" & AnoInicioFim & "'"
                 ' Only the first 16 subjects reach the report, as Disc1 to Disc16. Each entry is
                 ' split on "#" and element 1 becomes the column label, so every entry needs at
                 ' least one "#".
                 For i = 0 To 15
                     Dim disc = Split(ListaDisciplinas(i), "#")
-                    .DataDefinition.FormulaFields("Disc" & i + 1).Text = "'" & disc(1) & "'"
+                    .DataDefinition.FormulaFields("Disc" & i + 1).Text = "'" & UtilsProfissional.FazTexto(disc(1)) & "'"
                 Next
                 .Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P038'"
                 .Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ah.Config_profissional.LicenciadoNosRelatorios) & "'"
-                .Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ah.Config_profissional.NomeEmpresaNosRelatorios & "'"
+                .Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ah.Config_profissional.NomeEmpresaNosRelatorios) & "'"
                 ' This value gets no quotes, so the formula receives it as a raw value rather than
                 ' a string.
                 .Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & ah.Config_profissional.MostraLicencaNosRelatorios & ""
