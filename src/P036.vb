@@ -116,11 +116,11 @@ Public Class P036
             Relat.Subreports(1).Database.Tables(0).SetDataSource(App.Escola_Profissional.LogotiposRelatoriosDataTable)
 
             Relat.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" + UtilsProfissional.FazTexto(App.Escola_Profissional.NomeImpressao) + "'"
-            Relat.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + ServicoCurso.DaNomeCursoPelaTurma(IDTurma) + "'"
+            Relat.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + UtilsProfissional.FazTexto(ServicoCurso.DaNomeCursoPelaTurma(IDTurma)) + "'"
             Relat.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" + ServicoTurma.DaAnoInicioFimCurso(IDTurma) + "'"
 
             Relat.DataDefinition.FormulaFields("AnoLectivo").Text = "'" + sessao.AnoLectivoProfissional.AnoLectivoTexto + "'"
-            Relat.DataDefinition.FormulaFields("NomeTurma").Text = "'" + sessao.ReportProfissional.NomeAnoDoProfissional + " " + NomeTurma + "'"
+            Relat.DataDefinition.FormulaFields("NomeTurma").Text = "'" + UtilsProfissional.FazTexto(sessao.ReportProfissional.NomeAnoDoProfissional + " " + NomeTurma) + "'"
             Relat.DataDefinition.FormulaFields("ComRecuperacaoFaltas").Text = "" & ComRecuperacaoFaltas & ""
 
             Relat.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. " & NomeOriginalBotao & "'"
