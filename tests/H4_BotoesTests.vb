@@ -162,6 +162,21 @@ Public Class H4_BotoesTests
         Assert.Contains(esperado, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), dialogo, Escolhe(escolha)))
     End Sub
 
+    ''' <summary>P037 printed without sending hands the map to the host on the bus, not as a download.</summary>
+    <Fact>
+    Public Sub P037_sem_enviar_entrega_o_mapa_ao_anfitriao()
+        Curso()
+        Dim impresso As New Impresso()
+        InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
+        Try
+            T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P037)), GetType(JEscolherTipoFaltasP037), Escolhe("CkbInjustificadas"))
+        Finally
+            InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
+        End Try
+        Assert.NotNull(impresso.Ficheiro)
+        Assert.Contains("EH", T5_ProfissionalTests.TextoDoFicheiro(impresso.Ficheiro))
+    End Sub
+
     ''' <summary>P041 counts the student's absence in the module: one lesson time, in hours.</summary>
     <Fact>
     Public Sub P041_imprime_as_horas_de_falta_do_modulo()
