@@ -193,6 +193,15 @@ Public Class T5_ProfissionalTests
         Assert.Contains(esperado, Imprime(Botao(tipo), dialogo))
     End Sub
 
+    ''' <summary>P042 printed again on the same button without the recovered absences no longer says they are included.</summary>
+    <Fact>
+    Public Sub P042_de_novo_sem_faltas_recuperadas_nao_as_anuncia()
+        Curso()
+        Dim b = Botao(GetType(P042))
+        Assert.Contains("Com Faltas Recuperadas", Imprime(b, GetType(JEscolherDadosP042), Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "chkFaltasRecuperadas").Checked = True))
+        Assert.DoesNotContain("Com Faltas Recuperadas", Imprime(b, GetType(JEscolherDadosP042)))
+    End Sub
+
     ''' <summary>The maps of the year's classes: the class the fixture made is printed under its name.</summary>
     <Theory>
     <InlineData(GetType(P029), Nothing)>
