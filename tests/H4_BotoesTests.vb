@@ -278,6 +278,21 @@ Public Class H4_BotoesTests
         Assert.Contains(Nome, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), dialogo))
     End Sub
 
+    ''' <summary>P039 with a class that has no students yet chosen before the fixture's class still prints the fixture's class.</summary>
+    <Fact>
+    Public Sub P039_salta_a_turma_sem_alunos_e_imprime_a_seguinte()
+        Executa("INSERT INTO profissional.turma (pk_turma, anolectivo, designacao) VALUES (@p0, @p1, 'TV')", K, AlunoNaTurma.Ano)
+        Dim sessao = SessionHelper.GetFromSession()
+        Dim turmas = sessao.Report.Turmas
+        sessao.Report.Turmas = New Dictionary(Of Integer, String) From {{K, "TV"}, {Id, "TT"}}
+        Try
+            Assert.Contains(Nome, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P039)), GetType(JEscolherDadosP039)))
+        Finally
+            sessao.Report.Turmas = turmas
+            Executa("DELETE FROM profissional.turma WHERE pk_turma = @p0", K)
+        End Try
+    End Sub
+
     ''' <summary>P006b counts only the lessons of the work placement (FCT) subjects.</summary>
     <Fact>
     Public Sub P006b_imprime_as_horas_da_FCT()
