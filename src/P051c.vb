@@ -261,7 +261,7 @@ Public Class P051c
             Sinteses = model.Sinteses
             ' A student with no grade rows gets no page at all, and the loop moves on to the next
             ' student.
-            If Sinteses.Rows.Count = 0 Then Exit Sub
+            If Sinteses.Rows.Count = 0 Then Cursor = Gizmox.WebGUI.Forms.Cursors.Default : Exit Sub
             Parametros = model.Parametros
             Observacoes = model.Observacoes
 
@@ -279,7 +279,7 @@ Public Class P051c
                                                                                       mostraDominiosParametros,
                                                                                       idAno)
             Sinteses = model.Sinteses
-            If Sinteses.Rows.Count = 0 Then Exit Sub
+            If Sinteses.Rows.Count = 0 Then Cursor = Gizmox.WebGUI.Forms.Cursors.Default : Exit Sub
             Parametros = model.Parametros
             Observacoes = model.Observacoes
         End If
