@@ -382,11 +382,11 @@ Public Class P051I
                                                  _AnoLectivoPeriodoActivoTexto, _TituloDT, MostraAvalQualitativa,
                                                  _MostraObservacoesDT, _MostraAssinaturaEE, "Mod. P051I", ft, _anoLetivo, _IncluirFCT, mostraDominiosParametros, idCurso, idAno, mostraNotaDominio, mostraAvaliacaoGlobal)
 
-        ' A Nothing result adds no page and leaves the cursor as it is.
+        ' A Nothing result adds no page.
         If Not IsNothing(pdf) Then
             Me.AddPage(pdf)
-            Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
         End If
+        Me.Cursor = Gizmox.WebGUI.Forms.Cursors.Default
     End Sub
 
     Private Sub MostrarPDFGerado()
