@@ -111,15 +111,15 @@ Public Class P115
             ' Formula text is a Crystal string literal, so every text value is wrapped in single
             ' quotes.
             rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(AppHelper.Escola_Profissional.NomeImpressao) & "'"
-            rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & cursoNome & "'"
+            rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(cursoNome) & "'"
             rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & sTurma.DaAnoInicioFimCurso(IDTurma) & "'"
             rpt.Database.Tables(0).SetDataSource(view.ToTable)
 
             rpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionSHelper.AnoLectivoProfissional.AnoLectivoTexto & "'"
-            rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & SessionSHelper.ReportProfissional.NomeAnoDoProfissional & " " & NomeTurma & "'"
+            rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & SessionSHelper.ReportProfissional.NomeAnoDoProfissional & " " & UtilsProfissional.FazTexto(NomeTurma) & "'"
             rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P115'"
             rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(AppHelper.Config_profissional.LicenciadoNosRelatorios) & "'"
-            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & AppHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(AppHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' This is a Boolean formula, so it is not quoted. Concatenation yields the text True
             ' or False.
             rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & AppHelper.Config_profissional.MostraLicencaNosRelatorios & ""
@@ -296,23 +296,23 @@ Public Class P116
             Rpt.Subreports(0).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
             Rpt.Subreports(1).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
             Rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-            Rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & _NomeCurso & "'"
+            Rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(_NomeCurso) & "'"
             Rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & _AnoInicioFimCurso & "'"
             Rpt.Database.Tables(0).SetDataSource(DT)
-            Rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & _NomeTurma & "'"
+            Rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(_NomeTurma) & "'"
             Rpt.DataDefinition.FormulaFields("DataDeXaY").Text = "'De " & _DataInicio.ToShortDateString & " Até " & _DataFim.ToShortDateString & "'"
             ' Column headers come from the first row, so the table needs at least one row and
             ' columns NomeDisciplina1 to NomeDisciplina10. An empty table or a DBNull value
             ' throws, and the exception is reported through _ErroBarraProgresso.
             For i As Integer = 1 To 10
-                Rpt.DataDefinition.FormulaFields("Disc" & i).Text = "'" & CStr(DT.Rows(0)("NomeDisciplina" & i)) & "'"
+                Rpt.DataDefinition.FormulaFields("Disc" & i).Text = "'" & UtilsProfissional.FazTexto(CStr(DT.Rows(0)("NomeDisciplina" & i))) & "'"
             Next
             ' Disc11 is the eleventh column header and carries the total column's name.
-            Rpt.DataDefinition.FormulaFields("Disc11").Text = "'" & CStr(DT.Rows(0)("NomeDisciplina_Total")) & "'"
+            Rpt.DataDefinition.FormulaFields("Disc11").Text = "'" & UtilsProfissional.FazTexto(CStr(DT.Rows(0)("NomeDisciplina_Total"))) & "'"
 
             Rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P116'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-            Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+            Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & _MostraLicencaNosRelatorios & ""
             If _ImpEmWord Then
                 res = Rpt.ExportToStream(ExportFormatType.WordForWindows)
