@@ -160,7 +160,7 @@ Public Class P120
                 .DataDefinition.FormulaFields("TituloDT").Text = "'" & _TituloDT & "'"
                 .Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P120'"
                 .Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(_LicenciadoNosRelatorios) & "'"
-                .Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                .Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(_NomeEmpresaNosRelatorios) & "'"
                 ' Concatenating the Boolean with "" yields "True" or "False", which the formula
                 ' reads as a Boolean literal, so no quotes are added.
                 .Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
@@ -457,7 +457,7 @@ Public Class PGrafico
 
             r.Subreports(0).DataDefinition.FormulaFields("NomeMod").Text = "'Grafico'"
             r.Subreports(0).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(a.Config_profissional.LicenciadoNosRelatorios) & "'"
-            r.Subreports(0).DataDefinition.FormulaFields("Empresa").Text = "'" & a.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            r.Subreports(0).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(a.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             r.Subreports(0).DataDefinition.FormulaFields("MostraLicenciamento").Text = a.Config_profissional.MostraLicencaNosRelatorios & ""
 
             ' PrePrint is opened with the PDF_DOC option. Any format other than Word or PDF is
