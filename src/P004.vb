@@ -353,10 +353,10 @@ Public Class P004
 
             ' Formula text is wrapped in single quotes so Crystal treats it as a string literal.
             MainReport.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-            MainReport.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            MainReport.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             MainReport.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
-            MainReport.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma & "'"
+            MainReport.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             MainReport.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
 
             'Disciplinas
@@ -371,7 +371,7 @@ Public Class P004
 
             MainReport.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P004'"
             MainReport.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-            MainReport.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+            MainReport.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
             ' Concatenating the Boolean with "" gives "True" or "False", which the formula reads
             ' as a Boolean literal and not as a quoted string.
             MainReport.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
