@@ -154,17 +154,17 @@ Public Class P011
                 ' Formula text is wrapped in single quotes so Crystal reads the value as a string
                 ' literal.
                 rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication().Escola_Profissional.NomeImpressao) & "'"
-                rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+                rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
 
                 rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(PkTurma) & "'"
-                rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & ServicoTurma.DaNomeDaTurma(PkTurma, ApplicationHelper.GetFromApplication.Config_profissional.AnoCurricular123) & "'"
+                rpt.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(ServicoTurma.DaNomeDaTurma(PkTurma, ApplicationHelper.GetFromApplication.Config_profissional.AnoCurricular123)) & "'"
                 rpt.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto & "'"
 
                 rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P011'"
 
                 rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.LicenciadoNosRelatorios) & "'"
 
-                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios & "'"
+                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios) & "'"
 
                 ' This value is not quoted, so the configured text is used as the formula itself.
                 ' If CStr gives Nothing, the empty string is used.
