@@ -594,7 +594,7 @@ Public Class P013
                 ' Boolean formulas further down are written unquoted so Crystal reads True or
                 ' False.
                 rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & FazTexto(Me._EscolaNomeEscolaImpressao) & "'"
-                rpt.DataDefinition.FormulaFields("NomeCurso").Text = "'" & Curso & "'"
+                rpt.DataDefinition.FormulaFields("NomeCurso").Text = "'" & FazTexto(Curso) & "'"
                 rpt.DataDefinition.FormulaFields("Nome").Text = "'" & FazTexto(i.Nome) & "'"
                 rpt.DataDefinition.FormulaFields("DataNascimento").Text = "'" & i.Nascimento & "'"
                 rpt.DataDefinition.FormulaFields("TipoIdentificacao").Text = "'" & TIdentificacao & "'"
@@ -634,7 +634,7 @@ Public Class P013
                 End If
                 rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P013'"
                 rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(_LicenciadoNosRelatorios) & "'"
-                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(_NomeEmpresaNosRelatorios) & "'"
                 rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & _MostraLicencaNosRelatorios & ""
 
                 If _ImpWord Then
