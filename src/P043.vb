@@ -153,7 +153,7 @@ Public Class P043
 
             crpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P043'"
             crpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.LicenciadoNosRelatorios) & "'"
-            crpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            crpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' This is left unquoted, so Crystal evaluates the value as an expression, not as a
             ' string literal.
             crpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.Config_profissional.MostraLicencaNosRelatorios
