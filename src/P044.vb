@@ -162,7 +162,7 @@ Public Class P044
 
             crpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P044'"
             crpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(ApplicationHelper.GetFromApplication().Config_profissional.LicenciadoNosRelatorios) & "'"
-            crpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            crpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             crpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.Config_profissional.MostraLicencaNosRelatorios
 
 
