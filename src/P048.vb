@@ -292,11 +292,11 @@ Public Class P048 : Inherits ButtonReport_Profissional : Implements IAmReportBut
             Report.Subreports(1).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
 
             Report.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_NomeImpressao) & "'"
-            Report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & _NomeCurso & "'"
+            Report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(_NomeCurso) & "'"
             Report.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & _AnoInicioFim & "'"
             Report.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
             ' The class label is prefixed with the year name, separated by a space.
-            Report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & _NomeAnoDoProfissional & " " & _NomeTurma & "'"
+            Report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & _NomeAnoDoProfissional & " " & UtilsProfissional.FazTexto(_NomeTurma) & "'"
             ' Only the first row's TotalFaltas is printed in the header.
             Report.DataDefinition.FormulaFields("TotalFaltasPorTipo").Text = "'" & CStr(dtImpressao.Rows(0)("TotalFaltas")) & "'"
 
@@ -308,7 +308,7 @@ Public Class P048 : Inherits ButtonReport_Profissional : Implements IAmReportBut
 
             Report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P048'"
             Report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-            Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+            Report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
             ' Left unquoted because it is a Boolean formula.
             Report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios
 
