@@ -224,7 +224,7 @@ Public Class P050b
 
             ATA_Report.Subreports("Sub_rodape_A4_vertical.rpt").DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P050b'"
             ATA_Report.Subreports("Sub_rodape_A4_vertical.rpt").DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(App.Config_profissional.LicenciadoNosRelatorios) & "'"
-            ATA_Report.Subreports("Sub_rodape_A4_vertical.rpt").DataDefinition.FormulaFields("Empresa").Text = "'" & App.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            ATA_Report.Subreports("Sub_rodape_A4_vertical.rpt").DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(App.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' A Boolean joined with "" gives "True" or "False", which Crystal reads as a
             ' Boolean formula.
             ATA_Report.Subreports("Sub_rodape_A4_vertical.rpt").DataDefinition.FormulaFields("MostraLicenciamento").Text = App.Config_profissional.MostraLicencaNosRelatorios & ""
