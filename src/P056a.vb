@@ -506,7 +506,7 @@ Public Class P056a
       ''Para Rodape dos Relatorios
       P056.Subreports.Item(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P056'"
       P056.Subreports.Item(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(_LicenciadoNosRelatorios) & "'"
-      P056.Subreports.Item(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+      P056.Subreports.Item(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(_NomeEmpresaNosRelatorios) & "'"
       ' Not quoted, so the formula gets the Boolean literal True or False.
       P056.Subreports.Item(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & _MostraLicencaNosRelatorios & ""
 
