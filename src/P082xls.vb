@@ -182,15 +182,15 @@ Public Class P082xls
                     rd.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" + UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) + "'"
 
                     rd.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
-                    rd.DataDefinition.FormulaFields("NumEpocaRecuperacao").Text = "'" & _Epoca.Nome_Epoca & "'"
+                    rd.DataDefinition.FormulaFields("NumEpocaRecuperacao").Text = "'" & UtilsProfissional.FazTexto(_Epoca.Nome_Epoca) & "'"
                     rd.DataDefinition.FormulaFields("NomeAluno").Text = "'" & UtilsProfissional.FazTexto(NomeAluno) & "'"
-                    rd.DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+                    rd.DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
                     rd.DataDefinition.FormulaFields("RelatorioExcel").Text = "" + CStr(False) + ""
 
 
                     rd.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P082'"
                     rd.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-                    rd.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                    rd.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
                     rd.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" + CStr(_MostraLicencaNosRelatorios) + ""
 
                     Flux = rd.ExportToStream(ExportFormatType.Excel)
