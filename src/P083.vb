@@ -113,12 +113,12 @@ Public Class P083
 
             rd.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" + UtilsProfissional.FazTexto(Config.Escola_Profissional.NomeImpressao) + "'"
             rd.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & Session.AnoLectivoProfissional.AnoLectivoTexto & "'"
-            rd.DataDefinition.FormulaFields("NumEpocaRecuperacao").Text = "'" & Epoca.Nome_Epoca & "'"
+            rd.DataDefinition.FormulaFields("NumEpocaRecuperacao").Text = "'" & UtilsProfissional.FazTexto(Epoca.Nome_Epoca) & "'"
             rd.DataDefinition.FormulaFields("Data").Text = "'" & Data & "'"
 
             rd.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P083'"
             rd.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(Config.Config_profissional.LicenciadoNosRelatorios) & "'"
-            rd.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & Config.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            rd.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(Config.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             rd.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" + CStr(Config.Config_profissional.MostraLicencaNosRelatorios) + ""
 
 
