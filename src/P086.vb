@@ -99,7 +99,7 @@ Public Class P086
 
             Rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P086'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
-            Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = If(CStr(ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios), "")
             ' The export is kept in PDF and sent to the browser as Relacao_DT.pdf when the send
             ' flag is set, otherwise published with ImprimeRelatorio.
