@@ -113,7 +113,7 @@ Public Class P087
             Rpt.Subreports(0).Database.Tables(0).SetDataSource(APP.Escola_Profissional.LogotiposRelatoriosDataTable)
             Rpt.Subreports(1).Database.Tables(0).SetDataSource(APP.Escola_Profissional.LogotiposRelatoriosDataTable)
             Rpt.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(APP.Escola_Profissional.NomeImpressao) & "'"
-            Rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & NomeCurso & "'"
+            Rpt.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             Rpt.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
             ' The dates are written in the current culture's short date format.
@@ -121,7 +121,7 @@ Public Class P087
 
             Rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P087'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(APP.Config_profissional.LicenciadoNosRelatorios) & "'"
-            Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & APP.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(APP.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             Rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = If(CStr(APP.Config_profissional.MostraLicencaNosRelatorios), "")
             ' Always exported as PDF, kept in PDF and sent as SumariosEmFalta.pdf when the send flag is set,
             ' otherwise published with ImprimeRelatorio.
