@@ -317,16 +317,16 @@ Public Class P090
 
             'Cabeçalho
             Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_NomeImpressao) & "'"
-            Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & nome & "'"
+            Relatorio.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(nome) & "'"
             Relatorio.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & (ServicoTurma.DaAnoInicioFimCurso(IDTurma)) & "'"
 
             Relatorio.DataDefinition.FormulaFields("DataDeXaY").Text = "'De " & _Opcoes.DataInicio.ToShortDateString & " até " & _Opcoes.DataTermo.ToShortDateString & "'"
-            Relatorio.DataDefinition.FormulaFields("NomeTurma").Text = "'" & ServicoTurma.DaNomeDaTurma(IDTurma, _AnoCurricular123) & "'"
+            Relatorio.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(ServicoTurma.DaNomeDaTurma(IDTurma, _AnoCurricular123)) & "'"
 
             'Rodapé
             Relatorio.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P090'"
             Relatorio.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-            Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+            Relatorio.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
             ' The Boolean is concatenated without quotes, so the formula gets True or False
             ' rather than a string.
             Relatorio.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = "" & _MostraLicencaNosRelatorios & ""
