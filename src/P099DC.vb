@@ -154,14 +154,14 @@ Public Class P099Dc
 
             cr.DataDefinition.FormulaFields("TipoConvocatoria").Text = "'Reunião de Curso'"
             cr.DataDefinition.FormulaFields("texto").Text = tt.ToCrystal(True)
-            cr.DataDefinition.FormulaFields("Freguesia").Text = "'" & app.Escola.LocalidadeImpressao & "'"
+            cr.DataDefinition.FormulaFields("Freguesia").Text = "'" & UtilsProfissional.FazTexto(app.Escola.LocalidadeImpressao) & "'"
             ' This is the print date. The meeting date is already in the sentence.
             cr.DataDefinition.FormulaFields("DataPorExtenso").Text = "'" & Utils.ConstroiDataExtenso(Now, False) & "'"
             cr.DataDefinition.FormulaFields("CargoDireccao").Text = app.Escola.TipoOrgaoGestao.ToCrystal(True)
 
             cr.Subreports(2).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P099'"
             cr.Subreports(2).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" + UtilsProfissional.FazTexto(app.Config_profissional.LicenciadoNosRelatorios) + "'"
-            cr.Subreports(2).DataDefinition.FormulaFields("Empresa").Text = "'" & app.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            cr.Subreports(2).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(app.Config_profissional.NomeEmpresaNosRelatorios) & "'"
 
             ' Falls back to an empty string when the conversion gives Nothing.
             cr.Subreports(2).DataDefinition.FormulaFields("MostraLicenciamento").Text = If(CStr(app.Config_profissional.MostraLicencaNosRelatorios), "")
