@@ -182,7 +182,7 @@ Public Class P101
             End If
             rpt.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P101'"
             rpt.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(aplicacao.Config_profissional.LicenciadoNosRelatorios) & "'"
-            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & aplicacao.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            rpt.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(aplicacao.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             rpt.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = CStr(aplicacao.Config_profissional.MostraLicencaNosRelatorios & "")
 
             Relatorio = rpt.ExportToStream(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat)
