@@ -224,10 +224,10 @@ Public Class P053
                     ' Formula texts are Crystal formula literals. Text values are wrapped in
                     ' single quotes as string literals.
                     report.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_EscolaNomeEscolaImpressao) & "'"
-                    report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & _NomeCurso & "'"
+                    report.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(_NomeCurso) & "'"
                     report.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(_IDTurma) & "'"
                     report.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
-                    report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & _NomeTurma & "'"
+                    report.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(_NomeTurma) & "'"
                     ' This is passed as a quoted string, so its decimal separator follows the
                     ' current culture.
                     report.DataDefinition.FormulaFields("CargaHoraria").Text = "'" & _TotalCH & "'"
@@ -241,7 +241,7 @@ Public Class P053
 
                     report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P053'"
                     report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_LicenciadoNosRelatorios) & "'"
-                    report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _NomeEmpresaNosRelatorios & "'"
+                    report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_NomeEmpresaNosRelatorios) & "'"
                     ' Concatenating a Boolean with "" gives True or False, which the formula reads
                     ' as a Boolean literal.
                     report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _MostraLicencaNosRelatorios & ""
@@ -401,7 +401,7 @@ Public Class P054
                 report.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_ApplicationHelper.Escola_Profissional.NomeImpressao) & "'"
                 report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P054'"
                 report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_ApplicationHelper.Config_profissional.LicenciadoNosRelatorios) & "'"
-                report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+                report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
                 report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _ApplicationHelper.Config_profissional.MostraLicencaNosRelatorios & ""
 
                 If Tipo = InovarMais.Core.Shared.DownloadContentType.Word Then
@@ -511,11 +511,11 @@ Public MustInherit Class P055_Base
             report.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(_ApplicationHelper.Escola_Profissional.NomeImpressao) & "'"
             report.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & _SessionHelper.AnoLectivoProfissional.AnoLectivoTexto & "'"
             ' The class caption combines the year name and the class name, separated by a space.
-            report.DataDefinition.FormulaFields("Turma").Text = "'" & _SessionHelper.ReportProfissional.NomeAnoDoProfissional + " " + _SessionHelper.Report.Nome_Turma & "'"
+            report.DataDefinition.FormulaFields("Turma").Text = "'" & _SessionHelper.ReportProfissional.NomeAnoDoProfissional + " " + UtilsProfissional.FazTexto(_SessionHelper.Report.Nome_Turma) & "'"
 
             report.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'" & NomeModRelatorio & "'"
             report.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(_ApplicationHelper.Config_profissional.LicenciadoNosRelatorios) & "'"
-            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & _ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            report.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & UtilsProfissional.FazTexto(_ApplicationHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             report.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = _ApplicationHelper.Config_profissional.MostraLicencaNosRelatorios & ""
 
             Dim stream As IO.Stream = Nothing
