@@ -351,8 +351,8 @@ Public Class S10
             rd.Subreports(1).Database.Tables(0).SetDataSource(dt)
             rd.DataDefinition.FormulaFields("Curso").Text = curso_turma.Nome.ToCrystal
             rd.DataDefinition.FormulaFields("NomeAluno").Text = ae.Nome.ToCrystal
-            ' Plain values are wrapped in single quotes to form Crystal string literals, while
-            ' the others go through ToCrystal.
+            ' Plain values are wrapped in single quotes to form Crystal string literals (the
+            ' class name escaped by ToCrystal first), while the others go through ToCrystal.
             rd.DataDefinition.FormulaFields("NumProcesso").Text = "'" & CStr(ae.NumeroProcesso) & "'"
             rd.DataDefinition.FormulaFields("NumBI").Text = "'" & doc_ident & "'"
             rd.DataDefinition.FormulaFields("DataNascimento").Text = "'" & data_nascimento & "'"
@@ -364,7 +364,7 @@ Public Class S10
             rd.DataDefinition.FormulaFields("AnoLectivo").Text = data.MySession.AnoLectivo.Texto.ToCrystal
             rd.DataDefinition.FormulaFields("Num_Ordem").Text = "'" & num_ordem & "'"
             rd.DataDefinition.FormulaFields("Ano").Text = "'" & ano & "'"
-            rd.DataDefinition.FormulaFields("Turma").Text = "'" & nomeTurma & "'"
+            rd.DataDefinition.FormulaFields("Turma").Text = "'" & nomeTurma.ToCrystal & "'"
             rd.DataDefinition.FormulaFields("Transferencia").Text = transferido_para.ToCrystal
             rd.DataDefinition.FormulaFields("Observacoes").Text = observacoes.ToCrystal
 
