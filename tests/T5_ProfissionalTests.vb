@@ -316,6 +316,29 @@ Public Class T5_ProfissionalTests
         End Try
     End Sub
 
+    ''' <summary>P013: the print refused with every subject unticked, the subject ticked again prints it.</summary>
+    <Fact>
+    Public Sub P013_imprime_a_disciplina_marcada_de_novo_depois_do_aviso()
+        Curso()
+        ' The student enrolled in the course's subject, with a grade in its module.
+        Executa("INSERT INTO profissional.linhamatricula (pk_linhamatricula, fk_matricula, fk_ofertaturno) VALUES (95001, @p0, 95001)", Id)
+        Executa("INSERT INTO profissional.linhamatriculamodulo (pk_linhamatriculamodulo, fk_linhamatricula, fk_distribuicaomodulo, nota, datanota, equivalencia) VALUES (95001, 95001, 95001, '14', '2026-10-20', FALSE)")
+        Try
+            Dim texto = Imprime(Botao(GetType(P013)), GetType(JEscolherDadosP013ComDisciplinas),
+                                Sub(f)
+                                    Controlo(Of CheckBox)(f, "CkbApenasDisciplinas").Checked = True
+                                    Dim linhas = Controlo(Of DataGridView)(f, "DGDisciplinas").Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).ToList()
+                                    linhas.ForEach(Sub(r) r.Cells("dgtUsar").Value = False)
+                                    Controlo(Of Button)(f, "BtImprimir").PerformClick()
+                                    linhas.ForEach(Sub(r) r.Cells("dgtUsar").Value = True)
+                                End Sub)
+            Assert.Contains(Disciplina, texto)
+        Finally
+            Executa("DELETE FROM profissional.linhamatriculamodulo WHERE pk_linhamatriculamodulo = 95001")
+            Executa("DELETE FROM profissional.linhamatricula WHERE pk_linhamatricula = 95001")
+        End Try
+    End Sub
+
     ''' <summary>The dialog answered with its defaults refuses (or finds nothing) and says why; the dialog stays open for the user.</summary>
     <Theory>
     <InlineData(GetType(P013), GetType(JEscolherDadosP013ComDisciplinas), "Não indicou o tipo de impressão")>
