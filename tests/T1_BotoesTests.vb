@@ -152,6 +152,26 @@ Public Class T1_BotoesTests
         AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
+    ''' <summary>EB028: the note typed in the dialog for the student with an absence is printed in the student's letter.</summary>
+    <Fact>
+    Public Sub EB028_imprime_a_observacao_escrita_para_o_aluno()
+        Executa("INSERT INTO faltaaluno (pk_faltaaluno, fk_matricula, fk_disciplina, data, tempos, justificada, fk_tipofalta) VALUES (@p0, @p1, 1, @p2, 1, false, 1)", 91028, AlunoNaTurma.Id, Date.Today)
+        ' The dialog stays open after it prints: it is closed once the print has had its time.
+        T5_ProfissionalTests.Espera = 5
+        Try
+            Dim texto = T5_ProfissionalTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB028)), GetType(JEscolheImpressaoComunicacaoDeFaltas),
+                                                     Sub(f)
+                                                         Dim linha = Controlo(Of ListView)(f, "lvAlunos").Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text = AlunoNaTurma.Nome)
+                                                         linha.Checked = True
+                                                         CType(linha.SubItems(2), Gizmox.WebGUI.Forms.ListViewItem.ListViewSubControlItem).Control.Text = "Faltou à visita de estudo"
+                                                     End Sub)
+            Assert.Contains("Faltou à visita de estudo", texto)
+        Finally
+            T5_ProfissionalTests.Espera = 30
+            Executa("DELETE FROM faltaaluno WHERE pk_faltaaluno = @p0", 91028)
+        End Try
+    End Sub
+
     ''' <summary>With no rows for the selection (no grades, absences or summaries), the reports say so and print nothing.</summary>
     <Theory>
     <InlineData(GetType(EB012))>
