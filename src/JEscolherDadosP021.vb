@@ -56,7 +56,7 @@ Public Class JEscolherDadosP021
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Me.Data_Minima & "' e '" & Me.Data_Maxima & "'.", "Validação de informação")
                 Return
             End If
-            If Me.DTPDataInicio.Value > Me.Data_Maxima Then
+            If Me.DTPDataInicio.Value.Date > Me.Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Me.Data_Minima & "' e '" & Me.Data_Maxima & "'.", "Validação de informação")
                 Return
             End If
@@ -64,7 +64,7 @@ Public Class JEscolherDadosP021
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Me.Data_Minima & "' e '" & Me.Data_Maxima & "'.", "Validação de informação")
                 Return
             End If
-            If Me.DTPDataFim.Value > Me.Data_Maxima Then
+            If Me.DTPDataFim.Value.Date > Me.Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Me.Data_Minima & "' e '" & Me.Data_Maxima & "'.", "Validação de informação")
                 Return
             End If
