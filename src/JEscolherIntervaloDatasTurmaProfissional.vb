@@ -55,15 +55,15 @@ Public Class JEscolherIntervaloDatasTurmaProfissional
             Exit Sub
         End If
 
-        ' Or evaluates both sides. The bounds are inclusive and also compare time, so an end value
-        ' carrying today's time exceeds a midnight Data_Maxima on that day.
+        ' Or evaluates both sides. The bounds are inclusive and Data_Maxima is compared by the day, so
+        ' an end value carrying today's time passes on Data_Maxima's day.
         If ApplicationHelper.GetFromApplication.Config_profissional.ConfigTotalFaltasPorAnoLectivo Or (validaIntervaloDatas) Then
             If DTPDataInicio.Value < Data_Minima Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
 
-            If DTPDataInicio.Value > Data_Maxima Then
+            If DTPDataInicio.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
@@ -73,7 +73,7 @@ Public Class JEscolherIntervaloDatasTurmaProfissional
                 Exit Sub
             End If
 
-            If DTPDataFim.Value > Data_Maxima Then
+            If DTPDataFim.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
@@ -108,11 +108,10 @@ Public Class JEscolherIntervaloDatasTurmaProfissional
         CkWord.Visible = MostraOpcaoWord
 
         ' _DataInicial is set only by PopulateForm, so dates supplied there before Load are kept.
-        ' The comparisons are strict and include the time of day. If Data_Maxima is midnight of
-        ' today, Now is later than it, so both pickers fall back to Data_Minima. The same happens
-        ' when the bounds are unset.
+        ' Today's date is compared inclusively with both bounds; outside them, both pickers fall
+        ' back to Data_Minima. The same happens when the bounds are unset.
         If _DataInicial = "" Then
-            If Date.Now > Data_Minima And Date.Now < Data_Maxima Then
+            If Date.Today >= Data_Minima And Date.Today <= Data_Maxima Then
                 DTPDataInicio.Value = Date.Now
                 DTPDataFim.Value = Date.Now
             Else
