@@ -79,7 +79,7 @@ Public Class JEscolherDadosP071
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de Informação")
                 Exit Sub
             End If
-            If Me.DTPDataInicio.Value > Data_Maxima Then
+            If Me.DTPDataInicio.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de Informação")
                 Exit Sub
             End If
@@ -88,7 +88,7 @@ Public Class JEscolherDadosP071
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de Informação")
                 Exit Sub
             End If
-            If Me.DTPDataFim.Value > Data_Maxima Then
+            If Me.DTPDataFim.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de Informação")
                 Exit Sub
             End If
@@ -146,9 +146,9 @@ Public Class JEscolherDadosP071
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub PopulateForm()
-        ' The comparisons are strict, so if today equals either limit, both pickers start on
-        ' Data_Minima.
-        If Date.Now > Data_Minima And Date.Now < Data_Maxima Then
+        ' Today's date is compared inclusively with both limits; outside them, both pickers
+        ' start on Data_Minima.
+        If Date.Today >= Data_Minima And Date.Today <= Data_Maxima Then
             Me.DTPDataInicio.Value = Date.Now
             Me.DTPDataFim.Value = Date.Now
         Else
