@@ -41,7 +41,7 @@ Public Class JEscolherDadosP009
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
-            If DTPDataInicio.Value > Data_Maxima Then
+            If DTPDataInicio.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
@@ -49,7 +49,7 @@ Public Class JEscolherDadosP009
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
-            If DTPDataFim.Value > Data_Maxima Then
+            If DTPDataFim.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de informação")
                 Exit Sub
             End If
@@ -86,9 +86,9 @@ Public Class JEscolherDadosP009
         End If
 
         If _DataInicial = "" Then
-            ' The comparisons are strict, so if today equals a bound, both pickers fall back to
-            ' Data_Minima.
-            If Date.Now > Data_Minima And Date.Now < Data_Maxima Then
+            ' Today's date is compared inclusively with both bounds; outside them, both pickers
+            ' fall back to Data_Minima.
+            If Date.Today >= Data_Minima And Date.Today <= Data_Maxima Then
                 DTPDataInicio.Value = Date.Now
                 DTPDataFim.Value = Date.Now
             Else
