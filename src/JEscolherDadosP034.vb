@@ -77,7 +77,7 @@ Public Class JEscolherDadosP034
                 Exit Sub
             End If
 
-            If DTPDataInicio.Value > Data_Maxima Then
+            If DTPDataInicio.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de Informação")
                 Exit Sub
             End If
@@ -87,7 +87,7 @@ Public Class JEscolherDadosP034
                 Exit Sub
             End If
 
-            If DTPDataFim.Value > Data_Maxima Then
+            If DTPDataFim.Value.Date > Data_Maxima.Date Then
                 MyMsg.W("O intervalo de datas tem que estar compreendido entre '" & Data_Minima & "' e '" & Data_Maxima & "'.", "Validação de Informação")
                 Exit Sub
             End If
