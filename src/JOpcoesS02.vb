@@ -42,10 +42,10 @@ Public Class JOpcoesS02
 
     Private Sub ckbModeloAPartir2022_CheckedChanged(sender As Object, e As EventArgs) Handles ckbModeloAPartir2022.CheckedChanged
 
-        If (ckbModeloAPartir2022.Checked) Then
+        If (ckbModeloAPartir2022.Checked AndAlso rbtDoc.Enabled) Then
 
-            ' The template option switches output to Word; clearing it leaves the format as
-            ' chosen.
+            ' The template option switches output to Word when Word printing is allowed; clearing
+            ' it leaves the format as chosen.
             rbtDoc.Checked = True
             rbtPDF.Checked = False
 
