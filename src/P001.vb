@@ -106,8 +106,8 @@ Public Class P001
             r.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'" & "Mod. " & "P001" & "'"
 
             r.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & UtilsProfissional.FazTexto(myApp.Config_profissional.LicenciadoNosRelatorios) & "'"
-            ' The company name is quoted without FazTexto.
-            r.Subreports(1).DataDefinition.FormulaFields("Empresa").Text() = "'" & myApp.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            ' The company name also passes through FazTexto before quoting.
+            r.Subreports(1).DataDefinition.FormulaFields("Empresa").Text() = "'" & UtilsProfissional.FazTexto(myApp.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' No quotes here: & "" only turns the value into text, so Crystal evaluates it as an
             ' expression rather than a string.
             r.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = myApp.Config_profissional.MostraLicencaNosRelatorios & ""
