@@ -45,13 +45,15 @@ Public Class JOpcoesCEF002
     End Sub
 
     ''' <summary>
-    ''' The 2021 layout forces Word and unchecks the digit-hiding option, so ComDigitosCC comes out
-    ''' True.
+    ''' The 2021 layout forces Word when Word printing is allowed and unchecks the digit-hiding option,
+    ''' so ComDigitosCC comes out True.
     ''' </summary>
     Private Sub ckbModeloAPartir2022_CheckedChanged(sender As Object, e As EventArgs) Handles ckbModeloAPartir2022.CheckedChanged
         If Me.ckbModeloAPartir2022.Checked Then
-            Me.rbtDoc.Checked = True
-            Me.rbtPDF.Checked = False
+            If Me.rbtDoc.Enabled Then
+                Me.rbtDoc.Checked = True
+                Me.rbtPDF.Checked = False
+            End If
 
             Me.ckbImp.Enabled = False
             Me.ckbImp.Checked = False
