@@ -53,9 +53,11 @@ Public Class JOpcoesCEF003
             rbtnSimCabecalho.Checked = True
             rbtnSim.Checked = True
             rbtnNao.Checked = False
-            ' This selects Word even when Load disabled rbtDoc by configuration.
-            rbtDoc.Checked = True
-            rbtPDF.Checked = False
+            ' Word is selected only when Load left rbtDoc enabled by configuration.
+            If rbtDoc.Enabled Then
+                rbtDoc.Checked = True
+                rbtPDF.Checked = False
+            End If
         End If
     End Sub
 
