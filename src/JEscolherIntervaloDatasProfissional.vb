@@ -122,9 +122,9 @@ Public Class JEscolherIntervaloDatasProfissional
         ' Set only by the PopulateForm overload that takes a start date. Otherwise both pickers
         ' get defaults here.
         If _DataInicial = "" Then
-            ' Strict comparisons, and Now carries the time of day. If Now is not strictly inside
-            ' the range, both pickers start at Data_Minima.
-            If DateTime.Now > Data_Minima And DateTime.Now < Data_Maxima Then
+            ' Today's date is compared inclusively with both bounds; outside them, both pickers
+            ' start at Data_Minima.
+            If DateTime.Today >= Data_Minima And DateTime.Today <= Data_Maxima Then
                 DTPDataInicio.Value = DateTime.Now
                 DTPDataFim.Value = DateTime.Now
             Else
