@@ -113,6 +113,21 @@ Public Class H7_BotoesTests
         End Try
     End Sub
 
+    ''' <summary>With Word printing off in the school's settings, the diploma on the 2022 template still prints as a PDF that names the student.</summary>
+    <Fact>
+    Public Sub S02_modelo_2022_sem_Word_permitido_imprime_em_PDF()
+        Habilitacao()
+        Dim config = ApplicationHelper.GetFromApplication().Config
+        Dim word = config.PermiteImpressaoWord
+        config.PermiteImpressaoWord = False
+        Try
+            T1_BotoesTests.ImprimeCom(GetType(S02), AlunoNaTurma.Nome,
+                                      Sub(f) Descendentes(f).OfType(Of CheckBox)().Single(Function(c) c.Name = "ckbModeloAPartir2022").Checked = True)
+        Finally
+            config.PermiteImpressaoWord = word
+        End Try
+    End Sub
+
     ''' <summary>The course (internal code 87000), its subject and the student's active qualification in it, with the subject's final grade.</summary>
     Private Sub Habilitacao()
         Linha("curso", "pk_curso, nome, codigo_interno, decretolei", 87000, "Curso H7", 87000, "DL H7")
