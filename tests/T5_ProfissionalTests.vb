@@ -256,6 +256,28 @@ Public Class T5_ProfissionalTests
         Assert.StartsWith(texto, AvisoDe(Sub() b.Print(False)))
     End Sub
 
+    ''' <summary>Two subjects chosen, each with a make-up exam of its module in the season: each module's page names its own subject.</summary>
+    <Fact>
+    Public Sub P003c_nomeia_a_disciplina_de_cada_modulo()
+        Curso()
+        Executa("INSERT INTO profissional.linhamatricula (pk_linhamatricula, fk_matricula, fk_ofertaturno) VALUES (95001, @p0, 95001)", Id)
+        Executa("INSERT INTO profissional.linhamatriculamodulo (pk_linhamatriculamodulo, fk_linhamatricula, fk_distribuicaomodulo, nota, datanota) VALUES (95001, 95001, 95001, '7', '2026-11-20')")
+        Executa("INSERT INTO profissional.provarecuperacao (pk_provarecuperacao, fk_epocarecuperacao, fk_linhamatriculamodulo, fk_professor, nota, data) VALUES (95001, 1, 95001, 1, '11', '2027-01-15')")
+        Dim sessao = SessionHelper.GetFromSession().ReportProfissional
+        Dim escolhidas = sessao.Reporting_FK_Disciplina_EpocaRecuperacao
+        sessao.Reporting_FK_Disciplina_EpocaRecuperacao = New List(Of Integer) From {1, 95001}
+        Try
+            Dim texto = Imprime(Botao(GetType(P003c)), Nothing)
+            Assert.Contains("Programação e Sistemas de Informação", texto)
+            Assert.Contains(Disciplina, texto)
+        Finally
+            sessao.Reporting_FK_Disciplina_EpocaRecuperacao = escolhidas
+            Executa("DELETE FROM profissional.provarecuperacao WHERE pk_provarecuperacao = 95001")
+            Executa("DELETE FROM profissional.linhamatriculamodulo WHERE pk_linhamatriculamodulo = 95001")
+            Executa("DELETE FROM profissional.linhamatricula WHERE pk_linhamatricula = 95001")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub P015_sem_aluno_escolhido_avisa()
         SessionHelper.GetFromSession().Report.FK_Aluno = 0
