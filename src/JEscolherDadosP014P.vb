@@ -108,9 +108,9 @@ Public Class JEscolherDadosP014P
     End Sub
 
     Private Sub EscolherIntervaloDatas_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
-        ' Both comparisons are strict. If now is outside the range, or on either bound, both
-        ' pickers start at Data_Minima.
-        If Date.Now > Data_Minima And Date.Now < Data_Maxima Then
+        ' Today's date is compared inclusively with both bounds; outside them, both pickers
+        ' start at Data_Minima.
+        If Date.Today >= Data_Minima And Date.Today <= Data_Maxima Then
             DTPDataInicio.Value = Date.Now
             DTPDataFim.Value = Date.Now
         Else
