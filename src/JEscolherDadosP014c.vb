@@ -107,9 +107,10 @@ Public Class JEscolherDadosP014c
     End Sub
 
     Private Sub EscolherIntervaloDatas_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' The comparisons are strict, so today on either boundary falls back to Data_Minima. If
-        ' neither property is set, both are DateTime.MinValue and the pickers start at MinValue.
-        If DateTime.Now > Data_Minima And DateTime.Now < Data_Maxima Then
+        ' Today's date is compared inclusively with both bounds; outside them, both pickers start
+        ' at Data_Minima. If neither property is set, both are DateTime.MinValue and the pickers
+        ' start at MinValue.
+        If DateTime.Today >= Data_Minima And DateTime.Today <= Data_Maxima Then
             DTPDataInicio.Value = DateTime.Now
             DTPDataFim.Value = DateTime.Now
         Else
