@@ -71,9 +71,9 @@ Public Class JEscolherDadosP014f
     End Sub
 
     Private Sub EscolherIntervaloDatas_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Set Data_Minima and Data_Maxima before the form loads. The comparisons are strict, so
-        ' today outside or on either bound starts both pickers at Data_Minima.
-        If DateTime.Now > Data_Minima And DateTime.Now < Data_Maxima Then
+        ' Set Data_Minima and Data_Maxima before the form loads. Today's date is compared
+        ' inclusively with both bounds; outside them, both pickers start at Data_Minima.
+        If DateTime.Today >= Data_Minima And DateTime.Today <= Data_Maxima Then
             DTPDataInicio.Value = DateTime.Now()
             DTPDataFim.Value = DateTime.Now()
         Else
