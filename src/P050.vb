@@ -197,7 +197,7 @@ Public Class P050
             rpt.DataDefinition.FormulaFields("Numero").Text = numeroStr.ToCrystal(True)
             rpt.Subreports(3).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P050'"
             rpt.Subreports(3).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(appHelper.Config_profissional.LicenciadoNosRelatorios) & "'"
-            rpt.Subreports(3).DataDefinition.FormulaFields("Empresa").Text = "'" & appHelper.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            rpt.Subreports(3).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(appHelper.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' CStr of a Boolean gives "True" or "False", which Crystal reads as a boolean literal.
             rpt.Subreports(3).DataDefinition.FormulaFields("MostraLicenciamento").Text = CStr(appHelper.Config_profissional.MostraLicencaNosRelatorios)
             rpt.Subreports(3).DataDefinition.FormulaFields("MostraDataImpressao").Text = CStr(mostraData)
