@@ -117,7 +117,7 @@ Public Class P076
             Rel.DataDefinition.FormulaFields("TituloDT2").Text = "'" & _TituloDT2 & "'"
             Rel.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P076'"
             Rel.Subreports(1).DataDefinition.FormulaFields("EscolaLicenciada").Text = "'" & FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.LicenciadoNosRelatorios) & "'"
-            Rel.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios & "'"
+            Rel.Subreports(1).DataDefinition.FormulaFields("Empresa").Text = "'" & FazTexto(ApplicationHelper.GetFromApplication.Config_profissional.NomeEmpresaNosRelatorios) & "'"
             ' Passed without quotes, so Crystal reads the value as a non-string expression;
             ' appending "" only converts it to text.
             Rel.Subreports(1).DataDefinition.FormulaFields("MostraLicenciamento").Text = ApplicationHelper.GetFromApplication.Config_profissional.MostraLicencaNosRelatorios & ""
