@@ -83,7 +83,7 @@ Public Class P113
             ' Crystal formula text must be a string literal, so each value is wrapped in single
             ' quotes.
             cr.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & sessao.AnoLectivoProfissional.AnoLectivoTexto & "'"
-            cr.DataDefinition.FormulaFields("Turma").Text = "'" & nomeTurma & "'"
+            cr.DataDefinition.FormulaFields("Turma").Text = "'" & UtilsProfissional.FazTexto(nomeTurma) & "'"
             ' The student count is the row count of AlunosEnvolvidos, the same table bound to
             ' sub2, so the header always matches the listed students. No rows gives '0'.
             cr.DataDefinition.FormulaFields("NumAlunosComOcorrenciasDisciplinares").Text = "'" & profissionalReport.AlunosEnvolvidos.Rows.Count.ToString & "'"
