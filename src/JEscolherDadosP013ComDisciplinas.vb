@@ -1,4 +1,3 @@
-Imports System.Collections.Generic
 Imports Gizmox.WebGUI.Common
 Imports Gizmox.WebGUI.Forms
 Imports InovarProfissionalDAL

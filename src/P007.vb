@@ -193,7 +193,7 @@ Public Class P007
                ("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Escola_Profissional.NomeImpressao) & "'"
             ' The single quotes make each value a Crystal string literal in the formula.
             rep.Subreports(0).DataDefinition.FormulaFields _
-              ("NomeCurso").Text = "'" & NomeCurso.Replace("'", "''") & "'"
+              ("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             rep.Subreports(0).DataDefinition.FormulaFields _
                ("AnoInicioFim").Text = "'" & ServicoTurma.DaAnoInicioFimCurso(IDTurma) & "'"
 
@@ -203,7 +203,7 @@ Public Class P007
             Dim directorCurso As New Professor(turma.Fk_ProfessorDirectorCurso)
 
 
-            rep.DataDefinition.FormulaFields("NomeTurma").Text = "'" & NomeTurma.Replace("'", "''") & "'"
+            rep.DataDefinition.FormulaFields("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             rep.DataDefinition.FormulaFields("AnoLectivo").Text = "'" & SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto & "'"
             rep.DataDefinition.FormulaFields("DirectorTurma").Text = "'" & UtilsProfissional.FazTexto(directorTurma.Nome) & "'"
             rep.DataDefinition.FormulaFields("DirectorCurso").Text = "'" & UtilsProfissional.FazTexto(directorCurso.Nome) & "'"

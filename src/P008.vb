@@ -153,7 +153,7 @@ Public Class P008
             ' The course start/end years and the course name are both taken from the year-1
             ' class.
             rep.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" + ServicoTurma.DaAnoInicioFimCurso(Sessao.ReportProfissional.Cursos_IDTurma1) + "'"
-            rep.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + (ServicoCurso.DaNomeCursoPelaTurma(Sessao.ReportProfissional.Cursos_IDTurma1) & "").Replace("'", "''") + "'"
+            rep.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + UtilsProfissional.FazTexto(ServicoCurso.DaNomeCursoPelaTurma(Sessao.ReportProfissional.Cursos_IDTurma1)) + "'"
 
             rep.DataDefinition.FormulaFields("NomeTurma").Text = "'" + STituloTurma + "'"
 

@@ -771,31 +771,24 @@ Public Class P072
                         If _send Then
                             SendFile(report.ExportToStream(ToCrystalFormat(_Tipo)), "Ficha_Identificacao.doc", _Tipo)
                         Else
-                            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, LeBytes(report.ExportToStream(ToCrystalFormat(_Tipo))), "Ficha_Identificacao", ".doc", _Tipo))
+                            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, report.ExportToStream(ToCrystalFormat(_Tipo)).ToByteArray, "Ficha_Identificacao", ".doc", _Tipo))
                         End If
                     Case [Shared].DownloadContentType.Pdf_Normal
                         If _send Then
                             SendFile(report.ExportToStream(ToCrystalFormat(_Tipo)), "Ficha_Identificacao.pdf", _Tipo)
                         Else
-                            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, LeBytes(report.ExportToStream(ToCrystalFormat(_Tipo))), "Ficha_Identificacao", ".pdf", _Tipo))
+                            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, report.ExportToStream(ToCrystalFormat(_Tipo)).ToByteArray, "Ficha_Identificacao", ".pdf", _Tipo))
                         End If
                     Case [Shared].DownloadContentType.Excel
                         If _send Then
                             SendFile(report.ExportToStream(ToCrystalFormat(_Tipo)), "Ficha_Identificacao.xls", _Tipo)
                         Else
-                            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, LeBytes(report.ExportToStream(ToCrystalFormat(_Tipo))), "Ficha_Identificacao", ".xls", _Tipo))
+                            Bus.Publish(New Msg.ImprimeRelatorio(SessionId, report.ExportToStream(ToCrystalFormat(_Tipo)).ToByteArray, "Ficha_Identificacao", ".xls", _Tipo))
                         End If
                 End Select
             End If
         End Using
     End Sub
-
-    Private Function LeBytes(ByVal s As IO.Stream) As Byte()
-        Using ms As New IO.MemoryStream
-            s.CopyTo(ms)
-            Return ms.ToArray()
-        End Using
-    End Function
 
     Private Sub SaveRGPD(LFKAlunos As List(Of Integer), entidadeUtilizador As RGPD_LOG_Entidade)
         ' These are the personal fields recorded as accessed. Keep them in step with the formula
