@@ -101,7 +101,7 @@ Partial Class QBuilderPerguntaInfo
         'Panel2
         '
         Me.Panel2.Controls.Add(Me.btnGravar)
-        Me.Panel2.Dock = Gizmox.WebGUI.Forms.DockStyle.Right
+        Me.Panel2.Dock = Gizmox.WebGUI.Forms.DockStyle.Bottom
         Me.Panel2.Location = New System.Drawing.Point(0, 411)
         Me.Panel2.Name = "Panel2"
         Me.Panel2.Size = New System.Drawing.Size(603, 36)
