@@ -142,6 +142,10 @@ Public Class QBuilderQuestionario
 
     Private Sub ShowNewPergunta(tipo As InovarDal.QuestionariosCommonObjects.QTipoDeResposta)
 
+        If q Is Nothing Then
+            Exit Sub
+        End If
+
         Dim newP As QPergunta = New QPergunta
         ' Questions are matched by this ID in GetSeccao, so each new one needs a fresh unique
         ' value.
@@ -301,12 +305,12 @@ Public Class QBuilderQuestionario
         Dim targetP As QPergunta = TryCast(targetLi.Tag, QPergunta)
         Dim sourceP As QPergunta = TryCast(sourceLi.Tag, QPergunta)
 
-        ' The dragged question takes the target's Ordem and every later question in the same
-        ' section is renumbered from there. Example: target Ordem 3 makes the source 3 and the
-        ' following items 4, 5, … until the section changes.
-        Dim targetOrdemStartIndex As Integer = targetP.Ordem
+        ' Questions in the same section are renumbered in display order from the earlier of the
+        ' two rows, starting at the lower of the two Ordem values. Example: dragging up onto Ordem 3
+        ' makes the source 3 and the following items 4, 5, … until the section changes.
+        Dim targetOrdemStartIndex As Integer = Math.Min(targetP.Ordem, sourceP.Ordem)
         sourceP.Ordem = targetOrdemStartIndex
-        Dim targetOrdemIndex As Integer = targetOrdemStartIndex + 1
+        Dim targetOrdemIndex As Integer = targetOrdemStartIndex
 
         Dim targetSeccao As String = sourceP.Seccao
 
@@ -314,7 +318,7 @@ Public Class QBuilderQuestionario
         MoveItem(lvConfig, sourceIdx, targetIdx)
 
         'a o alterar o ordem
-        Dim nextIdx As Integer = targetIdx + 1
+        Dim nextIdx As Integer = Math.Min(sourceIdx, targetIdx)
         ' This relies on the list being grouped by section, as FillListView builds it. The loop
         ' stops at the first item of another section, so other sections keep their Ordem.
         For i As Integer = nextIdx To lvConfig.Items.Count - 1
@@ -430,6 +434,9 @@ Public Class QBuilderQuestionario
 
     Private Sub miSubirSeccao_Click(sender As Object, e As EventArgs) Handles miSubirSeccao.Click
 
+        If lvConfig.SelectedItem Is Nothing Then
+            Exit Sub
+        End If
         Dim p As QPergunta = TryCast(lvConfig.SelectedItem.Tag, QPergunta)
         MoveCategoriaParaCima(p)
 
@@ -437,6 +444,9 @@ Public Class QBuilderQuestionario
 
     Private Sub miDescerSeccao_Click(sender As Object, e As EventArgs) Handles miDescerSeccao.Click
 
+        If lvConfig.SelectedItem Is Nothing Then
+            Exit Sub
+        End If
         Dim p As QPergunta = TryCast(lvConfig.SelectedItem.Tag, QPergunta)
         MoveCategoriaParaBaixo(p)
 
@@ -445,6 +455,9 @@ Public Class QBuilderQuestionario
 
     Private Sub miSubirLegenda_Click(sender As Object, e As EventArgs) Handles miSubirLegenda.Click
 
+        If lvConfig.SelectedItem Is Nothing Then
+            Exit Sub
+        End If
         Dim p As QPergunta = TryCast(lvConfig.SelectedItem.Tag, QPergunta)
         MoveItemParaCima(p)
 
@@ -452,6 +465,9 @@ Public Class QBuilderQuestionario
 
     Private Sub miDescerLegenda_Click(sender As Object, e As EventArgs) Handles miDescerLegenda.Click
 
+        If lvConfig.SelectedItem Is Nothing Then
+            Exit Sub
+        End If
         Dim p As QPergunta = TryCast(lvConfig.SelectedItem.Tag, QPergunta)
         MoveItemParaBaixo(p)
 
