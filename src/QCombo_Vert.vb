@@ -73,7 +73,7 @@ Public Class QCombo_Vert
         Dim rID = "0"
         Dim rTxt = ""
 
-        If Not String.IsNullOrEmpty(cbxDados.SelectedValue.ToString) Then
+        If cbxDados.SelectedValue IsNot Nothing AndAlso Not String.IsNullOrEmpty(cbxDados.SelectedValue.ToString) Then
             rID = cbxDados.SelectedValue.ToString
             rTxt = cbxDados.GetItemText(cbxDados.SelectedItem)
         End If
