@@ -142,10 +142,10 @@ Public Class QDistritoConcelhoFreguesia
     End Function
 
     Public Function RespostaInvalida() As Boolean Implements QuestionariosCommonObjects.IEuSouUmaPergunta.RespostaInvalida
-        ' This is invalid only when the answer is required and all three combos have no value, so
-        ' a partial choice counts as answered.
+        ' This is invalid only when the answer is required and all three combos have no value (the
+        ' district entry 0 counts as no value), so a partial choice counts as answered.
         Return p.RespostaObrigatoria AndAlso _
-                cbxDistrito.SelectedValue Is Nothing AndAlso _
+                Utils.CInteger(cbxDistrito.SelectedValue) = 0 AndAlso _
                 cbxConcelho.SelectedValue Is Nothing AndAlso _
                 cbxFreguesia.SelectedValue Is Nothing
     End Function
