@@ -131,10 +131,10 @@ Partial Public Class QFlowCheckBox_Vert
 
         Dim l As New List(Of QResposta)
         For Each ctrl As Object In Me.PAContent.Controls
-            Dim cb As CheckBox = TryCast(ctrl, CheckBox)
-            If Not cb Is Nothing AndAlso cb.Checked Then
+            Dim cb As QCheckBoxWithTextBox = TryCast(ctrl, QCheckBoxWithTextBox)
+            If Not cb Is Nothing AndAlso cb.cbxValor.Checked Then
 
-                Dim r As New QResposta With {.ID = cb.Tag.ToString(), .ValorText = cb.Text}
+                Dim r As New QResposta With {.ID = cb.Tag.ToString(), .ValorText = cb.cbxValor.Text}
                 l.Add(r)
 
             End If
