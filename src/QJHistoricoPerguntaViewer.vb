@@ -26,7 +26,8 @@ Public Class QJHistoricoPerguntaViewer
     Public Sub GoToPergunta(ByVal idPergunta As String)
         ' Setting the value that is already selected raises no SelectedIndexChanged, so the grid
         ' is refilled directly.
-        If cmbPerguntas.SelectedValue.ToString = idPergunta Then
+        If Not _isLoaded Then Exit Sub
+        If cmbPerguntas.SelectedValue IsNot Nothing AndAlso cmbPerguntas.SelectedValue.ToString = idPergunta Then
             FillGD(idPergunta)
         Else
             cmbPerguntas.SelectedValue = idPergunta
