@@ -145,7 +145,7 @@ Public Class QbuilderPergunta
     End Sub
 
     Private Sub dgvOpcoes_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvOpcoes.CellClick
-        If colApagar.Index = e.ColumnIndex Then
+        If colApagar.Index = e.ColumnIndex AndAlso e.RowIndex >= 0 Then
             DeleteOpcoes(e.RowIndex)
         End If
     End Sub
