@@ -176,21 +176,19 @@ Public Class QbuilderPerguntaDependente
         If (seccao = "") Then errors.Add("O campo secção está vazio.")
 
 
-        ' These fields are written to p before the error check, so p may hold the new dependency
-        ' even when saving is aborted.
+        ' These fields are read here and written to p only after the error check, so p is left
+        ' untouched when saving is aborted.
+        Dim pDependente As QPergunta = Nothing
+        Dim rDependete As String = ""
         If (comPerguntasDependentes AndAlso ckbPerguntaDependente.Checked) Then
-            Dim pDependente = DirectCast(ctrlPerguntaDependente.DGPergunta.Tag, QPergunta)
-            Dim rDependete = CStr(ctrlRespostaDependente.DGResposta.Tag)
+            pDependente = DirectCast(ctrlPerguntaDependente.DGPergunta.Tag, QPergunta)
+            rDependete = CStr(ctrlRespostaDependente.DGResposta.Tag)
             If (pDependente Is Nothing) Then
                 errors.Add("Não selecionou uma pergunta dependente.")
-            Else
-                p.PerguntaDaQualDependoId = pDependente.ID
             End If
 
             If (rDependete = "") Then
                 errors.Add("Não selecionou uma resposta dependente.")
-            Else
-                p.PerguntaDaQualDependoResposta = rDependete
             End If
 
         End If
@@ -198,6 +196,11 @@ Public Class QbuilderPerguntaDependente
         If (errors.Count > 0) Then
             MyMsg.W("Não é possivel adicionar a pergunta porque: {0}{1}".FormatWith(vbCrLf, String.Join(vbCrLf, errors)))
             Return
+        End If
+
+        If (comPerguntasDependentes AndAlso ckbPerguntaDependente.Checked) Then
+            p.PerguntaDaQualDependoId = pDependente.ID
+            p.PerguntaDaQualDependoResposta = rDependete
         End If
 
         p.Texto = ctrlPergunta.txtPergunta.Text
