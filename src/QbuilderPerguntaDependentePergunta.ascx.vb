@@ -55,6 +55,7 @@ Public Class QbuilderPerguntaDependentePergunta
             x.TipoDeResposta = QTipoDeResposta.MultiplaEscolhaComOutro OrElse
             x.TipoDeResposta = QTipoDeResposta.OpcaoUnica))
         Me.DGPergunta.Rows.Clear()
+        Me.DGPergunta.Tag = Nothing
         Me.DGPergunta.RowsDefaultCellStyle.WrapMode = DataGridViewTriState.True
 
         myQPergunta.ForEach(Sub(x)
@@ -76,7 +77,7 @@ Public Class QbuilderPerguntaDependentePergunta
 
     Private Sub DGPergunta_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DGPergunta.CellClick
         If Me.DGPergunta.CurrentRow IsNot Nothing Then
-            If e.ColumnIndex = Me.cbxPergunta.Index Then
+            If e.ColumnIndex = Me.cbxPergunta.Index AndAlso e.RowIndex >= 0 Then
                 ' Atualiza o comportamento das radiobuttons 
                 Dim checkMe As Boolean = Me.DGPergunta.Rows(e.RowIndex).Cells(Me.cbxPergunta.Index).Value
                 For Each r As DataGridViewRow In Me.DGPergunta.Rows
