@@ -102,7 +102,7 @@ Public Class QbuilderPerguntaDependentePerguntaOpcaoResposta
     End Sub
 
     Private Sub dgvOpcoes_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvOpcoes.CellClick
-        If e.ColumnIndex = colApagar.Index Then
+        If e.ColumnIndex = colApagar.Index AndAlso e.RowIndex >= 0 Then
             DeleteOpcoes(e.RowIndex)
         End If
     End Sub
