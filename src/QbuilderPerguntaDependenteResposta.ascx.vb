@@ -32,7 +32,7 @@ Public Class QbuilderPerguntaDependenteResposta
     End Sub
 
     Private Sub DGResposta_CellClick(sender As Object, e As DataGridViewCellEventArgs) Handles DGResposta.CellClick
-        If e.ColumnIndex = Me.dgvCkbOpcaoResposta.Index Then
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex = Me.dgvCkbOpcaoResposta.Index Then
             ' Atualiza o comportamento das radiobuttons 
             Dim checkMe As Boolean = Me.DGResposta.Rows(e.RowIndex).Cells(Me.dgvCkbOpcaoResposta.Index).Value
             ' Clearing every other row makes the tick column behave like radio buttons.
@@ -70,12 +70,14 @@ Public Class QbuilderPerguntaDependenteResposta
         Me.DGResposta.Clear()
         If pergunta IsNot Nothing AndAlso pergunta.OpcoesDeResposta IsNot Nothing Then
             pergunta.OpcoesDeResposta.ForEach(Sub(x)
-                                                  Dim checkMe As Boolean = x.Valor = pergunta.PerguntaDaQualDependoResposta
+                                                  Dim checkMe As Boolean = x.Valor = p.PerguntaDaQualDependoResposta
                                                   Me.DGResposta.Rows.Add(New Object() {checkMe, x.Valor})
                                                   ' Replays a click on column 0, the tick column, for
-                                                  ' each added row, so OnCellClickAction runs once per
-                                                  ' option.
-                                                  Me.DGResposta_CellClick(Me.DGResposta, New DataGridViewCellEventArgs(0, Me.DGResposta.LastRow.Index))
+                                                  ' the row of the saved answer, so OnCellClickAction
+                                                  ' runs for the stored choice.
+                                                  If checkMe Then
+                                                      Me.DGResposta_CellClick(Me.DGResposta, New DataGridViewCellEventArgs(0, Me.DGResposta.LastRow.Index))
+                                                  End If
                                               End Sub)
         End If
     End Sub
