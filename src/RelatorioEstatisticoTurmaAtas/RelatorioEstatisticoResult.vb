@@ -112,12 +112,14 @@ Namespace RelatorioEstatisticoTurmaAtas
                 currentRIndex += 1
 
 
-                ' Only the first table is rendered. If DadosDisciplinas is empty, Nothing reaches
-                ' Copy and the export fails.
-                Dim dataset = DataTableSetColumnNameFromColumnCaption(
-                    Me.DistribuicaoAvaliacoesDisciplina.DadosDisciplinas.FirstOrDefault)
+                ' Only the first table is rendered. If DadosDisciplinas is empty, no table is
+                ' added for this section.
+                Dim primeiraTabela = Me.DistribuicaoAvaliacoesDisciplina.DadosDisciplinas.FirstOrDefault
+                If primeiraTabela IsNot Nothing Then
+                    Dim dataset = DataTableSetColumnNameFromColumnCaption(primeiraTabela)
 
-                currentRIndex = AddDataTable(dataset, doc, currentRIndex) + 1
+                    currentRIndex = AddDataTable(dataset, doc, currentRIndex) + 1
+                End If
 
                 ExcelSetTitle(doc, currentRIndex, currentCIndex, "Alunos com insucesso a Português e a Matemática", slStyleTitleChapter)
                 currentRIndex += 1
