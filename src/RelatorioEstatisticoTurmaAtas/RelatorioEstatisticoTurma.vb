@@ -232,11 +232,11 @@ Namespace RelatorioEstatisticoTurmaAtas
             Dim arrayDisciplinas = disciplinas.Select(Function(x) x.Nome).Distinct().ToArray()
 
             'Se nao houver disciplinas no periodo, cria uma tabela ao menos com os nomes das disciplinas
-            Dim numColsDt = If(_tabelaAvaliacoesNomesDisciplinas, disciplinas.Count, _maxDisciplinasTabelaAvaliacoes)
+            Dim numColsDt = If(_tabelaAvaliacoesNomesDisciplinas, disciplinas.Count, If(_tabelaAvaliacoesApenasUmaTabela, Math.Max(disciplinas.Count, _maxDisciplinasTabelaAvaliacoes), _maxDisciplinasTabelaAvaliacoes))
 
             Dim disciplinasMoral = DW.Utils.NomeDisciplinasMoral().ToArray()
             ' 1- CEB não tem medidas
-            Dim numTabelas = Math.Ceiling(disciplinas.Count / _maxDisciplinasTabelaAvaliacoes) 'Calcula quantas tabelas de disciplinas vou precisar
+            Dim numTabelas = If(numColsDt = 0, 1, Math.Ceiling(disciplinas.Count / numColsDt)) 'Calcula quantas tabelas de disciplinas vou precisar
             If numTabelas = 0 Then numTabelas = 1
             For numTabela = 1 To numTabelas
                 Dim data = New List(Of String)()
