@@ -68,9 +68,8 @@ Namespace RelatorioEstatisticoTurmaAtas
                 Return InovarServices.ValidationResult(Of RelatorioEstatisticoItem).ValidResult(New RelatorioEstatisticoItem() With {.Id = newReg.Id, .Data = dadosGuardarBase.Data, .Title = dadosGuardarBase.Title})
 
             Catch ex As Exception
-                ' The exception is not passed on. Callers get only a not-valid result with an
-                ' empty message.
-                Return InovarServices.ValidationResult(Of RelatorioEstatisticoItem).NotValidResult("", Nothing)
+                ' Callers get a not-valid result carrying the exception message.
+                Return InovarServices.ValidationResult(Of RelatorioEstatisticoItem).NotValidResult(ex.Message, Nothing)
             End Try
 
         End Function
