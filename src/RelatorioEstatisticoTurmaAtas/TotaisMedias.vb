@@ -58,9 +58,9 @@ Namespace RelatorioEstatisticoTurmaAtas
             Me.TotalAlunos = total
             Me.Media = notas.Mean()
             Me.Desvio = notas.StandardDeviation()
-            ' LINQ Max and Min throw on an empty grade array.
-            Me.Maximo = notas.Max()
-            Me.Minimo = notas.Min()
+            ' LINQ Max and Min throw on an empty grade array, so 0 is kept then.
+            Me.Maximo = If(notas.Length > 0, notas.Max(), 0)
+            Me.Minimo = If(notas.Length > 0, notas.Min(), 0)
             Me.Mediana = notas.Median()
             ' Only the first mode is kept, and 0 is used when none is returned.
             Me.Moda = notas.Modes().FirstOrDefault()
