@@ -291,16 +291,15 @@ Public Class ReportingHelper
 #Region "Impressão de Municipios Associação Invest"
 
     ''' <summary>
-    ''' This is a Shared field, not a session entry. One value is seen by every session in the
-    ''' process and outlives any single session.
+    ''' The value is kept in the session, so each session sees its own menu helper.
     ''' </summary>
-    Private Shared _MenuMunicipios As ImpressaoMunicipiosHelper
+    Private Const MenuMunicipiosSessionKey As String = "ReportingHelper_MenuMunicipios"
     Public Shared Property MenuMunicipios() As ImpressaoMunicipiosHelper
         Get
-            Return _MenuMunicipios
+            Return CType(SessionGet(MenuMunicipiosSessionKey), ImpressaoMunicipiosHelper)
         End Get
         Set(ByVal value As ImpressaoMunicipiosHelper)
-            _MenuMunicipios = value
+            SessionGet(MenuMunicipiosSessionKey) = value
         End Set
     End Property
 
