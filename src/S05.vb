@@ -44,7 +44,7 @@ Public Class S05
 
 		Me.ButtonToolTip = "Termos Resenha"
 
-		SetActionToPrintClick(AddressOf Print)
+		SetActionToPrintClick(Sub() Print(True))
 	End Sub
 
 #Region "Implementação IAmReportButton"
@@ -123,6 +123,7 @@ Public Class S05
 		ElseIf _sessionHelper.Report.Turmas.Count > 0 Then
 			For Each turmaItem As KeyValuePair(Of Integer, String) In _sessionHelper.Report.Turmas
 				Dim idTurma = turmaItem.Key
+				Dim alunosVistos = New HashSet(Of Integer)
 
 				' The grouping includes Pk_Matricula, so the result has one row per enrolment in
 				' the class, not one per student.
@@ -135,8 +136,8 @@ Public Class S05
 					Dim idAluno = DataRows.Try(Of Integer)(linha, "Fk_Aluno", 0)
 
 					' A missing or unreadable Fk_Aluno comes back as the default 0, and that row
-					' is skipped.
-					If idAluno = 0 Then
+					' is skipped, as is a further enrolment of a student already printed.
+					If idAluno = 0 OrElse Not alunosVistos.Add(idAluno) Then
 						Continue For
 					End If
 
