@@ -30,7 +30,7 @@ Public Class S07b
         MyBase.New
         Me.ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString, "S07B")
         Me.ButtonToolTip = "Relação de turma, sem repetentes (Secundário)"
-        Me.SetActionToPrintClick(AddressOf Print)
+        Me.SetActionToPrintClick(Sub() Print(True))
     End Sub
 
 #Region "InterfaceImplementation"
