@@ -158,6 +158,7 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
                                                New PrePrintDTO With {.Formato = config.Formato,
                                                                      .Extensao = config.Extensao},
                                                NomeReduzidoRelatorio)
+        _send = True
         SaveRGPDLog(_idsAlunos)
     End Sub
 #Region "async"
@@ -168,9 +169,12 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
             ' Only entries with a value above zero count as selected. Their keys are matricula
             ' ids, which are matched against FK_Matricula below.
             Dim x As Dictionary(Of Integer, Integer) = data.dtoReport.MySession.Report.Matriculas.Where(Function(c) c.Value > 0).ToDictionary(Function(k) k.Key, Function(v) v.Value)
-            If x.Count = 0 Then x(0) = data.PK_Aluno
-            Dim idsMatriculas = x.Select(Function(kvp) kvp.Key).ToList
-            alunosTurma = alunosTurma.Where(Function(c) idsMatriculas.Contains(c.FK_Matricula)).ToList
+            If x.Count = 0 Then
+                alunosTurma = alunosTurma.Where(Function(c) c.FK_Aluno = data.PK_Aluno).ToList
+            Else
+                Dim idsMatriculas = x.Select(Function(kvp) kvp.Key).ToList
+                alunosTurma = alunosTurma.Where(Function(c) idsMatriculas.Contains(c.FK_Matricula)).ToList
+            End If
         End If
 
 
@@ -426,9 +430,9 @@ Public Class S11 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveDad
 
     Private Sub DaIdsMatricula(dt As DataTable, dt1 As DataTable)
         If dt IsNot Nothing Then
-            ' Only slots 1 to 7 are scanned. The Contains check skips any slot the table does not
+            ' Slots 1 to 9 are scanned. The Contains check skips any slot the table does not
             ' have.
-            For i = 1 To 7
+            For i = 1 To 9
                 If dt.Columns.Contains("PK_Matricula" & i) Then
                     idsMatricula.AddRange(dt.Distinct(Of Integer)("PK_Matricula" & i))
                 End If
