@@ -30,7 +30,7 @@ Public Class S13 : Inherits ButtonTelerik : Implements IAmReportButton
         ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(ToString(), "S13")
         ButtonToolTip = "Ficha informativa de habilitações"
 
-        SetActionToPrintClick(AddressOf Print)
+        SetActionToPrintClick(Sub() Print(True))
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -71,12 +71,6 @@ Public Class S13 : Inherits ButtonTelerik : Implements IAmReportButton
     Private Sub Print()
         Dim bd As New Dictionary(Of String, Boolean)
         Dim session = SessionHelper.GetFromSession()
-
-        ' With no class selected, the selected student's sheet is added at once, before the
-        ' student check below.
-        If session.Report.FK_Turma = 0 Then
-            ImprimeMapa013(session.Report.FK_Aluno, session.Report.FK_Matricula)
-        End If
 
         ' The warning description is the key and the value is True when no student is selected.
         ' PrePrint opens only if BadDataOn returns False.
