@@ -187,7 +187,7 @@ Public Class S15
         Me._extensao = options.Extensao
         Me._comAlineas = options.Alineas
         ' Whether lessons are counted from summaries is decided by the class stored on the
-        ' instance, and is used for every student in the run.
+        ' instance, and is set again in ImprimeMapa for each printed class.
         Me._utilizaSumarios = Me._mysession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(Me._FK_Turma)
         Me._folhaEmbrancoSeparar = options.FolhaEmBrancoSeparar
         _matriculasAlunosSelecionados = Me._mysession.Report.Matriculas
@@ -263,7 +263,8 @@ Public Class S15
     Private Sub ImprimeMapa(pkAluno As Integer, pkMatricula As Integer, pkTurma As Integer, periodo As Integer, tipo As InovarMais.Core.Shared.DownloadContentType,
                             listaDatasPeriodos As List(Of Date))
         Dim Ts As New TurmaServiceNovoLayout
-        Dim niveisEnsino As Generic.Dictionary(Of NivelEnsino, Boolean) = Ts.VerificaAnoTurmaPelaTurma(Me._FK_Turma)
+        Me._utilizaSumarios = Me._mysession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(pkTurma)
+        Dim niveisEnsino As Generic.Dictionary(Of NivelEnsino, Boolean) = Ts.VerificaAnoTurmaPelaTurma(pkTurma)
         Dim nomeCiclo = Ts.DaNivelEnsinoTurma(pkTurma)
         Dim curso = (New InovarServices.EnsinoBasico.CurriculosService).DaCursoDaTurma(pkTurma)
         Dim nomePeriodo = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(pkTurma, periodo)
@@ -411,7 +412,7 @@ Public Class S15
         ' Options set earlier by SetPreConfigs are kept. The default prints only the given
         ' student.
         If Me.options Is Nothing Then
-            SetPreConfigs(New PrePrintDTO With {.TodosAlunos = False})
+            SetPreConfigs(New PrePrintDTO With {.TodosAlunos = False, .Periodo = 3})
         End If
 
         ' An empty class dictionary forces the single-class branch in PrintReport, using
