@@ -181,10 +181,11 @@ Public Class S15Ex
 
     End Sub
     Private Sub PrintReport()
-        ' When a list of classes is given, each class is printed in turn. Otherwise only the
-        ' single session class is used.
+        ' When a list of classes is given, each class is printed in turn, with its own
+        ' lesson-count setting. Otherwise only the single session class is used.
         If _turmas.Count > 0 Then
             For Each s In _turmas
+                utilizaSumarios = _mysession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(s.Key)
                 If _todosAlunos Then
                     For Each al As DTOAlunoDaTurmaEDisciplina In New TurmaServiceNovoLayout().DaListaAlunosTurma(s.Key, False).OrderBy(Function(x) x.NomeAluno)
                         ImprimeMapa(al.PK_Aluno, al.FK_Matricula, s.Key, _periodo, _tipo, _comAnulacoes, utilizaSumarios, _listaDatasPeriodos)
@@ -220,7 +221,7 @@ Public Class S15Ex
     Private Sub ImprimeMapa(pkAluno As Integer, pkMatricula As Integer, pkTurma As Integer, periodo As Integer, tipo As InovarMais.Core.Shared.DownloadContentType, comAnulacoes As Boolean, utilizaSumarios As Boolean, listaDatasPeriodos As List(Of Date))
 
         Dim SERVtur As New TurmaServiceNovoLayout
-        Dim niveisTurma = SERVtur.VerificaAnoTurmaPelaTurma(_FK_Turma)
+        Dim niveisTurma = SERVtur.VerificaAnoTurmaPelaTurma(pkTurma)
         Dim cicloEnsino = SERVtur.DaNivelEnsinoTurma(pkTurma)
         Dim cursoTurma As DTOCursoTurma = New CurriculosService().DaCursoDaTurma(pkTurma)
         Dim nomePeriodo = SemestresReportsHelper.GetNomePeriodoSemestreOuNormal(pkTurma, periodo)
@@ -338,7 +339,7 @@ Public Class S15Ex
         _faxEscola = _myApp.Escola.Fax
         _emailEscola = _myApp.Escola.Email
         SetDadosRGPD(dtoR.GetEntidadeUtilizador)
-        Dim usaSumarios = dtoR.MySession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(_mysession.Report.FK_Turma)
+        Dim usaSumarios = dtoR.MySession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(idTurma)
         ' The empty class list makes PrintReport take the single-class branch. showWarning False
         ' makes the build synchronous.
         Imprime(idAluno, idMatricula, idTurma, New Dictionary(Of Integer, String), dtoR.PrePrintConfis.Periodo, False, InovarMais.Core.Shared.DownloadContentType.PDF, ".pdf", False, False, False, usaSumarios)
