@@ -127,8 +127,8 @@ Public Class S16
             Return
         End If
 
-        ' A class counts as chosen when either a single class id or a list of classes is present.
-        If sessao.Report.FK_Turma = 0 AndAlso sessao.Report.Turmas.Count = 0 Then
+        ' A class counts as chosen only when a single class id is present.
+        If sessao.Report.FK_Turma = 0 Then
             MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Return
         End If
@@ -323,6 +323,7 @@ Public Class S16
         If _ComAvaliacoesGlobais Then _
             report.AddSourceToAvaliacaoGlobal(dto.GetAvaliacaoGlobal(pkMatricula, periodo, False))
         AddPage(report, tipo, False)
+        report.Dispose()
 
         ' The table is disposed only after AddPage has used it as the report source.
         dt.Dispose()
