@@ -35,7 +35,7 @@ Public Class S19
 
         ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "S19")
         ButtonToolTip = "Listagem termos"
-        Me.SetActionToPrintClick(AddressOf Print)
+        Me.SetActionToPrintClick(Sub() Print(True))
 
     End Sub
 
