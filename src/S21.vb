@@ -6,7 +6,7 @@ Public Class S21
 
   ''' <summary>
   ''' This defaults to True. Print overwrites it before each run, and it is passed on when the PDF
-  ''' is published.
+  ''' is published, then set back to True.
   ''' </summary>
   Private _send As Boolean = True
   Private _pdf As Byte()
@@ -216,6 +216,7 @@ Public Class S21
     Next
 
     _pdf = Me.PublishWithFileName(_send, InovarMais.Core.Shared.DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio, False)
+    _send = True
 
 
   End Sub
@@ -234,8 +235,9 @@ Public Class S21
     Dim alunosNovoLayout = tServiceNovoLayout.DaListaDeAlunosComPropostasAvaliacao(idTurma, rep.MySession.Report.IDsOfertaTurnoProfessor, rep.MySession.Report.FK_Disciplina)
     Dim alunosNovoLayoutSort = (From al In alunosNovoLayout Select al Order By al.NumeroOrdem).ToList
 
-    ' With no pupils nothing is published, and PDF keeps whatever it held before.
+    ' With no pupils nothing is published, and PDF is left empty.
     If alunosNovoLayoutSort.Count = 0 Then
+      _pdf = Nothing
       MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)
       Exit Sub
     End If
@@ -300,6 +302,7 @@ Public Class S21
     rel.SetToReport(frm)
     ' Unlike PrintAll, this call publishes the single report directly instead of collected pages.
     _pdf = Me.PublishWithFileName(rel, _send, InovarMais.Core.Shared.DownloadContentType.Pdf, ".pdf", NomeReduzidoRelatorio)
+    _send = True
 
   End Sub
 
