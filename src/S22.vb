@@ -132,6 +132,7 @@ Public Class S22
         ' Publishing happens only after every student's pages are added. The log is written
         ' after that, from the ids collected while the pages were filled.
         _pdf = PublishWithFileName(_send, myData.Config.Formato, myData.Config.Extensao, NomeReduzidoRelatorio, False)
+        _send = True
         SaveRGPDLog(_idAlunoIdMatricula, data.ComFoto)
 
         Return
@@ -320,6 +321,7 @@ Public Class S22
 
             ' Service observations are joined with "; " and added after any enrolment notes.
             If observacoes.Any Then
+                If Not String.IsNullOrEmpty(info.Observacoes) Then info.Observacoes += "; "
                 info.Observacoes += String.Join("; ", observacoes)
             End If
 
@@ -356,14 +358,14 @@ Public Class S22
     End Sub
 
     ''' <summary>
-    ''' Collects the distinct ids from the columns PK_Matricula1 to PK_Matricula7 that exist in
+    ''' Collects the distinct ids from the columns PK_Matricula1 to PK_Matricula12 that exist in
     ''' the table. Missing columns are skipped, and a null table gives an empty list.
     ''' </summary>
     Private Function DaIdsMatricula(dt As DataTable) As List(Of Integer)
         Dim result As New List(Of Integer)
 
         If dt IsNot Nothing Then
-            For i As Integer = 1 To 7
+            For i As Integer = 1 To 12
                 If dt.Columns.Contains("PK_Matricula" & i) Then
                     result.AddRange(dt.Distinct(Of Integer)("PK_Matricula" & i))
                 End If
