@@ -33,8 +33,8 @@ Public Class S23
 	End Sub
 
 	''' <summary>
-	''' Print(send) overwrites this and it is never reset, so a later button click reuses whatever
-	''' the last caller passed.
+	''' Print(send) overwrites this, and publishing sets it back to True, so a later button click
+	''' sends again.
 	''' </summary>
 	Dim _send As Boolean = True
 	Dim _pdf As Byte()
@@ -115,6 +115,7 @@ Public Class S23
 		' pages are published, and only then is access logged.
 		PrintAsASync(_data)
 		_pdf = PublishWithFileName(_send, New PrePrintDTO With {.Formato = _data.Config.Formato, .Extensao = _data.Config.Extensao}, NomeReduzidoRelatorio)
+		_send = True
 
 		' Only students that produced a page are logged. A student with no data rows never reaches
 		' PreencheIdent.
@@ -308,10 +309,10 @@ Public Class S23
 	Private Function DaIdsMatricula(dt As DataTable) As List(Of Integer)
 		Dim ret As New List(Of Integer)
 		If dt IsNot Nothing Then
-			' Only PK_Matricula1 to 7 are read, although the default table defines up to 9.
+			' PK_Matricula1 to 9 are read, matching the default table.
 			' Columns absent from the table are skipped. Each column adds its distinct ids, so an
 			' id present in several columns appears more than once.
-			For i = 1 To 7
+			For i = 1 To 9
 				If dt.Columns.Contains("PK_Matricula" & i) Then
 					ret.AddRange(dt.Distinct(Of Integer)("PK_Matricula" & i))
 				End If
