@@ -2,8 +2,8 @@ Imports InovarDal.IdentOrmModel
 Imports InovarDal.DataAcessFactorys
 Imports Gizmox.WebGUI.Forms
 ''' <summary>
-''' All three cache fields are Shared, so they hold what the first caller's school year produced,
-''' for every caller, until FullReset runs.
+''' All three cache fields are Shared; the table and the labels are rebuilt when the caller's
+''' school year differs from the one they were built for, or after FullReset runs.
 ''' </summary>
 Public Class SemestresHelper
     Private Shared Semestres As Boolean
@@ -13,33 +13,49 @@ Public Class SemestresHelper
     ''' semester flag.
     ''' </summary>
     Public Shared Sub FullReset()
-        DT = Nothing
-        Labels = Nothing
-        Semestres = False
+        SyncLock CacheLock
+            DT = Nothing
+            Labels = Nothing
+            Semestres = False
+        End SyncLock
     End Sub
     Private Shared DT As DataTable = Nothing
+    Private Shared ReadOnly CacheLock As New Object()
+    Private Shared DTAno As Integer
+    Private Shared LabelsAno As Integer
     Public Shared Sub SetDataSourcePeriodos(cmb As ComboBox)
-        If DT Is Nothing Then
-            Semestres = Vars.SingularCases.EscolaUsaSemestres(SessionHelper.GetFromSession().AnoLectivo.Inteiro)
-            DT = New DataTable()
-            DT.Columns.Add("key", GetType(Integer))
-            DT.Columns.Add("value", GetType(String))
-            DT.AcceptChanges()
+        Dim anoLetivo As Integer = SessionHelper.GetFromSession().AnoLectivo.Inteiro
+        Dim usaSemestres As Boolean = Vars.SingularCases.EscolaUsaSemestres(anoLetivo)
+        Dim tabela As DataTable = Nothing
+        SyncLock CacheLock
+            If DTAno = anoLetivo Then tabela = DT
+        End SyncLock
+        If tabela Is Nothing Then
+            Semestres = usaSemestres
+            tabela = New DataTable()
+            tabela.Columns.Add("key", GetType(Integer))
+            tabela.Columns.Add("value", GetType(String))
+            tabela.AcceptChanges()
 
 
             For Each element In GetLabledPeriods()
-                DT.Rows.Add(element.Key, element.Value)
+                tabela.Rows.Add(element.Key, element.Value)
             Next
 
+            ' The table is shared only once it is full.
+            SyncLock CacheLock
+                DT = tabela
+                DTAno = anoLetivo
+            End SyncLock
         End If
         ' Each combo is bound to its own copy, so changes made through one control do not touch
         ' the cached table.
-        cmb.SetDataSource(DT.Copy(), "Key", "Value")
+        cmb.SetDataSource(tabela.Copy(), "Key", "Value")
         cmb.TrySetAutoDropDownWidthAccurate()
 
-        ' The session period is preselected only outside semester mode. GetPeriodAtivo also
-        ' rewrites Semestres, so this reads the latest value set by any caller.
-        If Not Semestres Then cmb.SelectedValue = SessionHelper.GetFromSession().AnoLectivo.Periodo
+        ' The session period is preselected only outside semester mode, as read for the caller's
+        ' school year.
+        If Not usaSemestres Then cmb.SelectedValue = SessionHelper.GetFromSession().AnoLectivo.Periodo
 
     End Sub
 
@@ -47,9 +63,10 @@ Public Class SemestresHelper
 
         ' On a cache hit the Semestres flag is not re-read, so it keeps whatever value was last
         ' set.
-        If Labels IsNot Nothing Then Return Labels
-
         Dim anoLetivo As Integer = SessionHelper.GetFromSession().AnoLectivo.Inteiro
+        SyncLock CacheLock
+            If Labels IsNot Nothing AndAlso LabelsAno = anoLetivo Then Return Labels
+        End SyncLock
         Semestres = Vars.SingularCases.EscolaUsaSemestres(anoLetivo)
 
         Dim lista = New Dictionary(Of DW.PeriodsEnum, List(Of String))
@@ -147,7 +164,10 @@ Public Class SemestresHelper
                 list2(item.Key) = String.Join("/", item.Value)
             End If
         Next
-        Labels = list2
+        SyncLock CacheLock
+            Labels = list2
+            LabelsAno = anoLetivo
+        End SyncLock
         Return list2
 
     End Function
