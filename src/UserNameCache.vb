@@ -34,23 +34,25 @@ Public Class UserNameCache
     End Property
     Private Shared ReadOnly Property GetUserFullName(id As Object, usaNomeReduzido As Boolean) As String
         Get
-            ' The first lookup fills the cache without taking semaforoFillHash; only RestartUsers
-            ' refills under that lock.
-            If hash Is Nothing Then FillHash()
-            ' Keys are boxed Int32 values from the fill, so an id passed as Long, String or
-            ' another numeric type never matches and yields "".
-            If hash.ContainsKey(id) = False Then
-                Return ""
-            End If
-            Return If(usaNomeReduzido, hash(id).Item2, hash(id).Item1)
+            ' The first lookup fills the cache under semaforoFillHash, the same lock that
+            ' RestartUsers and the update methods take.
+            SyncLock semaforoFillHash
+                If hash Is Nothing Then FillHash()
+                ' Keys are boxed Int32 values from the fill, so an id passed as Long, String or
+                ' another numeric type never matches and yields "".
+                If hash.ContainsKey(id) = False Then
+                    Return ""
+                End If
+                Return If(usaNomeReduzido, hash(id).Item2, hash(id).Item1)
+            End SyncLock
         End Get
     End Property
 
     Private Shared Sub FillHash()
 
-        ' The new empty dictionary is published before any query runs. Reads during a refill see
-        ' only the rows added so far. If a query throws, hash stays non-null and partly filled,
-        ' and lookups will not trigger another fill.
+        ' The new empty dictionary is published before any query runs. Callers hold
+        ' semaforoFillHash, so reads wait for the refill. If a query throws, hash stays non-null
+        ' and partly filled, and lookups will not trigger another fill.
         hash = New Dictionary(Of Object, Tuple(Of String, String))
 
         Dim pkUtilizadoresComProfessores As New List(Of Integer)
@@ -139,17 +141,21 @@ Public Class UserNameCache
     Public Shared Sub AddItem(pkUtilizador As Object, Nome As String)
         ' Before the first fill this does nothing, because the next fill reads the names from the
         ' database.
-        If hash Is Nothing Then Return
+        SyncLock semaforoFillHash
+            If hash Is Nothing Then Return
 
-        Dim _utilService As New InovarProfissionalDAL.DAL.UtilService
-        Dim nomeReduzido As String = _utilService.DaNomeReduzido(Nome)
-        hash(pkUtilizador) = Tuple.Create(Nome, nomeReduzido)
+            Dim _utilService As New InovarProfissionalDAL.DAL.UtilService
+            Dim nomeReduzido As String = _utilService.DaNomeReduzido(Nome)
+            hash(pkUtilizador) = Tuple.Create(Nome, nomeReduzido)
+        End SyncLock
     End Sub
 
     Public Shared Sub RemoveItem(pkUtilizador)
-        If hash Is Nothing Then Return
+        SyncLock semaforoFillHash
+            If hash Is Nothing Then Return
 
-        hash.Remove(pkUtilizador)
+            hash.Remove(pkUtilizador)
+        End SyncLock
     End Sub
 
     Public Shared Sub RestartUsers()
@@ -160,19 +166,23 @@ Public Class UserNameCache
     End Sub
 
     Public Shared Sub ReplaceUserKey(pkUserOld As Integer, pkUserNew As Integer)
-        If hash Is Nothing Then Return
-        ' If the old key is absent, the new key still gets an entry with empty full and short
-        ' names.
-        Dim nomes As Tuple(Of String, String) = hash.Try(Of Object, Tuple(Of String, String))(pkUserOld, Tuple.Create("", ""))
-        hash.Remove(pkUserOld)
-        hash(pkUserNew) = nomes
+        SyncLock semaforoFillHash
+            If hash Is Nothing Then Return
+            ' If the old key is absent, the new key still gets an entry with empty full and short
+            ' names.
+            Dim nomes As Tuple(Of String, String) = hash.Try(Of Object, Tuple(Of String, String))(pkUserOld, Tuple.Create("", ""))
+            hash.Remove(pkUserOld)
+            hash(pkUserNew) = nomes
+        End SyncLock
     End Sub
 
     Public Shared Sub UpsertUserName(userId As Integer, name As String)
-        If hash Is Nothing Then Return
-        Dim _utilService As New InovarProfissionalDAL.DAL.UtilService
-        Dim nomeReduzido As String = _utilService.DaNomeReduzido(name)
-        hash(userId) = Tuple.Create(name, nomeReduzido)
+        SyncLock semaforoFillHash
+            If hash Is Nothing Then Return
+            Dim _utilService As New InovarProfissionalDAL.DAL.UtilService
+            Dim nomeReduzido As String = _utilService.DaNomeReduzido(name)
+            hash(userId) = Tuple.Create(name, nomeReduzido)
+        End SyncLock
     End Sub
 
     Public Shared Sub AlteraTipoUtilizadorPrograma(nomeactual As String, novonome As String)
