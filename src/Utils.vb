@@ -125,7 +125,6 @@ Public Class Utils
         res = New Drawing.Bitmap(20, 20, Drawing.Imaging.PixelFormat.Format16bppRgb555)
         Using g As Drawing.Graphics = Drawing.Graphics.FromImage(res)
             g.FillRectangle(Drawing.Brushes.White, 0, 0, 20, 20)
-            res = New Drawing.Bitmap(20, 20, g)
         End Using
         Return res
     End Function
@@ -137,7 +136,9 @@ Public Class Utils
     ''' <remarks>Converte GetWhiteBMP para ByteArray</remarks>
     Public Shared Function GetWhiteBMPInByteArray() As Byte()
         Dim conv As New System.Drawing.ImageConverter
-        Return CType(conv.ConvertTo(GetWhiteBMP(), GetType(Byte())), Byte())
+        Using img As System.Drawing.Image = GetWhiteBMP()
+            Return CType(conv.ConvertTo(img, GetType(Byte())), Byte())
+        End Using
     End Function
 
 #End Region
@@ -804,7 +805,7 @@ Public Class Utils
     Public Shared Function GetVWGBaseURL(ByRef myForm As Gizmox.WebGUI.Forms.Control) As String
         Dim uri As System.Uri = myForm.Context.HttpContext.Request.Url
         ' The port is always written out, even when it is the scheme's default.
-        Return uri.Scheme & "://" & uri.Host & ":" & uri.Port & IO.Path.GetDirectoryName(uri.AbsolutePath) & "/"
+        Return uri.Scheme & "://" & uri.Host & ":" & uri.Port & uri.AbsolutePath.Substring(0, uri.AbsolutePath.LastIndexOf("/"c) + 1)
     End Function
 
     Public Shared Function GetPhysicalWebPath(ByRef myForm As Gizmox.WebGUI.Forms.Control) As String
@@ -908,6 +909,7 @@ Public Class Utils
     Public Shared Function GetBaseURL_WithoutPort() As String
 
         Dim urlAtual As String = GetBaseURL()
+        If String.IsNullOrEmpty(urlAtual) Then Return urlAtual
         Dim uri As System.Uri = New Uri(urlAtual)
         'GET BASE SEM O PORT - SE FOR 80 FICA
         If uri.Port > 0 Then
@@ -919,6 +921,7 @@ Public Class Utils
 
     Public Shared Function GetHostFromBaseURL() As String
         Dim urlAtual As String = GetBaseURL()
+        If String.IsNullOrEmpty(urlAtual) Then Return String.Empty
 
         Dim uri As System.Uri = New Uri(urlAtual)
 
@@ -1323,19 +1326,19 @@ Public Class Utils
         Dim myDecimal As Decimal = Math.Abs(Valor)
 
         Select Case True
-            Case myDecimal > 9999 And myDecimal < 99999
+            Case myDecimal > 9999 And myDecimal <= 99999
                 formato = "0,000.00"
-            Case myDecimal > 99999 And myDecimal < 999999
+            Case myDecimal > 99999 And myDecimal <= 999999
                 formato = "00,000.00"
-            Case myDecimal > 999999 And myDecimal < 9999999
+            Case myDecimal > 999999 And myDecimal <= 9999999
                 formato = "000,000.00"
-            Case myDecimal > 9999999 And myDecimal < 99999999
+            Case myDecimal > 9999999 And myDecimal <= 99999999
                 formato = "0,000,000.00"
-            Case myDecimal > 99999999 And myDecimal < 999999999
+            Case myDecimal > 99999999 And myDecimal <= 999999999
                 formato = "00,000,000.00"
-            Case myDecimal > 999999999 And myDecimal < 9999999999D
+            Case myDecimal > 999999999 And myDecimal <= 9999999999D
                 formato = "000,000,000.00"
-            Case myDecimal > 9999999999D And myDecimal < 99999999999D
+            Case myDecimal > 9999999999D And myDecimal <= 99999999999D
                 formato = "0,000,000,000.00"
         End Select
 
@@ -1935,20 +1938,25 @@ NaoTemProfissional:
         Try
             Dim Query As New System.Management.SelectQuery("Win32_ComputerSystem")
             Dim Scope As New System.Management.ManagementScope("\\" & Environment.MachineName & "\root\CIMV2")
-            Dim Searcher As New System.Management.ManagementObjectSearcher(Scope, Query)
+            Using Searcher As New System.Management.ManagementObjectSearcher(Scope, Query)
 
-            ' This query replaces the Win32_ComputerSystem one before the search runs, so only
-            ' Win32_OperatingSystem is read.
-            Query = New System.Management.SelectQuery("Win32_OperatingSystem")
-            Searcher.Query = Query
+                ' This query replaces the Win32_ComputerSystem one before the search runs, so only
+                ' Win32_OperatingSystem is read.
+                Query = New System.Management.SelectQuery("Win32_OperatingSystem")
+                Searcher.Query = Query
 
-            For Each mObj As System.Management.ManagementObject In Searcher.Get()
-                ' These WMI properties are reported in kilobytes.
-                memInfo.TotalPhysicalMemory = mObj.Properties("TotalVisibleMemorySize").Value
-                memInfo.FreePhysicalMemory = mObj.Properties("FreePhysicalMemory").Value
-                memInfo.FreeVirtualMemory = mObj.Properties("FreeVirtualMemory").Value
-                memInfo.TotalVirtualMemorySize = mObj.Properties("TotalVirtualMemorySize").Value
-            Next
+                Using results As System.Management.ManagementObjectCollection = Searcher.Get()
+                    For Each mObj As System.Management.ManagementObject In results
+                        Using mObj
+                            ' These WMI properties are reported in kilobytes.
+                            memInfo.TotalPhysicalMemory = mObj.Properties("TotalVisibleMemorySize").Value
+                            memInfo.FreePhysicalMemory = mObj.Properties("FreePhysicalMemory").Value
+                            memInfo.FreeVirtualMemory = mObj.Properties("FreeVirtualMemory").Value
+                            memInfo.TotalVirtualMemorySize = mObj.Properties("TotalVirtualMemorySize").Value
+                        End Using
+                    Next
+                End Using
+            End Using
         Catch
             ' don't throw an exception
         End Try
