@@ -68,7 +68,7 @@ Public Class UtilsNewLayout
     Public Shared Function CriarNovoAno(novoAno As Integer, activar As Boolean, ip As String) As Boolean
         Dim anoLectivoDict As New AnoLectivoService()
 
-        If anoLectivoDict.DaPKAnoLectivoAno(1, novoAno) > 0 Then
+        If anoLectivoDict.DaPKAnoLectivoAno(ApplicationHelper.GetFromApplication.Escola.ID, novoAno) > 0 Then
             Return True
         End If
 
@@ -130,10 +130,9 @@ Public Class UtilsNewLayout
             currSession.AnoLectivo.Inteiro = ano
         Else
             ' The session ID is zeroed before the persisted activation and before
-            ' CarregaAnoLectivo reloads the year. The user argument is the user name joined
-            ' directly to the IP.
+            ' CarregaAnoLectivo reloads the year. The user argument is the user name.
             currSession.AnoLectivo.ID = 0
-            anoLectivoDict.ActivarAnoLectivo(currApp.Escola.ID, ano, currSession.User.Nome & ip, ip)
+            anoLectivoDict.ActivarAnoLectivo(currApp.Escola.ID, ano, currSession.User.Nome, ip)
         End If
 
         ' The reload runs after both branches so the session reflects the year just set.
