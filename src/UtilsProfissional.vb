@@ -25,6 +25,8 @@ Public Class UtilsProfissional
     ''' </summary>
     Public Shared Function CDateMinha(ByVal Data As String) As DateTime
         Try
+            ' The literal is a culture probe: under a culture that does not read day-month-year it
+            ' throws, so every input goes to the manual parsing in the Catch.
             Dim UmaData As Date = CDate("31-08-2009")
             CDateMinha = CDate(Data)
         Catch ex As Exception
@@ -163,7 +165,12 @@ Public Class UtilsProfissional
     Public Shared Function StreamToByteArray(ByRef stream As System.IO.Stream) As Byte()
         Dim bytesAvailable As Integer = Convert.ToInt32(stream.Length)
         Dim bytes(bytesAvailable - 1) As Byte
-        stream.Read(bytes, 0, bytesAvailable)
+        Dim bytesLidos As Integer = 0
+        Do While bytesLidos < bytesAvailable
+            Dim n As Integer = stream.Read(bytes, bytesLidos, bytesAvailable - bytesLidos)
+            If n = 0 Then Exit Do
+            bytesLidos += n
+        Loop
         stream.Close()
         Return bytes
     End Function
