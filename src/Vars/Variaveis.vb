@@ -56,18 +56,19 @@ Public Class Variaveis
             .BloqueiaNumTurma = oAnoLectivo.BloquearNumOrdemTurma
             .DisponivelParaConsulta = oAnoLectivo.DisponivelParaConsulta
 
-            ' A date is only written when the record has it, so a missing date keeps whatever the
-            ' session held before, possibly from another year.
-            If oAnoLectivo.P1DataInicioHasValue Then .Inicio1PGlobal = oAnoLectivo.P1DataInicio
-            If oAnoLectivo.P1DataFimHasValue Then .Fim1PGlobal = oAnoLectivo.P1DataFim
-            If oAnoLectivo.P2DataInicioHasValue Then .Inicio2PGlobal = oAnoLectivo.P2DataInicio
-            If oAnoLectivo.P2DataFimHasValue Then .Fim2PGlobal = oAnoLectivo.P2DataFim
-            If oAnoLectivo.P3DataInicioHasValue Then .Inicio3PGlobal = oAnoLectivo.P3DataInicio
-            If oAnoLectivo.P3DataFimHasValue Then .Fim3PGlobal = oAnoLectivo.P3DataFim
+            ' A date is only written when the record has it; a missing date is reset to the
+            ' 1 Jan 1900 default of an unset date, so no value from another year is kept.
+            Dim semData As New DateTime(1900, 1, 1)
+            If oAnoLectivo.P1DataInicioHasValue Then .Inicio1PGlobal = oAnoLectivo.P1DataInicio Else .Inicio1PGlobal = semData
+            If oAnoLectivo.P1DataFimHasValue Then .Fim1PGlobal = oAnoLectivo.P1DataFim Else .Fim1PGlobal = semData
+            If oAnoLectivo.P2DataInicioHasValue Then .Inicio2PGlobal = oAnoLectivo.P2DataInicio Else .Inicio2PGlobal = semData
+            If oAnoLectivo.P2DataFimHasValue Then .Fim2PGlobal = oAnoLectivo.P2DataFim Else .Fim2PGlobal = semData
+            If oAnoLectivo.P3DataInicioHasValue Then .Inicio3PGlobal = oAnoLectivo.P3DataInicio Else .Inicio3PGlobal = semData
+            If oAnoLectivo.P3DataFimHasValue Then .Fim3PGlobal = oAnoLectivo.P3DataFim Else .Fim3PGlobal = semData
 
-            If oAnoLectivo.P1DataFimIntercalarHasValue Then .Fim1PIntercalarGlobal = oAnoLectivo.P1DataFimIntercalar
-            If oAnoLectivo.P2DataFimIntercalarHasValue Then .Fim2PIntercalarGlobal = oAnoLectivo.P2DataFimIntercalar
-            If oAnoLectivo.P3DataFimIntercalarHasValue Then .Fim3PIntercalarGlobal = oAnoLectivo.P3DataFimIntercalar
+            If oAnoLectivo.P1DataFimIntercalarHasValue Then .Fim1PIntercalarGlobal = oAnoLectivo.P1DataFimIntercalar Else .Fim1PIntercalarGlobal = semData
+            If oAnoLectivo.P2DataFimIntercalarHasValue Then .Fim2PIntercalarGlobal = oAnoLectivo.P2DataFimIntercalar Else .Fim2PIntercalarGlobal = semData
+            If oAnoLectivo.P3DataFimIntercalarHasValue Then .Fim3PIntercalarGlobal = oAnoLectivo.P3DataFimIntercalar Else .Fim3PIntercalarGlobal = semData
 
             .PeriodoTexto = oAnoLectivo.PeriodoActivo.ToStringPeriodo()
         End With
