@@ -22,6 +22,7 @@ Public Class WarningOnDirty
     ''' warning control restores it and leaves edit mode.
     ''' </summary>
     Public Sub SetWarningControl(ctrl As Control, Optional paintToOriginalColorOnClick As Boolean = True)
+        CleanWarningControl()
         gCtrl = ctrl
         gWOriginalStyle = ctrl.CustomTemplate
 
@@ -38,6 +39,7 @@ Public Class WarningOnDirty
     ''' Starts a new watch list before scanning the given controls.
     ''' </summary>
     Public Sub SetControlsToHandlerWhenDirty(ParamArray ctrl() As Control)
+        Disable()
         gWatchedCtrls = New List(Of Control)
         AddControlsToHandlerWhenDirty(ctrl)
     End Sub
