@@ -151,13 +151,13 @@ Public Class P068
             ' Values are wrapped in single quotes so each formula evaluates to a string
             ' literal.
             numero.Subreports(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(ApplicationHelper.GetFromApplication.Escola_Profissional.NomeImpressao) & "'"
-            numero.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & nomeCurso & "'"
+            numero.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(nomeCurso) & "'"
 
             numero.Subreports(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & Me.ServicoTurma.DaAnoInicioFimCurso(Me._idTurma) & "'"
 
 
             numero.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto & "'"
-            numero.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & nomeTurma & "'"
+            numero.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(nomeTurma) & "'"
 
 
             numero.Subreports(1).DataDefinition.FormulaFields.Item("NomeMod").Text = "'Mod. P068'"
@@ -374,11 +374,11 @@ Public Class P069
 
 
             rptReportDocument.Subreports(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(aplicacao.Escola_Profissional.NomeImpressao) & "'"
-            rptReportDocument.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & nomeCurso & "'"
+            rptReportDocument.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(nomeCurso) & "'"
             rptReportDocument.Subreports(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & Me.ServicoTurma.DaAnoInicioFimCurso(idTurma) & "'"
 
             rptReportDocument.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & sessao.AnoLectivoProfissional.AnoLectivoTexto & "'"
-            rptReportDocument.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & nomeTurma & "'"
+            rptReportDocument.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(nomeTurma) & "'"
 
             rptReportDocument.DataDefinition.FormulaFields.Item("Mes").Text = "'" & NomeMes & "'"
             rptReportDocument.DataDefinition.FormulaFields.Item("TipoFalta").Text = "'" & titulo & "'"
