@@ -116,7 +116,7 @@ Public Class horaDiaSemanaEB179
         End If
 
         If SextaFeira(diaNomeSemanaPortugues) Then
-            Me.HoraSexta = hora
+            obj.HoraSexta = hora
         End If
 
         If Sabado(diaNomeSemanaPortugues) Then
