@@ -59,11 +59,11 @@ Public Class ucCodPostal
     Private _sUtil As New UtilService
     Private _podeCriarCodPostal As Boolean
     Private Sub txtCodPostal4_EnterKeyDown(objSender As Object, objArgs As Gizmox.WebGUI.Forms.KeyEventArgs) Handles txtCodPostal4.EnterKeyDown
+        RaiseEvent FocusAndUpdate(Me, EventArgs.Empty)
         PreencheCp4()
         If _onIsDirtyChanged IsNot Nothing Then
             _onIsDirtyChanged()
         End If
-        RaiseEvent FocusAndUpdate(Me, EventArgs.Empty)
     End Sub
     Private Sub txtCodPostal3_EnterKeyDown(objSender As Object, objArgs As Gizmox.WebGUI.Forms.KeyEventArgs) Handles txtCodPostal3.EnterKeyDown
         PreencheCp3()
@@ -140,6 +140,7 @@ Public Class ucCodPostal
         ' (1333-228)
         ' * Preenchimento automático CP3 e localidade 
         Dim codigoPostalMisiList As List(Of String) = DaCodigoPostalMISI()
+        If codigoPostalMisiList.Count > 3 Then txtLocalidade.Text = codigoPostalMisiList(3)
         CodPostal = New DTOCodigoPostal(txtCodPostal3.Text, txtCodPostal4.Text, txtLocalidade.Text)
         ' A missing or non-numeric Id becomes 0, which is read as a code that does not exist.
         CodPostal.Id = If(codigoPostalMisiList.Count > 0, Utils.CInteger(codigoPostalMisiList(0), 0), 0)
