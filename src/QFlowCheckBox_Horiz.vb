@@ -111,12 +111,12 @@ Public Class QFlowCheckBox_Horiz
         If filled Then
             Dim l As New List(Of QResposta)
             For Each c In Me.PAContent.Controls
-                If TypeOf c Is Gizmox.WebGUI.Forms.CheckBox Then
-                    Dim cc As Gizmox.WebGUI.Forms.CheckBox = c
-                    If cc.Checked Then
+                If TypeOf c Is QCheckBoxWithTextBox Then
+                    Dim cc As QCheckBoxWithTextBox = c
+                    If cc.cbxValor.Checked Then
                         Dim r As New QResposta With {
                             .ID = cc.Tag.ToString(),
-                            .ValorText = cc.Text
+                            .ValorText = cc.cbxValor.Text
                         }
                         l.Add(r)
                     End If
