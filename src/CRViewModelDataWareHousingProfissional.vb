@@ -638,8 +638,8 @@ Partial Public Class CRViewModelDataWareHousingProfissional
             Me.TotalAlunos = total
             Me.Media = notas.Mean
             Me.Desvio = notas.StandardDeviation
-            Me.Maximo = notas.Max
-            Me.Minimo = notas.Min
+            Me.Maximo = If(notas.Length > 0, notas.Max, 0)
+            Me.Minimo = If(notas.Length > 0, notas.Min, 0)
             Me.Mediana = notas.Median
             Me.Moda = notas.Modes.FirstOrDefault
             ' The quartile helpers receive the grades already sorted in ascending order.
