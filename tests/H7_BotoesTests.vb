@@ -406,6 +406,25 @@ Public Class H7_BotoesTests
         Assert.Null(b.PDF)
     End Sub
 
+    ''' <summary>After a print without sending (Print(False)), the user's click on the button downloads the terms list instead of handing it on the bus again.</summary>
+    <Fact>
+    Public Sub S19_clicado_depois_de_Print_False_descarrega_a_listagem()
+        Dim b = JanelaPrincipal.NovoBotao(GetType(S19))
+        Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDe(b))
+        Dim ficheiro = IO.Path.Combine(InovarMais.Core.Web.Downloads.DownloadFolder(), b.NomeReduzidoRelatorio & ".pdf")
+        IO.File.Delete(ficheiro)
+        Dim noBus As New Impresso()
+        InovarMais.Core.Bus.MessageBus.Instance.Register(noBus)
+        Try
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Descendentes(CType(b, Control)).OfType(Of Button)().Single(), {EventArgs.Empty})
+        Finally
+            InovarMais.Core.Bus.MessageBus.Instance.Unregister(noBus)
+        End Try
+        Assert.Null(noBus.Ficheiro)
+        Assert.True(IO.File.Exists(ficheiro))
+        IO.File.Delete(ficheiro)
+    End Sub
+
     ''' <summary>The request answered in its dialog without a student chosen: the warning names the student, nothing prints.</summary>
     <Fact>
     Public Sub AO_23_sem_aluno_avisa_e_nao_imprime()
