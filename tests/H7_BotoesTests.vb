@@ -113,6 +113,21 @@ Public Class H7_BotoesTests
         End Try
     End Sub
 
+    ''' <summary>The class ticked, no student chosen: a second enrolment of the student in the class still prints his term once.</summary>
+    <Fact>
+    Public Sub S05_aluno_com_duas_matriculas_na_turma_tem_um_so_termo()
+        Habilitacao()
+        SessionHelper.GetFromSession().Report.FK_Aluno = 0
+        Dim vezes = Function()
+                        Dim avisos As String = Nothing
+                        Return Text.RegularExpressions.Regex.Matches(If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(S05)), avisos), avisos), AlunoNaTurma.Nome).Count
+                    End Function
+        Dim comUma = vezes()
+        Assert.True(comUma > 0)
+        Linha("matricula", "pk_matricula, fk_aluno, fk_turma, numeroordemturma", 87000, AlunoNaTurma.Id, AlunoNaTurma.Id, 2)
+        Assert.Equal(comUma, vezes())
+    End Sub
+
     ''' <summary>With Word printing off in the school's settings, the diploma on the 2022 template still prints as a PDF that names the student.</summary>
     <Fact>
     Public Sub S02_modelo_2022_sem_Word_permitido_imprime_em_PDF()
