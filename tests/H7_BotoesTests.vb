@@ -128,6 +128,24 @@ Public Class H7_BotoesTests
         Assert.Equal(comUma, vezes())
     End Sub
 
+    ''' <summary>A print tried with no class chosen leaves no sheet behind: the next print of the same button holds the student's sheet once.</summary>
+    <Fact>
+    Public Sub S13_sem_turma_nao_deixa_folha_para_a_impressao_seguinte()
+        Habilitacao()
+        Dim sessao = SessionHelper.GetFromSession().Report
+        Dim vezes = Function(b As IAmReportButton)
+                        Dim avisos As String = Nothing
+                        Return Text.RegularExpressions.Regex.Matches(If(T1_BotoesTests.Imprime(b, avisos), ""), AlunoNaTurma.Nome).Count
+                    End Function
+        Dim umaFolha = vezes(JanelaPrincipal.NovoBotao(GetType(S13)))
+        Assert.True(umaFolha > 0)
+        Dim botao = JanelaPrincipal.NovoBotao(GetType(S13))
+        sessao.FK_Turma = 0
+        Assert.Equal(0, vezes(botao))
+        sessao.FK_Turma = AlunoNaTurma.Id
+        Assert.Equal(umaFolha, vezes(botao))
+    End Sub
+
     ''' <summary>With Word printing off in the school's settings, the diploma on the 2022 template still prints as a PDF that names the student.</summary>
     <Fact>
     Public Sub S02_modelo_2022_sem_Word_permitido_imprime_em_PDF()
