@@ -168,10 +168,9 @@ Public Class S14 : Inherits ButtonReport : Implements IAmReportButton
 
             SiglasDisciplinas.Enqueue(itemI)
         Next
-        ' Uses floating-point division on the list before filtering. For 10 subjects, 10 / 8 + 1 =
-        ' 2.25, so the loop runs 2 times. For 16 subjects it gives 3 blocks, and the third finds
-        ' the queue empty. A block with no subjects still exports a document.
-        Dim cicFor = ((listaDisciplinasTurma.Count / 8) + 1)
+        ' One block per 8 filtered subjects, rounded up. For 10 subjects the loop runs 2 times,
+        ' for 16 subjects 2 times, and with no subjects no document is exported.
+        Dim cicFor = ((SiglasDisciplinas.Count + 7) \ 8)
         Dim AllStreams As New List(Of IO.Stream)
 
         For bloco = 1 To cicFor
@@ -204,7 +203,7 @@ Public Class S14 : Inherits ButtonReport : Implements IAmReportButton
                 rd.Subreports(0).DataDefinition.FormulaFields("NomeEscola").Text = ApplicationHelper.GetFromApplication.Escola.NomeImpressao.ToCrystal(True)
                 rd.DataDefinition.FormulaFields("AnoLectivo").Text = SessionHelper.GetFromSession.AnoLectivo.Texto.ToCrystal(True)
                 rd.DataDefinition.FormulaFields("Ano").Text = String.Concat("'", Turma.DaNomeAnoTurma(pkTurma), "'")
-                rd.DataDefinition.FormulaFields("NomeTurma").Text = String.Concat("'", Turma.DaDesignacaoTurma(pkTurma), "'")
+                rd.DataDefinition.FormulaFields("NomeTurma").Text = Turma.DaDesignacaoTurma(pkTurma).ToCrystal(True)
 
 
                 ' PASSAR A INFORMAÇÃO DAS SIGLAS DAS DISCIPLINAS PARA O RELATÓRIO
