@@ -385,7 +385,7 @@ Public Class S09
         If Not dtDados3 Is Nothing AndAlso dtDados3.Rows.Count > 0 Then
             dados3List = dtDados3.ToTypedList(Of Relatorios.Alunos.EB15_Sec.Formula)
         End If
-        ' Enrolment ids are read from year blocks 1-7 of dtDados1 and of the renumbered dtDados2.
+        ' Enrolment ids are read from all 12 year blocks of dtDados1 and of the renumbered dtDados2.
         ' dtEB012 is Nothing here, so it adds nothing.
         DaIdsMatricula(dtDados1, dtEB012, dtDados2)
 
@@ -527,7 +527,7 @@ Public Class S09
 #End Region
 
     Private Sub DaIdsMatricula(ByVal dt As DataTable, ByVal dt1 As DataTable, ByVal dt2 As DataTable)
-        For i = 1 To 7
+        For i = 1 To 12
             If Not dt Is Nothing AndAlso dt.Columns.Contains("PK_Matricula" & i) Then
                 idsMatricula.AddRange(dt.Distinct(Of Integer)("PK_Matricula" & i))
             End If
