@@ -155,7 +155,7 @@ Public Class P008
             rep.Subreports(0).DataDefinition.FormulaFields("AnoInicioFim").Text = "'" + ServicoTurma.DaAnoInicioFimCurso(Sessao.ReportProfissional.Cursos_IDTurma1) + "'"
             rep.Subreports(0).DataDefinition.FormulaFields("NomeCurso").Text = "'" + UtilsProfissional.FazTexto(ServicoCurso.DaNomeCursoPelaTurma(Sessao.ReportProfissional.Cursos_IDTurma1)) + "'"
 
-            rep.DataDefinition.FormulaFields("NomeTurma").Text = "'" + STituloTurma + "'"
+            rep.DataDefinition.FormulaFields("NomeTurma").Text = "'" + UtilsProfissional.FazTexto(STituloTurma) + "'"
 
             rep.DataDefinition.FormulaFields("Ano1").Text = "'" + Sessao.ReportProfissional.Cursos_AnoLectivo1 + "'"
             rep.DataDefinition.FormulaFields("Ano2").Text = "'" + Sessao.ReportProfissional.Cursos_AnoLectivo2 + "'"
