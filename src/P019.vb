@@ -914,7 +914,7 @@ Public Class P019
             Rep.DataDefinition.FormulaFields("Num_Doc_Aluno").Text = $"'{OutroDocIdent}'"
             Rep.DataDefinition.FormulaFields("ValidadeBI").Text = $"'{validadeDocIdent}'"
             Rep.DataDefinition.FormulaFields("Ano_Conclusao").Text = $"'{AnoConclusao}'"
-            Rep.DataDefinition.FormulaFields("Curso").Text = $"'{NomeCurso}'"
+            Rep.DataDefinition.FormulaFields("Curso").Text = $"'{UtilsProfissional.FazTexto(NomeCurso)}'"
             Rep.DataDefinition.FormulaFields("CertificacaoProfissional").Text = $"'{nomeCertificacao}'"
             Rep.DataDefinition.FormulaFields("PortariaCurso").Text = $"'{PortariaCurso}'"
             Rep.DataDefinition.FormulaFields("Classif_Final").Text = $"'{ClassificacaoFinal}'"
