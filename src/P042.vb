@@ -552,9 +552,9 @@ Public Class P042
             R.Subreports(1).Database.Tables(0).SetDataSource(_LogotiposRelatoriosDataTable)
 
             R.Subreports(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & FazTexto(_EscolaNomeEscolaImpressao) & "'"
-            R.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & NomeCurso & "'"
+            R.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
             R.Subreports(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & AnoInicioFim & "'"
-            R.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & NomeTurma & "'"
+            R.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(NomeTurma) & "'"
             R.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
 
             ' Every page shows the whole chosen range, even when it holds only one month.
