@@ -190,7 +190,7 @@ Public Class P059
             Report.DataDefinition.FormulaFields.Item("NomeEE").Text = "'" & Genero & "'"
             Report.DataDefinition.FormulaFields.Item("NomeAluno").Text = "'" & UtilsProfissional.FazTexto(IA.Nome) & "'"
             Report.DataDefinition.FormulaFields.Item("AnoEscolarActual").Text = "'" & ano & "'"
-            Report.DataDefinition.FormulaFields.Item("Turma").Text = "'" & designacao & "'"
+            Report.DataDefinition.FormulaFields.Item("Turma").Text = "'" & UtilsProfissional.FazTexto(designacao) & "'"
             ' NumeroProcesso fills both NumAluno and NumProcesso.
             Report.DataDefinition.FormulaFields.Item("NumAluno").Text = "'" & IA.NumeroProcesso & "'"
 
