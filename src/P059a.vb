@@ -241,7 +241,7 @@ Public Class P059a
 
             Rel.DataDefinition.FormulaFields.Item("NomeAluno").Text = "'" + UtilsProfissional.FazTexto(di.Nome) + "'"
             Rel.DataDefinition.FormulaFields.Item("AnoEscolarActual").Text = "'" + anocurr + "'"
-            Rel.DataDefinition.FormulaFields.Item("Turma").Text = "'" + turma + "'"
+            Rel.DataDefinition.FormulaFields.Item("Turma").Text = "'" + UtilsProfissional.FazTexto(turma) + "'"
             ' The same process number fills both NumAluno and NumProcesso.
             Rel.DataDefinition.FormulaFields.Item("NumAluno").Text = "'" + CStr(di.NumeroProcesso) + "'"
             Rel.DataDefinition.FormulaFields.Item("Freguesia").Text = "'" + Naturalidade + "'"
