@@ -426,7 +426,7 @@ Public Class P077a
             rptDoc.Subreports(1).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(NomeCurso) & "'"
 
             rptDoc.Subreports(1).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & ServiceT.DaAnoInicioFimCurso(_IDTurma) & "'"
-            rptDoc.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & ServiceT.DaNomeDaTurma(_IDTurma, app.Config_profissional.AnoCurricular123) & "'"
+            rptDoc.DataDefinition.FormulaFields.Item("NomeTurma").Text = "'" & UtilsProfissional.FazTexto(ServiceT.DaNomeDaTurma(_IDTurma, app.Config_profissional.AnoCurricular123)) & "'"
 
             rptDoc.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & mySession.AnoLectivoProfissional.AnoLectivoTexto & "'"
             rptDoc.DataDefinition.FormulaFields.Item("Nome_EE").Text = "'" & UtilsProfissional.FazTexto(NomeEE) & "'"
