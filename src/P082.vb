@@ -174,7 +174,7 @@ Public Class P082
                         objReport.DataDefinition.FormulaFields.Item("AnoLectivo").Text = "'" & _AnoLectivoTexto & "'"
                         objReport.DataDefinition.FormulaFields.Item("NumEpocaRecuperacao").Text = "'" & _Epoca.Nome_Epoca & "'"
                         objReport.DataDefinition.FormulaFields.Item("NomeAluno").Text = "'" & FazTexto(nomealuno) & "'"
-                        objReport.DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & nomeCurso & "'"
+                        objReport.DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(nomeCurso) & "'"
                         objReport.DataDefinition.FormulaFields.Item("RelatorioExcel").Text = "" & False & "" ' excel
 
                         objReport.Subreports(1).DataDefinition.FormulaFields.Item("NomeMod").Text = "'Mod. P082'"
