@@ -275,7 +275,7 @@ Public Class P093
 
             myReportDocument.DataDefinition.FormulaFields("AnoLectivo").Text = "'" + AnoLetivoTexto + "'"
 
-            myReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" + NomeTurma + "'"
+            myReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" + UtilsProfissional.FazTexto(NomeTurma) + "'"
 
             myReportDocument.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P093'"
 
@@ -470,7 +470,7 @@ Public Class P093a
 
             myReportDocument.DataDefinition.FormulaFields("AnoLectivo").Text = "'" + SessionHelper.GetFromSession.AnoLectivoProfissional.AnoLectivoTexto + "'"
 
-            myReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" + _NomeTurma + "'"
+            myReportDocument.DataDefinition.FormulaFields("NomeTurma").Text = "'" + UtilsProfissional.FazTexto(_NomeTurma) + "'"
 
             myReportDocument.Subreports(1).DataDefinition.FormulaFields("NomeMod").Text = "'Mod. P093'"
 
