@@ -196,7 +196,7 @@ Public Class P097
             Cryst.Subreports(1).Database.Tables(0).SetDataSource(APP.Escola_Profissional.LogotiposRelatoriosDataTable)
 
             Cryst.Subreports(0).DataDefinition.FormulaFields.Item("NomeEscola").Text = "'" & UtilsProfissional.FazTexto(APP.Escola_Profissional.NomeImpressao) & "'"
-            Cryst.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & _NomeCurso & "'"
+            Cryst.Subreports(0).DataDefinition.FormulaFields.Item("NomeCurso").Text = "'" & UtilsProfissional.FazTexto(_NomeCurso) & "'"
             Cryst.Subreports(0).DataDefinition.FormulaFields.Item("AnoInicioFim").Text = "'" & _AnoInicioFimTurma & "'"
 
             Cryst.DataDefinition.FormulaFields.Item("Docente").Text = "'" & _NomeProfessor & "'"
