@@ -51,7 +51,6 @@ Public Class H7_BotoesTests
     <InlineData(GetType(S07))>
     <InlineData(GetType(S07a))>
     <InlineData(GetType(S07b))>
-    <InlineData(GetType(S14))>
     <InlineData(GetType(S19))>
     Public Sub Pauta_do_curso_e_disciplinas_da_turma_imprime_o_aluno(tipo As Type)
         CursoEDisciplina()
@@ -85,6 +84,7 @@ Public Class H7_BotoesTests
     <InlineData(GetType(S09), "Não existem registos para imprimir.")>
     <InlineData(GetType(S11), "Não existem registos para imprimir.")>
     <InlineData(GetType(S13), "Não existem dados para imprimir.")>
+    <InlineData(GetType(S14), "Não existem registos para imprimir.")>
     <InlineData(GetType(S02), "O(a) aluno(a) selecionado(a) não tem habilitações.")>
     <InlineData(GetType(S24), "Tem que selecionar um curso.")>
     Public Sub Sem_registos_avisa_e_nao_imprime(tipo As Type, aviso As String)
@@ -413,6 +413,14 @@ Public Class H7_BotoesTests
         Assert.True(texto IsNot Nothing, avisos)
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("1 - UFCD Soldadura H7", texto)
+    End Sub
+
+    ''' <summary>The annotations sheet of an 11th-year class (year key 15), whose subject the course has only in that year, with the full name: the file lists the student.</summary>
+    <Fact>
+    Public Sub S14_imprime_o_aluno_da_disciplina_terminal()
+        CursoEDisciplina()
+        Executa("UPDATE turma SET fk_ano = 15 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        T1_BotoesTests.ImprimeCom(GetType(S14), AlunoNaTurma.Nome, AddressOf NomeCompleto)
     End Sub
 
     ''' <summary>The student's secondary record (registo biográfico): his 10th year (year key 14) in the class, with the subject's grade.</summary>
