@@ -434,6 +434,16 @@ Public Class H7_BotoesTests
         T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome)
     End Sub
 
+    ''' <summary>With no enrolment chosen in the session, the complete secondary record prints the session's student.</summary>
+    <Fact>
+    Public Sub S11_sem_matriculas_escolhidas_imprime_o_aluno_da_sessao()
+        CursoEDisciplina()
+        Executa("UPDATE turma SET fk_ano = 14 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Linha("avaliacaodisciplina", "pk_avaliacaodisciplina, fk_matricula, fk_disciplina, periodo, nota", 87000, AlunoNaTurma.Id, 87000, 1, "15")
+        SessionHelper.GetFromSession().Report.Matriculas = New Dictionary(Of Integer, Integer)
+        T1_BotoesTests.ImprimeCom(GetType(S11), AlunoNaTurma.Nome)
+    End Sub
+
     ''' <summary>Without a class chosen (neither one nor a list), the class sheets warn before their dialog and print nothing.</summary>
     <Theory>
     <InlineData(GetType(AO_06))>
