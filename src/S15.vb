@@ -186,9 +186,6 @@ Public Class S15
         Me._tipo = options.Formato
         Me._extensao = options.Extensao
         Me._comAlineas = options.Alineas
-        ' Whether lessons are counted from summaries is decided by the class stored on the
-        ' instance, and is set again in ImprimeMapa for each printed class.
-        Me._utilizaSumarios = Me._mysession.ConfigTurmaGlobal.CalculaAulasPelosSumarios(Me._FK_Turma)
         Me._folhaEmbrancoSeparar = options.FolhaEmBrancoSeparar
         _matriculasAlunosSelecionados = Me._mysession.Report.Matriculas
         _comMorada = options.ComMorada
