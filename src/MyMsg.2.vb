@@ -15,36 +15,13 @@ Public Class MyMsg(Of Ty, Tn)
     End Sub
 
     Public Shared Sub PrintYN(body As String, subject As String, yes As Action(Of Ty), yes_param As Ty, no As Action(Of Tn), no_param As Tn)
-        ' A body that NullOrEmpty matches shows no dialog and leaves any stored actions unchanged.
+        ' A body that NullOrEmpty matches shows no dialog.
         If body.NullOrEmpty Then Exit Sub
-
-        yes_action = yes
-        yes_action_param = yes_param
-        no_action = no
-        no_action_param = no_param
 
         Dim y As New MyPrintYN.UI(subject)
         y.PopulateForm(body)
         y.AddHandlerTo(Sub() yes.Invoke(yes_param), Sub() no.Invoke(no_param))
         y.ShowDialog()
-    End Sub
-
-    Private Shared yes_action As Action(Of Ty)
-    Private Shared yes_action_param As Ty
-    Private Shared Sub InvokeYes()
-        ' The fields are reset only after the action returns, so an action that throws leaves them
-        ' set. Only this side is reset; the "no" pair stays stored.
-        yes_action.Invoke(yes_action_param)
-        yes_action = Nothing
-        yes_action_param = Nothing
-    End Sub
-
-    Private Shared no_action As Action(Of Tn)
-    Private Shared no_action_param As Tn
-    Private Shared Sub InvokeNo()
-        no_action.Invoke(no_action_param)
-        no_action = Nothing
-        no_action_param = Nothing
     End Sub
 
     Public Shared Sub YN(body As String, yes As Action(Of Ty), yes_param As Ty, objForm As Form)

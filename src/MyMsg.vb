@@ -232,32 +232,12 @@ Public Class MyMsg
     End Sub
     'Para dar suporte a metodos padrão Action(Of Object)
     Public Shared Sub Op(ByVal body As String, ByVal subject As String, ByVal opOne As String, ByVal opTwo As String, ByVal one As Action(Of Object), one_param As Object, ByVal two As Action(Of Object), two_param As Object)
-        ' The fields are assigned before the form is built. The handlers wired below use
-        ' this call's own actions and parameters.
-        _opOne = one
-        _opTwo = two
-        _opOne_param = one_param
-        _opTwo_param = two_param
         With New JEscolheUmaDeDuasOpcoes()
             If one IsNot Nothing Then AddHandler .OpcaoUm, New JEscolheUmaDeDuasOpcoes.OpcaoUmEventHandler(Sub() one.Invoke(one_param))
             If two IsNot Nothing Then AddHandler .OpcaoDois, New JEscolheUmaDeDuasOpcoes.OpcaoDoisEventHandler(Sub() two.Invoke(two_param))
             .PopulateForm(subject, body, opOne, opTwo)
             .ShowDialog()
         End With
-    End Sub
-    ''' <summary>
-    ''' The most recent Op(Action(Of Object)) call's actions and parameters. The dialog's
-    ''' handlers run the actions and parameters of the call that opened it.
-    ''' </summary>
-    Private Shared _opOne As Action(Of Object)
-    Private Shared _opTwo As Action(Of Object)
-    Private Shared _opOne_param As Object
-    Private Shared _opTwo_param As Object
-    Private Shared Sub InvokeOpOneMethod()
-        _opOne.Invoke(_opOne_param)
-    End Sub
-    Private Shared Sub InvokeOpTwoMethod()
-        _opTwo.Invoke(_opTwo_param)
     End Sub
 #End Region
 
@@ -416,12 +396,6 @@ Public Class MyMsg
     End Sub
 
     Public Shared Sub Timer(ByVal duration As Integer, ByVal subject As String, showCloseButton As Boolean, ByVal timeOver As Action(Of Object), timeOver_param As Object, cancel As Action(Of Object), cancel_param As Object)
-        ' The fields are assigned before the box is created and shown, so the countdown can
-        ' never fire before they are set.
-        _timeOver = timeOver
-        _timerCancel = cancel
-        _timeOver_param = timeOver_param
-        _timerCancel_param = cancel_param
         With New MyTimerBox
             ._TituloMensagem = subject
             ._MostraBotaoFechar = showCloseButton
@@ -430,21 +404,6 @@ Public Class MyMsg
             .Show()
             .StartCountDown(duration)
         End With
-    End Sub
-    ''' <summary>
-    ''' As with the Op fields, these hold the values from the latest Timer(Action(Of Object))
-    ''' call; the countdown's handlers run the values of the call that started it.
-    ''' </summary>
-    Private Shared _timeOver As Action(Of Object)
-    Private Shared _timerCancel As Action(Of Object)
-    Private Shared _timeOver_param As Object
-    Private Shared _timerCancel_param As Object
-    Private Shared Sub InvokeTimeOverMethod()
-        _timeOver.Invoke(_timeOver_param)
-    End Sub
-
-    Private Shared Sub InvokeTimerCancelMethod()
-        _timerCancel.Invoke(_timerCancel_param)
     End Sub
 #End Region
 
@@ -539,12 +498,6 @@ Public Class MyMsg
     End Sub
 
     Public Shared Sub YN(ByVal body As String, ByVal subject As String, ByVal showCloseButton As Boolean, ByVal yes As Action(Of Object), yes_param As Object, ByVal no As Action(Of Object), no_param As Object, width As Integer, height As Integer)
-        ' The fields are stored before the dialog exists. A Nothing action skips its
-        ' AddHandler below, so its parameter is stored but never read.
-        _yes = yes
-        _no = no
-        _yes_param = yes_param
-        _no_param = no_param
         With New MyYesOrNoMessageBox
             ._ConteudoMensagem = body
             ._TituloMensagem = subject
@@ -557,20 +510,6 @@ Public Class MyMsg
 
             .ShowDialog()
         End With
-    End Sub
-    ''' <summary>
-    ''' As with the Op and Timer fields, these hold the latest YN(Action(Of Object)) call's
-    ''' values; the buttons' handlers run the values of the call that opened the dialog.
-    ''' </summary>
-    Private Shared _yes As Action(Of Object)
-    Private Shared _no As Action(Of Object)
-    Private Shared _yes_param As Object
-    Private Shared _no_param As Object
-    Private Shared Sub InvokeYesMethod()
-        _yes.Invoke(_yes_param)
-    End Sub
-    Private Shared Sub InvokeNoMethod()
-        _no.Invoke(_no_param)
     End Sub
 #End Region
 
@@ -614,11 +553,8 @@ Public Class MyMsg(Of Ty)
         PrintYN(body, MyMsg.SUBJECT, yes, yes_param)
     End Sub
     Public Shared Sub PrintYN(ByVal body As String, ByVal subject As String, ByVal yes As Action(Of Ty), ByVal yes_param As Ty)
-        ' With an empty body, no action is stored and no dialog opens, so a previously stored
-        ' action stays in place.
+        ' With an empty body no dialog opens.
         If Not NullOrEmpty(body) Then
-            yes_action = yes
-            yes_action_param = yes_param
             With New MyPrintYN.UI(subject)
                 .PopulateForm(body)
                 ' Only the yes button gets an action. Nothing is passed for no, so that choice
@@ -627,20 +563,5 @@ Public Class MyMsg(Of Ty)
                 .ShowDialog()
             End With
         End If
-    End Sub
-    ''' <summary>
-    ''' The latest PrintYN call's action and parameter for this Ty. The yes button runs the
-    ''' action and parameter of the call that opened its dialog.
-    ''' </summary>
-    Private Shared yes_action As Action(Of Ty)
-    Private Shared yes_action_param As Ty
-    Private Shared Sub InvokeYes()
-        ' The action runs before the fields are cleared. If it throws, the stored action and
-        ' parameter stay set until the next PrintYN call for this Ty replaces them.
-        yes_action.Invoke(yes_action_param)
-        yes_action = Nothing
-        ' Assigning Nothing to a generic Ty stores its default value, for example 0 when Ty is
-        ' Integer.
-        yes_action_param = Nothing
     End Sub
 End Class
