@@ -50,7 +50,7 @@ Public Class JanelaEscolhasTests
     ''' <summary>The text of the file the button, made as the start makes it, prints with its dialog answered (when it opens one).</summary>
     Private Shared Function Ficheiro(tipo As Type, Optional escolhe As Action(Of Form) = Nothing) As String
         Dim avisos As String = Nothing
-        Return If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe), avisos)
+        Return If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe), avisos)
     End Function
 
     ''' <summary>The window stays open behind the buttons' dialogs (the print helpers close any other window that opens).</summary>
@@ -69,10 +69,10 @@ Public Class JanelaEscolhasTests
 
         Assert.Contains("Carla Sofia Pereira", Alunos().Items.Cast(Of Object)().Select(Function(a) CStr(CallByName(a, "NomeAluno", CallType.Get))))
         Esconde()
-        Assert.Contains("Programação e Sistemas de Informação", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P008)), GetType(JEscolherDadosP008)))
-        Assert.Contains("Diogo Miguel Santos", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P073)), GetType(JEscolherDadosP073)))
+        Assert.Contains("Programação e Sistemas de Informação", BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P008)), GetType(JEscolherDadosP008)))
+        Assert.Contains("Diogo Miguel Santos", BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P073)), GetType(JEscolherDadosP073)))
         Escolhe("Ano escolar do relatório final de período (todas as suas turmas)", "10.º Ano")
-        Assert.Contains("Classif5: 17 - 20", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P135aWH)), GetType(JEscolhePreImpressaoOpcoes)))
+        Assert.Contains("Classif5: 17 - 20", BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P135aWH)), GetType(JEscolhePreImpressaoOpcoes)))
     End Sub
 
     ''' <summary>TPI1's student with a module not yet passed: P015 asks before her certificate, and prints it on yes.</summary>
@@ -84,7 +84,7 @@ Public Class JanelaEscolhasTests
 
         Dim pergunta As String = Nothing
         ' Each window it opens is answered: the options dialog is printed, the question is answered yes.
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P015)), GetType(Form),
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P015)), GetType(Form),
                                                  Sub(f)
                                                      If Not TypeOf f Is MyYesOrNoMessageBox Then Return
                                                      pergunta = Controlo(Of TextBox)(f, "txtMsg").Text
@@ -111,8 +111,8 @@ Public Class JanelaEscolhasTests
         Esconde()
 
         Dim avisos As String = Nothing
-        Assert.Contains("Maria Fernanda Lopes", If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB033)), avisos), avisos))
-        Assert.Contains("1A", If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB032)), avisos), avisos))
+        Assert.Contains("Maria Fernanda Lopes", If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB033)), avisos), avisos))
+        Assert.Contains("1A", If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB032)), avisos), avisos))
     End Sub
 
     ''' <summary>The recovery season's subject and module chosen: P003b prints the make-up exam of TPI1's student.</summary>
@@ -122,7 +122,7 @@ Public Class JanelaEscolhasTests
         Escolhe("Módulo da época de recuperação", "M1")
         Esconde()
 
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P003b)), GetType(JEscolherDadosP003),
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P003b)), GetType(JEscolherDadosP003),
                                                  Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "CkModuloSeleccionado").Checked = True)
         Assert.Contains("Diogo Miguel Santos", texto)
         Assert.Contains("12 (doze)", texto)
@@ -149,7 +149,7 @@ Public Class JanelaEscolhasTests
         Escolhe("Cargo do docente (profissional)", "Director de Turma")
         Esconde()
 
-        Assert.Contains("Maria Fernanda Lopes", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P045)), Nothing))
+        Assert.Contains("Maria Fernanda Lopes", BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P045)), Nothing))
     End Sub
 
     ''' <summary>TPI1's interim moment chosen: its interim synthesis (P051I) prints the module graded before the moment's end.</summary>
@@ -159,7 +159,7 @@ Public Class JanelaEscolhasTests
         Escolhe("Momento de avaliação intercalar (profissional)", "Intercalar do 1")
         Esconde()
 
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P051I)), GetType(JEscolherDadosSintesesIntercalar),
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P051I)), GetType(JEscolherDadosSintesesIntercalar),
                                                  Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "chkTodos").Checked = True)
         Assert.Contains("Periodo: Intercalar do 1.º período", texto)
         Assert.Contains("M1 - Algoritmia 14 20-11-2026", texto)
@@ -172,8 +172,8 @@ Public Class JanelaEscolhasTests
         Escolhe("Disciplina da turma", "Programação")
         Esconde()
 
-        Assert.Contains("Algoritmia", H6_BotoesTests.Mostrado(GetType(P105)))
-        Assert.Contains("Diogo Miguel Santos", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P111)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional),
+        Assert.Contains("Algoritmia", BotoesProfissionalP083AteP135Tests.Mostrado(GetType(P105)))
+        Assert.Contains("Diogo Miguel Santos", BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P111)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional),
                                                                       Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "CkbAlunoSeleccionado").Checked = True))
     End Sub
 

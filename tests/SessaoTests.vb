@@ -36,7 +36,7 @@ Public Class SessaoTests
             Aguarda(5, Function() Descendentes(janela).OfType(Of ListBox)().Single(Function(l) Not TypeOf l Is CheckedListBox).Items.Count = 2)
         End Using
 
-        Dim texto = T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(CT3)))
+        Dim texto = BotoesEB169AteEB231Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(CT3)))
 
         Assert.Contains("Turma: 1.º1A", texto)
         Assert.Contains("Alunos: 2", texto)

@@ -1,8 +1,8 @@
 Imports System.Windows.Forms
 Imports InovarMais.Core.Bus
 
-''' <summary>The report buttons of the first list (EB003 to EB050), each through its own print path.</summary>
-Public Class T1_BotoesTests
+''' <summary>The report buttons EB003 to EB050, each through its own print path.</summary>
+Public Class BotoesEB003AteEB050Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -70,7 +70,7 @@ Public Class T1_BotoesTests
         End Using
         avisos = String.Join(" | ", textos)
         Dim ficheiro = If(impresso.Ficheiro, botao.PDF)
-        Return If(ficheiro Is Nothing, Nothing, T4_Botoes.Texto(ficheiro))
+        Return If(ficheiro Is Nothing, Nothing, BotoesEB169AteEB231Tests.Texto(ficheiro))
     End Function
 
     ''' <summary>Asserts that the button, made as the start does, prints a file with the text.</summary>
@@ -157,9 +157,9 @@ Public Class T1_BotoesTests
     Public Sub EB028_imprime_a_observacao_escrita_para_o_aluno()
         Executa("INSERT INTO faltaaluno (pk_faltaaluno, fk_matricula, fk_disciplina, data, tempos, justificada, fk_tipofalta) VALUES (@p0, @p1, 1, @p2, 1, false, 1)", 91028, AlunoNaTurma.Id, Date.Today)
         ' The dialog stays open after it prints: it is closed once the print has had its time.
-        T5_ProfissionalTests.Espera = 5
+        BotoesProfissionalP002AteP048Tests.Espera = 5
         Try
-            Dim texto = T5_ProfissionalTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB028)), GetType(JEscolheImpressaoComunicacaoDeFaltas),
+            Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB028)), GetType(JEscolheImpressaoComunicacaoDeFaltas),
                                                      Sub(f)
                                                          Dim linha = Controlo(Of ListView)(f, "lvAlunos").Items.Cast(Of ListViewItem)().Single(Function(i) i.SubItems(1).Text = AlunoNaTurma.Nome)
                                                          linha.Checked = True
@@ -167,7 +167,7 @@ Public Class T1_BotoesTests
                                                      End Sub)
             Assert.Contains("Faltou à visita de estudo", texto)
         Finally
-            T5_ProfissionalTests.Espera = 30
+            BotoesProfissionalP002AteP048Tests.Espera = 30
             Executa("DELETE FROM faltaaluno WHERE pk_faltaaluno = @p0", 91028)
         End Try
     End Sub

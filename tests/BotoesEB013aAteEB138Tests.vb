@@ -2,10 +2,10 @@ Imports System.Windows.Forms
 Imports InovarServices.DALDTOs
 
 ''' <summary>
-''' The report buttons of the list H1 (EB013a to EB138): each prints, through its own code and the answer its dialog
+''' More report buttons from EB013a to EB138: each prints, through its own code and the answer its dialog
 ''' gets, a file that holds the rows the test inserted for the student of the fixture (AlunoNaTurma). Ids 81000-81999.
 ''' </summary>
-Public Class H1_BotoesTests
+Public Class BotoesEB013aAteEB138Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -65,7 +65,7 @@ Public Class H1_BotoesTests
         Executa("UPDATE turma SET fk_escola = 1 WHERE pk_turma = @p0", AlunoNaTurma.Id)
         Executa("UPDATE anolectivo SET p1datafimintercalar = '2026-11-02', p2datafimintercalar = '2027-02-15', p3datafimintercalar = '2027-05-10' WHERE ano = @p0", AlunoNaTurma.Ano)
 
-        T1_BotoesTests.ImprimeCom(tipo, "Quitéria")
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, "Quitéria")
     End Sub
 
     ''' <summary>The general list of the classes ticked in the dialog: the class with its director.</summary>
@@ -74,7 +74,7 @@ Public Class H1_BotoesTests
         Executa("INSERT INTO professor (pk_professor, nome, fk_escola) VALUES (@p0, @p1, 1)", Id, Docente)
         Executa("UPDATE turma SET fk_professordirectorturma = @p0, fk_escola = 1 WHERE pk_turma = @p1", Id, AlunoNaTurma.Id)
 
-        T1_BotoesTests.ImprimeCom(GetType(EB023), Docente,
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB023), Docente,
                                   Sub(f)
                                       For Each linha In Descendentes(f).OfType(Of DataGridView)().SelectMany(Function(g) g.Rows.Cast(Of DataGridViewRow)())
                                           If TypeOf linha.Tag Is DTOTurmas AndAlso CType(linha.Tag, DTOTurmas).PK_Turma = AlunoNaTurma.Id Then linha.Cells(2).Value = True
@@ -89,7 +89,7 @@ Public Class H1_BotoesTests
     Public Sub Aulas_da_turma_entre_datas_imprimem_o_docente(tipo As Type)
         AulaSumariada()
 
-        T1_BotoesTests.ImprimeCom(tipo, Docente, AddressOf Datas)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, Docente, AddressOf Datas)
     End Sub
 
     ''' <summary>The simplified class list and the list of the guardians: the class's student.</summary>
@@ -97,7 +97,7 @@ Public Class H1_BotoesTests
     <InlineData(GetType(EB058F))>
     <InlineData(GetType(EB062))>
     Public Sub Relacao_da_turma_imprime_o_aluno(tipo As Type)
-        T1_BotoesTests.ImprimeCom(tipo, "Quitéria")
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, "Quitéria")
     End Sub
 
     ''' <summary>The guardian who represents the class's parents heads the list with his contact.</summary>
@@ -106,8 +106,8 @@ Public Class H1_BotoesTests
         Executa("INSERT INTO encarregadoeducacao (pk_encarregadoeducacao, nome, telemovel) VALUES (@p0, 'Encarregado H1', '912345678')", Id)
         Executa("UPDATE matricula SET fk_encarregadoeducacao = @p0, representantepais = true WHERE pk_matricula = @p1", Id, AlunoNaTurma.Id)
 
-        T1_BotoesTests.ImprimeCom(GetType(EB062), "RepresentanteEncarregadoEducacao: Encarregado H1")
-        T1_BotoesTests.ImprimeCom(GetType(EB062), "ContactoEE: 912345678")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB062), "RepresentanteEncarregadoEducacao: Encarregado H1")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB062), "ContactoEE: 912345678")
     End Sub
 
     ''' <summary>The student's timetable of the week: the lesson of the class.</summary>
@@ -115,7 +115,7 @@ Public Class H1_BotoesTests
     Public Sub EB067_Aluno_imprime_a_aula_do_horario_da_turma()
         AulaSumariada()
 
-        T1_BotoesTests.ImprimeCom(GetType(EB067_Aluno), "DH1")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB067_Aluno), "DH1")
     End Sub
 
     ''' <summary>The 1st-cycle certificate of a student of the 4th year.</summary>
@@ -123,7 +123,7 @@ Public Class H1_BotoesTests
     Public Sub EB074_certifica_o_aluno_do_4o_ano()
         AnoComDisciplina(Id, "4º Ano")
 
-        T1_BotoesTests.ImprimeCom(GetType(EB074), AlunoNaTurma.Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB074), AlunoNaTurma.Nome)
     End Sub
 
     ''' <summary>The 2nd- and 3rd-cycle certificates: the subjects of the student's last year of the cycle.</summary>
@@ -133,7 +133,7 @@ Public Class H1_BotoesTests
     Public Sub Certificado_do_ciclo_imprime_as_disciplinas_do_aluno(tipo As Type, ano As String)
         AnoComDisciplina(Id, ano)
 
-        T1_BotoesTests.ImprimeCom(tipo, Disciplina)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, Disciplina)
     End Sub
 
     ''' <summary>The same button printed again for another student: the consultation log (RGPD) of the second print names that student only.</summary>
@@ -148,10 +148,10 @@ Public Class H1_BotoesTests
         For Each c In apaga : Executa(c) : Next
         Try
             Dim b = JanelaPrincipal.NovoBotao(GetType(EB094)), avisos As String = Nothing
-            T1_BotoesTests.Imprime(b, avisos)
+            BotoesEB003AteEB050Tests.Imprime(b, avisos)
             SessionHelper.GetFromSession().Report.FK_Aluno = Id
             SessionHelper.GetFromSession().Report.Matriculas = New Dictionary(Of Integer, Integer) From {{Id, Id}}
-            T1_BotoesTests.Imprime(b, avisos)
+            BotoesEB003AteEB050Tests.Imprime(b, avisos)
             Aguarda(20, Function() q(logs).Length = 2)
 
             Assert.Equal({Id}, q($"SELECT identidade FROM rgpd_log_entidade WHERE NOT consultou AND fk_rgpd_log = (SELECT max(pk_rgpd_log) FROM ({logs}) l)"))
@@ -200,7 +200,7 @@ Public Class H1_BotoesTests
         Executa("INSERT INTO monitorempresa (pk_monitorempresa, fk_empresa, nome) VALUES (@p0, @p0, 'Monitor H1')", Id)
         SessionHelper.GetFromSession().Report.FK_Empresa = Id
         Try
-            T1_BotoesTests.ImprimeCom(tipo, texto)
+            BotoesEB003AteEB050Tests.ImprimeCom(tipo, texto)
         Finally
             SessionHelper.GetFromSession().Report.FK_Empresa = 0
         End Try
@@ -215,7 +215,7 @@ Public Class H1_BotoesTests
         Dim r = SessionHelper.GetFromSession().Report
         r.AnosManuaisEscolares = New List(Of KeyValuePair(Of Integer, String)) From {New KeyValuePair(Of Integer, String)(Id, "5º Ano")}
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB135m), "Manual H1")
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB135m), "Manual H1")
         Finally
             r.AnosManuaisEscolares = New List(Of KeyValuePair(Of Integer, String))
         End Try
@@ -260,7 +260,7 @@ Public Class H1_BotoesTests
     <InlineData(GetType(EB047), "H1A")>
     <InlineData(GetType(EB048), "100")>
     Public Sub Estatistica_do_armazem_imprime_a_turma_e_as_notas(tipo As Type, texto As String)
-        ComArmazem(Sub() T1_BotoesTests.ImprimeCom(tipo, texto))
+        ComArmazem(Sub() BotoesEB003AteEB050Tests.ImprimeCom(tipo, texto))
     End Sub
 
     ''' <summary>The assessment record with the PDAs, made for the communications to the guardians: the student's record.</summary>
@@ -280,7 +280,7 @@ Public Class H1_BotoesTests
         Executa("INSERT INTO nomeanoescolar (pk_nomeanoescolar, designacao) VALUES (8, '4º Ano')")
         Executa("UPDATE turma SET fk_ano = 8, fk_escola = 1 WHERE pk_turma = @p0", AlunoNaTurma.Id)
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB101), AlunoNaTurma.Nome)
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB101), AlunoNaTurma.Nome)
         Finally
             Executa("DELETE FROM nomeanoescolar WHERE pk_nomeanoescolar = 8")
         End Try
@@ -294,7 +294,7 @@ Public Class H1_BotoesTests
         Dim r = SessionHelper.GetFromSession().Report
         r.FK_Empresa = Id : r.FK_EmpresaProtocolo = Id
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB131), "Empresa H1")
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB131), "Empresa H1")
         Finally
             r.FK_Empresa = 0 : r.FK_EmpresaProtocolo = 0
         End Try
@@ -318,7 +318,7 @@ Public Class H1_BotoesTests
         Executa("INSERT INTO matriculaalunocefect (pk_matriculaalunocefect, fk_aluno, fk_matricula, fk_empresa, datainicio) VALUES (@p0, @p1, @p1, @p0, '2026-10-01')", Id, AlunoNaTurma.Id)
         Executa("INSERT INTO estagioalunoclausula (pk_estagioalunoclausula, fk_estagioaluno, ordem, clausula, texto) VALUES (@p0, @p0, 1, 'Cláusula H1', 'Horário do estágio H1')", Id)
 
-        T1_BotoesTests.ImprimeCom(GetType(EB112b), "Horário do estágio H1")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB112b), "Horário do estágio H1")
     End Sub
 
     ''' <summary>The interim assessment record of the subject chosen in the session, with the interim dates set: the class's student.</summary>
@@ -329,7 +329,7 @@ Public Class H1_BotoesTests
         Dim r = SessionHelper.GetFromSession().Report
         r.FK_Disciplina = Id
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB115), "Quitéria")
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB115), "Quitéria")
         Finally
             r.FK_Disciplina = 0
             r.ResetDisciplinas()
@@ -346,7 +346,7 @@ Public Class H1_BotoesTests
         Executa("INSERT INTO sumarioapoio (pk_sumarioapoio, fk_professor, fk_disciplina, grupo, data, horainicio, sumario) VALUES (@p0, @p0, @p0, 'G1', '2026-10-01', '10:00', 'Apoio H1')", Id)
         ReportingHelper.AlunosSeleccionadoRelatoriosApoio = New DtoApoiosImpressoes With {.pk_FichaApoio = Id, .idAluno = AlunoNaTurma.Id, .nomeAluno = AlunoNaTurma.Nome, .id_Turma = AlunoNaTurma.Id, .grupo = "G1"}
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB121), "Apoio H1")
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB121), "Apoio H1")
         Finally
             ReportingHelper.AlunosSeleccionadoRelatoriosApoio = Nothing
         End Try
@@ -360,7 +360,7 @@ Public Class H1_BotoesTests
         Executa("INSERT INTO horario (pk_horario, dia, fk_actividadenaolectiva, fk_professor, horainicio, horatermo) VALUES (@p0, '2026-10-06', @p0, @p0, '14:00', '14:50')", Id)
         SessionHelper.GetFromSession().Report.FK_Professor = Id
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB132), Docente, AddressOf Datas)
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB132), Docente, AddressOf Datas)
         Finally
             SessionHelper.GetFromSession().Report.FK_Professor = 0
         End Try
@@ -375,7 +375,7 @@ Public Class H1_BotoesTests
         r.IDAnoEscolarRelatorioTurmas = 9
         r.ListaTurmasRelatorioFinalDePeriodoTurma = New List(Of DTOTurmas) From {New DTOTurmas With {.PK_Turma = AlunoNaTurma.Id, .NomeTurma = "H1A"}}
         Try
-            ComArmazem(Sub() T1_BotoesTests.ImprimeCom(tipo, texto))
+            ComArmazem(Sub() BotoesEB003AteEB050Tests.ImprimeCom(tipo, texto))
         Finally
             r.IDAnoEscolarRelatorioTurmas = 0
             r.ListaTurmasRelatorioFinalDePeriodoTurma = Nothing
@@ -390,7 +390,7 @@ Public Class H1_BotoesTests
         r.IDAnoEscolarRelatorioTurmas = 8
         r.ListaTurmasRelatorioFinalDePeriodoTurma = New List(Of DTOTurmas) From {New DTOTurmas With {.PK_Turma = AlunoNaTurma.Id, .NomeTurma = "H1A"}}
         Try
-            ComArmazem(Sub() T1_BotoesTests.ImprimeCom(GetType(EB135priWH), "Quitéria Teste"), 8, "B")
+            ComArmazem(Sub() BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB135priWH), "Quitéria Teste"), 8, "B")
         Finally
             r.IDAnoEscolarRelatorioTurmas = 0
             r.ListaTurmasRelatorioFinalDePeriodoTurma = Nothing
@@ -413,7 +413,7 @@ Public Class H1_BotoesTests
     <InlineData(GetType(EB079i), "a data intercalar do período não está definida")>
     <InlineData(GetType(EB054), "Não selecionou o(a) docente.")>
     Public Sub Sem_o_que_o_relatorio_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>With no rows for the selection (no summaries, meeting blocks, monitors, grades of the cycle), the reports say so and print nothing.</summary>
@@ -427,7 +427,7 @@ Public Class H1_BotoesTests
     Public Sub Sem_registos_avisa_e_nao_imprime(tipo As Type)
         Dim avisos As String = Nothing
 
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, AddressOf Datas))
+        Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, AddressOf Datas))
         Assert.Matches("Não existem (registos|dados) para imprimir", avisos)
     End Sub
 
@@ -439,10 +439,10 @@ Public Class H1_BotoesTests
         SessionHelper.GetFromSession().Report.FK_Empresa = Id
         Try
             Dim avisos As String = Nothing
-            Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB131)), avisos))
+            Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB131)), avisos))
             Assert.Contains("protocolo", avisos, StringComparison.OrdinalIgnoreCase)
 
-            Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB112b)), avisos))
+            Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB112b)), avisos))
             Assert.Contains("Não estão definidas as cláusulas do contrato", avisos)
         Finally
             SessionHelper.GetFromSession().Report.FK_Empresa = 0
@@ -454,7 +454,7 @@ Public Class H1_BotoesTests
     Public Sub EB062_sem_turma_avisa_depois_do_dialogo()
         Dim r = SessionHelper.GetFromSession().Report
         r.FK_Turma = 0 : r.Turmas = New Dictionary(Of Integer, String)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(EB062)), "Não selecionou a turma")
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(EB062)), "Não selecionou a turma")
     End Sub
 
     ''' <summary>The guardians' meetings list: the meeting's block of the class, with its subject, teacher and times, one page per subject and class.</summary>
@@ -469,7 +469,7 @@ Public Class H1_BotoesTests
         ReportingHelper.PK_ReuniaoEncarregadoEducacao = r
         Try
             Dim avisos As String = Nothing
-            Dim impresso = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB138)), avisos)
+            Dim impresso = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB138)), avisos)
 
             Assert.True(impresso IsNot Nothing, avisos)
             For Each texto In {"Professora Reunião H1", "Ciências Reunião H1", "21-10-2026", "18:30"}

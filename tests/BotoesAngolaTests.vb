@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 
-''' <summary>The report buttons of group G5 (Angola AO_*, CEF*, secretariat S*, A0*, ...), each through its own print path.</summary>
-Public Class T7_BotoesG5
+''' <summary>The report buttons of Angola (AO_*), with some of the CEF courses (CEF*), the secretariat (S*) and others (A0*, ...), each through its own print path.</summary>
+Public Class BotoesAngolaTests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -140,13 +140,13 @@ Public Class T7_BotoesG5
     <InlineData(GetType(AO_16))>
     <InlineData(GetType(AO_16CR))>
     Public Sub Botao_com_periodo_imprime_a_pauta_com_o_aluno(tipo As Type)
-        Assert.Contains(AlunoNaTurma.Nome, T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(tipo), AddressOf Primeiras))
+        Assert.Contains(AlunoNaTurma.Nome, BotoesEB169AteEB231Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), AddressOf Primeiras))
     End Sub
 
     ''' <summary>The class's profile counts the class's students: the fixture's one.</summary>
     <Fact>
     Public Sub CT3_imprime_a_caracterizacao_com_os_alunos_da_turma()
-        Assert.Contains("Alunos: 1", T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(CT3)), AddressOf Primeiras))
+        Assert.Contains("Alunos: 1", BotoesEB169AteEB231Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(CT3)), AddressOf Primeiras))
     End Sub
 
     ''' <summary>The interim assessment sheet of the student (shortened name), once the year sets the first term's interim date for the class's school.</summary>
@@ -156,7 +156,7 @@ Public Class T7_BotoesG5
         Executa("UPDATE anolectivo SET p1datafimintercalar = @p0 WHERE ano = @p1 AND p1datafimintercalar IS NULL", New Date(2026, 11, 6), AlunoNaTurma.Ano)
         Try
             Dim nome = New InovarServices.GLOBAL_.UtilService().ReduzNomeEColocaPriLetraMaiuscula(AlunoNaTurma.Nome)
-            Assert.Contains("NomeAluno: " & nome, T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_14)), AddressOf Primeiras))
+            Assert.Contains("NomeAluno: " & nome, BotoesEB169AteEB231Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_14)), AddressOf Primeiras))
         Finally
             Executa("UPDATE anolectivo SET p1datafimintercalar = NULL WHERE ano = @p0 AND p1datafimintercalar = @p1", AlunoNaTurma.Ano, New Date(2026, 11, 6))
         End Try
@@ -168,7 +168,7 @@ Public Class T7_BotoesG5
         Executa("INSERT INTO ofertacurricular (pk_ofertacurricular, fk_turma) VALUES (@p0, @p0)", AlunoNaTurma.Id)
         Executa("INSERT INTO ofertaturno (pk_ofertaturno, fk_ofertacurricular) VALUES (@p0, @p0)", AlunoNaTurma.Id)
         Try
-            Assert.Contains(AlunoNaTurma.Nome, T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_13)), AddressOf Primeiras))
+            Assert.Contains(AlunoNaTurma.Nome, BotoesEB169AteEB231Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_13)), AddressOf Primeiras))
         Finally
             Executa("DELETE FROM ofertaturno WHERE pk_ofertaturno = @p0", AlunoNaTurma.Id)
             Executa("DELETE FROM ofertacurricular WHERE pk_ofertacurricular = @p0", AlunoNaTurma.Id)
@@ -185,7 +185,7 @@ Public Class T7_BotoesG5
                 "VALUES (@p0, @p0, @p0, 'Escuta com atenção', 1), (@p0 + 1, @p0, @p0 + 1, 'Escreve frases', 1)", AlunoNaTurma.Id)
         Executa("INSERT INTO avaliacaoparametro (fk_matricula, fk_parametrocurriculodisciplina, periodo, nota) VALUES (@p0, @p0, 1, 'B'), (@p0, @p0 + 1, 1, 'S')", AlunoNaTurma.Id)
         Try
-            Dim texto = T4_Botoes.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_13)), AddressOf Primeiras)
+            Dim texto = BotoesEB169AteEB231Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_13)), AddressOf Primeiras)
             Assert.Contains("Escuta com atenção", texto)
             Assert.Contains("Escreve frases", texto)
         Finally

@@ -3,8 +3,8 @@ Imports InovarDal.QuestionariosCommonObjects
 Imports InovarServices.CEdu
 Imports InovarSisoDal.CentralCandidaturas
 
-''' <summary>The buttons of list J5 (S01, S01Gaia, CEF003E, CEdu001, MLC, MLR, ASE_M, CAF_M), each through its own print path.</summary>
-Public Class J5_BotoesTests
+''' <summary>The certificates S01, S01Gaia and CEF003E, the record CEdu001, the candidates' lists MLC and MLR and the municipality's documents ASE_M and CAF_M, each through its own print path.</summary>
+Public Class BotoesCertidoesCandidaturasMunicipioTests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -42,7 +42,7 @@ Public Class J5_BotoesTests
         Dim texto As String = Nothing, lidos As String = Nothing
         AoAbrir(Function(f) f.GetType().Name = "MyYesOrNoMessageBox",
                 Sub(f) Descendentes(f).OfType(Of Button)().First(Function(b) b.Name = If(comComponente, "BtSim", "BtNao")).PerformClick(),
-                Sub() texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), lidos))
+                Sub() texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), lidos))
         avisos = lidos
         Return texto
     End Function
@@ -99,7 +99,7 @@ Public Class J5_BotoesTests
     Public Sub CEF003E_certificado_escolar_imprime_o_aluno()
         CursoCEF("Certificado Escolar", 2)
         Dim avisos As String = Nothing
-        Dim texto = If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(CEF003E)), avisos), "(sem ficheiro) " & avisos)
+        Dim texto = If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(CEF003E)), avisos), "(sem ficheiro) " & avisos)
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("Curso CEF J5", texto)
     End Sub
@@ -110,7 +110,7 @@ Public Class J5_BotoesTests
     <InlineData("Certificado Escolar", 4, "Não existem registos para imprimir.")>
     Public Sub CEF003E_sem_certificado_escolar_avisa(situacao As String, mediaTecnologica As Integer, aviso As String)
         CursoCEF(situacao, mediaTecnologica)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(CEF003E)), aviso)
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(CEF003E)), aviso)
     End Sub
 
 #End Region
@@ -198,7 +198,7 @@ Public Class J5_BotoesTests
     Public Sub MLC_MLR_listam_o_candidato_do_agrupamento(ehMLC As Boolean, texto As String)
         Dim botao As IAmReportButton = If(ehMLC, CType(New MLC(Candidatos(), 75000, "2026/2027", True), IAmReportButton), New MLR(Candidatos(), 75000, "2026/2027"))
         Dim avisos As String = Nothing
-        Dim impresso = If(T1_BotoesTests.Imprime(botao, avisos), "(sem ficheiro) " & avisos)
+        Dim impresso = If(BotoesEB003AteEB050Tests.Imprime(botao, avisos), "(sem ficheiro) " & avisos)
         Assert.Contains(AlunoNaTurma.Nome, impresso)
         Assert.Contains("Encarregado J5", impresso)
         Assert.Contains(texto, impresso)
@@ -213,7 +213,7 @@ Public Class J5_BotoesTests
     Public Sub MLC_MLR_sem_candidatos_avisam(ehMLC As Boolean)
         Dim vazia As New List(Of CandidaturaCab)
         Dim botao As IAmReportButton = If(ehMLC, CType(New MLC(vazia, 75000, "2026/2027", False), IAmReportButton), New MLR(vazia, 75000, "2026/2027"))
-        T1_BotoesTests.AvisaENaoImprime(botao, "Não existem candidatos redutores.")
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(botao, "Não existem candidatos redutores.")
     End Sub
 
 #End Region

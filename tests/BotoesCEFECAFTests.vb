@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 
-''' <summary>The last files brought into the build (CEF003, CAF_EnsinoBasico's P108 and P109): each button through its own print path.</summary>
-Public Class H8_BotoesTests
+''' <summary>The CEF certificates and term (CEF001, CEF003, CEF003N), CAF_EnsinoBasico's P108 and P109, and EB179: each button through its own print path.</summary>
+Public Class BotoesCEFECAFTests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -20,7 +20,7 @@ Public Class H8_BotoesTests
         Executa("INSERT INTO habilitacoes3ciclocef (pk_habilitacoes3ciclocef, fk_aluno, mediasociocultural, mediacientifica, mediatecnologica, ect, paf) VALUES (88000, @p0, 4, 4, 4, 4, 4)", AlunoNaTurma.Id)
         Try
             Dim avisos As String = Nothing
-            Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(CEF003)), avisos)
+            Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(CEF003)), avisos)
             Assert.True(texto IsNot Nothing, avisos)
             Assert.Contains(AlunoNaTurma.Nome, texto)
             Assert.Contains("Curso CEF H8", texto)
@@ -37,7 +37,7 @@ Public Class H8_BotoesTests
     Public Sub P108_imprime_a_renovacao_do_aluno_com_os_consentimentos()
         Executa("INSERT INTO tipoconsentimento (codigo, descricao) VALUES ('H8C', 'Consentimento H8 Teste')")
         Try
-            Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P108)), GetType(JEscolherDadosP056),
+            Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P108)), GetType(JEscolherDadosP056),
                                                      Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "chkIncluirConsentimentosEE").Checked = True)
             Assert.Contains(AlunoNaTurma.Nome, texto)
             Assert.Contains("H8C - Consentimento H8 Teste", texto)
@@ -54,7 +54,7 @@ Public Class H8_BotoesTests
         Executa("INSERT INTO profissional.calendarioepocarecuperacao (pk_calendarioepocarecuperacao, fk_epocarecuperacao, dataprova, horaprova, salaprova, fk_professor) " &
                 "VALUES (88000, 88000, '2026-07-01', '10:00', 'Sala H8', 88000)")
         Try
-            Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P109)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional),
+            Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P109)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional),
                                                      Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "CkbTodosAlunos").Checked = True)
             Assert.Contains("Docente H8 Teste", texto)
             Assert.Contains("Sala H8", texto)
@@ -78,7 +78,7 @@ Public Class H8_BotoesTests
         Try
             Using New Sige3Cantina.ServidorCantina(ApplicationHelper.GetFromApplication().Config.Sige3WebServiceURL, senhas)
                 Dim avisos As String = Nothing
-                Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB179)), avisos,
+                Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB179)), avisos,
                                                    Sub(f)
                                                        Controlo(Of DateTimePicker)(f, "dtpData").Value = New Date(2026, 10, 1)
                                                        Controlo(Of MaskedTextBox)(f, "MTb_Hora").Text = "14:00"
@@ -106,7 +106,7 @@ Public Class H8_BotoesTests
         Executa("INSERT INTO avaliacaodisciplina (pk_avaliacaodisciplina, fk_matricula, fk_disciplina, periodo, nota) VALUES (88500, @p0, 88500, 3, '4')", AlunoNaTurma.Id)
         Try
             Dim avisos As String = Nothing
-            Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos)
+            Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos)
             Assert.True(texto IsNot Nothing, avisos)
             Assert.Contains(AlunoNaTurma.Nome, texto)
             Assert.Matches("Disciplina H8B.*4", texto.Replace(vbLf, " "))

@@ -2,10 +2,10 @@ Imports System.Windows.Forms
 Imports InovarServices.StudentsBox
 
 ''' <summary>
-''' The Excel exports, statistics and charts (G6, G7): each writes the table that its screen left in the session,
+''' The Excel exports, statistics and charts: each writes the table that its screen left in the session,
 ''' or the rows of the chosen class, into the file it prints.
 ''' </summary>
-Public Class T5_ExcelTests
+Public Class ExportacoesExcelTests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()

@@ -1,8 +1,8 @@
 Imports System.Windows.Forms
 Imports InovarMais.Core.Bus
 
-''' <summary>The report buttons that came into the build last (T8), each through its own print path.</summary>
-Public Class T8Tests
+''' <summary>The report buttons EB135bDHW, EB135dWH, EB198, EB203 and EB203b, each through its own print path.</summary>
+Public Class BotoesEB135AteEB203Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -16,7 +16,7 @@ Public Class T8Tests
     <InlineData(GetType(EB203b))>
     <InlineData(GetType(EB198))>
     Public Sub Botao_imprime_o_aluno_da_turma(tipo As Type)
-        T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, AlunoNaTurma.Nome)
     End Sub
 
     ''' <summary>
@@ -50,7 +50,7 @@ Public Class T8Tests
         Dim antes = sessao.Report.IDAnoEscolarRelatorioTurmas
         sessao.Report.IDAnoEscolarRelatorioTurmas = 9
         Try
-            ComArmazem(Sub() T1_BotoesTests.ImprimeCom(GetType(EB135bDHW), "Fisica T8X",
+            ComArmazem(Sub() BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB135bDHW), "Fisica T8X",
                                         Sub(f) Descendentes(f).OfType(Of RadioButton)().First(Function(r) r.Name = "rbt1Periodo").Checked = True))
         Finally
             sessao.Report.IDAnoEscolarRelatorioTurmas = antes
@@ -59,7 +59,7 @@ Public Class T8Tests
 
     <Fact>
     Public Sub EB135dWH_imprime_as_notas_da_disciplina_escolhida()
-        ComArmazem(Sub() T1_BotoesTests.ImprimeCom(GetType(EB135dWH), "5º Fisica T8X",
+        ComArmazem(Sub() BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB135dWH), "5º Fisica T8X",
                                     Sub(f)
                                         Dim lista = Descendentes(f).OfType(Of ListBox)().First(Function(l) l.Name = "lbDisciplinasDoGrupo")
                                         lista.Items.Add("Fisica T8X")

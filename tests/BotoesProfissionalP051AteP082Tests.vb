@@ -1,10 +1,10 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The professional buttons of the fifth list (CT2_profissional, P051-P082xls), made as the start makes them, print the
+''' The professional buttons CT2_profissional and P051-P082xls, made as the start makes them, print the
 ''' rows that each test adds for the fixture's student and class.
 ''' </summary>
-Public Class H5_BotoesTests
+Public Class BotoesProfissionalP051AteP082Tests
     Implements IDisposable
 
     Private Const Id As Integer = 85000, Empresa As String = "Empresa Quitéria Teste"
@@ -20,7 +20,7 @@ Public Class H5_BotoesTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Limpa()
-        H4_BotoesTests.RepoeCursoNaSessao(_ano)
+        BotoesProfissionalP003bAteP070Tests.RepoeCursoNaSessao(_ano)
         Dim sessao = SessionHelper.GetFromSession()
         sessao.ReportProfissional.Reporting_FK_EmpresaSeleccionada = 0
         sessao.ReportProfissional.Reporting_FK_Aluno_FK_TurmaFCTEmpresas = Nothing
@@ -74,13 +74,13 @@ Public Class H5_BotoesTests
         Executa("INSERT INTO profissional.provarecuperacao (pk_provarecuperacao, fk_epocarecuperacao, fk_linhamatriculamodulo, fk_professor, nota, data) VALUES (@p0, @p0, @p0, @p0, '12', '2026-11-10')", Id)
         Executa("INSERT INTO profissional.calendarioepocarecuperacao (pk_calendarioepocarecuperacao, fk_epocarecuperacao, fk_disciplina, fk_modulo, dataprova, horaprova, salaprova, fk_professor) " &
                 "VALUES (@p0, @p0, @p0, @p0, '2026-11-10', '10:00', 'Sala H5', @p0)", Id)
-        _ano = H4_BotoesTests.CursoNaSessao(AlunoNaTurma.Id, Id, Disciplina)
+        _ano = BotoesProfissionalP003bAteP070Tests.CursoNaSessao(AlunoNaTurma.Id, Id, Disciplina)
     End Sub
 
     ''' <summary>The file's text that the button, made as the start does, prints with its dialog (of the named type) answered.</summary>
     Private Shared Function Imprime(tipo As Type, dialogo As String, Optional preenche As Action(Of Form) = Nothing) As String
         Dim janela = If(dialogo Is Nothing, Nothing, GetType(P051).Assembly.GetType("EnsinoBasico." & dialogo, True))
-        Return T5_ProfissionalTests.Imprime(JanelaPrincipal.NovoBotao(tipo), janela, preenche)
+        Return BotoesProfissionalP002AteP048Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), janela, preenche)
     End Function
 
     ''' <summary>Chooses the item of each named combo box of the dialog (by index), once the combo has items (they may come in the background).</summary>
@@ -325,14 +325,14 @@ Public Class H5_BotoesTests
     <InlineData(GetType(P081), "JEscolherDadosP081", Nothing, "Não indicou a disciplina que pretende imprimir.")>
     <InlineData(GetType(P077a), "JListaAlunosTurmaProfissional", Nothing, "Não existem alunos para imprimir")>
     Public Sub Dialogo_sem_dados_ou_escolha_avisa(tipo As Type, dialogo As String, escolha As String, aviso As String)
-        T5_ProfissionalTests.Espera = 3
+        BotoesProfissionalP002AteP048Tests.Espera = 3
         Try
             Imprime(tipo, dialogo, Marca(escolha))
             Assert.Fail("printed")
         Catch ex As Xunit.Sdk.TrueException
             Assert.Contains("MyOwnMessageBox: " & aviso, ex.Message)
         Finally
-            T5_ProfissionalTests.Espera = 30
+            BotoesProfissionalP002AteP048Tests.Espera = 30
         End Try
     End Sub
 

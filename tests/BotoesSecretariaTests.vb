@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 
-''' <summary>The report buttons of list H7 (Angola AO_*, CEF*, secretariat S*, A02, CC01, CT2, PLic, ...), each through its own print path.</summary>
-Public Class H7_BotoesTests
+''' <summary>The report buttons of the secretariat (S*), with some of Angola (AO_*) and the CEF courses (CEF*), and A02, CC01, CT2, PLic, ..., each through its own print path.</summary>
+Public Class BotoesSecretariaTests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -42,7 +42,7 @@ Public Class H7_BotoesTests
     <InlineData(GetType(S16Ex))>
     <InlineData(GetType(S26))>
     Public Sub Botao_com_opcoes_imprime_o_aluno(tipo As Type)
-        T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, AlunoNaTurma.Nome)
     End Sub
 
     ''' <summary>The class sheets of the class's course and subjects, with the full name: the file lists the student.</summary>
@@ -54,7 +54,7 @@ Public Class H7_BotoesTests
     <InlineData(GetType(S19))>
     Public Sub Pauta_do_curso_e_disciplinas_da_turma_imprime_o_aluno(tipo As Type)
         CursoEDisciplina()
-        T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome, AddressOf NomeCompleto)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, AlunoNaTurma.Nome, AddressOf NomeCompleto)
     End Sub
 
     ''' <summary>The Angolan certificates name the student's province and municipality of birth.</summary>
@@ -66,7 +66,7 @@ Public Class H7_BotoesTests
         Linha("ao_municipio", "pk_ao_municipio, designacao", 87000, "Lubango H7")
         Executa("UPDATE identaluno SET fk_provincia = 87000, fk_municipio = 87000 WHERE pk_identaluno = @p0", AlunoNaTurma.Id)
         Dim avisos As String = Nothing
-        Dim texto = If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos), avisos)
+        Dim texto = If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos), avisos)
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("Lubango H7", texto)
     End Sub
@@ -88,7 +88,7 @@ Public Class H7_BotoesTests
     <InlineData(GetType(S02), "O(a) aluno(a) selecionado(a) não tem habilitações.")>
     <InlineData(GetType(S24), "Tem que selecionar um curso.")>
     Public Sub Sem_registos_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>
@@ -107,7 +107,7 @@ Public Class H7_BotoesTests
         sessao.lExamesExternosSecundario = New List(Of InovarServices.DALDTOs.DTODisciplinaParaExame) From {
             New InovarServices.DALDTOs.DTODisciplinaParaExame With {.Pk_Disciplina = 87000, .Fk_Tipo = 1, .CIF = "14", .NotaFinal1F = "150"}}
         Try
-            T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome)
+            BotoesEB003AteEB050Tests.ImprimeCom(tipo, AlunoNaTurma.Nome)
         Finally
             sessao.lExamesExternosSecundario = Nothing
         End Try
@@ -120,7 +120,7 @@ Public Class H7_BotoesTests
         SessionHelper.GetFromSession().Report.FK_Aluno = 0
         Dim vezes = Function()
                         Dim avisos As String = Nothing
-                        Return Text.RegularExpressions.Regex.Matches(If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(S05)), avisos), avisos), AlunoNaTurma.Nome).Count
+                        Return Text.RegularExpressions.Regex.Matches(If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(S05)), avisos), avisos), AlunoNaTurma.Nome).Count
                     End Function
         Dim comUma = vezes()
         Assert.True(comUma > 0)
@@ -135,7 +135,7 @@ Public Class H7_BotoesTests
         Dim sessao = SessionHelper.GetFromSession().Report
         Dim vezes = Function(b As IAmReportButton)
                         Dim avisos As String = Nothing
-                        Return Text.RegularExpressions.Regex.Matches(If(T1_BotoesTests.Imprime(b, avisos), ""), AlunoNaTurma.Nome).Count
+                        Return Text.RegularExpressions.Regex.Matches(If(BotoesEB003AteEB050Tests.Imprime(b, avisos), ""), AlunoNaTurma.Nome).Count
                     End Function
         Dim umaFolha = vezes(JanelaPrincipal.NovoBotao(GetType(S13)))
         Assert.True(umaFolha > 0)
@@ -154,7 +154,7 @@ Public Class H7_BotoesTests
         Dim word = config.PermiteImpressaoWord
         config.PermiteImpressaoWord = False
         Try
-            T1_BotoesTests.ImprimeCom(GetType(S02), AlunoNaTurma.Nome,
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(S02), AlunoNaTurma.Nome,
                                       Sub(f) Descendentes(f).OfType(Of CheckBox)().Single(Function(c) c.Name = "ckbModeloAPartir2022").Checked = True)
         Finally
             config.PermiteImpressaoWord = word
@@ -205,7 +205,7 @@ Public Class H7_BotoesTests
     ''' <summary>The class sheet of the terms chosen in the dialog (the 1st): the file lists the class's student.</summary>
     <Fact>
     Public Sub S03_imprime_a_pauta_do_periodo_escolhido_com_o_aluno()
-        T1_BotoesTests.ImprimeCom(GetType(S03), AlunoNaTurma.Nome,
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(S03), AlunoNaTurma.Nome,
                                   Sub(f)
                                       NomeCompleto(f)
                                       Controlo(Of DataGridView)(f, "dg").Rows(0).Cells(0).Value = True
@@ -217,7 +217,7 @@ Public Class H7_BotoesTests
     Public Sub S03L_com_data_do_ano_letivo_imprime_a_pauta_com_o_aluno()
         Arranque.EntraUtilizador()
         Vars.Variaveis.CarregaSessionHelper()
-        T1_BotoesTests.ImprimeCom(GetType(S03L), AlunoNaTurma.Nome,
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(S03L), AlunoNaTurma.Nome,
                                   Sub(f)
                                       NomeCompleto(f)
                                       Controlo(Of DateTimePicker)(f, "dtpData").Value = New Date(2026, 10, 15)
@@ -228,7 +228,7 @@ Public Class H7_BotoesTests
     <Fact>
     Public Sub S03L_com_data_fora_do_ano_letivo_avisa()
         Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(S03L)), avisos, Sub(f) Controlo(Of DateTimePicker)(f, "dtpData").Value = New Date(2020, 1, 1)))
+        Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(S03L)), avisos, Sub(f) Controlo(Of DateTimePicker)(f, "dtpData").Value = New Date(2020, 1, 1)))
         Assert.Contains("A data não pode estar fora do alcance do ano letivo ativo.", avisos)
     End Sub
 
@@ -236,7 +236,7 @@ Public Class H7_BotoesTests
     <Fact>
     Public Sub S24_imprime_a_pauta_do_curso_escolhido_com_o_aluno()
         Habilitacao()
-        T1_BotoesTests.ImprimeCom(GetType(S24), AlunoNaTurma.Nome,
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(S24), AlunoNaTurma.Nome,
                                   Sub(f)
                                       Controlo(Of RadioButton)(f, "rbtPDF").Checked = True
                                       Dim linha = Controlo(Of DataGridView)(f, "DG").Rows.Cast(Of DataGridViewRow)().First(Function(r) CInt(r.Tag) = 87000)
@@ -321,7 +321,7 @@ Public Class H7_BotoesTests
     Public Sub CC01_imprime_o_aluno_com_o_documento_caducado()
         Executa("UPDATE identaluno SET outrodocident = 'CC87000', validadedocident = @p0 WHERE pk_identaluno = @p1", Date.Today.AddDays(-10), AlunoNaTurma.Id)
         Dim avisos As String = Nothing
-        Dim texto = If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(CC01)), avisos), avisos)
+        Dim texto = If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(CC01)), avisos), avisos)
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("CC87000", texto)
     End Sub
@@ -330,7 +330,7 @@ Public Class H7_BotoesTests
     <Fact>
     Public Sub A02_imprime_as_aulas_da_disciplina_da_turma()
         CursoEDisciplina()
-        T1_BotoesTests.ImprimeCom(GetType(A02), "Disc H7")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(A02), "Disc H7")
     End Sub
 
     ''' <summary>
@@ -343,7 +343,7 @@ Public Class H7_BotoesTests
         report.Turmas = New Dictionary(Of Integer, String) From {{1, "1A"}}
         report.FK_Turma = 1
         report.Nome_Turma = "1A"
-        T1_BotoesTests.ImprimeCom(GetType(CT2), "Ana Sofia Martins")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(CT2), "Ana Sofia Martins")
     End Sub
 
     ''' <summary>
@@ -369,7 +369,7 @@ Public Class H7_BotoesTests
     <InlineData(GetType(CEF005))>
     Public Sub Curso_CEF_concluido_imprime_o_aluno(tipo As Type)
         CursoCEF()
-        T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, AlunoNaTurma.Nome)
     End Sub
 
     ''' <summary>A CEF enrolment not yet concluded has no completion date: the certificate warns and prints nothing.</summary>
@@ -377,7 +377,7 @@ Public Class H7_BotoesTests
     Public Sub CEF003F_sem_data_de_conclusao_avisa_e_nao_imprime()
         CursoCEF()
         Executa("UPDATE matricula SET fk_situacaodamatricula = NULL, datasituacaodamatricula = NULL WHERE pk_matricula = @p0", AlunoNaTurma.Id)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(CEF003F)), "não tem data(s) de conclusão preenchidas.")
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(CEF003F)), "não tem data(s) de conclusão preenchidas.")
     End Sub
 
     ''' <summary>A concluded CEF course still lacks what these documents certify: the school certificate situation, a capitalised UFCD.</summary>
@@ -386,7 +386,7 @@ Public Class H7_BotoesTests
     <InlineData(GetType(CEF003P), "não capitalizou nenhuma UFCD.")>
     Public Sub Curso_CEF_sem_o_que_certifica_avisa(tipo As Type, aviso As String)
         CursoCEF()
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>The concluded CEF course ending in the situation Certificado Escolar: the diploma of school certification names the student.</summary>
@@ -394,7 +394,7 @@ Public Class H7_BotoesTests
     Public Sub CEF002E_com_certificado_escolar_imprime_o_aluno()
         CursoCEF()
         Executa("UPDATE matricula SET transitaextenso = @p0 WHERE pk_matricula = @p1", "Certificado Escolar", AlunoNaTurma.Id)
-        T1_BotoesTests.ImprimeCom(GetType(CEF002E), AlunoNaTurma.Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(CEF002E), AlunoNaTurma.Nome)
     End Sub
 
     ''' <summary>A technological UFCD of the concluded CEF course capitalised with 14, printed as PDF: the partial certificate names the student and lists the module.</summary>
@@ -409,7 +409,7 @@ Public Class H7_BotoesTests
         ' The class's year is also of the specific technological course (2013), whose certificate lists the modules.
         Executa("INSERT INTO nivelensinoano (fk_ano, fk_nivelensino) VALUES (87000, @p0)", CInt(InovarServices.EnsinoBasico.NivelEnsino.CursoEspecificoEducTecnologico2013))
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(CEF003P)), avisos, Sub(f) Controlo(Of RadioButton)(f, "rbtPDF").Checked = True)
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(CEF003P)), avisos, Sub(f) Controlo(Of RadioButton)(f, "rbtPDF").Checked = True)
         Assert.True(texto IsNot Nothing, avisos)
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("1 - UFCD Soldadura H7", texto)
@@ -420,7 +420,7 @@ Public Class H7_BotoesTests
     Public Sub S14_imprime_o_aluno_da_disciplina_terminal()
         CursoEDisciplina()
         Executa("UPDATE turma SET fk_ano = 15 WHERE pk_turma = @p0", AlunoNaTurma.Id)
-        T1_BotoesTests.ImprimeCom(GetType(S14), AlunoNaTurma.Nome, AddressOf NomeCompleto)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(S14), AlunoNaTurma.Nome, AddressOf NomeCompleto)
     End Sub
 
     ''' <summary>The student's secondary record (registo biográfico): his 10th year (year key 14) in the class, with the subject's grade.</summary>
@@ -431,7 +431,7 @@ Public Class H7_BotoesTests
         CursoEDisciplina()
         Executa("UPDATE turma SET fk_ano = 14 WHERE pk_turma = @p0", AlunoNaTurma.Id)
         Linha("avaliacaodisciplina", "pk_avaliacaodisciplina, fk_matricula, fk_disciplina, periodo, nota", 87000, AlunoNaTurma.Id, 87000, 1, "15")
-        T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, AlunoNaTurma.Nome)
     End Sub
 
     ''' <summary>With no enrolment chosen in the session, the complete secondary record prints the session's student.</summary>
@@ -441,7 +441,7 @@ Public Class H7_BotoesTests
         Executa("UPDATE turma SET fk_ano = 14 WHERE pk_turma = @p0", AlunoNaTurma.Id)
         Linha("avaliacaodisciplina", "pk_avaliacaodisciplina, fk_matricula, fk_disciplina, periodo, nota", 87000, AlunoNaTurma.Id, 87000, 1, "15")
         SessionHelper.GetFromSession().Report.Matriculas = New Dictionary(Of Integer, Integer)
-        T1_BotoesTests.ImprimeCom(GetType(S11), AlunoNaTurma.Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(S11), AlunoNaTurma.Nome)
     End Sub
 
     ''' <summary>Without a class chosen (neither one nor a list), the class sheets warn before their dialog and print nothing.</summary>

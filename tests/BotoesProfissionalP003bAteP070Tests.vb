@@ -1,10 +1,10 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The professional reports of list H4 (P003b-P070) and EB020: made as the start makes them for the professional bar,
+''' More professional reports (P003b-P070) and EB020: made as the start makes them for the professional bar,
 ''' they print the rows of the fixture's class that each test adds (course, subject, module, lessons, grades).
 ''' </summary>
-Public Class H4_BotoesTests
+Public Class BotoesProfissionalP003bAteP070Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -146,7 +146,7 @@ Public Class H4_BotoesTests
     <InlineData(GetType(P043), GetType(JEscolherIntervaloDatasProfissional), Disciplina)>
     Public Sub Curso_imprime_as_linhas_do_curso(tipo As Type, dialogo As Type, esperado As String)
         Curso()
-        Assert.Contains(esperado, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), dialogo))
+        Assert.Contains(esperado, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), dialogo))
     End Sub
 
     ''' <summary>The course's reports whose dialog asks for a choice (absence type, subjects, student, month, the yes/no box).</summary>
@@ -159,7 +159,7 @@ Public Class H4_BotoesTests
     <InlineData(GetType(P069), GetType(JEscolherDadosP069), "cmbNomeMes=hoje", Nome)>
     Public Sub Curso_com_a_escolha_no_dialogo_imprime(tipo As Type, dialogo As Type, escolha As String, esperado As String)
         Curso()
-        Assert.Contains(esperado, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), dialogo, Escolhe(escolha)))
+        Assert.Contains(esperado, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), dialogo, Escolhe(escolha)))
     End Sub
 
     ''' <summary>P037 printed without sending hands the map to the host on the bus, not as a download.</summary>
@@ -169,19 +169,19 @@ Public Class H4_BotoesTests
         Dim impresso As New Impresso()
         InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
         Try
-            T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P037)), GetType(JEscolherTipoFaltasP037), Escolhe("CkbInjustificadas"))
+            BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P037)), GetType(JEscolherTipoFaltasP037), Escolhe("CkbInjustificadas"))
         Finally
             InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
         End Try
         Assert.NotNull(impresso.Ficheiro)
-        Assert.Contains("EH", T5_ProfissionalTests.TextoDoFicheiro(impresso.Ficheiro))
+        Assert.Contains("EH", BotoesProfissionalP002AteP048Tests.TextoDoFicheiro(impresso.Ficheiro))
     End Sub
 
     ''' <summary>P041 counts the student's absence in the module: one lesson time, in hours.</summary>
     <Fact>
     Public Sub P041_imprime_as_horas_de_falta_do_modulo()
         Curso()
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P041)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional), Escolhe("CkbAlunoSeleccionado"))
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P041)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional), Escolhe("CkbAlunoSeleccionado"))
         Assert.Contains("Circuitos Hermínia 1 0,83", texto)
     End Sub
 
@@ -191,7 +191,7 @@ Public Class H4_BotoesTests
         Curso()
         SessionHelper.GetFromSession().ReportProfissional.FKTurma_ParaPautasP014 = Id
         Try
-            Assert.Contains(Nome, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P014e)), GetType(JEscolherDadosP014e), Escolhe("CkbNormal")))
+            Assert.Contains(Nome, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P014e)), GetType(JEscolherDadosP014e), Escolhe("CkbNormal")))
         Finally
             SessionHelper.GetFromSession().ReportProfissional.FKTurma_ParaPautasP014 = 0
         End Try
@@ -203,7 +203,7 @@ Public Class H4_BotoesTests
         Curso()
         Executa("INSERT INTO profissional.matriculaalunopap (pk_matriculaalunopap, fk_aluno, fk_turma, projecto, nota, acta) VALUES (@p0, @p1, @p1, 'Projeto Hermínia', '16', 'Ata do júri Hermínia')", K, Id)
         Executa("INSERT INTO profissional.juripap (pk_juripap, fk_matriculaalunopap, nomejuri, nota) VALUES (@p0, @p0, 'Júri Hermínia', '16')", K)
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P050c)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional), Escolhe("CkbTodosAlunos"))
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P050c)), GetType(JEscolherAluno_Todos_SeleccionadoProfissional), Escolhe("CkbTodosAlunos"))
         Assert.Contains(Nome, texto)
         Assert.Contains("Júri Hermínia", texto)
     End Sub
@@ -221,7 +221,7 @@ Public Class H4_BotoesTests
         sessao.ConfigTurmaProfissional.Remove(Id)
         sessao.ReportProfissional.Reporting_Actas_IDActaSeleccionadaDC = K
         Try
-            Assert.Contains(Professor, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P070)), GetType(JEscolherProfessoresP070), Escolhe("CkProfessoresTurma")))
+            Assert.Contains(Professor, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P070)), GetType(JEscolherProfessoresP070), Escolhe("CkProfessoresTurma")))
         Finally
             sessao.ReportProfissional.Reporting_Actas_IDActaSeleccionadaDC = 0
             Executa("DELETE FROM dadosextraturma WHERE fk_turma = @p0", Id)
@@ -237,7 +237,7 @@ Public Class H4_BotoesTests
         Executa("INSERT INTO sumarioactividadenaolectiva (pk_sumarioactividadenaolectiva, fk_turma, fk_actividadenaolectiva, data, horainicio, horatermo, fk_professor, sumario) VALUES (@p0, @p1, 1, '2026-10-07', '14:00', '15:00', @p0, 'Reunião Hermínia')", K, Id)
         SessionHelper.GetFromSession().Report.FK_Professor = K
         Try
-            Assert.Contains("07-10-2026 14:00 15:00", T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P047)), GetType(JEscolherCargo), Escolhe("cmbCargo=Director de Turma")))
+            Assert.Contains("07-10-2026 14:00 15:00", BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P047)), GetType(JEscolherCargo), Escolhe("cmbCargo=Director de Turma")))
         Finally
             SessionHelper.GetFromSession().Report.FK_Professor = 0
             Executa("DELETE FROM sumarioactividadenaolectiva WHERE pk_sumarioactividadenaolectiva = @p0", K)
@@ -255,7 +255,7 @@ Public Class H4_BotoesTests
                           Aguarda(15, Function() combo("cmbDatas").Items.Count > 0)
                           combo("cmbDatas").SelectedIndex = 0
                       End Sub
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P049)), GetType(JEscolherModuloData), escolhe)
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P049)), GetType(JEscolherModuloData), escolhe)
         Assert.Contains(Nome, texto)
         Assert.Contains("20-10-2026", texto)
     End Sub
@@ -267,7 +267,7 @@ Public Class H4_BotoesTests
     Public Sub Aluno_com_media_final_de_curso_imprime_o_diploma(tipo As Type, dialogo As Type)
         Curso()
         Executa("INSERT INTO profissional.habilitacao (pk_habilitacao, fk_matricula, mediacurso, mediacurso_declei139, pap, fct, anolectivoconclusao) VALUES (@p0, @p1, 15, 15, 16, 17, '2026')", K, Id)
-        Assert.Contains(Nome, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), dialogo))
+        Assert.Contains(Nome, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), dialogo))
     End Sub
 
     ''' <summary>The class lists of the professional class print its student.</summary>
@@ -275,7 +275,7 @@ Public Class H4_BotoesTests
     <InlineData(GetType(P039), GetType(JEscolherDadosP039))>
     <InlineData(GetType(P068), GetType(JEscolhePreImpressaoOpcoes))>
     Public Sub Lista_da_turma_imprime_o_aluno(tipo As Type, dialogo As Type)
-        Assert.Contains(Nome, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), dialogo))
+        Assert.Contains(Nome, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), dialogo))
     End Sub
 
     ''' <summary>P039 with a class that has no students yet chosen before the fixture's class still prints the fixture's class.</summary>
@@ -286,7 +286,7 @@ Public Class H4_BotoesTests
         Dim turmas = sessao.Report.Turmas
         sessao.Report.Turmas = New Dictionary(Of Integer, String) From {{K, "TV"}, {Id, "TT"}}
         Try
-            Assert.Contains(Nome, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P039)), GetType(JEscolherDadosP039)))
+            Assert.Contains(Nome, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P039)), GetType(JEscolherDadosP039)))
         Finally
             sessao.Report.Turmas = turmas
             Executa("DELETE FROM profissional.turma WHERE pk_turma = @p0", K)
@@ -298,7 +298,7 @@ Public Class H4_BotoesTests
     Public Sub P006b_imprime_as_horas_da_FCT()
         Curso()
         Executa("UPDATE profissional.disciplina SET nomeextenso = 'Formação em Contexto de Trabalho (FCT)' WHERE pk_disciplina = @p0", K)
-        Assert.Contains(Professor, T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P006b)), GetType(JEscolherDadosP006)))
+        Assert.Contains(Professor, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P006b)), GetType(JEscolherDadosP006)))
     End Sub
 
     ''' <summary>
@@ -312,7 +312,7 @@ Public Class H4_BotoesTests
             .Reporting_FK_Disciplina_EpocaRecuperacao = New List(Of Integer) From {K}
             .Reporting_FK_Modulo_EpocaRecuperacao = K
         End With
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P003b)), GetType(JEscolherDadosP003), Escolhe("CkModuloSeleccionado"))
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P003b)), GetType(JEscolherDadosP003), Escolhe("CkModuloSeleccionado"))
         Assert.Contains(Nome, texto)
         Assert.Contains("12 (doze)", texto)
     End Sub
@@ -321,7 +321,7 @@ Public Class H4_BotoesTests
     Public Sub P003b_sem_disciplina_escolhida_avisa()
         SessionHelper.GetFromSession().ReportProfissional.Reporting_FK_Disciplina_EpocaRecuperacao = New List(Of Integer)
         Try
-            Dim b = T5_ProfissionalTests.Botao(GetType(P003b))
+            Dim b = BotoesProfissionalP002AteP048Tests.Botao(GetType(P003b))
             Assert.StartsWith("Não indicou a disciplina.", AvisoDe(Sub() b.Print(False)))
         Finally
             SessionHelper.GetFromSession().ReportProfissional.Reporting_FK_Disciplina_EpocaRecuperacao = Nothing
@@ -345,14 +345,14 @@ Public Class H4_BotoesTests
     <InlineData(GetType(P069), GetType(JEscolherDadosP069), "Não indicou o Mês.")>
     <InlineData(GetType(P070), GetType(JEscolherProfessoresP070), "Não selecionou a ata para impressão.")>
     Public Sub Turma_sem_curso_com_as_escolhas_por_omissao_avisa(tipo As Type, dialogo As Type, aviso As String)
-        T5_ProfissionalTests.Espera = 3
+        BotoesProfissionalP002AteP048Tests.Espera = 3
         Try
-            T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), dialogo)
+            BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), dialogo)
             Assert.Fail("printed")
         Catch ex As Xunit.Sdk.TrueException
             Assert.Contains(aviso, ex.Message)
         Finally
-            T5_ProfissionalTests.Espera = 30
+            BotoesProfissionalP002AteP048Tests.Espera = 30
         End Try
     End Sub
 
@@ -364,7 +364,7 @@ Public Class H4_BotoesTests
 
     <Fact>
     Public Sub EB020_imprime_o_pedido_do_aluno()
-        Assert.Contains(Nome, T5_ProfissionalTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB020)), GetType(MyYesOrNoMessageBox), Escolhe("BtSim")))
+        Assert.Contains(Nome, BotoesProfissionalP002AteP048Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB020)), GetType(MyYesOrNoMessageBox), Escolhe("BtSim")))
     End Sub
 
 End Class

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports InovarMais.Core.Shared
 
 ''' <summary>The report buttons EB193b, EB202, EB204, EB205, EB207, EB222, EB222_X and EB233: each through its own print path, with the rows the test inserted.</summary>
-Public Class J3_BotoesTests
+Public Class BotoesEB193bAteEB233Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -58,7 +58,7 @@ Public Class J3_BotoesTests
         Linha("sumario", "pk_sumario, fk_horario, fk_professor, data, texto", K, K, K, Today, "Frações J3")
         Linha("sumario", "pk_sumario, fk_horario, fk_professor, data, texto", K + 1, K, K, Today.AddDays(-1), "Decimais J3")
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB204)), avisos,
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB204)), avisos,
                                            Sub(f)
                                                Combo(0, porTurma)(f)
                                                Combo(1, valores)(f)
@@ -79,7 +79,7 @@ Public Class J3_BotoesTests
         Linha("horaextraprofessor", "pk_horaextraprofessor, fk_professor, data, horas, lecionada, descricao", K + 1, K, Today, 1D, False, "Substituição J3")
         If Not todos Then SessionHelper.GetFromSession().Report.FK_Professor = K
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB233)), avisos,
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB233)), avisos,
                                            Sub(f)
                                                Combo(0, horas)(f)
                                                Descendentes(Descendentes(f).OfType(Of PreImpressao_TodosDocentes)().Single()).OfType(Of CheckBox)().Single().Checked = todos
@@ -93,7 +93,7 @@ Public Class J3_BotoesTests
     Public Sub EB207_imprime_a_planificacao_das_disciplinas_da_turma()
         DisciplinaDaTurma("Geometria J3")
         Linha("planificacaoconteudo", "pk_planificacaoconteudo, anolectivo, profissional, fk_turma, fk_disciplina, conteudo, totalsumarios, numeroordem", K, AlunoNaTurma.Ano, True, Id, K, "Triângulos J3", 6, 1)
-        T1_BotoesTests.ImprimeCom(GetType(EB207), "Triângulos J3", Sub(f) Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtnSim").Checked = True)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB207), "Triângulos J3", Sub(f) Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtnSim").Checked = True)
     End Sub
 
     ''' <summary>The assessment sheet of the class (1st term), with the full name chosen in the dialog: the student.</summary>
@@ -101,7 +101,7 @@ Public Class J3_BotoesTests
     Public Sub EB202_imprime_a_pauta_com_o_aluno()
         DisciplinaDaTurma("Ciências J3")
         Linha("avaliacaodisciplina", "pk_avaliacaodisciplina, fk_matricula, fk_disciplina, periodo, nota", K, Id, K, 1, "4")
-        T1_BotoesTests.ImprimeCom(GetType(EB202), Nome, Sub(f) Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtnCompleto").Checked = True)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB202), Nome, Sub(f) Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtnCompleto").Checked = True)
     End Sub
 
     ''' <summary>The student concluded the 9th year (his enrolment's situation) with a 3rd-term grade in the class's subject, and his 3rd-cycle record of the year.</summary>
@@ -118,7 +118,7 @@ Public Class J3_BotoesTests
     Public Sub EB222_imprime_o_certificado_do_aluno_que_concluiu_o_ciclo()
         ConcluiuO9Ano()
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB222)), avisos, AddressOf EmPdf)
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB222)), avisos, AddressOf EmPdf)
         Assert.True(texto IsNot Nothing AndAlso texto.Contains(Nome) AndAlso texto.Contains("Físico-Química J3"), texto & " / " & avisos)
     End Sub
 
@@ -146,7 +146,7 @@ Public Class J3_BotoesTests
     Public Sub EB205_imprime_o_plano_de_turma_com_a_resposta_da_turma()
         PlanoComTexto("Turma participativa J3")
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB205)), avisos, AddressOf EmPdf)
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB205)), avisos, AddressOf EmPdf)
         Assert.True(texto IsNot Nothing AndAlso texto.Contains("Observações J3") AndAlso texto.Contains("Turma participativa J3"), texto & " / " & avisos)
     End Sub
 
@@ -160,7 +160,7 @@ Public Class J3_BotoesTests
         Finally
             InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
         End Try
-        Return If(impresso.Ficheiro Is Nothing, "(sem ficheiro)", T4_Botoes.Texto(impresso.Ficheiro))
+        Return If(impresso.Ficheiro Is Nothing, "(sem ficheiro)", BotoesEB169AteEB231Tests.Texto(impresso.Ficheiro))
     End Function
 
     ''' <summary>The characterisation in figures of the classes of the questionnaire ticked in its dialog: the question and the student's answer.</summary>
@@ -193,7 +193,7 @@ Public Class J3_BotoesTests
         report.Turmas = New Dictionary(Of Integer, String)
         report.FK_Aluno = 0
         report.Matriculas = New Dictionary(Of Integer, Integer)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>
@@ -205,7 +205,7 @@ Public Class J3_BotoesTests
     <InlineData(GetType(EB222), "ainda não completou o ciclo")>
     <InlineData(GetType(EB202), "Não existem registos para imprimir")>
     Public Sub Sem_o_que_o_relatorio_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>
@@ -218,7 +218,7 @@ Public Class J3_BotoesTests
         DisciplinaDaTurma("Inglês J3")
         Linha("avaliacaodisciplina", "pk_avaliacaodisciplina, fk_matricula, fk_disciplina, periodo, nota", K, Id, K, 3, "2")
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB202)), avisos,
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB202)), avisos,
                                            Sub(f)
                                                Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbt3Periodo").Checked = True
                                                Descendentes(Descendentes(f).OfType(Of PreImpressao_Estatistica)().Single()).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtnSim").Checked = True
@@ -242,7 +242,7 @@ Public Class J3_BotoesTests
         report.FK_Disciplina = K + 1
         Try
             Dim avisos As String = Nothing
-            Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB207)), avisos)
+            Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB207)), avisos)
             Assert.True(texto IsNot Nothing AndAlso texto.Contains("Equações J3"), texto & " / " & avisos)
             Assert.DoesNotContain("Triângulos J3", texto)
         Finally

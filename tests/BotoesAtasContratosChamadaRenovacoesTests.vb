@@ -1,11 +1,11 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' J2's report buttons (council minutes EB111/EB111b, training contract EB112, call sheets EB134/EB134a/EB134b,
+''' The report buttons of the council minutes EB111/EB111b, training contract EB112, call sheets EB134/EB134a/EB134b,
 ''' enrolment renewals EB194): each through its own print path, with the rows the test inserts for the student of
 ''' AlunoNaTurma; then the rules and warnings these files hold.
 ''' </summary>
-Public Class J2_BotoesTests
+Public Class BotoesAtasContratosChamadaRenovacoesTests
     Implements IDisposable
 
     Private Const Id As Integer = 72001
@@ -41,7 +41,7 @@ Public Class J2_BotoesTests
     ''' <summary>The text of the file the button (made as the start does) prints with the dialog answered; fails when none.</summary>
     Private Shared Function ImpressoDe(tipo As Type, Optional escolhe As Action(Of Form) = Nothing) As String
         Dim avisos As String = Nothing
-        Dim impresso = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe)
+        Dim impresso = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe)
         Assert.True(impresso IsNot Nothing, $"{tipo.Name}: {avisos}")
         Return impresso
     End Function
@@ -160,7 +160,7 @@ Public Class J2_BotoesTests
     <InlineData(True, "Não selecionou o(a) aluno(a).")>
     Public Sub EB112_sem_aluno_ou_clausulas_avisa(semAluno As Boolean, aviso As String)
         If semAluno Then SessionHelper.GetFromSession().Report.FK_Aluno = 0
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(EB112)), aviso)
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(GetType(EB112)), aviso)
     End Sub
 
 #End Region
@@ -202,7 +202,7 @@ Public Class J2_BotoesTests
     <InlineData(GetType(EB134a))>
     Public Sub Pauta_de_chamada_imprime_os_alunos_da_disciplina(tipo As Type)
         DisciplinaDoAno()
-        T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome, AddressOf Escolhe)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, AlunoNaTurma.Nome, AddressOf Escolhe)
     End Sub
 
     ''' <summary>Only the students ticked in the dialog are called: the unticked classmate is left out.</summary>
@@ -231,7 +231,7 @@ Public Class J2_BotoesTests
         SessionHelper.GetFromSession().AnoLectivo.Fim3PGlobal = Today.AddDays(-1)
         Dim avisos As String = Nothing
 
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, AddressOf Escolhe))
+        Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, AddressOf Escolhe))
         Assert.Contains("A data não pode estar fora do alcance do ano letivo ativo.", avisos)
     End Sub
 

@@ -1,8 +1,8 @@
 Imports System.Windows.Forms
 Imports InovarMais.Core.Shared
 
-''' <summary>The report buttons EB208-EB234 and EFA67 of the third list: each through its own print path, with the rows the test inserted.</summary>
-Public Class H3_BotoesTests
+''' <summary>The report buttons EB208-EB234 and EFA67: each through its own print path, with the rows the test inserted.</summary>
+Public Class BotoesEB208AteEB234Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -78,12 +78,12 @@ Public Class H3_BotoesTests
     <InlineData(GetType(EB223))>
     Public Sub Pauta_em_excel_da_turma_escolhida_tem_o_aluno(tipo As Type)
         Executa("UPDATE turma SET fk_escola = 1 WHERE pk_turma = @p0", Id)
-        T1_BotoesTests.ImprimeCom(tipo, Nome, AddressOf TodasAsTurmas)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, Nome, AddressOf TodasAsTurmas)
     End Sub
 
     <Fact>
     Public Sub EB234_imprime_a_ficha_periodica_do_aluno()
-        T1_BotoesTests.ImprimeCom(GetType(EB234), Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB234), Nome)
     End Sub
 
     ''' <summary>The instrument teachers' list: the teacher, the instrument (the subject's name after its dash) and the student of the lesson.</summary>
@@ -111,7 +111,7 @@ Public Class H3_BotoesTests
         Linha("criteriosavalv2", "pk_criteriosavalv2, aplicacao, fk_curso, anoletivo, fk_organizacao, fk_disciplina, fk_dominio, fk_subdominio, peso",
               83000, CInt(AppItem.EnsinoBasico), 83000, AlunoNaTurma.Ano, 83000, 83000, 83000, 83000, 60)
         Linha("criteriosavalv2peso", "fk_criteriosavalv2, periodo, peso", 83000, 1, 100)
-        T1_BotoesTests.ImprimeCom(GetType(EB208), "Teste escrito H3")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB208), "Teste escrito H3")
     End Sub
 
     ''' <summary>The evaluations along the year, for all the class's students with the pages of those without records: the student.</summary>
@@ -119,7 +119,7 @@ Public Class H3_BotoesTests
     Public Sub EB229_imprime_todos_os_alunos_com_os_sem_registos()
         SessionHelper.GetFromSession().Report.IDTurma_EB208 = Id
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(New EB229(False), avisos,
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(New EB229(False), avisos,
                                            Sub(f)
                                                Descendentes(f).OfType(Of RadioButton)().Single(Function(r) r.Name = "rbtnSim").Checked = True
                                                Descendentes(f).OfType(Of CheckBox)().Single(Function(c) c.Name = "ckbIncluirPaginasAlunosSemRegisto").Checked = True
@@ -132,7 +132,7 @@ Public Class H3_BotoesTests
     Public Sub EB230_imprime_o_registo_de_aprendizagem_do_aluno()
         Linha("registoaprendizagem", "pk_registoaprendizagem, fk_aluno, anolectivo, area, descricao", 83000, Id, AlunoNaTurma.Ano, "Ciências", "Clube de robótica H3")
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(New EB230(AppItem.EnsinoBasico), avisos)
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(New EB230(AppItem.EnsinoBasico), avisos)
         Assert.True(texto IsNot Nothing AndAlso texto.Contains("Clube de robótica H3"), texto & " / " & avisos)
     End Sub
 
@@ -163,14 +163,14 @@ Public Class H3_BotoesTests
     <Fact>
     Public Sub EB209k_exporta_a_avaliacao_das_medidas_do_aluno()
         AvaliacaoDaMedida()
-        T1_BotoesTests.ImprimeCom(GetType(EB209k), Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB209k), Nome)
     End Sub
 
     ''' <summary>The statistics of the measures of the year: the category of the decided measure.</summary>
     <Fact>
     Public Sub EB209j_imprime_a_categoria_das_medidas_decididas()
         MedidaDoAluno()
-        T1_BotoesTests.ImprimeCom(GetType(EB209j), "Universal H3")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB209j), "Universal H3")
     End Sub
 
     ''' <summary>The student's accommodations per subject (EB209a, EB209c: the accommodation) and the class's decided measures (EB209d).</summary>
@@ -180,7 +180,7 @@ Public Class H3_BotoesTests
     <InlineData(GetType(EB209d), "Tutoria H3")>
     Public Sub Medidas_do_aluno_imprimem_a_acomodacao_ou_a_medida(tipo As Type, texto As String)
         MedidaDoAluno()
-        T1_BotoesTests.ImprimeCom(tipo, texto)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, texto)
     End Sub
 
     ''' <summary>The accommodations of the class's students in the subject chosen in the session: the accommodation.</summary>
@@ -192,7 +192,7 @@ Public Class H3_BotoesTests
         report.FK_Disciplina = 83000
         report.Reporting_Nome_Disciplina = "Geografia H3"
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB209b), "Tempo extra H3")
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB209b), "Tempo extra H3")
         Finally
             report.FK_Disciplina = antes.Item1
             report.Reporting_Nome_Disciplina = antes.Item2
@@ -217,7 +217,7 @@ Public Class H3_BotoesTests
         Dim botao = CType(If(tipo.GetConstructor({GetType(Integer)}) IsNot Nothing, Activator.CreateInstance(tipo, 83000),
                              Activator.CreateInstance(tipo, 83000, New Func(Of Relatorios.Alunos.EB209_RTP_PEI_PIT.Relatorio, Boolean)(Function(r) True))), IAmReportButton)
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(botao, avisos)
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(botao, avisos)
         Assert.True(texto IsNot Nothing AndAlso texto.Contains(Nome) AndAlso texto.Contains("Tutoria H3"), texto & " / " & avisos)
     End Sub
 
@@ -230,7 +230,7 @@ Public Class H3_BotoesTests
         ' The application of the chosen class, which the class list of the host's main screen set.
         report.AppItemTurma = AppItem.EnsinoBasico
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB209L), "Geografia H3")
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB209L), "Geografia H3")
         Finally
             report.AppItemTurma = antes
         End Try
@@ -264,7 +264,7 @@ Public Class H3_BotoesTests
     <Fact>
     Public Sub EB210_imprime_a_distribuicao_de_servico_do_docente()
         DocenteDaTurma()
-        ComoODocente(Sub() T1_BotoesTests.ImprimeCom(GetType(EB210), "Geografia H3"))
+        ComoODocente(Sub() BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB210), "Geografia H3"))
     End Sub
 
     ''' <summary>The service distribution of the teacher it is made for (by the teacher's own screen, outside this module): his subject.</summary>
@@ -273,7 +273,7 @@ Public Class H3_BotoesTests
         DocenteDaTurma()
         SessionHelper.GetFromSession().Report.FK_Professor = 0
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(New EB210b(83000), avisos)
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(New EB210b(83000), avisos)
         Assert.True(texto IsNot Nothing AndAlso texto.Contains("Geografia H3"), texto & " / " & avisos)
     End Sub
 
@@ -283,7 +283,7 @@ Public Class H3_BotoesTests
         DocenteDaTurma()
         AulaDoDocente(AppItem.EnsinoBasico)
         Linha("sumario", "pk_sumario, fk_horario, fk_professor, data, texto", 83000, 83000, 83000, Today, "Rios H3")
-        ComoODocente(Sub() T1_BotoesTests.ImprimeCom(GetType(EB210c), "Geografia H3"))
+        ComoODocente(Sub() BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB210c), "Geografia H3"))
     End Sub
 
     ''' <summary>The minutes of the meeting chosen (of a department for EB211, of the other meetings for EB213): its agenda and its text.</summary>
@@ -298,7 +298,7 @@ Public Class H3_BotoesTests
         ReportingHelper.IDAtaOutras = 83000
         Try
             Dim avisos As String = Nothing
-            Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos)
+            Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos)
             Assert.True(texto IsNot Nothing AndAlso texto.Contains("Ponto único H3") AndAlso texto.Contains("Aprovado o plano H3."), texto & " / " & avisos)
         Finally
             ReportingHelper.IDAtaDepartamento = 0
@@ -321,7 +321,7 @@ Public Class H3_BotoesTests
         Dim report = SessionHelper.GetFromSession().Report
         report.FK_Disciplina = 83000
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB216), "Jogos tradicionais H3", AddressOf Dezembro)
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB216), "Jogos tradicionais H3", AddressOf Dezembro)
         Finally
             report.FK_Disciplina = 0
         End Try
@@ -331,7 +331,7 @@ Public Class H3_BotoesTests
     <Fact>
     Public Sub EB218_imprime_o_mapa_do_mes_com_o_aluno()
         Executa("UPDATE turma SET fk_escola = 1 WHERE pk_turma = @p0", Id)
-        T1_BotoesTests.ImprimeCom(GetType(EB218), Nome, Sub(f)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB218), Nome, Sub(f)
                                                           Dezembro(f)
                                                           TodasAsTurmas(f)
                                                       End Sub)
@@ -342,14 +342,14 @@ Public Class H3_BotoesTests
     Public Sub EFA67_imprime_o_horario_da_turma_com_a_disciplina()
         DisciplinaDaTurma("Geografia H3")
         AulaDoDocente(AppItem.EnsinoBasico)
-        T1_BotoesTests.ImprimeCom(GetType(EFA67), "Geografia H3")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EFA67), "Geografia H3")
     End Sub
 
     ''' <summary>The rules of the CEF/ECT training of the school: its clause.</summary>
     <Fact>
     Public Sub EB212_imprime_o_regulamento_da_escola()
         Linha("regulamentocefect", "pk_regulamentocefect, fk_escola, ordem, clausula, titulo, descricao", 83000, 1, 1, "1.ª", "Assiduidade H3", "O formando cumpre o horário H3.")
-        T1_BotoesTests.ImprimeCom(GetType(EB212), "O formando cumpre o horário H3.")
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB212), "O formando cumpre o horário H3.")
     End Sub
 
     ''' <summary>The asynchronous lessons of the class chosen in the asynchronous-lessons screen (the session), between the dialog's dates, downloaded as Excel: today's lesson.</summary>
@@ -365,7 +365,7 @@ Public Class H3_BotoesTests
         IO.File.Delete(ficheiro)
         Try
             Dim avisos As String = Nothing
-            T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB217)), avisos)
+            BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB217)), avisos)
             Assert.True(IO.File.Exists(ficheiro), avisos)
             Using livro As New IO.Compression.ZipArchive(New IO.MemoryStream(IO.File.ReadAllBytes(ficheiro)))
                 Assert.Contains("Leitura orientada H3", String.Concat(livro.Entries.Select(Function(e) New IO.StreamReader(e.Open()).ReadToEnd())))
@@ -387,7 +387,7 @@ Public Class H3_BotoesTests
         Dim antes = ano.Periodo
         ano.Periodo = 3
         Try
-            T1_BotoesTests.ImprimeCom(GetType(EB232), "Geografia H3")
+            BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB232), "Geografia H3")
         Finally
             ano.Periodo = antes
         End Try
@@ -405,7 +405,7 @@ Public Class H3_BotoesTests
     <Fact>
     Public Sub EB221_imprime_o_diploma_do_aluno_que_concluiu_o_ciclo()
         ConcluiuOCiclo()
-        T1_BotoesTests.ImprimeCom(GetType(EB221), Nome, AddressOf EmPdf)
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB221), Nome, AddressOf EmPdf)
     End Sub
 
     ''' <summary>The diplomas of the students ticked in the list of those with the cycle completed in the year (downloaded): the student's.</summary>
@@ -467,7 +467,7 @@ Public Class H3_BotoesTests
     <InlineData(GetType(EB209f), "Não existem registos para imprimir")>
     <InlineData(GetType(EB212), "Não existem dados para Imprimir")>
     Public Sub Sem_registos_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>The reports refuse, with the reason, what the session or the dialog did not give them (a teacher, a meeting, a month), a user who is not the class's director, a student who has not completed the cycle, a term that is not the last.</summary>
@@ -482,14 +482,14 @@ Public Class H3_BotoesTests
     <InlineData(GetType(EB221), "ainda não completou o ciclo")>
     <InlineData(GetType(EB232), "só pode ser criado no momento letivo terminal")>
     Public Sub Relatorio_sem_o_que_pede_avisa_e_nao_imprime(tipo As Type, aviso As String)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
     ''' <summary>The evaluations along the year of one student, with none chosen, warn.</summary>
     <Fact>
     Public Sub EB229_sem_aluno_escolhido_avisa()
         SessionHelper.GetFromSession().Report.FK_Aluno = 0
-        T1_BotoesTests.AvisaENaoImprime(New EB229(False), "Não selecionou o(a) aluno(a)")
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(New EB229(False), "Não selecionou o(a) aluno(a)")
     End Sub
 
     ''' <summary>The class sheets with no class ticked in the dialog warn that no class was chosen.</summary>
@@ -498,7 +498,7 @@ Public Class H3_BotoesTests
     <InlineData(GetType(EB223))>
     Public Sub Pauta_em_excel_sem_turma_escolhida_avisa(tipo As Type)
         Executa("UPDATE turma SET fk_escola = 1 WHERE pk_turma = @p0", Id)
-        T1_BotoesTests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), "Não selecionou a turma")
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), "Não selecionou a turma")
     End Sub
 
 End Class

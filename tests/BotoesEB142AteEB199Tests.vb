@@ -2,10 +2,10 @@ Imports System.Windows.Forms
 Imports InovarServices.EnsinoBasico
 
 ''' <summary>
-''' H2's report buttons (EB142 to EB199): each through its own print path (made as the start makes it, options
+''' The report buttons EB142 to EB199: each through its own print path (made as the start makes it, options
 ''' dialog answered) with the rows the test inserts for the student of AlunoNaTurma; then their rules and warnings.
 ''' </summary>
-Public Class H2_BotoesTests
+Public Class BotoesEB142AteEB199Tests
     Implements IDisposable
 
     Private Const Id As Integer = 82001
@@ -56,7 +56,7 @@ Public Class H2_BotoesTests
     ''' <summary>The text of the file that the button, made as the start does, prints; the windows' texts go to the message.</summary>
     Private Shared Function Texto(tipo As Type, Optional escolhe As Action(Of Form) = Nothing) As String
         Dim avisos As String = Nothing
-        Dim impresso = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe)
+        Dim impresso = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), avisos, escolhe)
         Assert.True(impresso IsNot Nothing, $"{tipo.Name}: sem ficheiro / {Left(avisos, 1500)}")
         Return impresso
     End Function
@@ -72,7 +72,7 @@ Public Class H2_BotoesTests
         AoAbrir(Function(f) TypeOf f Is JEscolhePreImpressaoOpcoes,
                 Sub(f)
                     If escolhe IsNot Nothing Then escolhe(f)
-                    T3_BotoesTests.Grava(f)
+                    BotoesEB063AteEB163Tests.Grava(f)
                 End Sub, Sub() JanelaPrincipal.NovoBotao(tipo).Print(False))
         Dim novo = IO.Directory.GetFiles(pasta).Where(Function(f) Not antes.Contains(f)).OrderBy(Function(f) IO.File.GetLastWriteTime(f)).LastOrDefault()
         Assert.True(novo IsNot Nothing, $"{tipo.Name}: sem ficheiro descarregado")
@@ -85,7 +85,7 @@ Public Class H2_BotoesTests
     ''' <summary>The warnings the button shows (options dialog answered), with no file printed.</summary>
     Private Shared Function Avisos(tipo As Type, Optional escolhe As Action(Of Form) = Nothing) As String
         Dim textos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(tipo), textos, escolhe))
+        Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), textos, escolhe))
         Return textos
     End Function
 
@@ -158,7 +158,7 @@ Public Class H2_BotoesTests
         Dim entregue As New Impresso()
         InovarMais.Core.Bus.MessageBus.Instance.Register(entregue)
         Try
-            AoAbrir(Function(f) TypeOf f Is JEscolhePreImpressaoOpcoes, AddressOf T3_BotoesTests.Grava, Sub() JanelaPrincipal.NovoBotao(GetType(EB162)).Print(False))
+            AoAbrir(Function(f) TypeOf f Is JEscolhePreImpressaoOpcoes, AddressOf BotoesEB063AteEB163Tests.Grava, Sub() JanelaPrincipal.NovoBotao(GetType(EB162)).Print(False))
         Finally
             InovarMais.Core.Bus.MessageBus.Instance.Unregister(entregue)
         End Try
@@ -388,7 +388,7 @@ Public Class H2_BotoesTests
         Linha("matriculatransporte", "fk_matricula", "horariomanha, fk_autocarro2, fk_paragem2", AlunoNaTurma.Id, "08:05", Id, Id)
 
         ' The buses used this year come ticked: print them.
-        Dim impresso = T3_BotoesTests.Texto(JanelaPrincipal.NovoBotao(GetType(EB148)), Sub(f) Carrega(f, "BtGravar"), GetType(JEscolherAutocarros))
+        Dim impresso = BotoesEB063AteEB163Tests.Texto(JanelaPrincipal.NovoBotao(GetType(EB148)), Sub(f) Carrega(f, "BtGravar"), GetType(JEscolherAutocarros))
 
         Assert.Contains(AlunoNaTurma.Nome, impresso)
         Assert.Contains("Largo H2", impresso)
@@ -399,7 +399,7 @@ Public Class H2_BotoesTests
         Executa("UPDATE turma SET fk_escola = @p0 WHERE pk_turma = @p1", ApplicationHelper.GetFromApplication().Escola.ID, AlunoNaTurma.Id)
         Linha("refeicoesmatricula", "fk_matricula", "regimealmoco, regimelanche", AlunoNaTurma.Id, 1, 1)
 
-        Dim impresso = T3_BotoesTests.Texto(JanelaPrincipal.NovoBotao(GetType(EB149)),
+        Dim impresso = BotoesEB063AteEB163Tests.Texto(JanelaPrincipal.NovoBotao(GetType(EB149)),
                                             Sub(f)
                                                 Descendentes(f).OfType(Of CheckBox)().Single(Function(c) c.Name = "ckbTodasAsTurmas").Checked = True
                                                 Carrega(f, "btImprimir")

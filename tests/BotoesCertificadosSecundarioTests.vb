@@ -1,10 +1,10 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The files brought into the build by J6 (S22, S17_X with S17, EB189), each through its own print path with the rows
+''' The secondary biographical record S22, the certificates S17_X and S17, and EB189 with EB190, each through its own print path with the rows
 ''' the test inserts (ids 76000-76999).
 ''' </summary>
-Public Class J6_BotoesTests
+Public Class BotoesCertificadosSecundarioTests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -33,7 +33,7 @@ Public Class J6_BotoesTests
     Public Sub S22_imprime_o_aluno_com_o_outro_documento()
         Executa("UPDATE identaluno SET outrodocident = 'DOC76001', id_tipodocident = 0 WHERE pk_identaluno = @p0", AlunoNaTurma.Id)
         Dim avisos As String = Nothing
-        Dim texto = If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(S22)), avisos), avisos)
+        Dim texto = If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(S22)), avisos), avisos)
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("DOC76001", texto)
     End Sub
@@ -63,7 +63,7 @@ Public Class J6_BotoesTests
         Habilitacao(15)
         Try
             Dim avisos As String = Nothing
-            Dim texto = If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(S17)), avisos), avisos)
+            Dim texto = If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(S17)), avisos), avisos)
             Assert.Contains(AlunoNaTurma.Nome, texto)
             Assert.Contains("Disciplina J6", texto)
         Finally
@@ -77,7 +77,7 @@ Public Class J6_BotoesTests
         Habilitacao(0)
         Try
             Dim avisos As String = Nothing
-            Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(S17)), avisos))
+            Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(S17)), avisos))
             Assert.Contains("registos", avisos, StringComparison.OrdinalIgnoreCase)
         Finally
             SemHabilitacao()
@@ -102,7 +102,7 @@ Public Class J6_BotoesTests
         report.IDCursoSelecionadoHabilitacoesDoVocacional = 76100
         Try
             Dim avisos As String = Nothing
-            Dim texto = If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB189)), avisos), avisos)
+            Dim texto = If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB189)), avisos), avisos)
             ' The layout's columns wrap long values over lines.
             texto = Text.RegularExpressions.Regex.Replace(texto, "\s+", " ")
             Assert.Contains(AlunoNaTurma.Nome, texto)
@@ -127,7 +127,7 @@ Public Class J6_BotoesTests
         Executa("UPDATE matricula SET fk_encarregadoeducacao = 76200 WHERE pk_matricula = @p0", AlunoNaTurma.Id)
         Try
             Dim avisos As String = Nothing
-            Dim texto = If(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB190)), avisos), avisos)
+            Dim texto = If(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB190)), avisos), avisos)
             texto = Text.RegularExpressions.Regex.Replace(texto, "\s+", " ")
             Assert.Contains(AlunoNaTurma.Nome, texto)
             Assert.Contains("Rua J6 76200", texto)
@@ -148,7 +148,7 @@ Public Class J6_BotoesTests
         report.IDCursoSelecionadoHabilitacoesDoVocacional = 76100
         Try
             Dim avisos As String = Nothing
-            Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB189)), avisos))
+            Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB189)), avisos))
             Assert.Contains(aviso, avisos, StringComparison.OrdinalIgnoreCase)
         Finally
             report.IDCursoSelecionadoHabilitacoesDoVocacional = antes

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 ''' EB054 (summaries of a teacher's roles), the professional minutes P050 and P050b and the professional class's list of
 ''' teachers P007: made as the start makes them, they print the rows each test adds for the fixture's class.
 ''' </summary>
-Public Class J1_BotoesTests
+Public Class BotoesEB054P007P050Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -92,7 +92,7 @@ Public Class J1_BotoesTests
     <Fact>
     Public Sub EB054_imprime_os_sumarios_dos_cargos_do_docente()
         Cargos(#10/6/2026#)
-        T1_BotoesTests.ImprimeCom(GetType(EB054), "Reunião de coordenação J1", Opcoes("<Todos os Cargos>"))
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB054), "Reunião de coordenação J1", Opcoes("<Todos os Cargos>"))
     End Sub
 
     ''' <summary>With the absences and the hours asked, the summary shows that the teacher missed it and its start and end.</summary>
@@ -100,7 +100,7 @@ Public Class J1_BotoesTests
     Public Sub EB054_com_faltas_e_horas_imprime_a_falta_e_o_intervalo()
         Cargos(#10/6/2026#, True)
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB054)), avisos, Opcoes("Coordenação J1", "rbtnSim", "rbtInicioTermo"))
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB054)), avisos, Opcoes("Coordenação J1", "rbtnSim", "rbtInicioTermo"))
         Assert.True(texto IsNot Nothing, avisos)
         Assert.Contains("EB054Faltas", texto)
         Assert.Contains("Faltas", texto)
@@ -114,7 +114,7 @@ Public Class J1_BotoesTests
     Public Sub EB054_sem_sumarios_do_cargo_nas_datas_avisa(cargo As String, data As String)
         Cargos(Date.Parse(data, Globalization.CultureInfo.InvariantCulture))
         Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB054)), avisos, Opcoes(cargo)))
+        Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB054)), avisos, Opcoes(cargo)))
         Assert.Contains("Não existem registos para imprimir", avisos)
     End Sub
 
@@ -141,7 +141,7 @@ Public Class J1_BotoesTests
     <InlineData(GetType(P050b))>
     Public Sub Ata_do_conselho_de_turma_imprime_a_ata_escolhida(tipo As Type)
         Ata()
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), GetType(JEscolherDadosP050))
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), GetType(JEscolherDadosP050))
         Assert.Contains(Docente, texto)
         Assert.Contains(Secretario, texto)
         Assert.Contains("Assuntos tratados J1", texto)
@@ -157,7 +157,7 @@ Public Class J1_BotoesTests
     Public Sub Ata_com_opcao_imprime_a_ata_e_os_docentes(tipo As Type, opcao As String)
         Ata()
         SessionHelper.GetFromSession().ReportProfissional.Reporting_Actas_ActaDireccaoTurmaCanUseWord = True
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), GetType(JEscolherDadosP050), Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = opcao).Checked = True)
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), GetType(JEscolherDadosP050), Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = opcao).Checked = True)
         Assert.Contains(Docente, texto)
         Assert.Contains("Assuntos tratados J1", texto)
         If opcao = "chkWord" Then Assert.StartsWith("{\rtf", texto)
@@ -169,7 +169,7 @@ Public Class J1_BotoesTests
     <InlineData(GetType(P050b))>
     Public Sub Ata_sem_disciplinas_escolhidas_nao_lista_os_docentes(tipo As Type)
         Ata()
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(tipo), GetType(JEscolherDadosP050),
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), GetType(JEscolherDadosP050),
                                                  Sub(f)
                                                      Dim todas = Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = "CheckBox1")
                                                      todas.Checked = True
@@ -184,7 +184,7 @@ Public Class J1_BotoesTests
     <InlineData(GetType(P050))>
     <InlineData(GetType(P050b))>
     Public Sub Ata_nao_escolhida_avisa(tipo As Type)
-        Dim botao = T5_ProfissionalTests.Botao(tipo)
+        Dim botao = BotoesProfissionalP002AteP048Tests.Botao(tipo)
         Dim aviso = AvisoDe(Sub() AoAbrir(Function(f) TypeOf f Is JEscolherDadosP050, Clica("BtImprimir"), Sub() botao.Print(False)))
         Assert.Equal("Não selecionou a ata para impressão.", aviso)
         Assert.Null(botao.PDF)
@@ -203,7 +203,7 @@ Public Class J1_BotoesTests
         Executa("UPDATE professor SET email = 'ermelinda.j1@escola.pt', telefone = '912710000' WHERE pk_professor = @p0", K)
         Executa("UPDATE profissional.turma SET fk_professordirectorturma = @p0 + 1 WHERE pk_turma = @p1", K, Id)
         If contextoEmpresarial Then Executa("INSERT INTO escolacontextoempresarial (nif, nome) VALUES (@p0, 'J1')", ApplicationHelper.GetFromApplication().Escola_Profissional.NIF)
-        Dim texto = T5_ProfissionalTests.Imprime(T5_ProfissionalTests.Botao(GetType(P007)), GetType(MyYesOrNoMessageBox), Clica(resposta))
+        Dim texto = BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P007)), GetType(MyYesOrNoMessageBox), Clica(resposta))
         Assert.Contains(Docente, texto)
         Assert.Contains(Disciplina, texto)
         Assert.Contains(titulo, texto)

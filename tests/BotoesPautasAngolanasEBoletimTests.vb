@@ -1,5 +1,5 @@
-''' <summary>The report buttons brought into the build by J7 (AO_15F, AO_27a_2021, AO_27b_2021, EB100), each through its own print path.</summary>
-Public Class J7_BotoesTests
+''' <summary>The Angolan sheets AO_15F, AO_27a_2021 and AO_27b_2021 and the report card EB100, each through its own print path.</summary>
+Public Class BotoesPautasAngolanasEBoletimTests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -20,7 +20,7 @@ Public Class J7_BotoesTests
     <InlineData(GetType(AO_27a_2021))>
     <InlineData(GetType(AO_27b_2021))>
     Public Sub Pauta_angolana_imprime_o_aluno(tipo As Type)
-        T1_BotoesTests.ImprimeCom(tipo, AlunoNaTurma.Nome)
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, AlunoNaTurma.Nome)
     End Sub
 
     ''' <summary>AO_15F's final sheet marks the pre-school classes (years PRE, J1, J2) and no other.</summary>
@@ -31,7 +31,7 @@ Public Class J7_BotoesTests
     Public Sub AO_15F_marca_as_turmas_do_pre_escolar(ano As Integer, marca As String)
         AnoDaTurma(ano)
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_15F)), avisos)
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_15F)), avisos)
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains(marca, texto)
     End Sub
@@ -45,7 +45,7 @@ Public Class J7_BotoesTests
         AnoDaTurma(ano)
         Executa("UPDATE matricula SET ensinoarticulado = true WHERE pk_matricula = @p0", AlunoNaTurma.Id)
         Dim avisos As String = Nothing
-        Dim texto = T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB100)), avisos,
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB100)), avisos,
             Sub(f) Descendentes(f).OfType(Of PreImpressao_ComEnsinoArticulado)().SelectMany(Function(c) Descendentes(c)).OfType(Of System.Windows.Forms.RadioButton)().
                        Where(Function(r) r.Name = "rbtnSim").ToList().ForEach(Sub(r) r.Checked = True))
         Assert.True(texto IsNot Nothing, avisos)
@@ -62,7 +62,7 @@ Public Class J7_BotoesTests
         Dim sessao = SessionHelper.GetFromSession().Report
         If semAluno Then sessao.FK_Aluno = 0
         Dim avisos As String = Nothing
-        Assert.Null(T1_BotoesTests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB100)), avisos))
+        Assert.Null(BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB100)), avisos))
         Assert.False(String.IsNullOrEmpty(avisos))
         Assert.Contains(aviso, avisos)
     End Sub

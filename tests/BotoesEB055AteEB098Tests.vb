@@ -5,7 +5,7 @@ Imports InovarMais.Core.Bus
 ''' The report buttons EB055 to EB098: each prints, through its own code and the answer its dialog gets, a file that
 ''' holds the rows the test inserted for the student of the fixture (AlunoNaTurma). Rows use ids 92000-92999.
 ''' </summary>
-Public Class T2_BotoesTests
+Public Class BotoesEB055AteEB098Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()

@@ -1,10 +1,10 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The professional buttons P083-P135aWH and the professional Excel exports (H6's list), made as the start makes them
+''' The professional buttons P083-P135aWH and the professional Excel exports, made as the start makes them
 ''' for the professional bar, each through its own print path with its dialog answered.
 ''' </summary>
-Public Class H6_BotoesTests
+Public Class BotoesProfissionalP083AteP135Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -16,13 +16,13 @@ Public Class H6_BotoesTests
     ''' <summary>The file's text when the button prints with its dialog (named) answered, else the windows' texts (a short wait).</summary>
     Private Shared Function Imprime(tipo As Type, dialogo As String, Optional preenche As Action(Of Form) = Nothing, Optional espera As Integer = 30) As String
         Dim d = If(dialogo Is Nothing, Nothing, tipo.Assembly.GetType("EnsinoBasico." & dialogo, True))
-        T5_ProfissionalTests.Espera = espera
+        BotoesProfissionalP002AteP048Tests.Espera = espera
         Try
-            Return T5_ProfissionalTests.Imprime(JanelaPrincipal.NovoBotao(tipo), d, preenche)
+            Return BotoesProfissionalP002AteP048Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), d, preenche)
         Catch ex As Xunit.Sdk.TrueException
             Return ex.Message
         Finally
-            T5_ProfissionalTests.Espera = 30
+            BotoesProfissionalP002AteP048Tests.Espera = 30
         End Try
     End Function
 

@@ -1,11 +1,11 @@
 Imports System.Windows.Forms
 
 ''' <summary>
-''' The professional buttons P051-P135 (group G4), made as the start makes them for the professional bar, print the
+''' The professional buttons P051d-P125, made as the start makes them for the professional bar, print the
 ''' rows that the test adds for the fixture's student and class. The school has the professional part installed
 ''' (subsistema PROFISSIONAL), so the module loads the professional settings as it does for such a school.
 ''' </summary>
-Public Class T6_ProfissionalTests
+Public Class BotoesProfissionalP051dAteP125Tests
     Implements IDisposable
 
     Private Const Id As Integer = 96000, Professor As String = "Teodora Diretora Teste"

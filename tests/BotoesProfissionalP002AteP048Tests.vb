@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 ''' The professional reports (P001-P050, P068-P070): made as the start makes them for the professional bar, they print
 ''' the rows of the session's professional class and year that the fixture and each test put in the database.
 ''' </summary>
-Public Class T5_ProfissionalTests
+Public Class BotoesProfissionalP002AteP048Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports InovarMais.Core.Bus
 
 ''' <summary>The school transport pass request (EB151) and the instrument timetables of a week (EB224, EB226), through their dialogs.</summary>
-Public Class J4_BotoesTests
+Public Class BotoesPasseEscolarHorariosInstrumentosTests
     Implements IDisposable
 
     Private Const Id As Integer = 74001
@@ -75,7 +75,7 @@ Public Class J4_BotoesTests
         End Using
         avisos = If(textos.Count = 0, Nothing, String.Join(" | ", textos))
         Dim ficheiro = If(If(impresso.Ficheiro, botao.PDF), mostrado)
-        Return If(ficheiro Is Nothing, Nothing, T4_Botoes.Texto(ficheiro))
+        Return If(ficheiro Is Nothing, Nothing, BotoesEB169AteEB231Tests.Texto(ficheiro))
     End Function
 
     ''' <summary>The pass request dialog: the rows ticked (by the student's name), the format (PDF, Word or none) and its print button.</summary>

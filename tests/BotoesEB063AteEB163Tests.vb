@@ -3,10 +3,10 @@ Imports InovarMais.Core.Bus
 Imports InovarServices.EnsinoBasico
 
 ''' <summary>
-''' T3's report buttons: each prints, through its own options dialog (saved as it opens unless the test answers
+''' The report buttons EB063 to EB163a (and the Telerik versions of EB012 and EB015): each prints, through its own options dialog (saved as it opens unless the test answers
 ''' it) and its own task, a file that holds the rows the test inserted for the student of AlunoNaTurma.
 ''' </summary>
-Public Class T3_BotoesTests
+Public Class BotoesEB063AteEB163Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
@@ -110,7 +110,7 @@ Public Class T3_BotoesTests
         Executa("UPDATE turma SET fk_nivelensino = @p0 WHERE pk_turma = @p1", CInt(NivelEnsino._2CICLO), AlunoNaTurma.Id)
 
         ' The levels are ticked all at once where the dialog asks for one (EB012a); none ticked means all elsewhere.
-        Dim texto = T3_BotoesTests.Texto(Novo(botao),
+        Dim texto = BotoesEB063AteEB163Tests.Texto(Novo(botao),
                                          Sub(f)
                                              For Each painel In Descendentes(f).OfType(Of PreImpressao_NivelEnsinoEB012)()
                                                  Descendentes(painel).OfType(Of CheckBox)().Single().Checked = True
@@ -127,14 +127,14 @@ Public Class T3_BotoesTests
     <InlineData(GetType(EB104))>
     <InlineData(GetType(EB139))>
     Public Sub Botao_imprime_o_aluno_da_turma(botao As Type)
-        Assert.Contains(AlunoNaTurma.Nome, T3_BotoesTests.Texto(Novo(botao)))
+        Assert.Contains(AlunoNaTurma.Nome, BotoesEB063AteEB163Tests.Texto(Novo(botao)))
     End Sub
 
     <Fact>
     Public Sub EB106_imprime_o_aluno_da_turma_fora_da_escolaridade_obrigatoria()
         Executa("UPDATE identaluno SET nascimento = '2000-03-01' WHERE pk_identaluno = @p0", AlunoNaTurma.Id)
 
-        Dim texto = T3_BotoesTests.Texto(New EB106())
+        Dim texto = BotoesEB063AteEB163Tests.Texto(New EB106())
 
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("01-03-2000", texto)
@@ -146,7 +146,7 @@ Public Class T3_BotoesTests
         SessionHelper.GetFromSession().Report.FK_Turma = 0
         _limpezaSessao.Add(Sub() SessionHelper.GetFromSession().Report.FK_Turma = AlunoNaTurma.Id)
 
-        Assert.Contains(AlunoNaTurma.Nome, T3_BotoesTests.Texto(New EB106()))
+        Assert.Contains(AlunoNaTurma.Nome, BotoesEB063AteEB163Tests.Texto(New EB106()))
     End Sub
 
     <Fact>
@@ -155,7 +155,7 @@ Public Class T3_BotoesTests
         DisciplinaDaTurma("Matemática T3")
         Linha("faltaaluno", "pk_faltaaluno", "fk_matricula, fk_disciplina, data, tempos, justificada", 93001, AlunoNaTurma.Id, 93001, New Date(2026, 10, 5), 3, False)
 
-        Dim texto = T3_BotoesTests.Texto(New EB064())
+        Dim texto = BotoesEB063AteEB163Tests.Texto(New EB064())
 
         Assert.Contains("Matemática T3", texto)
     End Sub
@@ -165,7 +165,7 @@ Public Class T3_BotoesTests
         AnoDoSessao()
         DisciplinaDaTurma("Matemática T3")
 
-        Dim texto = T3_BotoesTests.Texto(New EB067())
+        Dim texto = BotoesEB063AteEB163Tests.Texto(New EB067())
 
         Assert.Contains("Matemática T3", texto)
     End Sub
@@ -183,14 +183,14 @@ Public Class T3_BotoesTests
     <Fact>
     Public Sub EB109_imprime_a_convocatoria_com_a_ordem_de_trabalhos()
         Acta()
-        Assert.Contains("Ponto T3", T3_BotoesTests.Texto(New EB109()))
+        Assert.Contains("Ponto T3", BotoesEB063AteEB163Tests.Texto(New EB109()))
     End Sub
 
     <Fact>
     Public Sub EB111_T_imprime_a_ata_com_a_ordem_de_trabalhos()
         Acta()
         PeriodosDaTurma()
-        Dim texto = T3_BotoesTests.Texto(New EB111_T(), AddressOf Grava, GetType(JEscolhe_SeparaActaReuniao))
+        Dim texto = BotoesEB063AteEB163Tests.Texto(New EB111_T(), AddressOf Grava, GetType(JEscolhe_SeparaActaReuniao))
         Assert.Contains("Ponto T3", texto)
         Assert.Contains("Turma: TT", texto)
     End Sub
@@ -209,7 +209,7 @@ Public Class T3_BotoesTests
             .pk_FichaApoio = 93001, .idAluno = AlunoNaTurma.Id, .nomeAluno = AlunoNaTurma.Nome, .id_Turma = AlunoNaTurma.Id, .turma = "TT"}
         _limpezaSessao.Add(Sub() ReportingHelper.AlunosSeleccionadoRelatoriosApoio = Nothing)
 
-        Dim texto = T3_BotoesTests.Texto(New EB123())
+        Dim texto = BotoesEB063AteEB163Tests.Texto(New EB123())
 
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("Dificuldades T3", texto)
@@ -222,7 +222,7 @@ Public Class T3_BotoesTests
         AnoDoSessao()
         Linha("comportamento", "pk_comportamento", "fk_matricula, fk_turma, data, grau, descricao", 93001, AlunoNaTurma.Id, AlunoNaTurma.Id, New Date(2026, 10, 1), 1, "Comportamento T3")
 
-        Dim texto = T3_BotoesTests.Texto(Novo(botao))
+        Dim texto = BotoesEB063AteEB163Tests.Texto(Novo(botao))
 
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("Comportamento T3", texto)
@@ -251,7 +251,7 @@ Public Class T3_BotoesTests
     Public Sub Aulas_sem_sumario_imprime_as_do_professor_entre_as_datas(botao As Type)
         HorarioDoProfessor(1)
 
-        Dim texto = T3_BotoesTests.Texto(Novo(botao))
+        Dim texto = BotoesEB063AteEB163Tests.Texto(Novo(botao))
 
         Assert.Contains("Professora T3", texto)
     End Sub
@@ -262,7 +262,7 @@ Public Class T3_BotoesTests
     Public Sub Atividades_sem_sumario_imprime_as_do_professor(botao As Type)
         HorarioDoProfessor(DiaDeHoje(), "Cargo T3")
 
-        Dim texto = T3_BotoesTests.Texto(Novo(botao))
+        Dim texto = BotoesEB063AteEB163Tests.Texto(Novo(botao))
 
         Assert.Contains("Professora T3", texto)
         Assert.Contains("Cargo T3", texto)
@@ -280,7 +280,7 @@ Public Class T3_BotoesTests
                                report.Nome_Professor = Nothing
                            End Sub)
 
-        Assert.Contains("Cargo T3", T3_BotoesTests.Texto(New EB118()))
+        Assert.Contains("Cargo T3", BotoesEB063AteEB163Tests.Texto(New EB118()))
     End Sub
 
     ''' <summary>A support lesson of teacher 93001 in the school year with the student of the class.</summary>
@@ -297,7 +297,7 @@ Public Class T3_BotoesTests
         SessionHelper.GetFromSession().Report.FK_Professor = 93001
         _limpezaSessao.Add(Sub() SessionHelper.GetFromSession().Report.FK_Professor = 0)
 
-        Dim texto = T3_BotoesTests.Texto(New EB124())
+        Dim texto = BotoesEB063AteEB163Tests.Texto(New EB124())
 
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("Grupo T3", texto)
@@ -307,7 +307,7 @@ Public Class T3_BotoesTests
     Public Sub EB125_imprime_os_apoios_dos_alunos_da_turma()
         Apoio()
 
-        Dim texto = T3_BotoesTests.Texto(New EB125())
+        Dim texto = BotoesEB063AteEB163Tests.Texto(New EB125())
 
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("Grupo T3", texto)
@@ -317,7 +317,7 @@ Public Class T3_BotoesTests
     Public Sub EB133_imprime_a_pauta_final_da_turma_com_o_resultado_do_aluno()
         Executa("UPDATE matricula SET transitaextenso = 'Transitou T3' WHERE pk_matricula = @p0", AlunoNaTurma.Id)
 
-        Dim texto = T3_BotoesTests.Texto(New EB133())
+        Dim texto = BotoesEB063AteEB163Tests.Texto(New EB133())
 
         Assert.Contains(AlunoNaTurma.Nome, texto)
         Assert.Contains("Transitou T3", texto)
@@ -341,7 +341,7 @@ Public Class T3_BotoesTests
         PeriodosDaTurma()
         DisciplinaDaTurma("Matemática T3")
 
-        Assert.Contains(AlunoNaTurma.Nome, T3_BotoesTests.Texto(Novo(botao), AddressOf PrimeiroPeriodo))
+        Assert.Contains(AlunoNaTurma.Nome, BotoesEB063AteEB163Tests.Texto(Novo(botao), AddressOf PrimeiroPeriodo))
     End Sub
 
     <Fact>
@@ -351,7 +351,7 @@ Public Class T3_BotoesTests
         Executa("INSERT INTO ligacaoprofessorturma (fk_professor, fk_turma, fk_disciplina) VALUES (93001, @p0, 93001)", AlunoNaTurma.Id)
         _limpeza.Add("DELETE FROM ligacaoprofessorturma WHERE fk_professor = 93001")
 
-        Dim texto = T3_BotoesTests.Texto(New EB160())
+        Dim texto = BotoesEB063AteEB163Tests.Texto(New EB160())
 
         Assert.Contains("Professora T3", texto)
         Assert.Contains("Matemática T3", texto)
@@ -361,7 +361,7 @@ Public Class T3_BotoesTests
     Public Sub EB163a_imprime_o_aluno_nao_aprovado_no_ano()
         Executa("UPDATE matricula SET transitaextenso = 'Não transitou' WHERE pk_matricula = @p0", AlunoNaTurma.Id)
 
-        Assert.Contains(AlunoNaTurma.Nome, T3_BotoesTests.Texto(New EB163a()))
+        Assert.Contains(AlunoNaTurma.Nome, BotoesEB063AteEB163Tests.Texto(New EB163a()))
     End Sub
 
     <Fact>
@@ -369,14 +369,14 @@ Public Class T3_BotoesTests
         HorarioDoProfessor(DiaDeHoje())
         Linha("faltaaluno", "pk_faltaaluno", "fk_matricula, fk_disciplina, data, tempos", 93001, AlunoNaTurma.Id, 93001, Today, 1)
 
-        Assert.Contains(AlunoNaTurma.Nome, T3_BotoesTests.Texto(New EB157()))
+        Assert.Contains(AlunoNaTurma.Nome, BotoesEB063AteEB163Tests.Texto(New EB157()))
     End Sub
 
     <Fact>
     Public Sub EB129_imprime_o_aluno_em_estagio_da_turma()
         Linha("estagioaluno", "pk_estagioaluno", "fk_matricula, datainicio", 93001, AlunoNaTurma.Id, New Date(2026, 10, 5))
 
-        Assert.Contains(AlunoNaTurma.Nome, T3_BotoesTests.Texto(New EB129()))
+        Assert.Contains(AlunoNaTurma.Nome, BotoesEB063AteEB163Tests.Texto(New EB129()))
     End Sub
 
 End Class

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 
-''' <summary>The report buttons EB169-EB234 and EFA67: each prints, through its own print path, the rows the test inserted.</summary>
-Public Class T4_Botoes
+''' <summary>The report buttons EB169-EB231: each prints, through its own print path, the rows the test inserted.</summary>
+Public Class BotoesEB169AteEB231Tests
     Implements IDisposable
 
     Private ReadOnly _turma As New AlunoNaTurma()
