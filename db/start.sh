@@ -3,7 +3,8 @@
 # 127.0.0.1 at the port of src/App.config's connection strings, with the database and login that
 # they name, freshly loaded with db/schema.sql and db/data.sql (if present). Safe to run again:
 # a running cluster is kept and the database is made anew. Leaves the server running.
-# Loads db/schema.sql, then any db/schema_*.sql (name order), then db/data.sql.
+# Loads db/schema.sql, then the report schema files in the order of the list "first" below, then any
+# other db/schema_*.sql (name order), then db/data.sql.
 set -euo pipefail
 here="$(cd "$(dirname "$0")" && pwd)"
 root="$(dirname "$here")"
@@ -52,7 +53,16 @@ DROP DATABASE IF EXISTS "$dbname" WITH (FORCE);
 CREATE DATABASE "$dbname" OWNER "$login";
 SQL
 psql -d "$dbname" -c "ALTER ROLE \"$login\" IN DATABASE \"$dbname\" SET search_path = dbo, public"
-for f in "$here/schema.sql" "$here"/schema_*.sql "$here/data.sql"; do
+first=(schema_regular_eb003_eb099.sql schema_regular_eb100_eb234.sql schema_profissional_p001_p050.sql
+       schema_profissional_p051_p135.sql schema_angola_cef_secretaria.sql schema_estatisticas.sql
+       schema_certificados_massa.sql)
+files=("$here/schema.sql")
+for n in "${first[@]}"; do files+=("$here/$n"); done
+for f in "$here"/schema_*.sql; do
+  [[ " ${first[*]} " == *" $(basename "$f") "* ]] || files+=("$f")
+done
+files+=("$here/data.sql")
+for f in "${files[@]}"; do
   [ -f "$f" ] && as "$bin/psql" -h 127.0.0.1 -p "$port" -U "$login" -d "$dbname" -v ON_ERROR_STOP=1 -q -f - < "$f" >/dev/null
 done
 echo "database $dbname on 127.0.0.1:$port (cluster $data)"

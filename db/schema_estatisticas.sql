@@ -1,4 +1,4 @@
--- G6: statistics, Excel exports and the class minutes' statistics.
+-- Statistics, Excel exports and the class minutes' statistics.
 
 -- The class delegate and sub-delegate (enrolments) of a class.
 ALTER TABLE turma ADD COLUMN IF NOT EXISTS fk_delegado integer, ADD COLUMN IF NOT EXISTS fk_subdelegado integer;

@@ -1,4 +1,4 @@
--- Tables read by the professional-course services of lib/InovarServices/G3 (reports P001 to P050).
+-- Tables read by the professional-course report services (reports P001 to P050).
 -- PostgreSQL 15, plainest form. The professional courses' database is the schema "profissional"
 -- (the settings' connection "Profissional" searches profissional, then dbo); students' identity,
 -- teachers, parishes and other shared tables stay in dbo.

@@ -1,4 +1,4 @@
--- G5: reports for Angola, the CEF courses and the secretariat.
+-- Reports for Angola, the CEF courses and the secretariat.
 
 -- The evaluation components of a student of an Angolan school, per subject and term:
 -- MAC (continuous evaluation), CPP (teacher's test), CT (term grade), CPE (exam), CR (appeal).

@@ -1,5 +1,5 @@
--- Tables and columns read by the services of lib/InovarServices/G7 (bulk certificates and diplomas,
--- the questionnaire answer controls, FCT hours). PostgreSQL 15, plainest form; loaded after schema.sql
+-- Tables and columns read by the services of the bulk certificates and diplomas, the questionnaire
+-- answer controls and the FCT hours. PostgreSQL 15, plainest form; loaded after schema.sql
 -- and the other schema files. Missing columns are added here.
 
 -- 3rd-cycle qualifications of the CEF / professional-oriented courses: the school year of the 9th grade.

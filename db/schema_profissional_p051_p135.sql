@@ -1,5 +1,5 @@
--- Tables and columns read by the professional-course services of lib/InovarServices/G4 (reports P051 to P135).
--- PostgreSQL 15, plainest form; the professional tables live in schema "profissional" (see schema_G3.sql).
+-- Tables and columns read by the professional-course report services (reports P051 to P135).
+-- PostgreSQL 15, plainest form; the professional tables live in schema "profissional" (see schema_profissional_p001_p050.sql).
 
 -- Teachers given each shift of a subject offer of a class
 CREATE TABLE IF NOT EXISTS profissional.professorofertaturno (pk_professorofertaturno serial PRIMARY KEY, fk_professor integer, fk_ofertaturno integer,
