@@ -29,7 +29,7 @@ Namespace InovarServices.AtividadesNaoLetivas
         ''' </summary>
         Public Function GetAtividadesDoAlunoComFaltas(idAluno As Integer, anoLectivo As Integer, app As AppItem, idTurma As Integer, idMatricula As Integer,
                                                      dataDe As Date, dataAte As Date) As List(Of AtividadeAluno)
-            Dim dt = InovarProfissionalDAL.DAL.G3Db.PQ(
+            Dim dt = InovarProfissionalDAL.DAL.DbProfissional.PQ(
                 "SELECT coalesce(a.descricao, '') AS atividade, s.data, upper(coalesce(f.tipo, '')) AS tipo FROM alunofaltaactividadenaolectiva f " &
                 "JOIN sumarioactividadenaolectiva s ON s.pk_sumarioactividadenaolectiva = f.fk_sumarioactividadenaolectiva " &
                 "LEFT JOIN actividadenaolectiva a ON a.pk_actividadenaolectiva = s.fk_actividadenaolectiva " &

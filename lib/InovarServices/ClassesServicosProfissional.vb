@@ -1,5 +1,5 @@
 ' Service classes of the professional reports, each declared here once (Partial) so that every class
-' and namespace that the callers name exists, also where this folder adds no member to it.
+' and namespace that the callers name exists, also where no other file adds a member to it.
 Namespace InovarProfissionalDAL.DAL
     Partial Public Class TurmaService
     End Class

@@ -262,7 +262,7 @@ Namespace InovarProfissionalDAL.DALDTOs
 
         ''' <summary>The grade date of the student's placement in the class of the curricular year (the course offer of the placement given, when known).</summary>
         Private Function DataFCTAno(ano As Integer) As String
-            Dim o = InovarProfissionalDAL.DAL.G3Db.PS(
+            Dim o = InovarProfissionalDAL.DAL.DbProfissional.PS(
                 "SELECT f.dataclassificacao FROM matriculaalunofct f JOIN turma t ON t.pk_turma = f.fk_turma JOIN anocurricular a ON a.pk_anocurricular = t.fk_ano " &
                 "WHERE f.fk_aluno = @a AND a.ordem = @n AND f.dataclassificacao IS NOT NULL AND (@f = 0 OR t.numeroofertacurso IS NOT DISTINCT FROM " &
                 "(SELECT t2.numeroofertacurso FROM matriculaalunofct f2 JOIN turma t2 ON t2.pk_turma = f2.fk_turma WHERE f2.pk_matriculaalunofct = @f)) " &

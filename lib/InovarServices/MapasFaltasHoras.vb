@@ -282,7 +282,7 @@ Namespace InovarProfissionalDAL.DAL
         ''' <summary>The certificate of attendance (P019a): the student's subjects and modules with the grades so far over the course offer of the class.</summary>
         Public Function ImprimirCertificadoFrequencia_P019a(idAluno As Integer, nome As String, processo As Integer, idTurma As Integer, idEscola As Integer, ordemNatural As Boolean,
                                                             anoCurricular123 As Boolean, codigoMISI As String) As DataTable
-            Return G3Certificado.TabelaCertificado(idTurma, idAluno, True, 0, 0, False, ordemNatural)
+            Return CertificadoProfissional.TabelaCertificado(idTurma, idAluno, True, 0, 0, False, ordemNatural)
         End Function
 
     End Class
@@ -305,11 +305,11 @@ Namespace InovarServices.Profissional
             If cfg IsNot Nothing AndAlso cfg.Periodos IsNot Nothing AndAlso cfg.Periodos.Count > 0 Then
                 datas = cfg.Periodos.Where(Function(p) Not p.Intercalar).Select(Function(p) p.Inicio.Date).Distinct().OrderBy(Function(d) d).ToList()
             Else
-                Dim p = InovarProfissionalDAL.DAL.G3Db.PQ("SELECT a.p1datainicio, a.p2datainicio, a.p3datainicio FROM turma t JOIN anolectivo a ON a.ano = t.anolectivo WHERE t.pk_turma = @t " &
+                Dim p = InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT a.p1datainicio, a.p2datainicio, a.p3datainicio FROM turma t JOIN anolectivo a ON a.ano = t.anolectivo WHERE t.pk_turma = @t " &
                                                           "ORDER BY a.pk_anolectivo LIMIT 1", "t", idTurma)
                 If p.Rows.Count > 0 Then
                     For Each c In {"p1datainicio", "p2datainicio", "p3datainicio"}
-                        Dim d = InovarProfissionalDAL.DAL.G3Db.RDN(p.Rows(0), c)
+                        Dim d = InovarProfissionalDAL.DAL.DbProfissional.RDN(p.Rows(0), c)
                         If d.HasValue Then datas.Add(d.Value.Date)
                     Next
                 End If
@@ -353,19 +353,19 @@ Namespace InovarServices.Profissional
                                 Return Math.Min(idx, nPeriodos - 1)
                             End Function
             Dim faltas As New Dictionary(Of String, Integer)
-            For Each r As DataRow In InovarProfissionalDAL.DAL.G3Db.PQ("SELECT m.fk_aluno, x.pk_disciplina, lf.datafalta " & InovarProfissionalDAL.DAL.G3Sql.SqlFaltas &
+            For Each r As DataRow In InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT m.fk_aluno, x.pk_disciplina, lf.datafalta " & InovarProfissionalDAL.DAL.SqlMapas.SqlFaltas &
                                                                       "WHERE m.fk_turma = @t AND (cardinality(@tp::int[]) = 0 OR ttf.fk_tipofalta = ANY(@tp)) " &
                                                                       "AND (NOT @e OR (lf.datafalta >= @di AND lf.datafalta < @df::date + 1))",
-                                                                      "t", idTurma, "tp", InovarProfissionalDAL.DAL.G3Db.PArr(tiposFalta), "e", entreDatas, "di", dataInicio, "df", dataFim).Rows
-                Dim d = InovarProfissionalDAL.DAL.G3Db.RDN(r, "datafalta")
+                                                                      "t", idTurma, "tp", InovarProfissionalDAL.DAL.DbProfissional.PArr(tiposFalta), "e", entreDatas, "di", dataInicio, "df", dataFim).Rows
+                Dim d = InovarProfissionalDAL.DAL.DbProfissional.RDN(r, "datafalta")
                 If Not d.HasValue Then Continue For
-                Dim k = InovarProfissionalDAL.DAL.G3Db.RI(r, "fk_aluno") & "_" & InovarProfissionalDAL.DAL.G3Db.RI(r, "pk_disciplina") & "_" & periodoDe(d.Value)
+                Dim k = InovarProfissionalDAL.DAL.DbProfissional.RI(r, "fk_aluno") & "_" & InovarProfissionalDAL.DAL.DbProfissional.RI(r, "pk_disciplina") & "_" & periodoDe(d.Value)
                 faltas(k) = If(faltas.ContainsKey(k), faltas(k), 0) + 1
             Next
-            For Each a As DataRow In InovarProfissionalDAL.DAL.G3Pautas.AlunosPauta(idTurma, False).Rows
-                Dim idA = InovarProfissionalDAL.DAL.G3Db.RI(a, "fk_aluno")
+            For Each a As DataRow In InovarProfissionalDAL.DAL.PautasProfissional.AlunosPauta(idTurma, False).Rows
+                Dim idA = InovarProfissionalDAL.DAL.DbProfissional.RI(a, "fk_aluno")
                 Dim row = dt.NewRow()
-                row("Aluno") = InovarProfissionalDAL.DAL.G3Db.RI(a, "numeroordemturma") & " - " & InovarProfissionalDAL.DAL.G3Db.RS(a, "nome")
+                row("Aluno") = InovarProfissionalDAL.DAL.DbProfissional.RI(a, "numeroordemturma") & " - " & InovarProfissionalDAL.DAL.DbProfissional.RS(a, "nome")
                 For n = 1 To lista.Count
                     Dim idD = lista(n - 1).Split("#"c)(0)
                     Dim total = 0

@@ -2,7 +2,7 @@ Imports InovarProfissionalDAL.DALDTOs
 
 Namespace InovarProfissionalDAL.DAL
 
-    Friend Module G3Certificado
+    Friend Module CertificadoProfissional
 
         ''' <summary>
         ''' The subjects (and, with comModulos, the modules) of a student over the course offer of
@@ -305,7 +305,7 @@ Namespace InovarServices.Profissional
         ''' <summary>The certificate's table of subjects and modules (see the professional ImpressoesService.ImprimirMapa019); comModulos adds the modules.</summary>
         Public Function ImprimirMapa0192022(idTurma As Integer, idAluno As Integer, idEscola As Integer, pap As Double, fct As Double, ordemNatural As Boolean, comCarga As Boolean,
                                             anoCurricular123 As Boolean, comModulosSemNotas As Boolean, codigoMISI As String, novoModelo As Boolean, comModulos As Boolean) As DataTable
-            Return InovarProfissionalDAL.DAL.G3Certificado.TabelaCertificado(idTurma, idAluno, comModulos, pap, fct, comModulosSemNotas, ordemNatural)
+            Return InovarProfissionalDAL.DAL.CertificadoProfissional.TabelaCertificado(idTurma, idAluno, comModulos, pap, fct, comModulosSemNotas, ordemNatural)
         End Function
 
     End Class

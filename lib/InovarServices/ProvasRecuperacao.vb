@@ -6,7 +6,7 @@ Namespace InovarProfissionalDAL.DAL
     ''' <summary>Make-up exam seasons: their calendar (table calendarioepocarecuperacao) and the students' exams.</summary>
     Partial Public Class ProvasRecuperacaoService
 
-        Private Const SqlProvasG4 As String =
+        Private Const SqlProvasAlunos As String =
             "SELECT p.pk_provarecuperacao, p.fk_epocarecuperacao, m.fk_aluno, m.fk_turma, lmm.pk_linhamatriculamodulo, coalesce(i.numeroprocesso, 0) AS numeroprocesso, coalesce(i.nome, '') AS nome, " &
             "p.nota, p.data, coalesce(p.faltou, false) AS faltou, d.pk_disciplina, coalesce(d.nomeextenso, '') AS nomedisciplina, dm.fk_modulocurricular, t.anolectivo, t.fk_escola, t.fk_curso, coalesce(c.designacao, '') AS curso " &
             "FROM provarecuperacao p JOIN linhamatriculamodulo lmm ON lmm.pk_linhamatriculamodulo = p.fk_linhamatriculamodulo " &
@@ -15,10 +15,10 @@ Namespace InovarProfissionalDAL.DAL
             "JOIN ofertacurricular oc ON oc.pk_ofertacurricular = dm.fk_ofertacurricular JOIN distribuicaocurricular dc ON dc.pk_distribuicaocurricular = oc.fk_distribuicaocurricular " &
             "JOIN matrizcurricular mc ON mc.pk_matrizcurricular = dc.fk_matrizcurricular JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina "
 
-        Private Function ProvasG4(whereOrder As String, anoCurricular123 As Boolean, ParamArray nv() As Object) As List(Of DTOAlunosProvaRecuperacao)
+        Private Function ProvasAlunos(whereOrder As String, anoCurricular123 As Boolean, ParamArray nv() As Object) As List(Of DTOAlunosProvaRecuperacao)
             Dim ts As New TurmaService
             Dim nomes As New Dictionary(Of Integer, String)
-            Return PQ(SqlProvasG4 & whereOrder, nv).Rows.Cast(Of DataRow)().Select(Function(r)
+            Return PQ(SqlProvasAlunos & whereOrder, nv).Rows.Cast(Of DataRow)().Select(Function(r)
                 Dim t = RI(r, "fk_turma")
                 If Not nomes.ContainsKey(t) Then nomes(t) = ts.DaNomeDaTurma(t, anoCurricular123)
                 Return New DTOAlunosProvaRecuperacao With {
@@ -31,7 +31,7 @@ Namespace InovarProfissionalDAL.DAL
         ''' <summary>The courses with students in exams of the season: course key and name.</summary>
         Public Function GetListaCursosProvasRecuperacao(idEpoca As Integer) As Dictionary(Of Integer, String)
             Dim res As New Dictionary(Of Integer, String)
-            For Each r As DataRow In PQ("SELECT DISTINCT x.fk_curso, x.curso FROM (" & SqlProvasG4 & "WHERE p.fk_epocarecuperacao = @e) x WHERE x.fk_curso IS NOT NULL ORDER BY 2", "e", idEpoca).Rows
+            For Each r As DataRow In PQ("SELECT DISTINCT x.fk_curso, x.curso FROM (" & SqlProvasAlunos & "WHERE p.fk_epocarecuperacao = @e) x WHERE x.fk_curso IS NOT NULL ORDER BY 2", "e", idEpoca).Rows
                 res(RI(r, "fk_curso")) = RS(r, "curso")
             Next
             Return res
@@ -96,20 +96,20 @@ Namespace InovarProfissionalDAL.DAL
 
         ''' <summary>The students of the exams of the season in the subjects given (of one module when given), with their results.</summary>
         Public Function DaListaAlunosClassificacaoProvaRecuperacao(idEpoca As Integer, disciplinas As List(Of Integer), idModulo As Integer, anoCurricular123 As Boolean) As List(Of DTOAlunosProvaRecuperacao)
-            Return ProvasG4("WHERE p.fk_epocarecuperacao = @e AND d.pk_disciplina = ANY(@d) AND (@m = 0 OR dm.fk_modulocurricular = @m) ORDER BY i.nome", anoCurricular123,
+            Return ProvasAlunos("WHERE p.fk_epocarecuperacao = @e AND d.pk_disciplina = ANY(@d) AND (@m = 0 OR dm.fk_modulocurricular = @m) ORDER BY i.nome", anoCurricular123,
                             "e", idEpoca, "d", PArr(disciplinas), "m", idModulo)
         End Function
 
         ''' <summary>The make-up exams of a subject's module in the school's seasons of the school year (every season), newest first.</summary>
         Public Function DaListaAlunosProvaRecuperacao(anoLectivo As Integer, idDisciplina As Integer, idModulo As Integer, idEscola As Integer) As List(Of DTOAlunosProvaRecuperacao)
-            Return ProvasG4("JOIN epocarecuperacao e ON e.pk_epocarecuperacao = p.fk_epocarecuperacao WHERE e.anolectivo = @a AND (e.fk_escola = @s OR e.fk_escola IS NULL) " &
+            Return ProvasAlunos("JOIN epocarecuperacao e ON e.pk_epocarecuperacao = p.fk_epocarecuperacao WHERE e.anolectivo = @a AND (e.fk_escola = @s OR e.fk_escola IS NULL) " &
                             "AND d.pk_disciplina = @d AND dm.fk_modulocurricular = @m ORDER BY i.nome, p.data DESC", False,
                             "a", anoLectivo, "s", idEscola, "d", idDisciplina, "m", idModulo)
         End Function
 
         ''' <summary>The students with exams in the season, one entry each, by name.</summary>
         Public Function DaListaAlunosProvaRecuperacaoWeb(idEpoca As Integer) As List(Of DTOAlunosProvaRecuperacao)
-            Return ProvasG4("WHERE p.fk_epocarecuperacao = @e ORDER BY i.nome", False, "e", idEpoca).GroupBy(Function(x) x.FK_Aluno).Select(Function(g) g.First()).ToList()
+            Return ProvasAlunos("WHERE p.fk_epocarecuperacao = @e ORDER BY i.nome", False, "e", idEpoca).GroupBy(Function(x) x.FK_Aluno).Select(Function(g) g.First()).ToList()
         End Function
 
     End Class

@@ -9,10 +9,10 @@ Namespace InovarServices
         ''' the professional courses' database): one data subject each, with name, e-mail, phone and address.
         ''' </summary>
         Public Shared Function GetEntidadesEncEduProfissional(idsEncEdu As List(Of Integer)) As List(Of RGPD_LOG_Entidade)
-            Return InovarProfissionalDAL.DAL.G3Db.PQ("SELECT pk_encarregadoeducacao, coalesce(nome, '') AS nome, coalesce(email, '') AS email, coalesce(telefone, '') AS telefone, " &
+            Return InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT pk_encarregadoeducacao, coalesce(nome, '') AS nome, coalesce(email, '') AS email, coalesce(telefone, '') AS telefone, " &
                                                       "trim(coalesce(morada, '') || ' ' || coalesce(codigopostal, '') || ' ' || coalesce(localidade, '')) AS morada " &
                                                       "FROM encarregadoeducacao WHERE pk_encarregadoeducacao = ANY(@ids) ORDER BY nome",
-                                                      "ids", InovarProfissionalDAL.DAL.G3Db.PArr(idsEncEdu)).Rows.Cast(Of DataRow)().Select(
+                                                      "ids", InovarProfissionalDAL.DAL.DbProfissional.PArr(idsEncEdu)).Rows.Cast(Of DataRow)().Select(
                 Function(r) New RGPD_LOG_Entidade(CStr(r("nome")), "", "", CStr(r("email")), CStr(r("telefone")), CStr(r("morada")),
                                                   CInt(r("pk_encarregadoeducacao")), "", "", RGPD_TipoEntidade.EncarregadoEducacao)).ToList()
         End Function

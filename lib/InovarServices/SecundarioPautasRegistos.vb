@@ -267,7 +267,7 @@ End Namespace
 Namespace InovarServices.Semestres.Relatorios
 
     ''' <summary>The evaluation records of a secondary pupil (S15, S16) in schools organised in semesters: the record of the class's last evaluation moment.</summary>
-    Friend Module RegistoMomentoG5
+    Friend Module RegistoMomento
 
         Friend Function Registo(pkMatricula As Integer, pkTurma As Integer, aulasPelosSumarios As Boolean, comAlineas As Boolean, comParametros As Boolean, soComAvaliacao As Boolean) As DataTable
             Dim momento = MomentosAvaliacaoHelper.GetLastMomento(pkTurma)
@@ -281,21 +281,21 @@ Namespace InovarServices.Semestres.Relatorios
 
     Partial Public Class S15
         Public Function Imprimir(pkTurma As Integer, pkMatricula As Integer, aulasPelosSumarios As Boolean, comAlineas As Boolean, comParametros As Boolean) As DataTable
-            Return RegistoMomentoG5.Registo(pkMatricula, pkTurma, aulasPelosSumarios, comAlineas, comParametros, False)
+            Return RegistoMomento.Registo(pkMatricula, pkTurma, aulasPelosSumarios, comAlineas, comParametros, False)
         End Function
     End Class
 
     Partial Public Class S15ex
         ''' <summary>Without comAnulacoes only the subjects with a grade are listed.</summary>
         Public Function Imprimir(pkTurma As Integer, pkMatricula As Integer, aulasPelosSumarios As Boolean, comAnulacoes As Boolean, comParametros As Boolean) As DataTable
-            Return RegistoMomentoG5.Registo(pkMatricula, pkTurma, aulasPelosSumarios, False, comParametros, Not comAnulacoes)
+            Return RegistoMomento.Registo(pkMatricula, pkTurma, aulasPelosSumarios, False, comParametros, Not comAnulacoes)
         End Function
     End Class
 
     Partial Public Class S16
         ''' <summary>The record for the guardian of the moment given, else of the class's last moment.</summary>
         Public Function Imprimir(pkMatricula As Integer, pkTurma As Integer, aulasPelosSumarios As Boolean, comParametros As Boolean, comAlineas As Boolean, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo) As DataTable
-            If momento Is Nothing Then Return RegistoMomentoG5.Registo(pkMatricula, pkTurma, aulasPelosSumarios, comAlineas, comParametros, False)
+            If momento Is Nothing Then Return RegistoMomento.Registo(pkMatricula, pkTurma, aulasPelosSumarios, comAlineas, comParametros, False)
             Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, momento, False)
             o.AulasPelosSumarios = aulasPelosSumarios : o.ComAlineas = comAlineas : o.ComParametros = comParametros : o.ComCF = momento.PeriodoClassico >= 3
             Return FichaG1.Ficha(o)
@@ -304,7 +304,7 @@ Namespace InovarServices.Semestres.Relatorios
 
     Partial Public Class S16ex
         Public Function Imprimir(pkMatricula As Integer, pkTurma As Integer, aulasPelosSumarios As Boolean, comAnulados As Boolean, comParametros As Boolean) As DataTable
-            Return RegistoMomentoG5.Registo(pkMatricula, pkTurma, aulasPelosSumarios, False, comParametros, Not comAnulados)
+            Return RegistoMomento.Registo(pkMatricula, pkTurma, aulasPelosSumarios, False, comParametros, Not comAnulados)
         End Function
     End Class
 

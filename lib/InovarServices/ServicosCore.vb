@@ -18,12 +18,12 @@ Namespace InovarServices.GLOBAL_
 
         Private Shared Function LinhaAno(ano As Integer, profissional As Boolean) As DataRow
             Const sel As String = "SELECT ano, p1datainicio, p3datafim FROM anolectivo WHERE ano = @a ORDER BY pk_anolectivo LIMIT 1"
-            Dim dt = If(profissional, InovarProfissionalDAL.DAL.G3Db.PQ(sel, "a", ano), Db.Q(sel, "a", ano))
+            Dim dt = If(profissional, InovarProfissionalDAL.DAL.DbProfissional.PQ(sel, "a", ano), Db.Q(sel, "a", ano))
             Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0))
         End Function
 
         Friend Shared Function AnoDaTurma(idTurma As Integer, app As AppItem) As Integer
-            If DadosExtraTurmaFactory.EProfissional(app) Then Return InovarProfissionalDAL.DAL.G3Db.PInt("SELECT anolectivo FROM turma WHERE pk_turma = @t", "t", idTurma)
+            If DadosExtraTurmaFactory.EProfissional(app) Then Return InovarProfissionalDAL.DAL.DbProfissional.PInt("SELECT anolectivo FROM turma WHERE pk_turma = @t", "t", idTurma)
             Return Db.Int("SELECT anolectivo FROM turma WHERE pk_turma = @t", "t", idTurma)
         End Function
 
@@ -82,7 +82,7 @@ Namespace InovarServices.GLOBAL_
             Dim ano = If(anoLetivo.HasValue, anoLetivo.Value, 0)
             If ano = 0 AndAlso idTurma <= 0 Then
                 Const sel As String = "SELECT ano FROM anolectivo WHERE coalesce(activo, false) ORDER BY ano DESC LIMIT 1"
-                ano = If(DadosExtraTurmaFactory.EProfissional(app), InovarProfissionalDAL.DAL.G3Db.PInt(sel), Db.Int(sel))
+                ano = If(DadosExtraTurmaFactory.EProfissional(app), InovarProfissionalDAL.DAL.DbProfissional.PInt(sel), Db.Int(sel))
             End If
             Return GetDatasAnoLectivo(ano, idTurma, app)
         End Function
@@ -157,10 +157,10 @@ Namespace InovarServices.GLOBAL_.Profissional
             Dim dc As New Dictionary(Of Integer, String)
             Dim dt As DataTable
             If apenasAtivosNaTurma Then
-                dt = InovarProfissionalDAL.DAL.G3Db.PQ("SELECT DISTINCT p.pk_professor, p.nome FROM professorsumario ps JOIN turma t ON t.pk_turma = ps.fk_turma " &
+                dt = InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT DISTINCT p.pk_professor, p.nome FROM professorsumario ps JOIN turma t ON t.pk_turma = ps.fk_turma " &
                                                        "JOIN professor p ON p.pk_professor = ps.fk_professor WHERE t.anolectivo = @a ORDER BY p.nome", "a", anoLectivo)
             Else
-                dt = InovarProfissionalDAL.DAL.G3Db.PQ("SELECT p.pk_professor, p.nome FROM professor p WHERE (p.fk_escola = @e OR p.fk_escola IS NULL) AND coalesce(p.activo, true) ORDER BY p.nome", "e", idEscola)
+                dt = InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT p.pk_professor, p.nome FROM professor p WHERE (p.fk_escola = @e OR p.fk_escola IS NULL) AND coalesce(p.activo, true) ORDER BY p.nome", "e", idEscola)
             End If
             For Each r As DataRow In dt.Rows
                 dc(Db.I(r, "pk_professor")) = Db.Str(r, "nome")
@@ -183,7 +183,7 @@ Namespace InovarServices.GLOBAL_.Profissional
 
         ''' <summary>The students enrolled in a professional class (enrolments not cancelled or transferred), by name.</summary>
         Public Shared Function GetAlunosTurmaMatriculados(idTurma As Integer) As List(Of DTOAlunosDaDisciplinaDoProfessor)
-            Return InovarProfissionalDAL.DAL.G3Db.PQ("SELECT m.pk_matricula, m.fk_aluno, coalesce(i.numeroprocesso, 0) AS numeroprocesso, coalesce(i.nome, '') AS nome FROM matricula m " &
+            Return InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT m.pk_matricula, m.fk_aluno, coalesce(i.numeroprocesso, 0) AS numeroprocesso, coalesce(i.nome, '') AS nome FROM matricula m " &
                                                      "LEFT JOIN identaluno i ON i.pk_identaluno = m.fk_aluno WHERE m.fk_turma = @t " &
                                                      "AND coalesce(m.fk_situacaomatricula, 1) NOT IN (5, 6, 8, 9) ORDER BY 4", "t", idTurma) _
                 .Rows.Cast(Of DataRow)().Select(Function(r) New DTOAlunosDaDisciplinaDoProfessor With {

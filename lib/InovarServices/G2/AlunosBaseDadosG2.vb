@@ -26,7 +26,7 @@ Namespace InovarServices.EnsinoBasico
             Next
             For Each t In If(turmas, New List(Of DTOTurmas))
                 Dim alunos = If(DadosExtraTurmaFactory.EProfissional(t.AppItem_),
-                                InovarProfissionalDAL.DAL.G3Db.PQ(SqlBaseDadosAlunos("coalesce(e.telefone, '')"), "t", t.PK_Turma),
+                                InovarProfissionalDAL.DAL.DbProfissional.PQ(SqlBaseDadosAlunos("coalesce(e.telefone, '')"), "t", t.PK_Turma),
                                 Db.Q(SqlBaseDadosAlunos("coalesce(nullif(e.telemovel, ''), e.telefone, '')"), "t", t.PK_Turma))
                 Dim nomeTurma = If(String.IsNullOrEmpty(t.NomeAnoEscolarFinal), t.NomeTurma, (t.NomeAnoEscolarFinal & " " & t.NomeTurma).Trim())
                 For Each r As DataRow In alunos.Rows

@@ -32,7 +32,7 @@ Namespace InovarServices.EnsinoBasico
             Dim limite = New Date(anoLectivo + 1, 8, 31).AddYears(-18)
             Dim linhas = Db.Q(SqlMaioresIdade & "AND (@rec OR NOT coalesce(t.recorrente, false)) ORDER BY turma, nome", "a", anoLectivo, "limite", limite, "rec", temRecorrente).Rows.Cast(Of DataRow)().ToList()
             If temProfissional Then
-                linhas.AddRange(InovarProfissionalDAL.DAL.G3Db.PQ(SqlMaioresIdade & "ORDER BY turma, nome", "a", anoLectivo, "limite", limite).Rows.Cast(Of DataRow)())
+                linhas.AddRange(InovarProfissionalDAL.DAL.DbProfissional.PQ(SqlMaioresIdade & "ORDER BY turma, nome", "a", anoLectivo, "limite", limite).Rows.Cast(Of DataRow)())
             End If
             Return linhas.Select(Function(r)
                                      Dim nasc = Db.D(r, "nascimento").Date

@@ -27,8 +27,8 @@ Namespace InovarServices.EnsinoBasico.Impressao
             Acrescenta(novos, Db.Q(SqlNovos, "a", anoLetivoAtual), "Regular")
             Acrescenta(saidos, Db.Q(SqlSaidos, "a", anoLetivoAtual), "Regular")
             If temProfissional Then
-                Acrescenta(novos, InovarProfissionalDAL.DAL.G3Db.PQ(SqlNovos, "a", anoLetivoAtual), "Profissional")
-                Acrescenta(saidos, InovarProfissionalDAL.DAL.G3Db.PQ(SqlSaidos, "a", anoLetivoAtual), "Profissional")
+                Acrescenta(novos, InovarProfissionalDAL.DAL.DbProfissional.PQ(SqlNovos, "a", anoLetivoAtual), "Profissional")
+                Acrescenta(saidos, InovarProfissionalDAL.DAL.DbProfissional.PQ(SqlSaidos, "a", anoLetivoAtual), "Profissional")
             End If
             Return New Dictionary(Of String, DataTable) From {{novos.TableName, novos}, {saidos.TableName, saidos}}.ExportToNewByteArrayExcel(True)
         End Function

@@ -8,7 +8,7 @@ Namespace InovarServices.EnsinoBasico
         ''' <summary>The number of an enrolment in its class (numeroordemturma), read from the database of the application; 0 when unknown.</summary>
         Public Shared Function GetNumeroOrdem(aplicacao As AppItem, idMatricula As Integer, idTurma As Integer) As Integer
             If DadosExtraTurmaFactory.EProfissional(aplicacao) Then
-                Return InovarProfissionalDAL.DAL.G3Db.PInt("SELECT coalesce(numeroordemturma, 0) FROM matricula WHERE pk_matricula = @m", "m", idMatricula)
+                Return InovarProfissionalDAL.DAL.DbProfissional.PInt("SELECT coalesce(numeroordemturma, 0) FROM matricula WHERE pk_matricula = @m", "m", idMatricula)
             End If
             Return Db.Int("SELECT coalesce(numeroordemturma, 0) FROM matricula WHERE pk_matricula = @m AND (@t = 0 OR fk_turma = @t)", "m", idMatricula, "t", idTurma)
         End Function
@@ -17,7 +17,7 @@ Namespace InovarServices.EnsinoBasico
         Public Function DaDadosEncarregadoEducacaoPelaMatricula(pkMatricula As Integer, aplicacao As AppItem) As DTOEncEducacao
             If Not DadosExtraTurmaFactory.EProfissional(aplicacao) Then Return DaDadosEncarregadoEducacaoPelaMatricula(pkMatricula)
             Dim dto As New DTOEncEducacao
-            Dim dt = InovarProfissionalDAL.DAL.G3Db.PQ("SELECT e.pk_encarregadoeducacao, coalesce(e.nome, m.encarregadoeducacao, '') AS nome, coalesce(e.morada, '') AS morada, " &
+            Dim dt = InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT e.pk_encarregadoeducacao, coalesce(e.nome, m.encarregadoeducacao, '') AS nome, coalesce(e.morada, '') AS morada, " &
                                                        "coalesce(e.telefone, '') AS telefone, coalesce(e.email, '') AS email FROM matricula m " &
                                                        "LEFT JOIN encarregadoeducacao e ON e.pk_encarregadoeducacao = m.fk_encarregadoeducacao WHERE m.pk_matricula = @m", "m", pkMatricula)
             If dt.Rows.Count = 0 Then Return dto

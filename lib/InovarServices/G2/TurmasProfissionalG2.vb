@@ -9,7 +9,7 @@ Namespace InovarServices.GLOBAL_.Profissional
         ''' regular class lists hold them: named by year (its order "n.º Ano" when anoCurricular123) and course.
         ''' </summary>
         Public Shared Function DevolveTurmasProfissional(idEscola As Integer, anoLectivo As Integer, apenasComAlunos As Boolean, anoCurricular123 As Boolean) As List(Of DALDTOs.DTOTurmas)
-            Dim dt = InovarProfissionalDAL.DAL.G3Db.PQ("SELECT t.pk_turma, coalesce(t.designacao, '') AS designacao, coalesce(t.fk_ano, 0) AS fk_ano, coalesce(a.descricao, '') AS ano, " &
+            Dim dt = InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT t.pk_turma, coalesce(t.designacao, '') AS designacao, coalesce(t.fk_ano, 0) AS fk_ano, coalesce(a.descricao, '') AS ano, " &
                                                        "coalesce(a.ordem, 0) AS ordem, coalesce(c.designacao, '') AS curso FROM turma t " &
                                                        "LEFT JOIN anocurricular a ON a.pk_anocurricular = t.fk_ano LEFT JOIN curso c ON c.pk_curso = t.fk_curso " &
                                                        "WHERE t.anolectivo = @a AND (t.fk_escola = @e OR t.fk_escola IS NULL) " &

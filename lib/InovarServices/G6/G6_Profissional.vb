@@ -1,5 +1,5 @@
 Imports InovarProfissionalDAL.DALDTOs
-Imports InovarProfissionalDAL.DAL.G3Db
+Imports InovarProfissionalDAL.DAL.DbProfissional
 
 Namespace InovarProfissionalDAL.DAL
 

@@ -82,7 +82,7 @@ Namespace InovarServices.GLOBAL_
         Public Shared Function GetAnosLectivosAlunosEProfissional() As Dictionary(Of Integer, String)
             Const sel As String = "SELECT DISTINCT ano FROM anolectivo WHERE ano IS NOT NULL"
             Dim anos As New HashSet(Of Integer)(Db.Ints(sel))
-            anos.UnionWith(InovarProfissionalDAL.DAL.G3Db.PQ(sel).Rows.Cast(Of DataRow)().Where(Function(r) Not IsDBNull(r(0))).Select(Function(r) CInt(r(0))))
+            anos.UnionWith(InovarProfissionalDAL.DAL.DbProfissional.PQ(sel).Rows.Cast(Of DataRow)().Where(Function(r) Not IsDBNull(r(0))).Select(Function(r) CInt(r(0))))
             Return anos.OrderByDescending(Function(a) a).ToDictionary(Function(a) a, Function(a) a & "/" & (a + 1))
         End Function
 

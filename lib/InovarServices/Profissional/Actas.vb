@@ -10,21 +10,21 @@ Namespace InovarServices.Profissional
         ''' Disciplina, Funcao.
         ''' </summary>
         Public Shared Function ImprimirActasDT(idActa As Integer, comCargos As Boolean, lIdDisciplinas As List(Of Integer), nomeReduzido As Boolean) As DataTable
-            Dim dt = InovarProfissionalDAL.DAL.G3Db.NovaTabela("MembrosEquipaPedagogica", "Professor", "Disciplina", "Funcao")
+            Dim dt = InovarProfissionalDAL.DAL.DbProfissional.NovaTabela("MembrosEquipaPedagogica", "Professor", "Disciplina", "Funcao")
             Dim nome = If(nomeReduzido, "coalesce(nullif(p.nomereduzido, ''), p.nome, '')", "coalesce(p.nome, '')")
             If comCargos Then
-                For Each r As DataRow In InovarProfissionalDAL.DAL.G3Db.PQ("SELECT " & nome & " AS professor, 'Presidente' AS funcao, 1 AS ordem FROM equipapedagogicaacta a JOIN professor p ON p.pk_professor = a.fk_presidente WHERE a.pk_equipapedagogicaacta = @a " &
+                For Each r As DataRow In InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT " & nome & " AS professor, 'Presidente' AS funcao, 1 AS ordem FROM equipapedagogicaacta a JOIN professor p ON p.pk_professor = a.fk_presidente WHERE a.pk_equipapedagogicaacta = @a " &
                                                                           "UNION ALL SELECT " & nome & ", 'Secretário(a)', 2 FROM equipapedagogicaacta a JOIN professor p ON p.pk_professor = a.fk_secretario WHERE a.pk_equipapedagogicaacta = @a ORDER BY 3",
                                                                           "a", idActa).Rows
-                    dt.Rows.Add(InovarProfissionalDAL.DAL.G3Db.RS(r, "professor"), "", InovarProfissionalDAL.DAL.G3Db.RS(r, "funcao"))
+                    dt.Rows.Add(InovarProfissionalDAL.DAL.DbProfissional.RS(r, "professor"), "", InovarProfissionalDAL.DAL.DbProfissional.RS(r, "funcao"))
                 Next
             End If
-            For Each r As DataRow In InovarProfissionalDAL.DAL.G3Db.PQ("SELECT DISTINCT " & nome & " AS professor, x.nomeextenso, x.ordem FROM professorsumario ps JOIN ofertaturno ot ON ot.pk_ofertaturno = ps.fk_ofertaturno " &
-                                                                      "JOIN (" & InovarProfissionalDAL.DAL.G3Db.SqlDisciplinasOferta & ") x ON x.pk_ofertacurricular = ot.fk_ofertacurricular JOIN professor p ON p.pk_professor = ps.fk_professor " &
+            For Each r As DataRow In InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT DISTINCT " & nome & " AS professor, x.nomeextenso, x.ordem FROM professorsumario ps JOIN ofertaturno ot ON ot.pk_ofertaturno = ps.fk_ofertaturno " &
+                                                                      "JOIN (" & InovarProfissionalDAL.DAL.DbProfissional.SqlDisciplinasOferta & ") x ON x.pk_ofertacurricular = ot.fk_ofertacurricular JOIN professor p ON p.pk_professor = ps.fk_professor " &
                                                                       "WHERE ps.fk_turma IN (SELECT fk_turma FROM equipapedagogicaactasturma WHERE fk_equipapedagogicaactas = @a) " &
                                                                       "AND x.pk_disciplina = ANY(@d) ORDER BY x.ordem, 2, 1",
-                                                                      "a", idActa, "d", InovarProfissionalDAL.DAL.G3Db.PArr(lIdDisciplinas)).Rows
-                dt.Rows.Add(InovarProfissionalDAL.DAL.G3Db.RS(r, "professor"), InovarProfissionalDAL.DAL.G3Db.RS(r, "nomeextenso"), "Docente")
+                                                                      "a", idActa, "d", InovarProfissionalDAL.DAL.DbProfissional.PArr(lIdDisciplinas)).Rows
+                dt.Rows.Add(InovarProfissionalDAL.DAL.DbProfissional.RS(r, "professor"), InovarProfissionalDAL.DAL.DbProfissional.RS(r, "nomeextenso"), "Docente")
             Next
             Return dt
         End Function

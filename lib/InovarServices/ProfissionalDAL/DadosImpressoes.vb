@@ -3,7 +3,7 @@ Imports InovarProfissionalDAL.DALDTOs
 Namespace InovarProfissionalDAL.DAL
 
     ''' <summary>Queries shared by the report data of the professional courses (reports P051 to P135).</summary>
-    Friend Module G4Dados
+    Friend Module DadosImpressoes
 
         ''' <summary>The module grades of the enrolments in the classes given (of one student when given), in the order of the subjects and modules.</summary>
         Public Function NotasModulos(turmas As IEnumerable(Of Integer), idAluno As Integer, ordemNatural As Boolean) As DataTable
@@ -65,7 +65,7 @@ Namespace InovarProfissionalDAL.DAL
         End Function
 
         ''' <summary>A date from text ("" or not a date gives none).</summary>
-        Public Function G4Data(texto As Object) As Date?
+        Public Function DataDeTexto(texto As Object) As Date?
             If texto Is Nothing OrElse TypeOf texto Is DBNull Then Return Nothing
             If TypeOf texto Is Date Then Return CDate(texto)
             Dim d As Date
@@ -73,7 +73,7 @@ Namespace InovarProfissionalDAL.DAL
             Return Nothing
         End Function
 
-        Public Function G4NumeroAluno(r As DataRow, porProcesso As Boolean) As Integer
+        Public Function NumeroDoAluno(r As DataRow, porProcesso As Boolean) As Integer
             Return If(porProcesso, RI(r, "numeroprocesso"), RI(r, "numeroordemturma"))
         End Function
 

@@ -7,7 +7,7 @@ Namespace InovarProfissionalDAL.DAL
     ''' connection "Profissional"): values are name/value pairs turned into parameters, and the
     ''' row readers give a neutral value for a missing column or a null.
     ''' </summary>
-    Friend Module G3Db
+    Friend Module DbProfissional
 
         Private Function Pars(nv() As Object) As System.Data.Common.DbParameter()
             Dim l As New List(Of System.Data.Common.DbParameter)

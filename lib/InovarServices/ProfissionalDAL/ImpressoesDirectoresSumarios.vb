@@ -71,7 +71,7 @@ Namespace InovarProfissionalDAL.DAL
         ''' <summary>The exams of a day of the make-up season: Data, Hora, Sala, Disciplina, Modulo, Docente, Alunos (count), Turmas.</summary>
         Public Function ImprimirMapa083(idEpoca As Integer, dia As String, anoCurricular123 As Boolean) As DataTable
             Dim dt = NovaTabela("Mapa083", "Data", "Hora", "Sala", "Disciplina", "Modulo", "Docente", "Alunos:Int32", "Turmas")
-            Dim d = G4Data(dia)
+            Dim d = DataDeTexto(dia)
             If Not d.HasValue Then Return dt
             Dim ts As New TurmaService
             For Each r As DataRow In PQ("SELECT c.fk_disciplina, c.fk_modulo, coalesce(c.horaprova, '') AS hora, coalesce(c.salaprova, '') AS sala, coalesce(d.nomeextenso, '') AS disciplina, " &
@@ -265,7 +265,7 @@ Namespace InovarProfissionalDAL.DAL
         ''' </summary>
         Public Function ImprimirMapa103(idEscola As Integer, idTurma As Integer, dataInicio As String, dataFim As String, anoLectivo As Integer, valorTempo As Double, porHoraInicioFim As Boolean) As DataTable
             Dim dt = NovaTabela("Mapa103", "Disciplina", "Professor", "Previstos:Double", "Dados:Double", "EmFalta:Double", "Percentagem:Double")
-            Dim aulas = AulasDadas({idTurma}, 0, G4Data(dataInicio), G4Data(dataFim))
+            Dim aulas = AulasDadas({idTurma}, 0, DataDeTexto(dataInicio), DataDeTexto(dataFim))
             Dim minutos = CursoService.MinutosDoTempo(valorTempo)
             For Each d As DataRow In New TurmaService().DaListaDisciplinasTurmaDataTable(idTurma, 1).Rows
                 Dim oferta = CInt(d("PK_OfertaCurricular"))

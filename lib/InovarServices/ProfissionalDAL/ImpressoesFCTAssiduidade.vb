@@ -71,7 +71,7 @@ Namespace InovarProfissionalDAL.DAL
             For Each a As DataRow In AlunosOrdenados(idTurma, alfabetica, porProcesso).Rows
                 Dim row = dt.NewRow()
                 Dim idA = RI(a, "fk_aluno")
-                row("Numero") = G4NumeroAluno(a, porProcesso) : row("Nome") = RS(a, "nome")
+                row("Numero") = NumeroDoAluno(a, porProcesso) : row("Nome") = RS(a, "nome")
                 Dim finais As New List(Of Double)
                 For n = 1 To disciplinas.Count
                     Dim idD = RI(disciplinas(n - 1), "pk_disciplina")
@@ -133,7 +133,7 @@ Namespace InovarProfissionalDAL.DAL
         Public Function ImprimirMapa066A(idTurma As Integer, idProfessor As Integer, idDisciplina As Integer, idOfertaTurno As Integer, ofertasTurno As List(Of Integer), dataInicio As Date, dataFim As Date,
                                          aulas As List(Of String), todosTurnos As Boolean, alfabetica As Boolean) As DataTable
             Dim dt = ImprimirMapa065(idTurma, idProfessor, idDisciplina, If(todosTurnos, 0, idOfertaTurno), alfabetica)
-            Dim ofertas = If(todosTurnos OrElse ofertasTurno Is Nothing OrElse ofertasTurno.Count = 0, New TurmaServiceG4Apoio().OfertasDaDisciplina(idTurma, idDisciplina), ofertasTurno.Where(Function(x) x > 0).ToList())
+            Dim ofertas = If(todosTurnos OrElse ofertasTurno Is Nothing OrElse ofertasTurno.Count = 0, New TurmaServiceApoio().OfertasDaDisciplina(idTurma, idDisciplina), ofertasTurno.Where(Function(x) x > 0).ToList())
             Dim sumarios As New List(Of Integer)
             For Each a In If(aulas, New List(Of String)).Take(12)
                 Dim p = a.Split("#"c)
@@ -178,7 +178,7 @@ Namespace InovarProfissionalDAL.DAL
         ''' unjustified, total) for subjects 1 to 30 of the list ("id#name#offer" entries; "0##0" empty).
         ''' </summary>
         Public Function ImprimirMapa071(idEscola As Integer, disciplinas As List(Of String), idTurma As Integer, dataDe As String, dataAte As String, turmasCurso As List(Of Integer), porHoraInicioFim As Boolean) As DataTable
-            Return MapaFaltas(disciplinas, idTurma, G4Data(dataDe), G4Data(dataAte), turmasCurso, porHoraInicioFim)
+            Return MapaFaltas(disciplinas, idTurma, DataDeTexto(dataDe), DataDeTexto(dataAte), turmasCurso, porHoraInicioFim)
         End Function
 
         ''' <summary>As ImprimirMapa071, for the corrective measures' map (the earlier classes of the course count too).</summary>
@@ -308,7 +308,7 @@ Namespace InovarProfissionalDAL.DAL
     End Class
 
     ''' <summary>Look-ups the report data needs that no caller asks of the services directly.</summary>
-    Friend Class TurmaServiceG4Apoio
+    Friend Class TurmaServiceApoio
 
         ''' <summary>The shifts of a subject in a class.</summary>
         Public Function OfertasDaDisciplina(idTurma As Integer, idDisciplina As Integer) As List(Of Integer)

@@ -77,7 +77,7 @@ Namespace InovarProfissionalDAL.DAL
                 Dim idA = RI(a, "fk_aluno")
                 Dim doAluno = notas.Rows.Cast(Of DataRow)().Where(Function(r) RI(r, "fk_aluno") = idA).ToList()
                 Dim row = dt.NewRow()
-                row("NumProcesso") = G4NumeroAluno(a, porProcesso)
+                row("NumProcesso") = NumeroDoAluno(a, porProcesso)
                 row("Nome") = If(escondeNome, "", RS(a, "nome"))
                 If mostraAverbamento Then row("Campo1") = um.Get_Sigla_TextoAverbamentoAluno(RI(a, "pk_matricula")).Item1
                 For n = 1 To colunas.Count
@@ -133,7 +133,7 @@ Namespace InovarProfissionalDAL.DAL
                 If n Is Nothing Then Continue For
                 Dim d = RDN(n, "datanota")
                 Dim dentro = d.HasValue AndAlso d.Value.Date >= inicio.Date AndAlso d.Value.Date <= fim.Date
-                dt.Rows.Add(G4NumeroAluno(a, porProcesso), RS(a, "nome"), codigoNomeModulo, If(dentro, RS(n, "nota"), ""), If(dentro, d.Value.ToString("dd-MM-yyyy"), ""))
+                dt.Rows.Add(NumeroDoAluno(a, porProcesso), RS(a, "nome"), codigoNomeModulo, If(dentro, RS(n, "nota"), ""), If(dentro, d.Value.ToString("dd-MM-yyyy"), ""))
             Next
             Return dt
         End Function
@@ -197,7 +197,7 @@ Namespace InovarProfissionalDAL.DAL
             Dim faltas = FaltasAlunos({idTurma}, Nothing, If(dataFimFaltas = Nothing, CType(Nothing, Date?), dataFimFaltas), False)
             For Each a As DataRow In AlunosOrdenados(idTurma, alfabetica, Not porNumeroOrdem).Rows
                 Dim idA = RI(a, "fk_aluno")
-                Dim numero = G4NumeroAluno(a, Not porNumeroOrdem)
+                Dim numero = NumeroDoAluno(a, Not porNumeroOrdem)
                 Dim row = dt.NewRow()
                 row("Numero") = numero : row("Nome") = RS(a, "nome")
                 Dim finais As New List(Of Double)

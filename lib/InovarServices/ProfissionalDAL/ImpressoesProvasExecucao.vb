@@ -29,7 +29,7 @@ Namespace InovarProfissionalDAL.DAL
                     For Each a As DataRow In AlunosOrdenados(t, False, porProcesso).Rows
                         Dim idA = RI(a, "fk_aluno")
                         Dim row = dt.NewRow()
-                        row("Numero") = G4NumeroAluno(a, porProcesso) : row("Nome") = RS(a, "nome")
+                        row("Numero") = NumeroDoAluno(a, porProcesso) : row("Nome") = RS(a, "nome")
                         Dim total As Double = 0
                         For n = 1 To 10
                             If n > pagina.Count Then
@@ -163,7 +163,7 @@ Namespace InovarProfissionalDAL.DAL
             For Each a As DataRow In AlunosOrdenados(idTurma, alfabetica, porProcesso).Rows
                 Dim idA = RI(a, "fk_aluno")
                 Dim row = dt.NewRow()
-                row("Numero") = G4NumeroAluno(a, porProcesso) : row("Nome") = RS(a, "nome")
+                row("Numero") = NumeroDoAluno(a, porProcesso) : row("Nome") = RS(a, "nome")
                 For n = 1 To 20
                     If n > modulos.Count Then
                         row("Modulo" & n) = "" : row("Nota" & n) = ""

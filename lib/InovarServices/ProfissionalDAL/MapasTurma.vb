@@ -3,7 +3,7 @@ Imports InovarProfissionalDAL.DALDTOs
 Namespace InovarProfissionalDAL.DAL
 
     ''' <summary>SQL pieces of the maps of lessons, hours and absences of the professional classes.</summary>
-    Friend Module G3Sql
+    Friend Module SqlMapas
 
         ''' <summary>Lessons (ps) with their subject offer (x: subject, component, curricular year), teacher (p) and module (mo).</summary>
         Public Const SqlSumarios As String =

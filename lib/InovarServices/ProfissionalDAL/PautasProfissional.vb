@@ -10,7 +10,7 @@ Namespace InovarProfissionalDAL.DAL
     ''' Campo2 (number and name), Campo1 (the enrolment's annotation, only when asked) and
     ''' Campo3 onwards, one per entry, in the same order.
     ''' </summary>
-    Friend Module G3Pautas
+    Friend Module PautasProfissional
 
         ''' <summary>The subjects' keys of "id#short name#component" entries.</summary>
         Public Function IdsDisciplinas(disciplinas As IEnumerable(Of String)) As Dictionary(Of Integer, String)

@@ -15,7 +15,7 @@ Namespace InovarServices.Semestres
         ''' <summary>True when the school (of a professional class: any school of the program) uses semesters in the class's school year.</summary>
         Public Shared Function VerificaTurmaUsaSemestres(pkTurma As Integer, app As AppItem) As Boolean
             If Not DadosExtraTurmaFactory.EProfissional(app) Then Return VerificaTurmaUsaSemestres(pkTurma)
-            Dim ano = InovarProfissionalDAL.DAL.G3Db.PInt("SELECT anolectivo FROM turma WHERE pk_turma = @t", "t", pkTurma)
+            Dim ano = InovarProfissionalDAL.DAL.DbProfissional.PInt("SELECT anolectivo FROM turma WHERE pk_turma = @t", "t", pkTurma)
             Return Db.Int("SELECT count(*) FROM escola WHERE coalesce(usasemestres, false) AND (anoinicialsemestres IS NULL OR anoinicialsemestres <= @a)", "a", ano) > 0
         End Function
 
@@ -223,14 +223,14 @@ Namespace InovarServices.Semestres
         End Sub
 
         Private Function AnoDaTurma() As Integer
-            If DadosExtraTurmaFactory.EProfissional(_app) Then Return InovarProfissionalDAL.DAL.G3Db.PInt("SELECT anolectivo FROM turma WHERE pk_turma = @t", "t", _idTurma)
+            If DadosExtraTurmaFactory.EProfissional(_app) Then Return InovarProfissionalDAL.DAL.DbProfissional.PInt("SELECT anolectivo FROM turma WHERE pk_turma = @t", "t", _idTurma)
             Return Db.Int("SELECT anolectivo FROM turma WHERE pk_turma = @t", "t", _idTurma)
         End Function
 
         Private Function PeriodoAtivoDoAno(anoLetivo As Integer) As Integer
             Dim p As Integer
             If DadosExtraTurmaFactory.EProfissional(_app) Then
-                p = InovarProfissionalDAL.DAL.G3Db.PInt("SELECT periodoactivo FROM anolectivo WHERE ano = @a ORDER BY pk_anolectivo LIMIT 1", "a", anoLetivo)
+                p = InovarProfissionalDAL.DAL.DbProfissional.PInt("SELECT periodoactivo FROM anolectivo WHERE ano = @a ORDER BY pk_anolectivo LIMIT 1", "a", anoLetivo)
             Else
                 p = Db.Int("SELECT periodoactivo FROM anolectivo WHERE ano = @a ORDER BY pk_anolectivo LIMIT 1", "a", anoLetivo)
             End If
@@ -246,7 +246,7 @@ Namespace InovarServices.Semestres
             Dim ca = DadosExtraTurmaFactory.GetService(_app).Get(Of ConfigTurmaAvaliacao)(_idTurma)
             If ca Is Nothing Then ca = New ConfigTurmaAvaliacao()
             Dim dt = If(DadosExtraTurmaFactory.EProfissional(_app),
-                        InovarProfissionalDAL.DAL.G3Db.PQ("SELECT p1datainicio, p1datafim, p2datainicio, p2datafim, p3datainicio, p3datafim FROM anolectivo WHERE ano = @a ORDER BY pk_anolectivo LIMIT 1", "a", anoLetivo),
+                        InovarProfissionalDAL.DAL.DbProfissional.PQ("SELECT p1datainicio, p1datafim, p2datainicio, p2datafim, p3datainicio, p3datafim FROM anolectivo WHERE ano = @a ORDER BY pk_anolectivo LIMIT 1", "a", anoLetivo),
                         Db.Q("SELECT p1datainicio, p1datafim, p2datainicio, p2datafim, p3datainicio, p3datafim FROM anolectivo WHERE ano = @a ORDER BY pk_anolectivo LIMIT 1", "a", anoLetivo))
             Dim r = If(dt.Rows.Count > 0, dt.Rows(0), Nothing)
             Dim ou = Function(d As Date, col As String) If(d <> Date.MinValue OrElse r Is Nothing, d, Db.D(r, col))

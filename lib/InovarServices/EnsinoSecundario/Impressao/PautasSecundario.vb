@@ -3,7 +3,7 @@ Imports InovarServices.EnsinoBasico.Impressao
 Namespace InovarServices.EnsinoSecundario.Impressao
 
     ''' <summary>Shared parts of the evaluation sheets of the professional secondary courses (S24, S25, S26).</summary>
-    Friend Module PautasSecundarioG5
+    Friend Module PautasSecundario
 
         ''' <summary>The pupils of a class (by number) with their latest active secondary qualification and its FCT record.</summary>
         Friend Function AlunosFct(idTurma As Integer) As DataTable
