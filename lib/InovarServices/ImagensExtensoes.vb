@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 
 Namespace InovarServices
 
-    Public Module ImagensG2
+    Public Module ImagensExtensoes
 
         ''' <summary>The image given; a white 1x1 PNG in place of a missing (Nothing or empty) one, so a report shows a blank photo.</summary>
         <Extension>

@@ -3,7 +3,7 @@ Imports MembershipRolesProfiles.RGPD
 
 Namespace InovarServices
 
-    Public Module RGPDExtensoesG2
+    Public Module RGPDExtensoes
 
         ''' <summary>The students of the keys given, one data subject each (see RGPD_Helper.GetEntidadeFromAlunos).</summary>
         <Extension>
