@@ -3,12 +3,12 @@ Namespace InovarServices
     ''' <summary>
     ''' The lessons and non-teaching activities of the teachers' timetables (table horario) that,
     ''' between two dates, have no written summary (sumarioturma / sumarioactividadenaolectiva) or whose
-    ''' teacher was absent (faltaprofessor), as in FaltasSumariosG1.vb. A timetable row of weekday dia (1 = Monday ... 7 =
+    ''' teacher was absent (faltaprofessor), as in the other part of this class. A timetable row of weekday dia (1 = Monday ... 7 =
     ''' Sunday) stands for one lesson on each date of that weekday.
     ''' </summary>
     Partial Public Class FaltaSumarios
 
-        ''' <summary>One lesson of the timetable on one date (the lesson's keys; its texts and flags are in FaltasSumariosG1.vb).</summary>
+        ''' <summary>One lesson of the timetable on one date (the lesson's keys; its texts and flags are in the other part of this class).</summary>
         Partial Public Class DTOFaltasSumarios
             Public Property PK_Horario As Integer
             Public Property PK_Turma As Integer

@@ -1,6 +1,6 @@
 Namespace InovarServices
 
-    ''' <summary>The switches of the schools that the group G2 reports ask for (rows of configinovaralunos).</summary>
+    ''' <summary>The switches of the schools that some of the basic-school reports ask for (rows of configinovaralunos).</summary>
     Partial Public Class ConfigInovarAlunosManager
 
         Public Function ObvaRio() As Boolean
