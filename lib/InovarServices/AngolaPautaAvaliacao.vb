@@ -81,11 +81,11 @@ Namespace InovarServices.EnsinoBasico.Impressao
 
         Private Function Ficha(pkMatricula As Integer, periodo As Integer, pkTurma As Integer, aulasPelosSumarios As Boolean, comParametros As Boolean,
                                todas As Boolean, decimais As Boolean, comCF As Boolean, comAlineas As Boolean, componentesAngola As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
             o.ComParametros = comParametros : o.AulasPelosSumarios = aulasPelosSumarios : o.ComAlineas = comAlineas
             o.ComCF = comCF : o.SoComAvaliacao = Not todas
-            Dim dt = FichaG1.Ficha(o)
-            FichaG1.FormataNotas(dt, decimais)
+            Dim dt = FichaAluno.Ficha(o)
+            FichaAluno.FormataNotas(dt, decimais)
             If Not componentesAngola Then Return dt
             For Each c In {"MAC", "CPP", "CT", "CPE", "CAP", "MF"}
                 If Not dt.Columns.Contains(c) Then dt.Columns.Add(c, GetType(String))

@@ -44,9 +44,9 @@ Namespace InovarServices.EnsinoBasico.Impressao
                               "LEFT JOIN encarregadoeducacao e ON e.pk_encarregadoeducacao = m.fk_encarregadoeducacao " &
                               "WHERE (cardinality(@a) = 0 AND m.fk_turma = @t) OR (cardinality(@a) > 0 AND m.fk_aluno = ANY(@a) AND (@t = 0 OR m.fk_turma = @t)) " &
                               "ORDER BY coalesce(m.numero, 0), i.nome", "t", idTurma, "a", Db.Arr(idsAlunos), "seg", anoSeguinte)
-            Dim r = RelatorioG1.Novo(id, If(boletimNoTitulo, "Boletim de matrícula", "Boletim de renovação de matrícula"))
-            If Not String.IsNullOrEmpty(comentario) Then RelatorioG1.Campo(r, "Comentario", comentario)
-            RelatorioG1.Tabela(r, "Alunos", alunos)
+            Dim r = RelatorioTelerik.Novo(id, If(boletimNoTitulo, "Boletim de matrícula", "Boletim de renovação de matrícula"))
+            If Not String.IsNullOrEmpty(comentario) Then RelatorioTelerik.Campo(r, "Comentario", comentario)
+            RelatorioTelerik.Tabela(r, "Alunos", alunos)
             If comDisciplinas Then
                 Dim disc = Db.Q("SELECT m.fk_aluno AS ""IdAluno"", coalesce(d.nomeextenso, d.nome, '') AS ""Disciplina"", " &
                                 "CASE WHEN @n THEN coalesce((SELECT av.nota FROM avaliacaodisciplina av WHERE av.fk_matricula = m.pk_matricula AND av.fk_disciplina = d.pk_disciplina " &
@@ -54,10 +54,10 @@ Namespace InovarServices.EnsinoBasico.Impressao
                                 "JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina " &
                                 "WHERE m.pk_matricula = ANY(@m) ORDER BY m.fk_aluno, mc.ordem, d.nomeextenso", "n", comNotas,
                                 "m", Db.Arr(alunos.Rows.Cast(Of DataRow)().Select(Function(x) CInt(x("IdMatricula")))))
-                RelatorioG1.Tabela(r, "Disciplinas", disc)
+                RelatorioTelerik.Tabela(r, "Disciplinas", disc)
             End If
-            If Not String.IsNullOrEmpty(textoRodape) Then RelatorioG1.Campo(r, If(String.IsNullOrEmpty(tituloRodape), "Observações", tituloRodape), textoRodape)
-            Return RelatorioG1.Exporta(r, formato)
+            If Not String.IsNullOrEmpty(textoRodape) Then RelatorioTelerik.Campo(r, If(String.IsNullOrEmpty(tituloRodape), "Observações", tituloRodape), textoRodape)
+            Return RelatorioTelerik.Exporta(r, formato)
         End Function
 
     End Module
@@ -103,7 +103,7 @@ Namespace InovarServices.EnsinoSecundario.Impressao
                                      input.ComDisciplinas, input.ComNotas, input.ContentType, False)
             Dim ids = If(input.AlunosId IsNot Nothing AndAlso input.AlunosId.Count > 0, input.AlunosId,
                          Db.Ints("SELECT fk_aluno FROM matricula WHERE fk_turma = @t", "t", input.TurmaId))
-            RelatorioG1.Regista(ip, modulo, vista, entUtilizador, ids, New List(Of String) From {"Nome", "Data de nascimento", "Morada", "Encarregado de educação"})
+            RelatorioTelerik.Regista(ip, modulo, vista, entUtilizador, ids, New List(Of String) From {"Nome", "Data de nascimento", "Morada", "Encarregado de educação"})
             Return bytes
         End Function
 
@@ -131,23 +131,23 @@ Namespace InovarServices.EnsinoSecundario.Impressao
             Dim al = Db.Q("SELECT coalesce(a.nome, '') AS nome, coalesce(a.numeroprocesso, 0) AS processo, coalesce(e.nome, '') AS ee FROM matricula m " &
                           "JOIN identaluno a ON a.pk_identaluno = m.fk_aluno LEFT JOIN encarregadoeducacao e ON e.pk_encarregadoeducacao = m.fk_encarregadoeducacao " &
                           "WHERE m.pk_matricula = @m", "m", idMatricula)
-            Dim r = RelatorioG1.Novo("S08", "Requerimento de Anulação de Matrícula por Disciplina")
-            RelatorioG1.Campo(r, "Escola", nomeEscola)
-            RelatorioG1.Campo(r, "IDRelatorio", idRelatorio)
-            RelatorioG1.Campo(r, "AnoLetivo", anoLetivo & "/" & (anoLetivo + 1))
-            RelatorioG1.Campo(r, "Destinatario", "Exmo(a). Sr(a). Presidente do(a) " & tipoOrgaoGestao)
+            Dim r = RelatorioTelerik.Novo("S08", "Requerimento de Anulação de Matrícula por Disciplina")
+            RelatorioTelerik.Campo(r, "Escola", nomeEscola)
+            RelatorioTelerik.Campo(r, "IDRelatorio", idRelatorio)
+            RelatorioTelerik.Campo(r, "AnoLetivo", anoLetivo & "/" & (anoLetivo + 1))
+            RelatorioTelerik.Campo(r, "Destinatario", "Exmo(a). Sr(a). Presidente do(a) " & tipoOrgaoGestao)
             If al.Rows.Count > 0 Then
-                RelatorioG1.Campo(r, "Aluno", Db.Str(al.Rows(0), "nome"))
-                RelatorioG1.Campo(r, "Processo", Db.I(al.Rows(0), "processo"))
+                RelatorioTelerik.Campo(r, "Aluno", Db.Str(al.Rows(0), "nome"))
+                RelatorioTelerik.Campo(r, "Processo", Db.I(al.Rows(0), "processo"))
             End If
-            RelatorioG1.Campo(r, "Pedido", "Vem requerer a anulação da matrícula nas disciplinas seguintes.")
-            RelatorioG1.Tabela(r, "Disciplinas", dt)
-            If incluirMotivo Then RelatorioG1.Campo(r, "Motivo", If(motivo, ""))
-            RelatorioG1.Campo(r, "LocalData", local & ", " & dataExtenso)
-            If comEncarregado AndAlso al.Rows.Count > 0 Then RelatorioG1.Campo(r, "EncarregadoEducacao", Db.Str(al.Rows(0), "ee"))
-            If comDespacho Then RelatorioG1.Campo(r, "Despacho", "")
-            RelatorioG1.Campo(r, "Impresso", utilizador & " " & dataImpressao.ToString("dd-MM-yyyy HH:mm"))
-            Return RelatorioG1.Exporta(r, InovarMais.Core.Shared.DownloadContentType.PDF)
+            RelatorioTelerik.Campo(r, "Pedido", "Vem requerer a anulação da matrícula nas disciplinas seguintes.")
+            RelatorioTelerik.Tabela(r, "Disciplinas", dt)
+            If incluirMotivo Then RelatorioTelerik.Campo(r, "Motivo", If(motivo, ""))
+            RelatorioTelerik.Campo(r, "LocalData", local & ", " & dataExtenso)
+            If comEncarregado AndAlso al.Rows.Count > 0 Then RelatorioTelerik.Campo(r, "EncarregadoEducacao", Db.Str(al.Rows(0), "ee"))
+            If comDespacho Then RelatorioTelerik.Campo(r, "Despacho", "")
+            RelatorioTelerik.Campo(r, "Impresso", utilizador & " " & dataImpressao.ToString("dd-MM-yyyy HH:mm"))
+            Return RelatorioTelerik.Exporta(r, InovarMais.Core.Shared.DownloadContentType.PDF)
         End Function
 
     End Class

@@ -27,7 +27,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
                     End If
                     If dtNiveis.Columns.Contains("Disc" & ix) Then linha("Disc" & ix) = CStr(c)
                 Next
-                If dtNiveis.Columns.Contains("Negativas") Then linha("Negativas") = If(PautaG1.Positiva(n.Valor).GetValueOrDefault(True), "0", "1")
+                If dtNiveis.Columns.Contains("Negativas") Then linha("Negativas") = If(PautaTurma.Positiva(n.Valor).GetValueOrDefault(True), "0", "1")
                 If dtNiveis.Columns.Contains("Mencao") Then linha("Mencao") = n.Valor
                 dtNiveis.Rows.Add(linha)
             Next

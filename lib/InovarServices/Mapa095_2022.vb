@@ -44,14 +44,14 @@ Namespace InovarServices.EnsinoBasico
             Next
             res.AnoLectivoConclusao = If(res.AnoLetivo9Ano > 0, res.AnoLetivo9Ano, Db.I(mr, "anolectivo"))
             res.FezNivelEnsinoTodo = res.AnoLetivo7Ano > 0 AndAlso res.AnoLetivo8Ano > 0 AndAlso res.AnoLetivo9Ano > 0
-            Dim notas = Impressao.PautaG1.Notas(0, 3, 0, False, idMatricula)
+            Dim notas = Impressao.PautaTurma.Notas(0, 3, 0, False, idMatricula)
             For Each d As DataRow In Db.Q("SELECT d.pk_disciplina, coalesce(d.nomeextenso, '') AS nome, " &
                                           "(SELECT coalesce(p.nota, '') FROM provaexame p WHERE p.fk_matricula = @m AND p.fk_disciplina = d.pk_disciplina ORDER BY p.fase DESC LIMIT 1) AS ce, " &
                                           "(SELECT coalesce(p.cf, '') FROM provaexame p WHERE p.fk_matricula = @m AND p.fk_disciplina = d.pk_disciplina ORDER BY p.fase DESC LIMIT 1) AS cf " &
                                           "FROM ofertacurricular oc JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular " &
                                           "JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina WHERE oc.fk_turma = @t GROUP BY d.pk_disciplina, d.nomeextenso ORDER BY min(coalesce(mc.ordem, 0)), 2",
                                           "m", idMatricula, "t", Db.I(mr, "fk_turma")).Rows
-                Dim k = Impressao.PautaG1.Chave(idMatricula, Db.I(d, "pk_disciplina"))
+                Dim k = Impressao.PautaTurma.Chave(idMatricula, Db.I(d, "pk_disciplina"))
                 Dim cif = If(notas.ContainsKey(k), notas(k), "")
                 Dim ce = Db.Str(d, "ce")
                 Dim cfd = If(Db.Str(d, "cf") <> "", Db.Str(d, "cf"), cif)

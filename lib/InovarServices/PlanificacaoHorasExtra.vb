@@ -104,7 +104,7 @@ Namespace InovarServices.Pessoal
             rpt.ReportParameters.Add("Periodo", Telerik.Reporting.ReportParameterType.String, dataInicio.ToString("dd-MM-yyyy") & " a " & dataFim.ToString("dd-MM-yyyy"))
             rpt.ReportParameters.Add("Tipo", Telerik.Reporting.ReportParameterType.String, If(apenasLecionadas, "Lecionadas", "Registadas"))
             rpt.DataSource = dt
-            Return InovarServices.EnsinoBasico.Impressao.RelatorioG1.Exporta(rpt, DownloadContentType.Excel)
+            Return InovarServices.EnsinoBasico.Impressao.RelatorioTelerik.Exporta(rpt, DownloadContentType.Excel)
         End Function
 
     End Class

@@ -125,8 +125,8 @@ Namespace InovarServices.EnsinoSecundario
                 Dim pkMat = Db.I(m, "pk_matricula")
                 Dim pkTurma = Db.I(m, "fk_turma")
                 Dim anoLectivo = Db.I(m, "anolectivo")
-                Dim notas = {EnsinoBasico.Impressao.PautaG1.Notas(0, 1, 0, False, pkMat), EnsinoBasico.Impressao.PautaG1.Notas(0, 2, 0, False, pkMat), EnsinoBasico.Impressao.PautaG1.Notas(0, 3, 0, False, pkMat)}
-                Dim faltas = EnsinoBasico.Impressao.PautaG1.Faltas(0, New Date(Math.Max(anoLectivo, 1), 9, 1), New Date(Math.Max(anoLectivo, 1) + 1, 8, 31), pkMat)
+                Dim notas = {EnsinoBasico.Impressao.PautaTurma.Notas(0, 1, 0, False, pkMat), EnsinoBasico.Impressao.PautaTurma.Notas(0, 2, 0, False, pkMat), EnsinoBasico.Impressao.PautaTurma.Notas(0, 3, 0, False, pkMat)}
+                Dim faltas = EnsinoBasico.Impressao.PautaTurma.Faltas(0, New Date(Math.Max(anoLectivo, 1), 9, 1), New Date(Math.Max(anoLectivo, 1) + 1, 8, 31), pkMat)
                 Dim exames As New Dictionary(Of Integer, String())
                 For Each e As DataRow In Db.Q("SELECT p.fk_disciplina, coalesce(d.nomeextenso, d.nomereduzido, '') AS nome, coalesce(p.fase, 1) AS fase, coalesce(p.nota, '') AS nota, coalesce(p.cf, '') AS cf " &
                                               "FROM provaexame p JOIN disciplina d ON d.pk_disciplina = p.fk_disciplina WHERE p.fk_matricula = @m ORDER BY coalesce(p.fase, 1)", "m", pkMat).Rows
@@ -143,7 +143,7 @@ Namespace InovarServices.EnsinoSecundario
                 End If
                 Dim ultimoBloco = (bloco = Math.Min(blocos, mats.Rows.Count))
                 For Each dsc In disciplinas
-                    Dim k = EnsinoBasico.Impressao.PautaG1.Chave(pkMat, dsc.Item1)
+                    Dim k = EnsinoBasico.Impressao.PautaTurma.Chave(pkMat, dsc.Item1)
                     Dim nota = Function(i As Integer) If(notas(i).ContainsKey(k), notas(i)(k), "")
                     Dim f = If(faltas.ContainsKey(k), faltas(k), New Integer() {0, 0})
                     Dim ex = If(exames.ContainsKey(dsc.Item1), exames(dsc.Item1), Nothing)
@@ -173,7 +173,7 @@ Namespace InovarServices.EnsinoSecundario
                     Poe(r, "ano" & bloco & "_PAT_PAA", If(temPat, CStr(pat), ""))
                 Next
                 If observacoes IsNot Nothing Then
-                    For Each l As String In EnsinoBasico.Impressao.PautaG1.LegendaNotas(pkTurma).Split(New String() {"; "}, StringSplitOptions.RemoveEmptyEntries)
+                    For Each l As String In EnsinoBasico.Impressao.PautaTurma.LegendaNotas(pkTurma).Split(New String() {"; "}, StringSplitOptions.RemoveEmptyEntries)
                         If Not observacoes.Contains(l) Then observacoes.Add(l)
                     Next
                 End If

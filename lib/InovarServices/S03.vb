@@ -13,7 +13,7 @@ Namespace InovarServices.EnsinoSecundario
         Public Function ImprimirMapa003(idTurma As Integer, periodo As Integer, dataInicio As Date, dataTermo As Date, dataMaxSituacao As Date, lDiscp As List(Of DTODisciplinasTurma),
                                         numPautaTurmaProcesso As Boolean, anoLectivo As Integer, ordenarAlfabeticamente As Boolean, incluiSaidos As Boolean,
                                         formatoNome As FormatoNomeAluno, trancado As Boolean, comAverbamento As Boolean) As DataTable
-            Dim o As New EnsinoBasico.Impressao.PautaG1.Opcoes With {.PkTurma = idTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
+            Dim o As New EnsinoBasico.Impressao.PautaTurma.Opcoes With {.PkTurma = idTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
                 .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .FormatoNome = formatoNome, .ComAverbamento = comAverbamento, .Trancado = trancado,
                 .IncluiSaidos = True, .ComCF = periodo >= 3}
             Return S03Tabela(o, lDiscp, False)
@@ -23,15 +23,15 @@ Namespace InovarServices.EnsinoSecundario
         Public Function ImprimirMapa003L(idTurma As Integer, periodo As Integer, dataInicio As Date, dataTermo As Date, dataMaxSituacao As Date, lDiscp As List(Of DTODisciplinasTurma),
                                          numPautaTurmaProcesso As Boolean, anoLectivo As Integer, ordenarAlfabeticamente As Boolean, incluiSaidos As Boolean, comAverbamento As Boolean,
                                          formatoNome As FormatoNomeAluno, trancado As Boolean) As DataTable
-            Dim o As New EnsinoBasico.Impressao.PautaG1.Opcoes With {.PkTurma = idTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
+            Dim o As New EnsinoBasico.Impressao.PautaTurma.Opcoes With {.PkTurma = idTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
                 .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .FormatoNome = formatoNome, .ComAverbamento = comAverbamento, .Trancado = trancado,
                 .IncluiSaidos = True, .ComCF = periodo >= 3}
             Return S03Tabela(o, lDiscp, True)
         End Function
 
-        Friend Shared Function S03Tabela(o As EnsinoBasico.Impressao.PautaG1.Opcoes, lDiscp As List(Of DTODisciplinasTurma), comAlineas As Boolean) As DataTable
+        Friend Shared Function S03Tabela(o As EnsinoBasico.Impressao.PautaTurma.Opcoes, lDiscp As List(Of DTODisciplinasTurma), comAlineas As Boolean) As DataTable
             Dim discs = If(lDiscp, New List(Of DTODisciplinasTurma))
-            Dim pauta = EnsinoBasico.Impressao.PautaG1.Pauta(o, discs)
+            Dim pauta = EnsinoBasico.Impressao.PautaTurma.Pauta(o, discs)
             Dim dt As New DataTable("S03")
             For Each c In {"PK_Matricula", "Num_Matricula", "Num_Processo", "Nome", "Averbamentos", "Situacao", "LegendaNotas", "Alineas"}
                 dt.Columns.Add(c, GetType(String))
@@ -48,7 +48,7 @@ Namespace InovarServices.EnsinoSecundario
                 For Each r As DataRow In Db.Q("SELECT a.fk_matricula, a.fk_disciplina, string_agg(DISTINCT trim(a.tipo), ', ') AS tipos FROM averbamento a JOIN matricula m ON m.pk_matricula = a.fk_matricula " &
                                               "WHERE m.fk_turma = @t AND a.periodo <= @p AND coalesce(trim(a.tipo), '') <> '' AND a.fk_disciplina IS NOT NULL GROUP BY a.fk_matricula, a.fk_disciplina",
                                               "t", o.PkTurma, "p", o.Periodo).Rows
-                    alineas(EnsinoBasico.Impressao.PautaG1.Chave(Db.I(r, "fk_matricula"), Db.I(r, "fk_disciplina"))) = Db.Str(r, "tipos")
+                    alineas(EnsinoBasico.Impressao.PautaTurma.Chave(Db.I(r, "fk_matricula"), Db.I(r, "fk_disciplina"))) = Db.Str(r, "tipos")
                 Next
             End If
             For Each p As DataRow In pauta.Rows
@@ -66,7 +66,7 @@ Namespace InovarServices.EnsinoSecundario
                     r("CF" & ix) = Db.Str(p, "Disc" & ix)
                     If o.ComCF Then r("CIF" & ix) = Db.Str(p, "CF" & ix)
                     If comAlineas Then
-                        Dim k = EnsinoBasico.Impressao.PautaG1.Chave(mat, discs(ix - 1).FK_Disciplina)
+                        Dim k = EnsinoBasico.Impressao.PautaTurma.Chave(mat, discs(ix - 1).FK_Disciplina)
                         r("AL" & ix) = If(alineas.ContainsKey(k), alineas(k), "")
                     End If
                     r("FJ" & ix) = CStr(Db.I(p, "FJ" & ix))

@@ -84,9 +84,9 @@ Namespace InovarServices.EnsinoSecundario.Impressao
         Protected Function Pauta(pkTurma As Integer, disciplinas As List(Of DTODisciplinasTurmaSecundario), numeroProcesso As Boolean, alfabetica As Boolean,
                                  comCF As Boolean, comAverbamento As Boolean, nomeAbreviado As Boolean) As DataTable
             disciplinas = If(disciplinas, New List(Of DTODisciplinasTurmaSecundario))
-            Dim o As New PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = Periodo, .NumProcesso = numeroProcesso, .Alfabetica = alfabetica, .ComCF = comCF,
+            Dim o As New PautaTurma.Opcoes With {.PkTurma = pkTurma, .Periodo = Periodo, .NumProcesso = numeroProcesso, .Alfabetica = alfabetica, .ComCF = comCF,
                                               .ComAverbamento = comAverbamento, .FormatoNome = If(nomeAbreviado, FormatoNomeAluno.Abreviado, FormatoNomeAluno.Completo)}
-            Dim dt = PautaG1.Pauta(o, disciplinas)
+            Dim dt = PautaTurma.Pauta(o, disciplinas)
             If Not dt.Columns.Contains("FK_Aluno") Then dt.Columns.Add("FK_Aluno", GetType(Integer))
             If Not dt.Columns.Contains("FK_Matricula") Then dt.Columns.Add("FK_Matricula", GetType(Integer))
             For ix = 1 To disciplinas.Count
@@ -239,10 +239,10 @@ Namespace InovarServices.EnsinoSecundario
 
         Private Shared Function Registo(pkMatricula As Integer, pkTurma As Integer, periodo As Integer, aulasPelosSumarios As Boolean, comAlineas As Boolean,
                                         comParametros As Boolean, soComAvaliacao As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
             o.AulasPelosSumarios = aulasPelosSumarios : o.ComAlineas = comAlineas : o.ComParametros = comParametros
             o.ComCF = periodo >= 3 : o.SoComAvaliacao = soComAvaliacao
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
 
         ''' <summary>The evaluation record of a secondary pupil in a term (S15): one row per subject (see EB003), with final grades in the 3rd term.</summary>
@@ -271,10 +271,10 @@ Namespace InovarServices.Semestres.Relatorios
 
         Friend Function Registo(pkMatricula As Integer, pkTurma As Integer, aulasPelosSumarios As Boolean, comAlineas As Boolean, comParametros As Boolean, soComAvaliacao As Boolean) As DataTable
             Dim momento = MomentosAvaliacaoHelper.GetLastMomento(pkTurma)
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, momento, False)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momento, False)
             o.AulasPelosSumarios = aulasPelosSumarios : o.ComAlineas = comAlineas : o.ComParametros = comParametros : o.SoComAvaliacao = soComAvaliacao
             o.ComCF = momento IsNot Nothing AndAlso momento.PeriodoClassico >= 3
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
 
     End Module
@@ -296,9 +296,9 @@ Namespace InovarServices.Semestres.Relatorios
         ''' <summary>The record for the guardian of the moment given, else of the class's last moment.</summary>
         Public Function Imprimir(pkMatricula As Integer, pkTurma As Integer, aulasPelosSumarios As Boolean, comParametros As Boolean, comAlineas As Boolean, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo) As DataTable
             If momento Is Nothing Then Return RegistoMomento.Registo(pkMatricula, pkTurma, aulasPelosSumarios, comAlineas, comParametros, False)
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, momento, False)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momento, False)
             o.AulasPelosSumarios = aulasPelosSumarios : o.ComAlineas = comAlineas : o.ComParametros = comParametros : o.ComCF = momento.PeriodoClassico >= 3
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
     End Class
 

@@ -150,27 +150,27 @@ Namespace InovarServices.EnsinoSecundario
             Dim notas As New List(Of Tuple(Of String, Dictionary(Of String, String)))
             If turmaComSemestres AndAlso momentos IsNot Nothing AndAlso momentos.Count > 0 Then
                 For Each mo In momentos
-                    notas.Add(Tuple.Create(If(mo.DesignacaoCurta, ""), EnsinoBasico.Impressao.PautaG1.Notas(idTurma, 0, mo.Id, False)))
+                    notas.Add(Tuple.Create(If(mo.DesignacaoCurta, ""), EnsinoBasico.Impressao.PautaTurma.Notas(idTurma, 0, mo.Id, False)))
                 Next
             Else
                 For p = 1 To 3
-                    notas.Add(Tuple.Create(p & "º P", EnsinoBasico.Impressao.PautaG1.Notas(idTurma, p, 0, False)))
+                    notas.Add(Tuple.Create(p & "º P", EnsinoBasico.Impressao.PautaTurma.Notas(idTurma, p, 0, False)))
                 Next
             End If
             Dim exames As New Dictionary(Of String, String)
             For Each e As DataRow In Db.Q("SELECT p.fk_matricula, p.fk_disciplina, coalesce(p.cf, '') AS cf FROM provaexame p JOIN matricula m ON m.pk_matricula = p.fk_matricula " &
                                           "WHERE m.fk_turma = @t AND (p.anolectivo IS NULL OR p.anolectivo = @a) AND coalesce(p.cf, '') <> '' ORDER BY coalesce(p.fase, 1)", "t", idTurma, "a", anoLectivo).Rows
-                exames(EnsinoBasico.Impressao.PautaG1.Chave(Db.I(e, "fk_matricula"), Db.I(e, "fk_disciplina"))) = Db.Str(e, "cf").Trim()
+                exames(EnsinoBasico.Impressao.PautaTurma.Chave(Db.I(e, "fk_matricula"), Db.I(e, "fk_disciplina"))) = Db.Str(e, "cf").Trim()
             Next
-            Dim averb = EnsinoBasico.Impressao.PautaG1.Averbamentos(idTurma, 3)
+            Dim averb = EnsinoBasico.Impressao.PautaTurma.Averbamentos(idTurma, 3)
             Dim fimAno = New Date(Math.Max(anoLectivo, 1) + 1, 8, 31)
-            For Each a As DataRow In EnsinoBasico.Impressao.PautaG1.Alunos(idTurma, fimAno, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
-                If EnsinoBasico.Impressao.PautaG1.Saiu(a, fimAno) Then Continue For
+            For Each a As DataRow In EnsinoBasico.Impressao.PautaTurma.Alunos(idTurma, fimAno, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
+                If EnsinoBasico.Impressao.PautaTurma.Saiu(a, fimAno) Then Continue For
                 Dim pkMat = Db.I(a, "pk_matricula")
-                Dim al As New DTOS03GTelerik.Aluno With {.pkMatricula = pkMat, .nome = EnsinoBasico.Impressao.PautaG1.NomeAluno(Db.Str(a, "nome"), formatoNome),
+                Dim al As New DTOS03GTelerik.Aluno With {.pkMatricula = pkMat, .nome = EnsinoBasico.Impressao.PautaTurma.NomeAluno(Db.Str(a, "nome"), formatoNome),
                     .numProcesso = CStr(Db.I(a, "processo")), .numMatricula = CStr(Db.I(a, "numero")), .averbamento = If(averb.ContainsKey(pkMat), averb(pkMat), "")}
                 For Each dsc In disciplinas
-                    Dim k = EnsinoBasico.Impressao.PautaG1.Chave(pkMat, If(dsc.FK_Disciplina <> 0, dsc.FK_Disciplina, dsc.PK_Disciplina))
+                    Dim k = EnsinoBasico.Impressao.PautaTurma.Chave(pkMat, If(dsc.FK_Disciplina <> 0, dsc.FK_Disciplina, dsc.PK_Disciplina))
                     Dim disc As New DTOS03GTelerik.Disciplina With {.dtoDisciplina = dsc}
                     For Each n In notas
                         disc.avaliacoes.Add(New DTOS03GTelerik.Avaliacao With {.momento = n.Item1, .avaliacao = If(n.Item2.ContainsKey(k), n.Item2(k), "")})
@@ -181,7 +181,7 @@ Namespace InovarServices.EnsinoSecundario
                 Next
                 res.alunos.Add(al)
             Next
-            res.lengedaNotas = EnsinoBasico.Impressao.PautaG1.LegendaNotas(idTurma)
+            res.lengedaNotas = EnsinoBasico.Impressao.PautaTurma.LegendaNotas(idTurma)
             res.alineas = String.Join("; ", Db.Q("SELECT DISTINCT coalesce(d.nomereduzido, d.nomeextenso, '') AS abrev FROM ofertacurricular oc JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular " &
                                                  "JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina WHERE oc.fk_turma = @t AND mc.fk_grupoopcaodisciplinar IS NULL ORDER BY 1", "t", idTurma) _
                                                  .Rows.Cast(Of DataRow)().Select(Function(r) Db.Str(r, "abrev")).Where(Function(s) s <> ""))

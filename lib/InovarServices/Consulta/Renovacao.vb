@@ -52,7 +52,7 @@ Namespace InovarServices.Consulta
             par("AnoLetivoAtual", ano & "/" & (ano + 1))
             par("AnoLetivoRenovacao", (ano + 1) & "/" & (ano + 2))
             par("EncarregadoEducacao", Db.Str(r, "encarregado"))
-            Dim pdf = EnsinoBasico.Impressao.RelatorioG1.Exporta(rpt, DownloadContentType.PDF)
+            Dim pdf = EnsinoBasico.Impressao.RelatorioTelerik.Exporta(rpt, DownloadContentType.PDF)
             Db.X("INSERT INTO logrenovacaomatricula (fk_aluno, fk_matricula, codigo, createdon, ficheiro) VALUES (@a, @m, @c, @d, @f)",
                  "a", Db.I(r, "fk_aluno"), "m", fkMatricula, "c", codigo, "d", Date.Now, "f", pdf)
         End Sub

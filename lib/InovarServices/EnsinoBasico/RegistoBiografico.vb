@@ -41,8 +41,8 @@ Namespace InovarServices.EnsinoBasico
                 Dim pkMat = Db.I(m, "pk_matricula")
                 Dim pkTurma = Db.I(m, "fk_turma")
                 Dim anoLectivo = Db.I(m, "anolectivo")
-                Dim notas = {Impressao.PautaG1.Notas(0, 1, 0, False, pkMat), Impressao.PautaG1.Notas(0, 2, 0, False, pkMat), Impressao.PautaG1.Notas(0, 3, 0, False, pkMat)}
-                Dim faltas = Impressao.PautaG1.Faltas(0, New Date(Math.Max(anoLectivo, 1), 9, 1), New Date(Math.Max(anoLectivo, 1) + 1, 8, 31), pkMat)
+                Dim notas = {Impressao.PautaTurma.Notas(0, 1, 0, False, pkMat), Impressao.PautaTurma.Notas(0, 2, 0, False, pkMat), Impressao.PautaTurma.Notas(0, 3, 0, False, pkMat)}
+                Dim faltas = Impressao.PautaTurma.Faltas(0, New Date(Math.Max(anoLectivo, 1), 9, 1), New Date(Math.Max(anoLectivo, 1) + 1, 8, 31), pkMat)
                 Dim exames As New Dictionary(Of Integer, String())
                 For Each e As DataRow In Db.Q("SELECT p.fk_disciplina, coalesce(d.nomeextenso, d.nome, '') AS nome, coalesce(p.nota, '') AS nota, coalesce(p.cf, '') AS cf " &
                                               "FROM provaexame p JOIN disciplina d ON d.pk_disciplina = p.fk_disciplina WHERE p.fk_matricula = @m ORDER BY coalesce(p.fase, 1)", "m", pkMat).Rows
@@ -59,7 +59,7 @@ Namespace InovarServices.EnsinoBasico
                     Next
                 End If
                 For Each dsc In disciplinas
-                    Dim k = Impressao.PautaG1.Chave(pkMat, dsc.Item1)
+                    Dim k = Impressao.PautaTurma.Chave(pkMat, dsc.Item1)
                     Dim nota = Function(i As Integer) If(notas(i).ContainsKey(k), notas(i)(k), "")
                     Dim f = If(faltas.ContainsKey(k), faltas(k), New Integer() {0, 0})
                     Dim ex = If(exames.ContainsKey(dsc.Item1), exames(dsc.Item1), Nothing)
@@ -80,7 +80,7 @@ Namespace InovarServices.EnsinoBasico
                     r("PK_Matricula" & bloco) = pkMat
                 Next
                 If legendas IsNot Nothing Then
-                    legendas.AddRange(Impressao.PautaG1.LegendaNotas(pkTurma).Split(New String() {"; "}, StringSplitOptions.RemoveEmptyEntries))
+                    legendas.AddRange(Impressao.PautaTurma.LegendaNotas(pkTurma).Split(New String() {"; "}, StringSplitOptions.RemoveEmptyEntries))
                 End If
             Next
             Return dt

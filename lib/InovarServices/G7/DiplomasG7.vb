@@ -128,7 +128,7 @@ Namespace InovarServices.EnsinoBasico
         Public Property Back As New Verso
 
         Public Sub New()
-            PosicoesImpressaoG1.Carrega(Front, "MOD0026")
+            PosicoesImpressao.Carrega(Front, "MOD0026")
             Dim pos = Db.Q("SELECT campo, x, y FROM posicaoimpressao WHERE modelo = @m", "m", "MOD0026_VERSO").Rows.Cast(Of DataRow)() _
                 .ToDictionary(Function(r) Db.Str(r, "campo").ToLowerInvariant(), Function(r) New Ponto2D(Convert.ToSingle(r("x")), Convert.ToSingle(r("y"))))
             ' A missing column is placed at 60, 300 and 420 points; a missing row 16 points below the one before it.
@@ -195,7 +195,7 @@ Namespace InovarServices.EnsinoBasico
         Public Property Config As New Configuracao
 
         Public Sub New()
-            PosicoesImpressaoG1.Carrega(Config, "DIPLOMASECUNDARIOACORES")
+            PosicoesImpressao.Carrega(Config, "DIPLOMASECUNDARIOACORES")
             Dim pos = Db.Q("SELECT campo, x, y FROM posicaoimpressao WHERE modelo = @m", "m", "DIPLOMASECUNDARIOACORES_VERSO").Rows.Cast(Of DataRow)() _
                 .ToDictionary(Function(r) Db.Str(r, "campo").ToLowerInvariant(), Function(r) New Ponto2D(Convert.ToSingle(r("x")), Convert.ToSingle(r("y"))))
             Dim xs = {60.0F, 300.0F, 420.0F}

@@ -58,9 +58,9 @@ Namespace InovarServices.EnsinoBasico.Impressao
             Dim rpt As New Telerik.Reporting.Report() With {.Name = "EB203", .DocumentName = "Faltas por motivo"}
             rpt.ReportParameters.Add("Periodo", Telerik.Reporting.ReportParameterType.String, dataInicio.ToString("dd-MM-yyyy") & " a " & dataTermo.ToString("dd-MM-yyyy"))
             For Each t In tabelas
-                RelatorioG1.Tabela(rpt, t.Item2.TableName, t.Item2)
+                RelatorioTelerik.Tabela(rpt, t.Item2.TableName, t.Item2)
             Next
-            Return RelatorioG1.Exporta(rpt, formato)
+            Return RelatorioTelerik.Exporta(rpt, formato)
         End Function
 
         Private Function Tabela(pkTurma As Integer, profissional As Boolean, dataInicio As Date, dataTermo As Date, comFaltasApoio As Boolean, comFaltasANL As Boolean,
@@ -157,7 +157,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
             Dim rpt As New Telerik.Reporting.Report() With {.Name = "EB204", .DocumentName = "Contagem de sumários por docente"}
             rpt.ReportParameters.Add("Periodo", Telerik.Reporting.ReportParameterType.String, dataInicio.ToString("dd-MM-yyyy") & " a " & dataTermo.ToString("dd-MM-yyyy"))
             rpt.DataSource = dt
-            Return RelatorioG1.Exporta(rpt, DownloadContentType.Excel)
+            Return RelatorioTelerik.Exporta(rpt, DownloadContentType.Excel)
         End Function
 
     End Class

@@ -18,11 +18,11 @@ Namespace InovarServices.EnsinoSecundario.Impressao
 
         ''' <summary>The sheet: title, class, the management body that signs it, the observation, then the rows.</summary>
         Friend Function Pauta(nome As String, titulo As String, idTurma As Integer, tipoOrgaoGestao As String, nomeOrgaoGestao As String, observacao As String, dados As DataTable) As Telerik.Reporting.Report
-            Dim r = RelatorioG1.Novo(nome, titulo)
-            If idTurma <> 0 Then RelatorioG1.Campo(r, "Turma", New EnsinoBasico.TurmaService().DaNomeTurmaComAno(idTurma, True))
-            RelatorioG1.Campo(r, If(tipoOrgaoGestao, ""), If(nomeOrgaoGestao, ""))
-            If Not String.IsNullOrEmpty(observacao) Then RelatorioG1.Campo(r, "Observações", observacao)
-            RelatorioG1.Tabela(r, "Alunos", dados)
+            Dim r = RelatorioTelerik.Novo(nome, titulo)
+            If idTurma <> 0 Then RelatorioTelerik.Campo(r, "Turma", New EnsinoBasico.TurmaService().DaNomeTurmaComAno(idTurma, True))
+            RelatorioTelerik.Campo(r, If(tipoOrgaoGestao, ""), If(nomeOrgaoGestao, ""))
+            If Not String.IsNullOrEmpty(observacao) Then RelatorioTelerik.Campo(r, "Observações", observacao)
+            RelatorioTelerik.Tabela(r, "Alunos", dados)
             Return r
         End Function
 
@@ -50,8 +50,8 @@ Namespace InovarServices.EnsinoSecundario.Impressao
                              "LEFT JOIN habilitacoessecundario h ON h.fk_aluno = m.fk_aluno AND coalesce(h.activo, true) " &
                              "WHERE t.anolectivo = @a AND t.fk_curso = ANY(@c) ORDER BY ""Curso"", ""Turma"", ""Nome""", "a", anoLectivo, "c", Db.Arr(idsCursos))
             Dim r = Pauta("S24", "Pauta de avaliação - Prova de aptidão tecnológica", 0, tipoOrgaoGestao, nomeOrgaoGestao, observacao, dados)
-            RelatorioG1.Campo(r, If(cargoAssinatura, ""), If(nomeAssinatura, ""))
-            Return RelatorioG1.Exporta(r, formato)
+            RelatorioTelerik.Campo(r, If(cargoAssinatura, ""), If(nomeAssinatura, ""))
+            Return RelatorioTelerik.Exporta(r, formato)
         End Function
 
     End Class

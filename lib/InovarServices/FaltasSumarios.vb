@@ -2,7 +2,7 @@ Namespace InovarServices
 
     Partial Public Class FaltaSumarios
 
-        ''' <summary>One lesson of the timetable on one date: its texts and flags (the keys are in FaltaSumariosG2.vb).</summary>
+        ''' <summary>One lesson of the timetable on one date: its texts and flags (its keys are in the other part of this class).</summary>
         Partial Public Class DTOFaltasSumarios
             Public Property DataSumario As Date
             Public Property HoraInicio As String = ""

@@ -8,7 +8,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
         Public Function Listar(pkTurma As Integer, periodo As Integer, dataInicio As Date, dataTermo As Date, dataMaxSituacao As Date, lDisciplinas As IEnumerable,
                                numPautaTurmaProcesso As Boolean, anoLetivo As Integer, ordenarAlfabeticamente As Boolean, formatoNome As FormatoNomeAluno,
                                comAverbamento As Boolean, mostraCF As Boolean) As DataTable
-            Return Colunas(PautaG1.Pauta(New PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
+            Return Colunas(PautaTurma.Pauta(New PautaTurma.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
                                  .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .FormatoNome = formatoNome, .ComAverbamento = comAverbamento,
                                  .ComCF = mostraCF AndAlso periodo >= 3}, lDisciplinas))
         End Function
@@ -38,7 +38,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
                 Next
             End If
             If mencoesAgregadas Then niveis = niveis.Select(Function(x) If(x.Length > 0, x.Substring(0, 1), x)).Distinct().ToList()
-            Return PautaG1.Estatistica(dt, lDisciplinas, mostraCF, niveis.Where(Function(x) x <> ""))
+            Return PautaTurma.Estatistica(dt, lDisciplinas, mostraCF, niveis.Where(Function(x) x <> ""))
         End Function
 
     End Class
@@ -54,7 +54,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
         Public Function Listar(pkTurma As Integer, periodo As Integer, lDisciplinas As IEnumerable, numPautaTurmaProcesso As Boolean, totalAulasFaltasPorPeriodo As Boolean,
                                anoLetivo As Integer, listaDatasIntercalares As List(Of Date), ordenarAlfabeticamente As Boolean, mostraCF As Boolean) As DataTable
             Dim d = Helper.BuildDatasPeriodos(periodo, listaDatasIntercalares, totalAulasFaltasPorPeriodo)
-            Return PautaG1.Pauta(New PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Intercalar = True, .Inicio = d.DataInicio, .Termo = d.DataTermo, .DataMax = d.DataMaxSituacaoEF,
+            Return PautaTurma.Pauta(New PautaTurma.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Intercalar = True, .Inicio = d.DataInicio, .Termo = d.DataTermo, .DataMax = d.DataMaxSituacaoEF,
                                  .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .ComCF = mostraCF AndAlso periodo >= 3}, lDisciplinas)
         End Function
 
@@ -81,7 +81,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
         Public Function Listar(pkTurma As Integer, periodo As Integer, dataInicioPeriodo As Date, dataInicio As Date, dataTermo As Date, dataMaxSituacao As Date,
                                lDisciplinas As IEnumerable, numPautaTurmaProcesso As Boolean, anoLetivo As Integer, ordenarAlfabeticamente As Boolean, trancado As Boolean,
                                acores As Boolean, incluiSaidos As Boolean, formatoNome As FormatoNomeAluno, comAverbamento As Boolean, Optional comNotasInternas As Boolean = False) As DataTable
-            Return Positivas(PautaG1.Pauta(New PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
+            Return Positivas(PautaTurma.Pauta(New PautaTurma.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataMaxSituacao,
                                  .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .FormatoNome = formatoNome, .ComAverbamento = comAverbamento,
                                  .Trancado = trancado, .IncluiSaidos = incluiSaidos OrElse trancado, .ComCF = comNotasInternas OrElse periodo >= 3}, lDisciplinas))
         End Function
@@ -93,7 +93,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
             While dt.Columns.Contains("CF" & n)
                 dt.Columns.Add("Positiva" & n, GetType(Integer))
                 For Each r As DataRow In dt.Rows
-                    Dim p = PautaG1.Positiva(If(IsDBNull(r("CF" & n)), "", CStr(r("CF" & n))))
+                    Dim p = PautaTurma.Positiva(If(IsDBNull(r("CF" & n)), "", CStr(r("CF" & n))))
                     If p.HasValue Then r("Positiva" & n) = If(p.Value, 1, 0)
                 Next
                 n += 1
@@ -102,7 +102,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
         End Function
 
         Public Shared Function GetEstatisticaAndFillDictionary(dt As DataTable, lDisciplinas As IEnumerable, mostraCF As Boolean) As EstatisticaPauta
-            Return PautaG1.Estatistica(dt, lDisciplinas, mostraCF, Nothing)
+            Return PautaTurma.Estatistica(dt, lDisciplinas, mostraCF, Nothing)
         End Function
 
     End Class
@@ -119,7 +119,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
                                anoLetivo As Integer, listaDatasIntercalares As List(Of Date), ordenarAlfabeticamente As Boolean, trancado As Boolean,
                                formatoNome As FormatoNomeAluno, comAverbamentos As Boolean) As DataTable
             Dim d = Helper.BuildDatasPeriodos(periodo, listaDatasIntercalares, totalAulasFaltasPorPeriodo)
-            Return PautaG1.Pauta(New PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Intercalar = True, .Inicio = d.DataInicio, .Termo = d.DataTermo, .DataMax = d.DataMaxSituacaoEF,
+            Return PautaTurma.Pauta(New PautaTurma.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .Intercalar = True, .Inicio = d.DataInicio, .Termo = d.DataTermo, .DataMax = d.DataMaxSituacaoEF,
                                  .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .Trancado = trancado, .FormatoNome = formatoNome,
                                  .ComAverbamento = comAverbamentos}, lDisciplinas)
         End Function
@@ -138,8 +138,8 @@ Namespace InovarServices.Semestres.Relatorios
     ''' <summary>The class grade sheets (EB013, EB013A) of schools organised in semesters: limits and grades of an evaluation moment.</summary>
     Partial Public Class EB013
 
-        Friend Shared Function Opcoes(pkTurma As Integer, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, intercalar As Boolean) As EnsinoBasico.Impressao.PautaG1.Opcoes
-            Dim o As New EnsinoBasico.Impressao.PautaG1.Opcoes With {.PkTurma = pkTurma, .Intercalar = intercalar}
+        Friend Shared Function Opcoes(pkTurma As Integer, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, intercalar As Boolean) As EnsinoBasico.Impressao.PautaTurma.Opcoes
+            Dim o As New EnsinoBasico.Impressao.PautaTurma.Opcoes With {.PkTurma = pkTurma, .Intercalar = intercalar}
             If momento IsNot Nothing Then
                 o.IdMomento = momento.Id
                 o.Periodo = momento.PeriodoClassico
@@ -156,7 +156,7 @@ Namespace InovarServices.Semestres.Relatorios
             Dim o = Opcoes(pkTurma, momento, False)
             o.NumProcesso = numPautaTurmaProcesso : o.Alfabetica = ordenarAlfabeticamente : o.FormatoNome = formatoNome
             o.ComAverbamento = comAverbamento : o.ComCF = mostraCF
-            Return EnsinoBasico.Impressao.EB013.Colunas(EnsinoBasico.Impressao.PautaG1.Pauta(o, lDisciplinas))
+            Return EnsinoBasico.Impressao.EB013.Colunas(EnsinoBasico.Impressao.PautaTurma.Pauta(o, lDisciplinas))
         End Function
 
         ''' <summary>The interim sheet of an interim moment.</summary>
@@ -164,7 +164,7 @@ Namespace InovarServices.Semestres.Relatorios
                                        mostraCF As Boolean, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, comFaltasTotais As Boolean, incluiSaidos As Boolean) As DataTable
             Dim o = Opcoes(pkTurma, momento, True)
             o.NumProcesso = numPautaTurmaProcesso : o.Alfabetica = ordenarAlfabeticamente : o.ComCF = mostraCF : o.IncluiSaidos = incluiSaidos
-            Return EnsinoBasico.Impressao.PautaG1.Pauta(o, lDisciplinas)
+            Return EnsinoBasico.Impressao.PautaTurma.Pauta(o, lDisciplinas)
         End Function
 
     End Class
@@ -178,7 +178,7 @@ Namespace InovarServices.Semestres.Relatorios
             Dim o = EB013.Opcoes(pkTurma, momento, False)
             o.NumProcesso = numPautaTurmaProcesso : o.Alfabetica = ordenarAlfabeticamente : o.Trancado = trancado : o.IncluiSaidos = incluiSaidos OrElse trancado
             o.FormatoNome = formatoNome : o.ComAverbamento = comAverbamento : o.ComCF = comNotasInternas
-            Return EnsinoBasico.Impressao.EB031.Positivas(EnsinoBasico.Impressao.PautaG1.Pauta(o, lDisciplinas))
+            Return EnsinoBasico.Impressao.EB031.Positivas(EnsinoBasico.Impressao.PautaTurma.Pauta(o, lDisciplinas))
         End Function
 
         Public Shared Function ListarA(pkTurma As Integer, lDisciplinas As IEnumerable, numPautaTurmaProcesso As Boolean, anoLetivo As Integer, ordenarAlfabeticamente As Boolean,
@@ -186,7 +186,7 @@ Namespace InovarServices.Semestres.Relatorios
             Dim o = EB013.Opcoes(pkTurma, momentoIntercalar, True)
             o.NumProcesso = numPautaTurmaProcesso : o.Alfabetica = ordenarAlfabeticamente : o.Trancado = trancado
             o.FormatoNome = formatoNome : o.ComAverbamento = comAverbamentos
-            Return EnsinoBasico.Impressao.PautaG1.Pauta(o, lDisciplinas)
+            Return EnsinoBasico.Impressao.PautaTurma.Pauta(o, lDisciplinas)
         End Function
 
         Public Shared Function ListarA_ComFaltasTotais(pkTurma As Integer, lDisciplinas As IEnumerable, numPautaTurmaProcesso As Boolean, anoLetivo As Integer, ordenarAlfabeticamente As Boolean,

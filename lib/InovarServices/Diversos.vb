@@ -4,7 +4,7 @@ Imports InovarServices.DALDTOs
 Namespace InovarServices
 
     ''' <summary>Stacks used to print lists in blocks (e.g. 16 subjects a sheet) in their original order.</summary>
-    Public Module ExtensoesListasG1
+    Public Module ExtensoesListas
 
         ''' <summary>A stack whose first Pop gives the first item of the list.</summary>
         <System.Runtime.CompilerServices.Extension>
@@ -152,10 +152,10 @@ Namespace InovarServices.EnsinoBasico
 
         ''' <summary>The final record of the year of an enrolment (EB060 Ex): the term's grades with the final ones.</summary>
         Public Function EB060Ex(pkMatricula As Integer, periodo As Integer, acores As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = Impressao.FichaG1.NovasOpcoes(pkMatricula, 0, periodo, False)
+            Dim o = Impressao.FichaAluno.NovasOpcoes(pkMatricula, 0, periodo, False)
             o.ComAlineas = comAlineas : o.ComCF = True
-            o.Inicio = Impressao.FichaG1.DatasPeriodo(o.PkTurma, 1, False)(0)
-            Return Impressao.FichaG1.Ficha(o)
+            o.Inicio = Impressao.FichaAluno.DatasPeriodo(o.PkTurma, 1, False)(0)
+            Return Impressao.FichaAluno.Ficha(o)
         End Function
 
     End Class

@@ -1,6 +1,6 @@
 Namespace InovarServices
 
-    Friend Module DbG1
+    Friend Module DbAlias
 
         ''' <summary>
         ''' Db.Q, with each result column named exactly as the query's quoted alias (AS "Nome")

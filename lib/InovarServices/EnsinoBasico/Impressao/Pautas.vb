@@ -79,7 +79,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' The common work of the grade sheets (pautas): the students of a class, their grades per
     ''' subject (avaliacaodisciplina) and absences (faltaaluno) in a date range, the legends.
     ''' </summary>
-    Friend Module PautaG1
+    Friend Module PautaTurma
 
         Friend Class Disc
             Public Id As Integer
@@ -255,13 +255,13 @@ Namespace InovarServices.EnsinoBasico.Impressao
                 dt.Columns.Add(c, GetType(String))
             Next
 
-            Dim alunos = PautaG1.Alunos(o.PkTurma, o.DataMax, o.NumProcesso, o.Alfabetica, o.PkMatricula)
-            Dim notas = PautaG1.Notas(o.PkTurma, o.Periodo, o.IdMomento, o.Intercalar, o.PkMatricula)
-            Dim cfs = If(o.ComCF, PautaG1.Notas(o.PkTurma, 3, 0, False, o.PkMatricula), New Dictionary(Of String, String))
-            Dim faltas = PautaG1.Faltas(o.PkTurma, o.Inicio, o.Termo, o.PkMatricula)
-            Dim averbs = If(o.ComAverbamento, PautaG1.Averbamentos(o.PkTurma, o.Periodo, o.PkMatricula), New Dictionary(Of Integer, String))
+            Dim alunos = PautaTurma.Alunos(o.PkTurma, o.DataMax, o.NumProcesso, o.Alfabetica, o.PkMatricula)
+            Dim notas = PautaTurma.Notas(o.PkTurma, o.Periodo, o.IdMomento, o.Intercalar, o.PkMatricula)
+            Dim cfs = If(o.ComCF, PautaTurma.Notas(o.PkTurma, 3, 0, False, o.PkMatricula), New Dictionary(Of String, String))
+            Dim faltas = PautaTurma.Faltas(o.PkTurma, o.Inicio, o.Termo, o.PkMatricula)
+            Dim averbs = If(o.ComAverbamento, PautaTurma.Averbamentos(o.PkTurma, o.Periodo, o.PkMatricula), New Dictionary(Of Integer, String))
             Dim legenda = If(o.PkTurma <> 0, LegendaNotas(o.PkTurma), "")
-            Dim alineasTxt = If(o.PkTurma <> 0, PautaG1.Alineas(o.PkTurma, o.Periodo), "")
+            Dim alineasTxt = If(o.PkTurma <> 0, PautaTurma.Alineas(o.PkTurma, o.Periodo), "")
 
             For Each a As DataRow In alunos.Rows
                 Dim fora = Saiu(a, o.DataMax)

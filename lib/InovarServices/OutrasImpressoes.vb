@@ -4,7 +4,7 @@ Imports MembershipRolesProfiles.RGPD
 Namespace InovarServices.EnsinoBasico.Impressao
 
     ''' <summary>The options of the enrolment forms (boletins de matrícula / renovação).</summary>
-    Partial Public Class InputBoletimG1
+    Partial Public Class InputBoletimMatricula
         Public Property AlunosId As List(Of Integer)
         Public Property TurmaId As Integer
         Public Property Id As String = ""
@@ -33,9 +33,9 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' the class when none) with the student, his parents and guardian, the class, the
     ''' options chosen and the consents; logged as a consultation of their data.
     ''' </summary>
-    Friend Module BoletimG1
+    Friend Module BoletimMatricula
 
-        Friend Function Imprime(input As InputBoletimG1, ip As String, modulo As String, vista As String, ent As RGPD_LOG_Entidade, Optional questionarios As Boolean = False,
+        Friend Function Imprime(input As InputBoletimMatricula, ip As String, modulo As String, vista As String, ent As RGPD_LOG_Entidade, Optional questionarios As Boolean = False,
                                 Optional anoLetivo As Integer = 0, Optional comRespostas As Boolean = False, Optional ensinoArticulado As Boolean = False) As Byte()
             Dim ids = If(input.AlunosId, New List(Of Integer))
             Dim dados = QA("SELECT m.pk_matricula, m.fk_aluno, coalesce(i.nome, '') AS nome, i.nascimento, coalesce(i.sexo, '') AS sexo, coalesce(i.numeroprocesso, 0) AS processo, " &
@@ -49,7 +49,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
                              "WHERE (cardinality(@ids) > 0 AND (m.pk_matricula = ANY(@ids) OR (m.fk_aluno = ANY(@ids) AND m.fk_turma = @t))) OR (cardinality(@ids) = 0 AND m.fk_turma = @t) " &
                              "ORDER BY m.numeroordemturma, i.nome", "ids", ids.ToArray(), "t", input.TurmaId)
             Dim titulo = If(input.BoletimNoTitulo, "Boletim de Matrícula", "Renovação de Matrícula")
-            Dim rpt = RelatorioG1.Novo(input.Id, titulo)
+            Dim rpt = RelatorioTelerik.Novo(input.Id, titulo)
             Dim linhas As New DataTable("Boletim")
             For Each c In {"Aluno", "Campo", "Valor"}
                 linhas.Columns.Add(c, GetType(String))
@@ -102,9 +102,9 @@ Namespace InovarServices.EnsinoBasico.Impressao
                 If input.Comentario <> "" Then add("Observações", input.Comentario)
                 If input.TextoRodape <> "" Then add(If(input.TituloTextoRodape <> "", input.TituloTextoRodape, "Nota"), input.TextoRodape)
             Next
-            RelatorioG1.Tabela(rpt, "Boletim", linhas)
-            RelatorioG1.Regista(ip, modulo, vista, ent, alunos, {"Identificação", "Data de nascimento", "Morada", "Contactos", "Encarregado de educação"})
-            Return RelatorioG1.Exporta(rpt, input.ContentType)
+            RelatorioTelerik.Tabela(rpt, "Boletim", linhas)
+            RelatorioTelerik.Regista(ip, modulo, vista, ent, alunos, {"Identificação", "Data de nascimento", "Morada", "Contactos", "Encarregado de educação"})
+            Return RelatorioTelerik.Exporta(rpt, input.ContentType)
         End Function
 
         Friend Function TemDisciplina(pkMatricula As Integer, abreviatura As String) As String
@@ -118,44 +118,44 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' <summary>Enrolment form (EB007).</summary>
     Partial Public Class EB007
         Partial Public Class Input
-            Inherits InputBoletimG1
+            Inherits InputBoletimMatricula
             Public Property MudarEscola As Boolean
             Public Property MostraAEC As Boolean
         End Class
 
         Public Function Print(input As Input, ip As String, modulo As String, vista As String, entUtilizador As RGPD_LOG_Entidade) As Byte()
-            Return BoletimG1.Imprime(input, ip, modulo, vista, entUtilizador)
+            Return BoletimMatricula.Imprime(input, ip, modulo, vista, entUtilizador)
         End Function
     End Class
 
     ''' <summary>Enrolment renewal form (EB017).</summary>
     Partial Public Class EB017
         Partial Public Class Input
-            Inherits InputBoletimG1
+            Inherits InputBoletimMatricula
             Public Property MudancaEscola As Boolean
         End Class
 
         Public Function Print(input As Input, ip As String, modulo As String, vista As String, entUtilizador As RGPD_LOG_Entidade) As Byte()
-            Return BoletimG1.Imprime(input, ip, modulo, vista, entUtilizador)
+            Return BoletimMatricula.Imprime(input, ip, modulo, vista, entUtilizador)
         End Function
     End Class
 
     ''' <summary>Enrolment renewal form of the 9th year, the CEF and the vocational courses of the 3rd cycle (EB100), with the articulated teaching when asked.</summary>
     Partial Public Class EB100
         Partial Public Class Input
-            Inherits InputBoletimG1
+            Inherits InputBoletimMatricula
             Public Property MostraEnsinoArticulado As Boolean
         End Class
 
         Public Function Print(input As Input, ip As String, modulo As String, vista As String, entUtilizador As RGPD_LOG_Entidade) As Byte()
-            Return BoletimG1.Imprime(input, ip, modulo, vista, entUtilizador, ensinoArticulado:=input.MostraEnsinoArticulado)
+            Return BoletimMatricula.Imprime(input, ip, modulo, vista, entUtilizador, ensinoArticulado:=input.MostraEnsinoArticulado)
         End Function
     End Class
 
     ''' <summary>Enrolment renewal form with the enrolment questionnaire (EB017M).</summary>
     Partial Public Class EB017M
         Partial Public Class Input
-            Inherits InputBoletimG1
+            Inherits InputBoletimMatricula
             Public Property MudancaEscola As Boolean
             Public Property AnoLetivo As Integer
             Public Property ImpressaoSemDados As Boolean
@@ -164,7 +164,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
         End Class
 
         Public Function Print(input As Input, ip As String, modulo As String, vista As String, entUtilizador As RGPD_LOG_Entidade) As Byte()
-            Return BoletimG1.Imprime(input, ip, modulo, vista, entUtilizador, True, input.AnoLetivo, input.ComRespostasPreenchidas AndAlso Not input.ImpressaoSemDados)
+            Return BoletimMatricula.Imprime(input, ip, modulo, vista, entUtilizador, True, input.AnoLetivo, input.ComRespostasPreenchidas AndAlso Not input.ImpressaoSemDados)
         End Function
     End Class
 
@@ -197,8 +197,8 @@ Namespace InovarServices.EnsinoBasico.Impressao
         Public Function Print(idsAlunos As List(Of Integer), input As Input) As Telerik.Reporting.Report
             Dim rpt = PrintSeTemRegistos(idsAlunos, input, "")
             If rpt IsNot Nothing Then Return rpt
-            rpt = RelatorioG1.Novo(input.IdRelatorio, "Registo Biográfico")
-            RelatorioG1.Campo(rpt, "Ano letivo", input.AnoLetivo & "/" & (input.AnoLetivo + 1))
+            rpt = RelatorioTelerik.Novo(input.IdRelatorio, "Registo Biográfico")
+            RelatorioTelerik.Campo(rpt, "Ano letivo", input.AnoLetivo & "/" & (input.AnoLetivo + 1))
             Return rpt
         End Function
 
@@ -224,10 +224,10 @@ Namespace InovarServices.EnsinoBasico.Impressao
                 Next
             Next
             If dt.Rows.Count = 0 Then Return Nothing
-            Dim rpt = RelatorioG1.Novo(input.IdRelatorio, "Registo Biográfico")
-            RelatorioG1.Campo(rpt, "Ano letivo", input.AnoLetivo & "/" & (input.AnoLetivo + 1))
-            RelatorioG1.Campo(rpt, If(input.TipoChefeServicosAdministrativos <> "", input.TipoChefeServicosAdministrativos, "Assinatura"), assinatura)
-            RelatorioG1.Tabela(rpt, "Registos", dt)
+            Dim rpt = RelatorioTelerik.Novo(input.IdRelatorio, "Registo Biográfico")
+            RelatorioTelerik.Campo(rpt, "Ano letivo", input.AnoLetivo & "/" & (input.AnoLetivo + 1))
+            RelatorioTelerik.Campo(rpt, If(input.TipoChefeServicosAdministrativos <> "", input.TipoChefeServicosAdministrativos, "Assinatura"), assinatura)
+            RelatorioTelerik.Tabela(rpt, "Registos", dt)
             Return rpt
         End Function
 
@@ -333,7 +333,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
     End Class
 
     ''' <summary>Options shared by the summaries' records (EB032, EB033, EB034).</summary>
-    Partial Public Class InputSumariosG1
+    Partial Public Class InputSumarios
         Partial Public Class Configs
             Public Property ShowIntervalClock As Boolean
             Public Property ShowProcess As Boolean
@@ -349,7 +349,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
     End Class
 
     ''' <summary>The lessons summarised (sumarioturma) with their absent students.</summary>
-    Friend Module SumariosG1
+    Friend Module SumariosTurma
         Friend Function Sumarios(turmas As IEnumerable(Of Integer), idProfessor As Integer, disciplinas As IEnumerable(Of Integer), inicio As Date, fim As Date, comHoras As Boolean, comProcesso As Boolean) As DataTable
             Dim ld = If(disciplinas, New List(Of Integer)).ToArray()
             Return QA("SELECT trim(coalesce(a.nomeabreviadoparaturma, a.designacao, '') || ' ' || coalesce(t.designacao, '')) AS ""Turma"", s.data AS ""Data"", " &
@@ -368,18 +368,18 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' <summary>Record of the summaries of a class (EB032).</summary>
     Partial Public Class EB032
         Partial Public Class Input
-            Inherits InputSumariosG1
+            Inherits InputSumarios
             Public Property ClassId As Integer
             Public Property Disciplines As IEnumerable(Of Integer)
         End Class
 
         Public Function Listar(input As Input) As Global.Relatorios.Alunos.EB032
             Dim r As New Global.Relatorios.Alunos.EB032()
-            RelatorioG1.Campo(r, "IDRelatorio", input.Id)
-            RelatorioG1.Campo(r, "Ano letivo", input.SchoolYear)
-            RelatorioG1.Campo(r, "Turma", New TurmaService().DaNomeTurmaComAno(input.ClassId, True))
-            If input.MostraDataImpressao Then RelatorioG1.Campo(r, "Data", Date.Today.ToString("dd-MM-yyyy"))
-            RelatorioG1.Tabela(r, "Sumarios", SumariosG1.Sumarios({input.ClassId}, 0, input.Disciplines, input.Begin, input.Finish, input.Config.ShowIntervalClock, input.Config.ShowProcess))
+            RelatorioTelerik.Campo(r, "IDRelatorio", input.Id)
+            RelatorioTelerik.Campo(r, "Ano letivo", input.SchoolYear)
+            RelatorioTelerik.Campo(r, "Turma", New TurmaService().DaNomeTurmaComAno(input.ClassId, True))
+            If input.MostraDataImpressao Then RelatorioTelerik.Campo(r, "Data", Date.Today.ToString("dd-MM-yyyy"))
+            RelatorioTelerik.Tabela(r, "Sumarios", SumariosTurma.Sumarios({input.ClassId}, 0, input.Disciplines, input.Begin, input.Finish, input.Config.ShowIntervalClock, input.Config.ShowProcess))
             Return r
         End Function
     End Class
@@ -387,17 +387,17 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' <summary>Record of the summaries of a teacher in his classes (EB033).</summary>
     Partial Public Class EB033
         Partial Public Class Input
-            Inherits InputSumariosG1
+            Inherits InputSumarios
             Public Property ClassesId As List(Of Integer)
             Public Property ProfId As Integer
         End Class
 
         Public Function Listar(input As Input, construtor As Global.Relatorios.Alunos.EB033.Construtor) As Telerik.Reporting.Report
-            Dim r = RelatorioG1.Novo(construtor.IDRelatorio, "Registo de Sumários")
-            RelatorioG1.Campo(r, "Ano letivo", input.SchoolYear)
-            RelatorioG1.Campo(r, "Professor", CStr(If(Db.S("SELECT nome FROM professor WHERE pk_professor = @p", "p", input.ProfId), "")))
-            If construtor.MostraDataImpressao Then RelatorioG1.Campo(r, "Data", Date.Today.ToString("dd-MM-yyyy"))
-            RelatorioG1.Tabela(r, "Sumarios", SumariosG1.Sumarios(If(input.ClassesId, New List(Of Integer)), input.ProfId, Nothing, input.Begin, input.Finish, input.Config.ShowIntervalClock, input.Config.ShowProcess))
+            Dim r = RelatorioTelerik.Novo(construtor.IDRelatorio, "Registo de Sumários")
+            RelatorioTelerik.Campo(r, "Ano letivo", input.SchoolYear)
+            RelatorioTelerik.Campo(r, "Professor", CStr(If(Db.S("SELECT nome FROM professor WHERE pk_professor = @p", "p", input.ProfId), "")))
+            If construtor.MostraDataImpressao Then RelatorioTelerik.Campo(r, "Data", Date.Today.ToString("dd-MM-yyyy"))
+            RelatorioTelerik.Tabela(r, "Sumarios", SumariosTurma.Sumarios(If(input.ClassesId, New List(Of Integer)), input.ProfId, Nothing, input.Begin, input.Finish, input.Config.ShowIntervalClock, input.Config.ShowProcess))
             Return r
         End Function
     End Class
@@ -405,16 +405,16 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' <summary>Record of the summaries of several classes (EB034).</summary>
     Partial Public Class EB034
         Partial Public Class Input
-            Inherits InputSumariosG1
+            Inherits InputSumarios
             Public Property ClassesId As List(Of Integer)
         End Class
 
         Public Function Listar(input As Input, construtor As Global.Relatorios.Alunos.EB034.Construtor) As Telerik.Reporting.Report
-            Dim r = RelatorioG1.Novo(construtor.IDRelatorio, "Registo de Sumários")
-            RelatorioG1.Campo(r, "Escola", construtor.Escola)
-            RelatorioG1.Campo(r, "Ano letivo", input.SchoolYear)
-            If construtor.MostraDataImpressao Then RelatorioG1.Campo(r, "Data", Date.Today.ToString("dd-MM-yyyy"))
-            RelatorioG1.Tabela(r, "Sumarios", SumariosG1.Sumarios(If(input.ClassesId, New List(Of Integer)), 0, Nothing, input.Begin, input.Finish, input.Config.ShowIntervalClock, input.Config.ShowProcess))
+            Dim r = RelatorioTelerik.Novo(construtor.IDRelatorio, "Registo de Sumários")
+            RelatorioTelerik.Campo(r, "Escola", construtor.Escola)
+            RelatorioTelerik.Campo(r, "Ano letivo", input.SchoolYear)
+            If construtor.MostraDataImpressao Then RelatorioTelerik.Campo(r, "Data", Date.Today.ToString("dd-MM-yyyy"))
+            RelatorioTelerik.Tabela(r, "Sumarios", SumariosTurma.Sumarios(If(input.ClassesId, New List(Of Integer)), 0, Nothing, input.Begin, input.Finish, input.Config.ShowIntervalClock, input.Config.ShowProcess))
             Return r
         End Function
     End Class
@@ -490,7 +490,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
             Dim discs = QA("SELECT d.pk_disciplina, coalesce(nullif(d.nomereduzido, ''), d.nomeextenso, '') AS nome FROM ofertacurricular oc " &
                              "JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina " &
                              "WHERE oc.fk_turma = @t ORDER BY coalesce(mc.ordem, 0), 2", "t", pkTurma)
-            Dim faltas = PautaG1.Faltas(pkTurma, dataInicio, dataTermo)
+            Dim faltas = PautaTurma.Faltas(pkTurma, dataInicio, dataTermo)
             Dim dt As New DataTable("EB077")
             dt.Columns.Add("Numero", GetType(Integer)) : dt.Columns.Add("Nome", GetType(String))
             For n = 1 To discs.Rows.Count
@@ -499,13 +499,13 @@ Namespace InovarServices.EnsinoBasico.Impressao
             dt.Columns.Add("Total", GetType(Integer))
             If comFaltasApoio Then dt.Columns.Add("FaltasApoio", GetType(Integer))
             If comFaltasAtividades Then dt.Columns.Add("Outras", GetType(Integer))
-            For Each a As DataRow In PautaG1.Alunos(pkTurma, dataTermo, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
+            For Each a As DataRow In PautaTurma.Alunos(pkTurma, dataTermo, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
                 Dim mat = Db.I(a, "pk_matricula")
                 Dim r = dt.NewRow()
                 r("Numero") = Db.I(a, "numero") : r("Nome") = Db.Str(a, "nome")
                 Dim total = 0
                 For n = 1 To discs.Rows.Count
-                    Dim k = PautaG1.Chave(mat, Db.I(discs.Rows(n - 1), "pk_disciplina"))
+                    Dim k = PautaTurma.Chave(mat, Db.I(discs.Rows(n - 1), "pk_disciplina"))
                     Dim f = If(faltas.ContainsKey(k), faltas(k)(0) + faltas(k)(1), 0)
                     r("Disc_" & n) = Db.Str(discs.Rows(n - 1), "nome") : r("F_" & n) = f
                     total += f
@@ -547,7 +547,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
                               "sum(CASE WHEN NOT coalesce(f.justificada, false) AND coalesce(f.recuperada, false) THEN coalesce(f.tempos, 1) ELSE 0 END)::int AS r " &
                               "FROM faltaaluno f JOIN matricula m ON m.pk_matricula = f.fk_matricula WHERE m.fk_turma = @t AND f.data >= @a AND f.data <= @b GROUP BY 1, 2",
                               "t", pkTurma, "a", inicio.Date, "b", termo.Date)
-            Dim alunos = PautaG1.Alunos(pkTurma, dataMax, numProcesso, alfabetica)
+            Dim alunos = PautaTurma.Alunos(pkTurma, dataMax, numProcesso, alfabetica)
             Dim legenda = "J - Faltas Justificadas; I - Faltas Injustificadas" & If(recuperadasOutraColuna, "; R - Faltas Recuperadas", "")
             Dim res As New List(Of DataTable)
             For bloco = 0 To Math.Max(0, (discs.Count - 1) \ 20)
@@ -561,8 +561,8 @@ Namespace InovarServices.EnsinoBasico.Impressao
                 For Each a As DataRow In alunos.Rows
                     Dim mat = Db.I(a, "pk_matricula")
                     Dim r = dt.NewRow()
-                    r("Numero") = Db.I(a, "numero") : r("Nome") = PautaG1.NomeAluno(Db.Str(a, "nome"), formatoNome)
-                    r("Situacao") = If(PautaG1.Saiu(a, dataMax), If(trancado, "--", Db.Str(a, "situacao")), "")
+                    r("Numero") = Db.I(a, "numero") : r("Nome") = PautaTurma.NomeAluno(Db.Str(a, "nome"), formatoNome)
+                    r("Situacao") = If(PautaTurma.Saiu(a, dataMax), If(trancado, "--", Db.Str(a, "situacao")), "")
                     Dim tj = 0, ti = 0, tr = 0
                     For n = 1 To 20
                         If n > parte.Count Then r("Disc" & n) = "" : Continue For
@@ -603,7 +603,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
         ''' hh:mm") and Disciplina_2feira .. Disciplina_Sabado (subject and class of each day).
         ''' </summary>
         Public Function Listar(idProfessor As Integer, dataInicio As Date, dataFim As Date, anoLectivo As Integer, sumariosPorHora As Boolean, anoCurricular123 As Boolean, novaVersao As Boolean) As DataTable
-            Return HorarioG1.Grelha(QA("SELECT extract(isodow from h.dia)::int AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
+            Return HorarioSemanal.Grelha(QA("SELECT extract(isodow from h.dia)::int AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
                                          "trim(coalesce(nullif(d.nomereduzido, ''), d.nomeextenso, '') || ' ' || coalesce(a.nomeabreviadoparaturma, '') || coalesce(t.designacao, '')) AS texto " &
                                          "FROM horario h LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina LEFT JOIN turma t ON t.pk_turma = h.fk_turma " &
                                          "LEFT JOIN nomeanoescolar a ON a.pk_nomeanoescolar = t.fk_ano WHERE h.fk_professor = @p AND (t.anolectivo = @a OR t.pk_turma IS NULL)",
@@ -613,7 +613,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
     End Class
 
     ''' <summary>The grid of a weekly timetable.</summary>
-    Friend Module HorarioG1
+    Friend Module HorarioSemanal
         ''' <summary>Rows (dia 1 = Monday .. 6 = Saturday, horainicio, horatermo, texto) to one row per time with the text of each week day.</summary>
         Friend Function Grelha(aulas As DataTable) As DataTable
             Dim dias = {"Disciplina_2feira", "Disciplina_3feira", "Disciplina_4feira", "Disciplina_5feira", "Disciplina_6feira", "Disciplina_Sabado"}
@@ -685,7 +685,7 @@ Namespace InovarServices.Consulta.Impressao
             If t.Rows.Count = 0 Then Return f
             Dim r = t.Rows(0)
             f.AnoEscolar = Db.Str(r, "ano") : f.Turma = Db.Str(r, "turma") : f.DiretorTurma = Db.Str(r, "dt") : f.Ensino = Db.Str(r, "ensino") : f.AnoLetivo = Db.Str(r, "anoletivo")
-            f.Horario = EnsinoBasico.Impressao.HorarioG1.ParaDias(EnsinoBasico.Impressao.HorarioG1.Grelha(QA(
+            f.Horario = EnsinoBasico.Impressao.HorarioSemanal.ParaDias(EnsinoBasico.Impressao.HorarioSemanal.Grelha(QA(
                 "SELECT extract(isodow from h.dia)::int AS dia, coalesce(h.horainicio, '') AS horainicio, coalesce(h.horatermo, '') AS horatermo, " &
                 "trim(coalesce(nullif(d.nomereduzido, ''), d.nomeextenso, '') || CASE WHEN coalesce(s.abreviatura, '') <> '' THEN ' (' || s.abreviatura || ')' ELSE '' END) AS texto " &
                 "FROM horario h LEFT JOIN disciplina d ON d.pk_disciplina = h.fk_disciplina LEFT JOIN sala s ON s.pk_sala = h.fk_sala WHERE h.fk_turma = @t", "t", Db.I(r, "pk_turma"))))

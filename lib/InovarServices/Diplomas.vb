@@ -98,7 +98,7 @@ Namespace InovarServices.EnsinoBasico
     ''' x, y); a field without a position is placed in a column down the page, in the order
     ''' of the fields.
     ''' </summary>
-    Friend Module PosicoesImpressaoG1
+    Friend Module PosicoesImpressao
         Friend Sub Carrega(destino As Object, modelo As String)
             Dim pos = Db.Q("SELECT campo, x, y FROM posicaoimpressao WHERE modelo = @m", "m", modelo).Rows.Cast(Of DataRow)() _
                 .ToDictionary(Function(r) Db.Str(r, "campo").ToLowerInvariant(), Function(r) New Ponto2D(Convert.ToSingle(r("x")), Convert.ToSingle(r("y"))))
@@ -136,7 +136,7 @@ Namespace InovarServices.EnsinoBasico
         Public Property PosicaoCargoCertificadorDiploma As Ponto2D
 
         Public Sub New()
-            PosicoesImpressaoG1.Carrega(Me, "MOD0022")
+            PosicoesImpressao.Carrega(Me, "MOD0022")
         End Sub
     End Class
 
@@ -161,7 +161,7 @@ Namespace InovarServices.EnsinoBasico
         Public Property Config As New Configuracao
 
         Public Sub New()
-            PosicoesImpressaoG1.Carrega(Config, "CERTIFICADOACORES")
+            PosicoesImpressao.Carrega(Config, "CERTIFICADOACORES")
         End Sub
     End Class
 
@@ -195,7 +195,7 @@ Namespace InovarServices.EnsinoBasico
         Public Property Config As New Configuracao
 
         Public Sub New()
-            PosicoesImpressaoG1.Carrega(Config, "DIPLOMAACORES")
+            PosicoesImpressao.Carrega(Config, "DIPLOMAACORES")
         End Sub
     End Class
 

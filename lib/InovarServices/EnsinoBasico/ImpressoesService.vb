@@ -38,19 +38,19 @@ Namespace InovarServices.EnsinoBasico
                 dt.Columns.Add(c, GetType(String))
             Next
             dt.Columns.Add("FaltasJustificadas", GetType(Integer)) : dt.Columns.Add("FaltasInjustificadas", GetType(Integer))
-            Dim notas = {Impressao.PautaG1.Notas(0, 1, 0, False, pkMatricula), Impressao.PautaG1.Notas(0, 2, 0, False, pkMatricula), Impressao.PautaG1.Notas(0, 3, 0, False, pkMatricula)}
-            Dim faltas = Impressao.PautaG1.Faltas(0, inicio, fim, pkMatricula)
+            Dim notas = {Impressao.PautaTurma.Notas(0, 1, 0, False, pkMatricula), Impressao.PautaTurma.Notas(0, 2, 0, False, pkMatricula), Impressao.PautaTurma.Notas(0, 3, 0, False, pkMatricula)}
+            Dim faltas = Impressao.PautaTurma.Faltas(0, inicio, fim, pkMatricula)
             For Each d As DataRow In QA("SELECT d.pk_disciplina, coalesce(d.nomeextenso, '') AS nome, coalesce(nullif(d.nomereduzido, ''), d.nomeextenso, '') AS abrev, mc.fk_grupoopcaodisciplinar AS grupo " &
                                           "FROM ofertacurricular oc JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina " &
                                           "WHERE oc.fk_turma = @t ORDER BY coalesce(mc.ordem, 0), 2", "t", pkTurma).Rows
-                Dim k = Impressao.PautaG1.Chave(pkMatricula, Db.I(d, "pk_disciplina"))
+                Dim k = Impressao.PautaTurma.Chave(pkMatricula, Db.I(d, "pk_disciplina"))
                 Dim f = If(faltas.ContainsKey(k), faltas(k), New Integer() {0, 0})
                 If Not IsDBNull(d("grupo")) AndAlso Not notas.Any(Function(n) n.ContainsKey(k)) AndAlso f(0) + f(1) = 0 Then Continue For
                 dt.Rows.Add(Db.Str(d, "nome"), Db.Str(d, "abrev"), If(notas(0).ContainsKey(k), notas(0)(k), "--"), If(notas(1).ContainsKey(k), notas(1)(k), "--"),
                             If(notas(2).ContainsKey(k), notas(2)(k), "--"), f(0), f(1))
             Next
             If legenda IsNot Nothing Then
-                legenda.AddRange(Impressao.PautaG1.LegendaNotas(pkTurma).Split(New String() {"; "}, StringSplitOptions.RemoveEmptyEntries))
+                legenda.AddRange(Impressao.PautaTurma.LegendaNotas(pkTurma).Split(New String() {"; "}, StringSplitOptions.RemoveEmptyEntries))
             End If
             Return dt
         End Function
@@ -122,7 +122,7 @@ Namespace InovarServices.EnsinoBasico
         ''' </summary>
         Public Function ImprimirMapa084(lDisciplinas As IEnumerable, pkTurma As Integer, dataInicio As Date, dataTermo As Date, ordenarAlfabeticamente As Boolean,
                                         numHorasMinimo As Integer, nomeAbreviado As Boolean, alunos As IEnumerable(Of Integer), incluirECT As Boolean) As DataTable
-            Dim discs = Impressao.PautaG1.Disciplinas(lDisciplinas)
+            Dim discs = Impressao.PautaTurma.Disciplinas(lDisciplinas)
             Dim dt As New DataTable("EB084")
             dt.Columns.Add("PK_Matricula", GetType(Integer)) : dt.Columns.Add("Numero", GetType(Integer)) : dt.Columns.Add("NomeAluno", GetType(String))
             For n = 1 To discs.Count
@@ -134,12 +134,12 @@ Namespace InovarServices.EnsinoBasico
             Dim faltas = QA("SELECT f.fk_matricula, f.fk_disciplina, f.data, sum(coalesce(f.tempos, 1))::int AS tempos FROM faltaaluno f JOIN matricula m ON m.pk_matricula = f.fk_matricula " &
                               "WHERE m.fk_turma = @t AND f.data >= @i AND f.data <= @f GROUP BY 1, 2, 3", "t", pkTurma, "i", dataInicio.Date, "f", dataTermo.Date)
             Dim filtro = If(alunos Is Nothing, Nothing, alunos.ToList())
-            For Each a As DataRow In Impressao.PautaG1.Alunos(pkTurma, dataTermo, False, ordenarAlfabeticamente).Rows
+            For Each a As DataRow In Impressao.PautaTurma.Alunos(pkTurma, dataTermo, False, ordenarAlfabeticamente).Rows
                 If filtro IsNot Nothing AndAlso filtro.Count > 0 AndAlso Not filtro.Contains(Db.I(a, "fk_aluno")) Then Continue For
                 Dim mat = Db.I(a, "pk_matricula")
                 Dim r = dt.NewRow()
                 r("PK_Matricula") = mat : r("Numero") = Db.I(a, "numero")
-                r("NomeAluno") = Impressao.PautaG1.NomeAluno(Db.Str(a, "nome"), If(nomeAbreviado, FormatoNomeAluno.Abreviado, FormatoNomeAluno.Completo))
+                r("NomeAluno") = Impressao.PautaTurma.NomeAluno(Db.Str(a, "nome"), If(nomeAbreviado, FormatoNomeAluno.Abreviado, FormatoNomeAluno.Completo))
                 Dim total = 0.0
                 Dim porDia As New Dictionary(Of Date, Double)
                 For n = 1 To discs.Count
@@ -192,7 +192,7 @@ Namespace InovarServices.EnsinoBasico
             Dim faltas = QA("SELECT f.fk_matricula, f.fk_disciplina, f.data, sum(CASE WHEN @r AND coalesce(f.recuperada, false) THEN 0 ELSE coalesce(f.tempos, 1) END)::int AS tempos " &
                               "FROM faltaaluno f JOIN matricula m ON m.pk_matricula = f.fk_matricula WHERE m.fk_turma = @t AND f.data = ANY(@d) GROUP BY 1, 2, 3",
                               "t", pkTurma, "d", lista.ToArray(), "r", considerarRecuperadas)
-            For Each a As DataRow In Impressao.PautaG1.Alunos(pkTurma, Date.MaxValue, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
+            For Each a As DataRow In Impressao.PautaTurma.Alunos(pkTurma, Date.MaxValue, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
                 Dim mat = Db.I(a, "pk_matricula")
                 Dim r = dt.NewRow()
                 r("Processo") = Db.I(a, "numero") : r("NumeroProcesso") = Db.I(a, "processo") : r("Nome") = Db.Str(a, "nome") : r("NomeAluno") = r("Nome")
@@ -255,7 +255,7 @@ Namespace InovarServices.EnsinoBasico
             Next
             dt.Columns.Add("Total", GetType(Double))
             Dim minutos = MinutosAssistidosPorMes(pkTurma)
-            For Each a As DataRow In Impressao.PautaG1.Alunos(pkTurma, Date.MaxValue, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
+            For Each a As DataRow In Impressao.PautaTurma.Alunos(pkTurma, Date.MaxValue, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
                 Dim r = dt.NewRow()
                 r("Numero") = Db.I(a, "numero") : r("Nome") = Db.Str(a, "nome")
                 Dim total = 0.0
@@ -304,7 +304,7 @@ Namespace InovarServices.EnsinoBasico
             Dim minimo = Db.Int("SELECT coalesce(max(numerohorasminimodia), 0) FROM configuracao c JOIN turma t ON t.fk_escola = c.fk_escola WHERE t.pk_turma = @t", "t", pkTurma)
             Dim diasPorMes = QA("SELECT extract(month FROM data)::int AS mes, count(DISTINCT data)::int AS dias FROM sumarioturma WHERE fk_turma = @t GROUP BY 1", "t", pkTurma) _
                 .Rows.Cast(Of DataRow)().ToDictionary(Function(x) Db.I(x, "mes"), Function(x) Db.I(x, "dias"))
-            For Each a As DataRow In Impressao.PautaG1.Alunos(pkTurma, Date.MaxValue, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
+            For Each a As DataRow In Impressao.PautaTurma.Alunos(pkTurma, Date.MaxValue, numPautaTurmaProcesso, ordenarAlfabeticamente).Rows
                 Dim r = dt.NewRow()
                 r("Numero") = Db.I(a, "numero") : r("Nome") = Db.Str(a, "nome")
                 Dim total = 0.0
@@ -371,10 +371,10 @@ Namespace InovarServices.EnsinoBasico
             Dim pief = percurso.Any(Function(r) Db.B(r, "pief"))
             Dim concluidos = anos.Select(Function(a) percurso.Where(Function(r) Db.I(r, "ano") = a).Select(Function(r) Db.I(r, "concluido")).DefaultIfEmpty(0).First()).Cast(Of Object)().ToArray()
             Dim extenso = {"Zero", "Um", "Dois", "Três", "Quatro", "Cinco"}
-            Dim notas = Impressao.PautaG1.Notas(0, 3, 0, False, Db.I(mr, "pk_matricula"))
+            Dim notas = Impressao.PautaTurma.Notas(0, 3, 0, False, Db.I(mr, "pk_matricula"))
             For Each d As DataRow In QA("SELECT d.pk_disciplina, coalesce(d.nomeextenso, '') AS nome FROM ofertacurricular oc JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular " &
                                           "JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina WHERE oc.fk_turma = @t ORDER BY coalesce(mc.ordem, 0), 2", "t", Db.I(mr, "fk_turma")).Rows
-                Dim k = Impressao.PautaG1.Chave(Db.I(mr, "pk_matricula"), Db.I(d, "pk_disciplina"))
+                Dim k = Impressao.PautaTurma.Chave(Db.I(mr, "pk_matricula"), Db.I(d, "pk_disciplina"))
                 Dim nota = If(notas.ContainsKey(k), notas(k), "")
                 If soComNotas AndAlso nota = "" Then Continue For
                 Dim v As Integer

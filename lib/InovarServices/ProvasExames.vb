@@ -83,13 +83,13 @@ Namespace InovarServices.EnsinoBasico.Impressao
                                 "FROM inscricaoprovaequivfreq i LEFT JOIN identaluno a ON a.pk_identaluno = i.fk_aluno LEFT JOIN matricula m ON m.pk_matricula = i.fk_matricula " &
                                 "WHERE i.fk_turma = @t AND i.fk_nivelensino = @n AND i.anolectivo = @a AND i.fase = @f AND i.fk_disciplina = ANY(@d) ORDER BY 3, 4",
                                 "t", pkTurma, "n", CInt(nivel), "a", anoLectivo, "f", fase, "d", ids.ToArray())
-                Dim legenda = PautaG1.LegendaNotas(pkTurma)
+                Dim legenda = PautaTurma.LegendaNotas(pkTurma)
                 Dim linhas As New Dictionary(Of Integer, DataRow)
                 For Each r As DataRow In insc.Rows
                     Dim al = Db.I(r, "fk_aluno")
                     If Not linhas.ContainsKey(al) Then
                         Dim nr = dt.NewRow()
-                        nr("PK_Aluno") = al : nr("Numero") = Db.I(r, "numero") : nr("NomeAluno") = PautaG1.NomeAluno(Db.Str(r, "nome"), formatoNome)
+                        nr("PK_Aluno") = al : nr("Numero") = Db.I(r, "numero") : nr("NomeAluno") = PautaTurma.NomeAluno(Db.Str(r, "nome"), formatoNome)
                         nr("LegendaNotas") = legenda : nr("Alineas") = ""
                         dt.Rows.Add(nr) : linhas(al) = nr
                     End If
@@ -121,9 +121,9 @@ Namespace InovarServices.EnsinoBasico
                                                      formatoNome As FormatoNomeAluno, listaDatasPeriodos As List(Of Date)) As DataTable
             Dim d = Impressao.Helper.BuildDatasPeriodos(3, listaDatasPeriodos, False)
             Dim discs = FiltraQuartoNivel(pkTurma, lDisciplinas, apenas4nivel)
-            Dim dt = Impressao.PautaG1.Pauta(New Impressao.PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = 3, .Inicio = d.DataInicio, .Termo = d.DataTermo, .DataMax = d.DataMaxSituacaoEF,
+            Dim dt = Impressao.PautaTurma.Pauta(New Impressao.PautaTurma.Opcoes With {.PkTurma = pkTurma, .Periodo = 3, .Inicio = d.DataInicio, .Termo = d.DataTermo, .DataMax = d.DataMaxSituacaoEF,
                                              .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .Trancado = trancado, .FormatoNome = formatoNome, .ComCF = False}, discs)
-            Dim lst = Impressao.PautaG1.Disciplinas(discs)
+            Dim lst = Impressao.PautaTurma.Disciplinas(discs)
             For n = 1 To lst.Count
                 dt.Columns.Add("N" & n, GetType(String)) : dt.Columns.Add("PF" & n, GetType(String))
             Next
@@ -145,7 +145,7 @@ Namespace InovarServices.EnsinoBasico
         Public Function ImprimirMapa031ExFaltas(pkTurma As Integer, dataInicioPeriodo As Date, dataInicio As Date, dataTermo As Date, lDisciplinas As IEnumerable,
                                                 numPautaTurmaProcesso As Boolean, anoLectivo As Integer, ordenarAlfabeticamente As Boolean, trancado As Boolean,
                                                 acores As Boolean, apenas4nivel As Boolean, formatoNome As FormatoNomeAluno) As DataTable
-            Return Impressao.PautaG1.Pauta(New Impressao.PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = 3, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataTermo,
+            Return Impressao.PautaTurma.Pauta(New Impressao.PautaTurma.Opcoes With {.PkTurma = pkTurma, .Periodo = 3, .Inicio = dataInicio, .Termo = dataTermo, .DataMax = dataTermo,
                                            .NumProcesso = numPautaTurmaProcesso, .Alfabetica = ordenarAlfabeticamente, .Trancado = trancado, .FormatoNome = formatoNome, .ComCF = True},
                                            FiltraQuartoNivel(pkTurma, lDisciplinas, apenas4nivel))
         End Function
@@ -169,8 +169,8 @@ Namespace InovarServices.EnsinoBasico
 
         Private Function ProvasDaFase(pkTurma As Integer, lDisciplinas As IEnumerable, alfabetica As Boolean, anoLectivo As Integer, fase As Integer, formatoNome As FormatoNomeAluno,
                                       periodo As Integer, idMomento As Integer) As DataTable
-            Dim dt = Impressao.PautaG1.Pauta(New Impressao.PautaG1.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .IdMomento = idMomento, .Alfabetica = alfabetica, .FormatoNome = formatoNome}, lDisciplinas)
-            Dim lst = Impressao.PautaG1.Disciplinas(lDisciplinas)
+            Dim dt = Impressao.PautaTurma.Pauta(New Impressao.PautaTurma.Opcoes With {.PkTurma = pkTurma, .Periodo = periodo, .IdMomento = idMomento, .Alfabetica = alfabetica, .FormatoNome = formatoNome}, lDisciplinas)
+            Dim lst = Impressao.PautaTurma.Disciplinas(lDisciplinas)
             For n = 1 To lst.Count
                 dt.Columns.Add("N" & n, GetType(String)) : dt.Columns.Add("PF" & n, GetType(String))
             Next
@@ -201,7 +201,7 @@ Namespace InovarServices.EnsinoBasico
                                  "WHERE oc.fk_turma = @t AND coalesce(mc.avaliacaoquartonivel, false)", "t", pkTurma)
             Dim l As New List(Of Object)
             For Each o In lDisciplinas
-                Dim d = Impressao.PautaG1.Disciplinas({o})
+                Dim d = Impressao.PautaTurma.Disciplinas({o})
                 If d.Count = 1 AndAlso quarto.Contains(d(0).Id) Then l.Add(o)
             Next
             Return l

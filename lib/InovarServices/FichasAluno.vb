@@ -7,7 +7,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' per subject of the class with the grade, the descriptive synthesis, the domain grades,
     ''' the lessons planned/given/attended and the absences of the term.
     ''' </summary>
-    Friend Module FichaG1
+    Friend Module FichaAluno
 
         ''' <summary>Start and end of a term (end of its interim evaluation when intercalar) from the school year of the class (anolectivo).</summary>
         Friend Function DatasPeriodo(pkTurma As Integer, periodo As Integer, intercalar As Boolean) As Date()
@@ -72,9 +72,9 @@ Namespace InovarServices.EnsinoBasico.Impressao
                              "coalesce(mc.ordem, 0) AS ordem, mc.fk_grupoopcaodisciplinar AS grupo, coalesce(mc.temavaliacao, true) AS temavaliacao " &
                              "FROM ofertacurricular oc JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular JOIN disciplina d ON d.pk_disciplina = mc.fk_disciplina " &
                              "WHERE oc.fk_turma = @t ORDER BY 4, 2", "t", o.PkTurma)
-            Dim notas = PautaG1.Notas(0, o.Periodo, o.IdMomento, o.Intercalar, o.PkMatricula)
-            Dim cfs = If(o.ComCF, PautaG1.Notas(0, 3, 0, False, o.PkMatricula), New Dictionary(Of String, String))
-            Dim faltas = PautaG1.Faltas(0, o.Inicio, o.Termo, o.PkMatricula)
+            Dim notas = PautaTurma.Notas(0, o.Periodo, o.IdMomento, o.Intercalar, o.PkMatricula)
+            Dim cfs = If(o.ComCF, PautaTurma.Notas(0, 3, 0, False, o.PkMatricula), New Dictionary(Of String, String))
+            Dim faltas = PautaTurma.Faltas(0, o.Inicio, o.Termo, o.PkMatricula)
             Dim sinteses = Db.Q("SELECT fk_disciplina, coalesce(texto, '') AS texto, coalesce(avaliacaoqualitativa, '') AS qualitativa FROM apreciacaodisciplina " &
                                 "WHERE fk_matricula = @m AND coalesce(intercalar, false) = @i AND ((@mo <> 0 AND fk_organizacaoperiodo = @mo) OR (@mo = 0 AND periodo = @p AND fk_organizacaoperiodo IS NULL))",
                                 "m", o.PkMatricula, "i", o.Intercalar, "mo", o.IdMomento, "p", o.Periodo)
@@ -88,13 +88,13 @@ Namespace InovarServices.EnsinoBasico.Impressao
                              "t", o.PkTurma, "p", o.Periodo)
             Dim sumarios = If(o.AulasPelosSumarios, Db.Q("SELECT fk_disciplina, coalesce(sum(coalesce(tempos, 1)), 0) AS dadas FROM sumarioturma WHERE fk_turma = @t AND data >= @i AND data <= @f GROUP BY fk_disciplina",
                                                          "t", o.PkTurma, "i", o.Inicio.Date, "f", o.Termo.Date), Nothing)
-            Dim averb = PautaG1.Averbamentos(0, o.Periodo, o.PkMatricula)
+            Dim averb = PautaTurma.Averbamentos(0, o.Periodo, o.PkMatricula)
             Dim alineas = If(o.ComAlineas, String.Join("; ", Db.Q("SELECT DISTINCT trim(tipo) AS tipo FROM averbamento WHERE fk_matricula = @m AND periodo <= @p AND coalesce(trim(tipo), '') <> '' ORDER BY 1",
                                                                    "m", o.PkMatricula, "p", o.Periodo).Rows.Cast(Of DataRow)().Select(Function(x) Db.Str(x, "tipo"))), "")
 
             For Each d As DataRow In discs.Rows
                 Dim id = Db.I(d, "pk_disciplina")
-                Dim k = PautaG1.Chave(o.PkMatricula, id)
+                Dim k = PautaTurma.Chave(o.PkMatricula, id)
                 Dim f = If(faltas.ContainsKey(k), faltas(k), New Integer() {0, 0})
                 Dim s = sinteses.Rows.Cast(Of DataRow)().FirstOrDefault(Function(x) Db.I(x, "fk_disciplina") = id)
                 Dim temNota = notas.ContainsKey(k)
@@ -145,11 +145,11 @@ Namespace InovarServices.EnsinoBasico.Impressao
         ''' <summary>The record of the enrolment in the term; comSinteses keeps the subjects without grade; notasDecimais shows grades with one decimal.</summary>
         Public Function Listar(pkMatricula As Integer, periodo As Integer, pkTurma As Integer, calculaAulasPelosSumarios As Boolean, comParametros As Boolean,
                                comSinteses As Boolean, notasDecimais As Boolean, comCF As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas
             o.ComCF = comCF AndAlso periodo >= 3 : o.SoComAvaliacao = Not comSinteses
-            Dim dt = FichaG1.Ficha(o)
-            FichaG1.FormataNotas(dt, notasDecimais)
+            Dim dt = FichaAluno.Ficha(o)
+            FichaAluno.FormataNotas(dt, notasDecimais)
             Return dt
         End Function
 
@@ -159,9 +159,9 @@ Namespace InovarServices.EnsinoBasico.Impressao
     Partial Public Class EB003A
 
         Public Function Listar(pkMatricula As Integer, periodo As Integer, pkTurma As Integer, calculaAulasPelosSumarios As Boolean, comParametros As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, True)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, True)
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
 
     End Class
@@ -171,35 +171,35 @@ Namespace InovarServices.EnsinoBasico.Impressao
 
         Public Function Listar(isSecundario As Boolean, pkTurma As Integer, pkMatricula As Integer, periodo As Integer, calculaAulasPelosSumarios As Boolean, comParametros As Boolean,
                                comAlineasFaltas As Boolean, comNotasInternas As Boolean, comAlineas As Boolean, dataTermo As Date, dataMaxSituacao As Date) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
             o.Termo = dataTermo
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas : o.ComCF = comNotasInternas OrElse (isSecundario AndAlso periodo >= 3)
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
 
         ''' <summary>The interim record of a term.</summary>
         Public Function ListarA(pkTurma As Integer, pkMatricula As Integer, periodo As Integer, calculaAulasPelosSumarios As Boolean, comParametros As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, True)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, True)
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
 
         ''' <summary>The final record of the year (3rd term, with the final grades); only graded subjects for special-education levels.</summary>
         Public Function ListarEX(isNivelEE As Boolean, pkTurma As Integer, pkMatricula As Integer, calculaAulasPelosSumarios As Boolean, acores As Boolean, comAlineas As Boolean, comParametros As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, 3, False)
-            Dim inicioAno = FichaG1.DatasPeriodo(o.PkTurma, 1, False)(0)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, 3, False)
+            Dim inicioAno = FichaAluno.DatasPeriodo(o.PkTurma, 1, False)(0)
             o.Inicio = inicioAno
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas : o.ComCF = True : o.SoComAvaliacao = isNivelEE
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
 
         ''' <summary>The record of the basic levels, absences up to dataTermo.</summary>
         Public Function Listar_Basico(pkTurma As Integer, pkMatricula As Integer, periodo As Integer, calculaAulasPelosSumarios As Boolean, comParametros As Boolean,
                                       comAlineasFaltas As Boolean, comAlineas As Boolean, dataTermo As Date) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
             o.Termo = dataTermo
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
 
     End Class
@@ -208,16 +208,16 @@ Namespace InovarServices.EnsinoBasico.Impressao
     Partial Public Class EB060
 
         Public Function Listar(anoLetivo As Integer, pkTurma As Integer, pkMatricula As Integer, periodo As Integer, calculaAulasPelosSumarios As Boolean, comSinteses As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
             o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas : o.SoComAvaliacao = Not comSinteses : o.ComCF = periodo >= 3
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
 
         ''' <summary>The interim record (fkNivel: the level of the enrolment, only graded subjects for special education, nivel 0).</summary>
         Public Function ListarA(pkTurma As Integer, pkMatricula As Integer, fkNivel As Integer, periodo As Integer, calculaAulasPelosSumarios As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, True)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, True)
             o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas
-            Return FichaG1.Ficha(o)
+            Return FichaAluno.Ficha(o)
         End Function
 
         ''' <summary>The interim record with the lessons planned, given and attended.</summary>
@@ -231,15 +231,15 @@ Namespace InovarServices.EnsinoBasico.Impressao
     Partial Public Class EB061
 
         Public Function Listar(pkMatricula As Integer, periodo As Integer, pkTurma As Integer, usaSumarios As Boolean, acores As Boolean, comEncarregado As Boolean, comSinteses As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, False)
             o.AulasPelosSumarios = usaSumarios : o.ComAlineas = comAlineas : o.SoComAvaliacao = Not comSinteses : o.ComCF = periodo >= 3
-            Return ComEncarregadoEducacao(FichaG1.Ficha(o), pkMatricula)
+            Return ComEncarregadoEducacao(FichaAluno.Ficha(o), pkMatricula)
         End Function
 
         Public Function ListarA(pkMatricula As Integer, fkNivel As Integer, periodo As Integer, pkTurma As Integer, usaSumarios As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = FichaG1.NovasOpcoes(pkMatricula, pkTurma, periodo, True)
+            Dim o = FichaAluno.NovasOpcoes(pkMatricula, pkTurma, periodo, True)
             o.AulasPelosSumarios = usaSumarios : o.ComAlineas = comAlineas
-            Return ComEncarregadoEducacao(FichaG1.Ficha(o), pkMatricula)
+            Return ComEncarregadoEducacao(FichaAluno.Ficha(o), pkMatricula)
         End Function
 
         ''' <summary>Adds the guardian of the enrolment (Fk_EncarregadoEducacao, RepresentanteDosPais, ContactoEE) to every row.</summary>
@@ -275,10 +275,10 @@ Namespace InovarServices.Semestres.Relatorios
 
         Public Function Listar(pkMatricula As Integer, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, pkTurma As Integer, calculaAulasPelosSumarios As Boolean, comParametros As Boolean,
                                comSinteses As Boolean, notasDecimais As Boolean, comCF As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, pkTurma, momento, False)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momento, False)
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas : o.ComCF = comCF : o.SoComAvaliacao = Not comSinteses
-            Dim dt = EnsinoBasico.Impressao.FichaG1.Ficha(o)
-            EnsinoBasico.Impressao.FichaG1.FormataNotas(dt, notasDecimais)
+            Dim dt = EnsinoBasico.Impressao.FichaAluno.Ficha(o)
+            EnsinoBasico.Impressao.FichaAluno.FormataNotas(dt, notasDecimais)
             Return dt
         End Function
 
@@ -288,9 +288,9 @@ Namespace InovarServices.Semestres.Relatorios
     Partial Public Class EB003a
 
         Public Function Listar(pkMatricula As Integer, momentoIntercalar As InovarDal.IdentOrmModel.OrganizacaoPeriodo, pkTurma As Integer, calculaAulasPelosSumarios As Boolean, comParametros As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, pkTurma, momentoIntercalar, True)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momentoIntercalar, True)
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas
-            Return EnsinoBasico.Impressao.FichaG1.Ficha(o)
+            Return EnsinoBasico.Impressao.FichaAluno.Ficha(o)
         End Function
 
     End Class
@@ -300,10 +300,10 @@ Namespace InovarServices.Semestres.Relatorios
 
         Public Function Listar(isSecundario As Boolean, pkTurma As Integer, pkMatricula As Integer, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, calculaAulasPelosSumarios As Boolean,
                                comParametros As Boolean, comAlineasFaltas As Boolean, comNotasInternas As Boolean, comAlineas As Boolean, dataTermo As Date) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, pkTurma, momento, False)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momento, False)
             If dataTermo > Date.MinValue Then o.Termo = dataTermo
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas : o.ComCF = comNotasInternas
-            Return EnsinoBasico.Impressao.FichaG1.Ficha(o)
+            Return EnsinoBasico.Impressao.FichaAluno.Ficha(o)
         End Function
 
     End Class
@@ -313,9 +313,9 @@ Namespace InovarServices.Semestres.Relatorios
 
         Public Function ListarSemestres(pkTurma As Integer, pkMatricula As Integer, idAluno As Integer, momentoIntercalar As InovarDal.IdentOrmModel.OrganizacaoPeriodo,
                                         calculaAulasPelosSumarios As Boolean, comParametros As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, pkTurma, momentoIntercalar, True)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momentoIntercalar, True)
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas
-            Return EnsinoBasico.Impressao.FichaG1.Ficha(o)
+            Return EnsinoBasico.Impressao.FichaAluno.Ficha(o)
         End Function
 
     End Class
@@ -324,10 +324,10 @@ Namespace InovarServices.Semestres.Relatorios
     Partial Public Class EB056ex
 
         Public Function ListarEX(isNivelEE As Boolean, pkTurma As Integer, pkMatricula As Integer, calculaAulasPelosSumarios As Boolean, acores As Boolean, comAlineas As Boolean, comParametros As Boolean) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, pkTurma, UltimoMomento(pkTurma), False)
-            o.Inicio = EnsinoBasico.Impressao.FichaG1.DatasPeriodo(o.PkTurma, 1, False)(0)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, pkTurma, UltimoMomento(pkTurma), False)
+            o.Inicio = EnsinoBasico.Impressao.FichaAluno.DatasPeriodo(o.PkTurma, 1, False)(0)
             o.ComParametros = comParametros : o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas : o.ComCF = True : o.SoComAvaliacao = isNivelEE
-            Return EnsinoBasico.Impressao.FichaG1.Ficha(o)
+            Return EnsinoBasico.Impressao.FichaAluno.Ficha(o)
         End Function
 
         ''' <summary>The last (non-interim) evaluation moment of the class's school year.</summary>
@@ -348,9 +348,9 @@ Namespace InovarServices.Semestres.Relatorios
 
         Public Function Listar(anoLetivo As Integer, pkTurma As Integer, pkMatricula As Integer, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, calculaAulasPelosSumarios As Boolean,
                                comSinteses As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, pkTurma, momento, False)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momento, False)
             o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas : o.SoComAvaliacao = Not comSinteses
-            Return EnsinoBasico.Impressao.FichaG1.Ficha(o)
+            Return EnsinoBasico.Impressao.FichaAluno.Ficha(o)
         End Function
 
     End Class
@@ -359,9 +359,9 @@ Namespace InovarServices.Semestres.Relatorios
     Partial Public Class EB060a
 
         Public Function ListarA(pkTurma As Integer, pkMatricula As Integer, fkNivel As Integer, calculaAulasPelosSumarios As Boolean, comAlineas As Boolean, momentoIntercalar As InovarDal.IdentOrmModel.OrganizacaoPeriodo) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, pkTurma, momentoIntercalar, True)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momentoIntercalar, True)
             o.AulasPelosSumarios = calculaAulasPelosSumarios : o.ComAlineas = comAlineas
-            Return EnsinoBasico.Impressao.FichaG1.Ficha(o)
+            Return EnsinoBasico.Impressao.FichaAluno.Ficha(o)
         End Function
 
     End Class
@@ -370,9 +370,9 @@ Namespace InovarServices.Semestres.Relatorios
     Partial Public Class EB060ex
 
         Public Function EB060Ex(pkMatricula As Integer, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, acores As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, 0, momento, False)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, 0, momento, False)
             o.ComAlineas = comAlineas : o.ComCF = True
-            Return EnsinoBasico.Impressao.FichaG1.Ficha(o)
+            Return EnsinoBasico.Impressao.FichaAluno.Ficha(o)
         End Function
 
     End Class
@@ -382,9 +382,9 @@ Namespace InovarServices.Semestres.Relatorios
 
         Public Function Listar(pkMatricula As Integer, momento As InovarDal.IdentOrmModel.OrganizacaoPeriodo, pkTurma As Integer, usaSumarios As Boolean, acores As Boolean,
                                comEncarregado As Boolean, comSinteses As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, pkTurma, momento, False)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momento, False)
             o.AulasPelosSumarios = usaSumarios : o.ComAlineas = comAlineas : o.SoComAvaliacao = Not comSinteses
-            Return EnsinoBasico.Impressao.EB061.ComEncarregadoEducacao(EnsinoBasico.Impressao.FichaG1.Ficha(o), pkMatricula)
+            Return EnsinoBasico.Impressao.EB061.ComEncarregadoEducacao(EnsinoBasico.Impressao.FichaAluno.Ficha(o), pkMatricula)
         End Function
 
     End Class
@@ -393,9 +393,9 @@ Namespace InovarServices.Semestres.Relatorios
     Partial Public Class EB061a
 
         Public Function ListarA(pkMatricula As Integer, fkNivel As Integer, momentoIntercalar As InovarDal.IdentOrmModel.OrganizacaoPeriodo, pkTurma As Integer, usaSumarios As Boolean, comAlineas As Boolean) As DataTable
-            Dim o = EnsinoBasico.Impressao.FichaG1.NovasOpcoes(pkMatricula, pkTurma, momentoIntercalar, True)
+            Dim o = EnsinoBasico.Impressao.FichaAluno.NovasOpcoes(pkMatricula, pkTurma, momentoIntercalar, True)
             o.AulasPelosSumarios = usaSumarios : o.ComAlineas = comAlineas
-            Return EnsinoBasico.Impressao.EB061.ComEncarregadoEducacao(EnsinoBasico.Impressao.FichaG1.Ficha(o), pkMatricula)
+            Return EnsinoBasico.Impressao.EB061.ComEncarregadoEducacao(EnsinoBasico.Impressao.FichaAluno.Ficha(o), pkMatricula)
         End Function
 
     End Class

@@ -15,7 +15,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' The class lists (relações de turma): the students of a class with their identification,
     ''' age, social support, special needs, repetition and the subjects they take.
     ''' </summary>
-    Friend Module ListaTurmaG1
+    Friend Module ListaTurma
 
         ''' <summary>
         ''' The date at which ages are counted: 15 September of the school year for dia 15, else
@@ -98,7 +98,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
                 r("FK_Aluno") = Db.I(a, "fk_aluno") : r("FK_Matricula") = Db.I(a, "pk_matricula") : r("PK_Matricula") = Db.I(a, "pk_matricula")
                 r("NumMatricula") = numero : r("NMatricula") = CStr(numero) : r("Numero") = numero
                 r("Processo") = Db.I(a, "processo") : r("NumeroProcesso") = Db.I(a, "processo")
-                Dim nome = PautaG1.NomeAluno(Db.Str(a, "nome"), If(nomeAbreviado, FormatoNomeAluno.Abreviado, FormatoNomeAluno.Completo))
+                Dim nome = PautaTurma.NomeAluno(Db.Str(a, "nome"), If(nomeAbreviado, FormatoNomeAluno.Abreviado, FormatoNomeAluno.Completo))
                 r("Nome") = nome : r("NomeAluno") = nome
                 r("Ano") = Db.Str(a, "ano") : r("AnoLetivo") = Db.Str(a, "ano")
                 Dim nasc = Db.DN(a, "nascimento")
@@ -121,7 +121,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' <summary>Pre-school class list (EB004): the children with their age.</summary>
     Partial Public Class EB004
         Public Function Listar(pkTurma As Integer, anoLetivo As Integer, numPautaTurmaProcesso As Boolean, dia As Integer) As DataTable
-            Return ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, False)
+            Return ListaTurma.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, False)
         End Function
     End Class
 
@@ -135,7 +135,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
         ''' </summary>
         Public Function Listar(pkTurma As Integer, anoLetivo As Integer, numPautaTurmaProcesso As Boolean, dia As Integer, nomeAbreviado As Boolean,
                                Optional onlyWithNewData As Boolean = False, Optional identificarAbandonos As Boolean = False, Optional ignorarDataTransferencia As Boolean = False) As DataTable
-            Dim dt = ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado)
+            Dim dt = ListaTurma.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado)
             For Each r In dt.Rows.Cast(Of DataRow)().ToList()
                 If onlyWithNewData AndAlso Not CBool(r("PrimeiraMatricula")) Then dt.Rows.Remove(r) : Continue For
                 If CBool(r("Saiu")) AndAlso Not ignorarDataTransferencia AndAlso Not identificarAbandonos Then dt.Rows.Remove(r) : Continue For
@@ -149,14 +149,14 @@ Namespace InovarServices.EnsinoBasico.Impressao
     ''' <summary>Class list with the students' data (EB009b).</summary>
     Partial Public Class EB009B
         Public Function Listar(pkTurma As Integer, anoLetivo As Integer, numPautaTurmaProcesso As Boolean, dia As Integer, nomeAbreviado As Boolean, apenasActivos As Boolean) As DataTable
-            Return ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado, SortBy.AlunoPelaPauta, Not apenasActivos)
+            Return ListaTurma.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado, SortBy.AlunoPelaPauta, Not apenasActivos)
         End Function
     End Class
 
     ''' <summary>Class list by process number (EB009c).</summary>
     Partial Public Class EB009c
         Public Function Listar(pkTurma As Integer, anoLetivo As Integer, numPautaTurmaProcesso As Boolean, dia As Integer, nomeAbreviado As Boolean, apenasActivos As Boolean) As DataTable
-            Return ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado, SortBy.PauteInt, Not apenasActivos)
+            Return ListaTurma.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado, SortBy.PauteInt, Not apenasActivos)
         End Function
     End Class
 
@@ -164,7 +164,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
     Partial Public Class EB009E
         Public Function Listar(pkTurma As Integer, AnoLetivo As Integer, NumPautasTurma As Boolean, DiaCalculoIdade As Integer, NomeAbreviado As Boolean,
                                pautaMode As Boolean, comEMR As Boolean, comPLNM As Boolean) As DataTable
-            Dim dt = ListaTurmaG1.Lista(pkTurma, AnoLetivo, NumPautasTurma, DiaCalculoIdade, NomeAbreviado, SortBy.AlunoPelaPauta, Not pautaMode)
+            Dim dt = ListaTurma.Lista(pkTurma, AnoLetivo, NumPautasTurma, DiaCalculoIdade, NomeAbreviado, SortBy.AlunoPelaPauta, Not pautaMode)
             If Not comEMR Then dt.Columns.Remove("EMR")
             If Not comPLNM Then dt.Columns.Remove("PLNM")
             Return dt
@@ -179,21 +179,21 @@ Namespace InovarServices.EnsinoBasico.Impressao
         ''' </summary>
         Public Function Listar(pkTurma As Integer, anoLetivo As Integer, numPautaTurmaProcesso As Boolean, dia As Integer, nomeAbreviado As Boolean,
                                Optional profissional As Boolean = False, Optional comSaidos As Boolean = True) As DataTable
-            Return ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado, SortBy.AlunoPelaPauta, comSaidos, profissional)
+            Return ListaTurma.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado, SortBy.AlunoPelaPauta, comSaidos, profissional)
         End Function
     End Class
 
     ''' <summary>Class list with social support (ASE) and special needs (NEE) (EB058b).</summary>
     Partial Public Class EB058B
         Public Function Listar(pkTurma As Integer, anoLetivo As Integer, numPautaTurmaProcesso As Boolean, dia As Integer, nomeAbreviado As Boolean) As DataTable
-            Return ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado)
+            Return ListaTurma.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado)
         End Function
     End Class
 
     ''' <summary>Class list without the repeating students (EB058c).</summary>
     Partial Public Class EB058C
         Public Function Listar(pkTurma As Integer, anoLetivo As Integer, numPautaTurmaProcesso As Boolean, dia As Integer, nomeAbreviado As Boolean) As DataTable
-            Dim dt = ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado)
+            Dim dt = ListaTurma.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, nomeAbreviado)
             For Each r In dt.Rows.Cast(Of DataRow)().Where(Function(x) CBool(x("Repetente"))).ToList()
                 dt.Rows.Remove(r)
             Next
@@ -215,12 +215,12 @@ Namespace InovarServices.EnsinoBasico.Impressao
 
         ''' <summary>One section per class (year and class, then the students), logged as a consultation of the students' data.</summary>
         Public Function Print(input As Input, ip As String, modulo As String, vista As String, entUtilizador As RGPD_LOG_Entidade) As Byte()
-            Dim rpt = RelatorioG1.Novo(input.Id, vista)
+            Dim rpt = RelatorioTelerik.Novo(input.Id, vista)
             Dim todos As DataTable = Nothing
             Dim alunos As New List(Of Integer)
             For Each pkTurma In If(input.TurmasId, New List(Of Integer))
                 Dim ano = Db.Int("SELECT coalesce(anolectivo, 0) FROM turma WHERE pk_turma = @t", "t", pkTurma)
-                Dim dt = ListaTurmaG1.Lista(pkTurma, ano, input.OrderBy = SortBy.PauteInt, input.DiaCalculoIdade, input.ShortName, input.OrderBy, False)
+                Dim dt = ListaTurma.Lista(pkTurma, ano, input.OrderBy = SortBy.PauteInt, input.DiaCalculoIdade, input.ShortName, input.OrderBy, False)
                 dt.Columns.Add("Turma", GetType(String))
                 Dim nomeTurma = New TurmaService().DaNomeTurmaComAno(pkTurma, True)
                 For Each r As DataRow In dt.Rows
@@ -238,8 +238,8 @@ Namespace InovarServices.EnsinoBasico.Impressao
                 Next
                 rpt.DataSource = todos
             End If
-            RelatorioG1.Regista(ip, modulo, vista, entUtilizador, alunos, {"Data de nascimento"})
-            Return RelatorioG1.Exporta(rpt, input.ContentType)
+            RelatorioTelerik.Regista(ip, modulo, vista, entUtilizador, alunos, {"Data de nascimento"})
+            Return RelatorioTelerik.Exporta(rpt, input.ContentType)
         End Function
 
     End Class
@@ -250,18 +250,18 @@ Namespace InovarServices.EnsinoBasico.Impressao
         ''' <summary>The list with DiscN ("X" when the student takes subject N of the list) and NomeDiscN; ASE and the age/process columns only when asked.</summary>
         Public Function Listar(pkTurma As Integer, disciplinas As IEnumerable, anoLetivo As Integer, numPautaTurmaProcesso As Boolean, ordenarAlfabeticamente As Boolean,
                                dia As Integer, comAse As Boolean, mostraProcesso As Boolean, mostraIdade As Boolean) As DataTable
-            Dim dt = ListaTurmaG1.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, False, If(ordenarAlfabeticamente, SortBy.AlunoPorOrdemAlfabetica, SortBy.AlunoPelaPauta), False)
-            Dim discs = PautaG1.Disciplinas(disciplinas)
+            Dim dt = ListaTurma.Lista(pkTurma, anoLetivo, numPautaTurmaProcesso, dia, False, If(ordenarAlfabeticamente, SortBy.AlunoPorOrdemAlfabetica, SortBy.AlunoPelaPauta), False)
+            Dim discs = PautaTurma.Disciplinas(disciplinas)
             Dim inscritos = Db.Q("SELECT lm.fk_matricula, mc.fk_disciplina FROM linhamatricula lm JOIN ofertaturno ot ON ot.pk_ofertaturno = lm.fk_ofertaturno " &
                                  "JOIN ofertacurricular oc ON oc.pk_ofertacurricular = ot.fk_ofertacurricular JOIN matrizcurricular mc ON mc.pk_matrizcurricular = oc.fk_matrizcurricular " &
-                                 "WHERE oc.fk_turma = @t", "t", pkTurma).Rows.Cast(Of DataRow)().Select(Function(x) PautaG1.Chave(Db.I(x, "fk_matricula"), Db.I(x, "fk_disciplina"))).ToList()
+                                 "WHERE oc.fk_turma = @t", "t", pkTurma).Rows.Cast(Of DataRow)().Select(Function(x) PautaTurma.Chave(Db.I(x, "fk_matricula"), Db.I(x, "fk_disciplina"))).ToList()
             For n = 1 To discs.Count
                 dt.Columns.Add("Disc" & n, GetType(String)) : dt.Columns.Add("NomeDisc" & n, GetType(String))
             Next
             For Each r As DataRow In dt.Rows
                 For n = 1 To discs.Count
                     r("NomeDisc" & n) = discs(n - 1).Nome
-                    r("Disc" & n) = If(inscritos.Contains(PautaG1.Chave(CInt(r("PK_Matricula")), discs(n - 1).Id)), "X", "")
+                    r("Disc" & n) = If(inscritos.Contains(PautaTurma.Chave(CInt(r("PK_Matricula")), discs(n - 1).Id)), "X", "")
                 Next
             Next
             If Not comAse Then dt.Columns.Remove("ASE") : dt.Columns.Remove("Escalao")
@@ -273,7 +273,7 @@ Namespace InovarServices.EnsinoBasico.Impressao
     End Class
 
     ''' <summary>Building, logging and exporting the documents that the print services render themselves.</summary>
-    Friend Module RelatorioG1
+    Friend Module RelatorioTelerik
 
         Friend Function Novo(nome As String, titulo As String) As Telerik.Reporting.Report
             Dim r As New Telerik.Reporting.Report()
