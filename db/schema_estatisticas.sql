@@ -22,7 +22,7 @@ CREATE TABLE IF NOT EXISTS dw_habilitacao (
 
 CREATE TABLE IF NOT EXISTS dw_aluno_habilitacao (
     id_aluno integer NOT NULL,
-    parente text NOT NULL,                         -- Pai, Mae, EncarregadoEducacao (DW.G6_Habilitacoes.ParenteHabilitacao)
+    parente text NOT NULL,                         -- Pai, Mae, EncarregadoEducacao (DW.Habilitacoes.ParenteHabilitacao)
     habilitacao text NOT NULL,
     PRIMARY KEY (id_aluno, parente)
 );

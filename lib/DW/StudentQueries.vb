@@ -20,7 +20,7 @@ End Namespace
 
 Namespace DW
 
-    Public Module G6_StudentExtensions
+    Public Module StudentGradeExtensions
 
         ''' <summary>The students with exactly total grades among notas in the period.</summary>
         <Extension>
@@ -41,7 +41,7 @@ End Namespace
 Namespace DW
 
     ''' <summary>The schooling (habilitações literárias) of the students' parents and guardians, from dw_aluno_habilitacao.</summary>
-    Public Module G6_Habilitacoes
+    Public Module Habilitacoes
 
         ''' <summary>Whose schooling: the father, the mother or the guardian (the value of dw_aluno_habilitacao.parente).</summary>
         Public Enum ParenteHabilitacao
@@ -74,7 +74,7 @@ End Namespace
 Namespace DW
 
     ''' <summary>Absence limits per module of the professional courses' subjects.</summary>
-    Public Module G6_LimitesFaltasModulos
+    Public Module LimitesFaltasModulos
 
         Private Function AtingidosModulos(alunos As IEnumerable(Of Student), limites As IEnumerable(Of LimitesFaltasDisciplinaModulo), tipos As AbsenceTypeEnum(), inicio As Date, fim As Date,
                                           idsRecuperadas As List(Of Integer), incluir As Func(Of Integer, Integer, LimiteFaltasTipo?)) As List(Of AtingiuLimitesFaltasAluno)

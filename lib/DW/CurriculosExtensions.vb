@@ -4,7 +4,7 @@ Imports DW
 Namespace InovarServices.EnsinoBasico
 
     ''' <summary>The warehouse's look-ups on the curricula service.</summary>
-    Public Module G2_CurriculosExtensions
+    Public Module CurriculosExtensions
 
         ''' <summary>The school year (grade) of the key given, with its name for classes (nomeanoescolar); Nothing when there is none.</summary>
         <Extension>
