@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 
 Namespace InovarMais.Core.Extensions
 
-    Public Module UiExtensionsG2
+    Public Module ComboBoxColumns
 
         ''' <summary>Widens the drop-down lists of the screens' grid combo column to its widest item text (its items, or the rows of its data source), plus extra pixels.</summary>
         <Extension>

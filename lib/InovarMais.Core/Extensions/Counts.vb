@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 
 Namespace InovarMais.Core.Extensions.Collections
 
-    Public Module G6_Lists
+    Public Module Counts
 
         ''' <summary>How many of the items the predicate accepts.</summary>
         <Extension>

@@ -3,7 +3,7 @@ Imports InovarMais.Core.Extensions.Data
 
 Namespace InovarMais.Core.Extensions
 
-    Public Module B8_ColecoesExtensoes
+    Public Module ColecoesExtensoes
 
         ''' <summary>Whether the collection holds any of the values given.</summary>
         <Extension>

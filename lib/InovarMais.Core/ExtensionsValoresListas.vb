@@ -30,7 +30,7 @@ End Namespace
 
 Namespace InovarMais.Core.Extensions.Collections
 
-    Public Module G5Listas
+    Public Module ListDataTables
 
         ''' <summary>A table with one column per public property of T and one row per item.</summary>
         <Extension>

@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 
 Namespace InovarMais.Core.Web.Extensions.UI
 
-    Public Module B8_GrelhasExtensoes
+    Public Module GrelhasExtensoes
 
         ''' <summary>Makes the column a narrow column of file buttons: each cell shows the file icon, with no heading.</summary>
         <Extension>

@@ -3,7 +3,7 @@ Imports System.Runtime.CompilerServices
 
 Namespace InovarMais.Core.Extensions
 
-    Public Module G7_Predicados
+    Public Module Predicados
 
         ''' <summary>A condition that holds when both hold (the second is not asked when the first fails).</summary>
         <Extension>
@@ -29,7 +29,7 @@ End Namespace
 
 Namespace InovarMais.Core.Web
 
-    Public Module G7_Controlos
+    Public Module Controlos
 
         ''' <summary>The controls inside the one given (at any depth) that are of the type given, parents first.</summary>
         Public Function GetControlsOfType(ByVal control As System.Windows.Forms.Control, ByVal tipo As Type) As List(Of Gizmox.WebGUI.Forms.Control)

@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 
 Namespace InovarMais.Core.Extensions.Collections
 
-    Public Module G2_Csv
+    Public Module Sequences
 
         ''' <summary>The items as one line of text, separated by ", " ("5, 6, 7"); empty for none.</summary>
         <Extension>
