@@ -1,4 +1,4 @@
-' Members of layouts that the group G3 report buttons fill (the class list of the professional courses, P004).
+' Members of the layout of EB030 that its callers fill (the class list of the professional courses, P004).
 
 Namespace Relatorios.Alunos
 

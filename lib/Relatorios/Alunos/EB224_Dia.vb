@@ -11,7 +11,7 @@ Namespace Relatorios.Alunos.EB224
         Public Property Hora As String
     End Class
 
-    Public Module G2_EB224Extensions
+    Public Module EB224Extensions
 
         ''' <summary>Gives the report its rows (the pupils' lessons).</summary>
         <Extension>

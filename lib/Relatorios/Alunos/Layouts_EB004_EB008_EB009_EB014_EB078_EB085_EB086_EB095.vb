@@ -1,4 +1,4 @@
-' Members of layouts that the group G1 report buttons fill (rows from the class lists and the hours maps).
+' Members of the layouts of EB004, EB008, EB009, EB014, EB078, EB085, EB086 and EB095 that their callers fill (rows from the class lists and the hours maps).
 
 Namespace Relatorios.Alunos.EB004
 

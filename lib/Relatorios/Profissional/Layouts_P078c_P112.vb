@@ -1,4 +1,4 @@
-' Members of layouts that the group G4 report buttons fill.
+' Members of the layouts of P078c and P112 that their callers fill.
 
 Namespace Relatorios.Profissional
 

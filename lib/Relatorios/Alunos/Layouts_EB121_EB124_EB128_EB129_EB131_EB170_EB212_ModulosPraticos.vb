@@ -1,4 +1,4 @@
-' Members of layouts that the group G2 report buttons fill.
+' Members of the layouts of EB121, EB124, EB128, EB129, EB131, EB170, EB212 and ModulosPraticos that their callers fill.
 
 Namespace Relatorios.Alunos.EB121
 
