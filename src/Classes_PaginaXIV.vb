@@ -456,7 +456,7 @@ Public Class EB204
     End Sub
     Private Sub DoFinalWork()
         ' This report is always published as .xlsx, whatever format other buttons use.
-        _pdf = Publish(_send, 0, ".xlsx")
+        _pdf = Publish(_send, DownloadContentType.xlsx, ".xlsx")
     End Sub
 
     ''' <summary>

@@ -704,7 +704,7 @@ Public Class EB008
             ' eeProprio only when its Tipo is 9.
             Dim entidades = idAlunoIdMatricula.Select(Function(ids) New With {ids, .fkEncEdu = hashMapMatriculas.[Try](ids.Item2, New Matricula()).Fk_EncarregadoEducacao}) _
                                               .Select(Function(a) New With {a, .eeProprio = hashEEs.[Try](a.fkEncEdu, New EncarregadoEducacao()).Tipo = 9}) _
-                                              .Select(Function(a) New IdsAlunoMatricula(a.a.ids.Item1, a.a.ids.Item2, a.a.fkEncEdu, a.eeProprio, CType(2, AppItem))).ToList()
+                                              .Select(Function(a) New IdsAlunoMatricula(a.a.ids.Item1, a.a.ids.Item2, a.a.fkEncEdu, a.eeProprio, AppItem.EnsinoBasico)).ToList()
             GetEntidadesAlunos(entidades, True, False, True, True, True, True)
 
             ' The student's entity logs birth date, ID document and NISS, in addition to the

@@ -116,7 +116,7 @@ Public Class EB017
                                    Tuple.Create(PrePrint.Opcao.Moral, New Object() {}),
                                    Tuple.Create(PrePrint.Opcao.MostraConsentimentos, New Object() {}),
                                    Tuple.Create(PrePrint.Opcao.MostraEnquadramento, New Object() {}),
-                                   Tuple.Create(CType(144, PrePrint.Opcao), New Object() {"Legenda em folha separada",
+                                   Tuple.Create(PrePrint.Opcao.SimNao, New Object() {"Legenda em folha separada",
                                                                                          New Action(Of Boolean, PrePrintDTO)(Sub(x, ops) ops.LegendaFolhaSeparada = x),
                                                                                          True}))
                 End If

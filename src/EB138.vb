@@ -109,7 +109,7 @@ Public Class EB138
             Me.AddPage(report)
 
         Next
-        _pdf = Me.PublishWithFileName(_send, 4, ".pdf", NomeReduzidoRelatorio, False)
+        _pdf = Me.PublishWithFileName(_send, DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio, False)
 
     End Sub
 

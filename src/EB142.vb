@@ -181,7 +181,7 @@ Public Class EB142
         rpt.AddSource(dt)
 
         _pdf = PublishWithFileName(
-                        rpt, _send, 4, ".pdf", NomeReduzidoRelatorio)
+                        rpt, _send, DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -248,7 +248,7 @@ Public Class EB142
         rpt.AddSource(dt)
 
         _pdf = PublishWithFileName(
-                        rpt, _send, 4, ".pdf", NomeReduzidoRelatorio)
+                        rpt, _send, DownloadContentType.PDF, ".pdf", NomeReduzidoRelatorio)
 
         Me.Cursor = Cursors.Default
     End Sub

@@ -40,7 +40,7 @@ Public Class EB202
 
     Public ReadOnly Property NomeReduzidoRelatorio As String Implements IAmReportButton.NomeReduzidoRelatorio
         Get
-            Return PrintHelper.DevolveNomeRelatorioComCertificacao(DirectCast(Me, Gizmox.WebGUI.Forms.ComponentBase).ToString(), Me.ButtonText)
+            Return PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), Me.ButtonText)
         End Get
     End Property
 
@@ -76,7 +76,7 @@ Public Class EB202
 
     Public Sub New()
         MyBase.New()
-        Me.ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(DirectCast(Me, Gizmox.WebGUI.Forms.ComponentBase).ToString(), "EB202")
+        Me.ButtonText = PrintHelper.DevolveNomeRelatorioComCertificacao(Me.ToString(), "EB202")
         Me.ButtonToolTip = "Pauta de avaliação (apenas avaliações)"
         Me.SetActionToPrintClick(New Action(AddressOf Print))
     End Sub

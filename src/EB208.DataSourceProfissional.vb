@@ -72,8 +72,8 @@ Partial Public Class EB208 : Inherits ButtonTelerik : Implements IAmReportButton
         Organizacao = Relatorios.Alunos.Enums.Organizacao.Disciplina_Modulo
 
         '*CRITERIOS AVALIAÇÃO TODOS
-        Dim criterios As List(Of CriteriosAvalV2) = InovarDal.DataAcessFactorys.CriteriosV2Factory.GetCriterios(oTurma.NumeroOfertaCurso, 0, CType(1, AppItem))
-        Dim Dominios As Dictionary(Of Integer, String) = InovarServices.CriteriosDeAvaliacao.DominiosHelper.GetDominios(oTurma.NumeroOfertaCurso, anoLetivo, CType(1, AppItem))
+        Dim criterios As List(Of CriteriosAvalV2) = InovarDal.DataAcessFactorys.CriteriosV2Factory.GetCriterios(oTurma.NumeroOfertaCurso, 0, AppItem.Profissional)
+        Dim Dominios As Dictionary(Of Integer, String) = InovarServices.CriteriosDeAvaliacao.DominiosHelper.GetDominios(oTurma.NumeroOfertaCurso, anoLetivo, AppItem.Profissional)
         Dim listaSubdominios As List(Of SubDominios) = InovarDal.DataAcessFactorys.CriteriosV2Factory.GetSubdominios(criterios.Select(Function(x) x.IDSubDominio).ToList())
 
         '* POPULAR

@@ -286,7 +286,7 @@ Public Class EB221
 
 
             'PERITAGEM IFRS
-            rpt.DataDefinition.FormulaFields("IsPDF").Text = "'" & (configDTO.PrePrintConfis.Formato = CType(4, DownloadContentType)) & "'"
+            rpt.DataDefinition.FormulaFields("IsPDF").Text = "'" & (configDTO.PrePrintConfis.Formato = DownloadContentType.PDF) & "'"
 
             rpt.SetFormula("DL54", CertificadosDiplomasReportsHelper.TemDL54(idAluno, CInteger(habilitacoes3Ciclo.AnoLectivo9_Ano), habilitacoes3Ciclo.CertificadoDiplomaDL54))
             ' The decree text is set only for Macau installations.

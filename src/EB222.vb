@@ -453,7 +453,7 @@ Public Class EB222
 
             rpt.DataDefinition.FormulaFields("MostraAreasExperienciasDesenvolvidasPIT").Text = $"'{Not String.IsNullOrWhiteSpace(areaExperienciasDesenvolvidasPIT)}'"
 
-            rpt.DataDefinition.FormulaFields("IsPDF").Text = $"'{data.PrePrintConfis.Formato = CType(4, DownloadContentType)}'"
+            rpt.DataDefinition.FormulaFields("IsPDF").Text = $"'{data.PrePrintConfis.Formato = DownloadContentType.PDF}'"
 
             rpt.SetFormula("DL54", temDL54)
 

@@ -13,7 +13,7 @@ Public Class JEscolherTipoRelatorioProfissional
     Public PodeImprimir As Action(Of DownloadContentType)
 
     Private Sub BtFechar_Click(ByVal sender As Object, ByVal e As EventArgs)
-        DirectCast(Me, IDisposable).Dispose()
+        Me.Dispose()
         Me.Close()
     End Sub
 
@@ -27,7 +27,7 @@ Public Class JEscolherTipoRelatorioProfissional
     Private Sub CkbPDF_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CkbPDF.CheckedChanged
         ' Only a tick acts. Unticking also raises CheckedChanged and must not start a download.
         If Me.CkbPDF.Checked Then
-            DirectCast(Me, IDisposable).Dispose()
+            Me.Dispose()
             Me.Close()
 
             ' Runs after this pop-up is already disposed and closed, so the callback must not
@@ -42,7 +42,7 @@ Public Class JEscolherTipoRelatorioProfissional
 
     Private Sub CkbExcel_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CkbExcel.CheckedChanged
         If Me.CkbExcel.Checked Then
-            DirectCast(Me, IDisposable).Dispose()
+            Me.Dispose()
             Me.Close()
 
             If PodeImprimir IsNot Nothing Then
@@ -55,7 +55,7 @@ Public Class JEscolherTipoRelatorioProfissional
 
     Private Sub chkWord_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkWord.CheckedChanged
         If Me.chkWord.Checked Then
-            DirectCast(Me, IDisposable).Dispose()
+            Me.Dispose()
             Me.Close()
 
             If PodeImprimir IsNot Nothing Then

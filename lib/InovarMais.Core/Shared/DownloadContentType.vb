@@ -4,8 +4,7 @@ Namespace InovarMais.Core.Shared
     ''' What kind of file a finished report is, as handed to the host for download.
     ''' </summary>
     Public Enum DownloadContentType
-        ' The numbers are the ones the callers pass as bare values: 4 with ".pdf" (EB138, EB142; EB221 and
-        ' EB222 test Formato = 4 as "IsPDF") and 0 with ".xlsx" (Classes_PaginaXIV).
+        ' PDF is 4 and xlsx 0: the values the program gives these file types.
         PDF = 4
         Word = 1
         Doc = Word
@@ -72,7 +71,7 @@ Namespace InovarMais.Core.Shared
     ''' <summary>The applications (school systems) a record or a setting belongs to.</summary>
     Public Enum AppItem
         ' The numbers the callers compare with: 1 is the professional courses (EB229, EB230,
-        ' DatasAnoLetivoTurmasHelper), 2 the regular school (EB008, EB224).
+        ' DatasAnoLetivoTurmasHelper), 2 the regular school (EB224).
         EnsinoBasico = 2
         Regular = EnsinoBasico
         ENSINO_BASICO = EnsinoBasico
