@@ -73,8 +73,7 @@ Public Class BotoesEB063AteEB163Tests
             MessageBus.Instance.Unregister(impresso)
         End Try
         Assert.True(impresso.Ficheiro IsNot Nothing, "Sem ficheiro. " & String.Join(" | ", outras))
-        Dim conteudo = If(impresso.Extensao = ".pdf", Impresso.TextoDoPdf(impresso.Ficheiro), Text.Encoding.UTF8.GetString(impresso.Ficheiro))
-        Return conteudo
+        Return If(impresso.Extensao = ".pdf", Impresso.TextoDoPdf(impresso.Ficheiro), Text.Encoding.UTF8.GetString(impresso.Ficheiro))
     End Function
 
     ''' <summary>Saves the options dialog as it opened.</summary>

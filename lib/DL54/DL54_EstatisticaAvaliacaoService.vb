@@ -52,7 +52,7 @@ Namespace DL54
             Return Rows("SELECT id_aluno, processo, nome_aluno, id_turma, nome_turma, id_ano, id_disciplina, id_grupo, id_tipo, nome_reduzido, nome_extenso, eficacia FROM dl54_avaliacao " &
                         "WHERE aplicacao = @app AND ano_letivo = @ano AND id_momento = @m AND (CAST(@t AS integer) IS NULL OR id_turma = @t) AND (CAST(@a AS integer) IS NULL OR id_ano = @a) AND (@semP OR processo = ANY(@p)) " &
                         "ORDER BY nome_aluno, nome_extenso",
-                        "app", CInt(_app), "ano", _anoLetivo, "m", If(idMomento, ""), "t", CType(_idTurma, Object), "a", CType(_idAno, Object),
+                        "app", CInt(_app), "ano", _anoLetivo, "m", If(idMomento, ""), "t", _idTurma, "a", _idAno,
                         "semP", _processos Is Nothing, "p", If(_processos, New List(Of String)).ToArray()).
                 Select(Function(r) New Linha With {.IdAluno = Int(r, "id_aluno"), .Processo = Str(r, "processo"), .NomeAluno = Str(r, "nome_aluno"), .IdTurma = Int(r, "id_turma"),
                     .NomeTurma = Str(r, "nome_turma"), .IdAno = Int(r, "id_ano"), .Eficacia = DL54_AvaliacaoMedidas.FromId(Int(r, "eficacia")),

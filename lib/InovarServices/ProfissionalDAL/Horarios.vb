@@ -56,8 +56,7 @@ Namespace InovarProfissionalDAL.DAL
 
         ''' <summary>The school's lessons of one day that have no summary (every class of the school year), with the class's curricular year.</summary>
         Public Function DaSumariosFaltamNoDia(idEscola As Integer, anoLectivo As Integer, dia As Date, anoCurricular123 As Boolean, soEmFalta As Boolean, porHoraInicioFim As Boolean) As DataTable
-            Dim dt = DaSumariosFaltamPeloHorario(idEscola, anoLectivo, 0, 0, dia, dia, soEmFalta, porHoraInicioFim)
-            Return dt
+            Return DaSumariosFaltamPeloHorario(idEscola, anoLectivo, 0, 0, dia, dia, soEmFalta, porHoraInicioFim)
         End Function
 
         ''' <summary>
