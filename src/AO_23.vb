@@ -382,7 +382,7 @@ Public Class AO_25
         frm.NUMEROTERMO = ""
         frm.Observacoes = ""
         frm.Provincia = New InovarDal.DALMISI.Ao_Provincium(aluno.Fk_Provincia).Designacao
-        frm.ProvinciaEscola = New InovarDal.DALMISI.Ao_Provincium(aluno.Fk_Provincia).Designacao
+        frm.ProvinciaEscola = New InovarDal.DALMISI.Ao_Provincium(New InovarDal.DALIDENT.Escola(turma.Fk_Escola).Fk_Provincia).Designacao
         frm.ResidenciaEncarregadoEducacao = ee.Residencia
         frm.Turma = turma.Designacao
         frm.IDRelatorio = Me.ButtonText

@@ -32,6 +32,23 @@ Public Class BotoesAngolaTests
         Assert.Contains(AlunoNaTurma.Nome, Impresso.TextoDe(JanelaPrincipal.NovoBotao(tipo)))
     End Sub
 
+    ''' <summary>The enrolment record of a student who lives in another province than the class's school: the school's province is the school's.</summary>
+    <Fact>
+    Public Sub AO_25_imprime_a_provincia_da_escola()
+        Dim linhas As New Linhas()
+        linhas.Insere("ao_provincia", "pk_ao_provincia, designacao", AlunoNaTurma.Id, "Huíla")
+        linhas.Insere("ao_provincia", "pk_ao_provincia, designacao", AlunoNaTurma.Id + 1, "Benguela")
+        Executa("UPDATE identaluno SET fk_provincia = @p0 WHERE pk_identaluno = @p0", AlunoNaTurma.Id)
+        Executa("UPDATE turma SET fk_escola = 1 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Executa("UPDATE escola SET fk_provincia = @p0 WHERE pk_escola = 1", AlunoNaTurma.Id + 1)
+        Try
+            Assert.Contains("ProvinciaEscola: Benguela", Impresso.TextoDe(JanelaPrincipal.NovoBotao(GetType(AO_25))))
+        Finally
+            Executa("UPDATE escola SET fk_provincia = NULL WHERE pk_escola = 1")
+            linhas.Apaga()
+        End Try
+    End Sub
+
     <Theory>
     <InlineData(GetType(AO_01))>
     <InlineData(GetType(AO_02))>
