@@ -107,9 +107,9 @@ Public Class AO_13
         Dim EnsinoBasicoServicePE As New DominiosEParametrosIntercalares
         Dim GlobalService As New InovarServices.GLOBAL_.UtilService
         Dim mySession As SessionHelper = SessionHelper.GetFromSession
-        ' Each curricular offer of the class becomes its own page, so the loop below runs once per
-        ' subject.
-        Dim Ofertas As OfertaCurricularCollection = (New OfertaCurricularCollection).Where(OfertaCurricular.Columns.Fk_Turma, mySession.Report.FK_Turma).Load()
+        ' Each curricular offer of the class, or of each selected class when no single class is
+        ' chosen, becomes its own page, so the loop below runs once per subject.
+        Dim Ofertas As OfertaCurricularCollection = (New OfertaCurricularCollection).Where(OfertaCurricular.Columns.Fk_Turma, SubSonic.Comparison.In, If(mySession.Report.FK_Turma <> 0, {mySession.Report.FK_Turma}, mySession.Report.Turmas.Keys.ToArray)).Load()
 
         'Ciclo por cada disciplina da turma
         For Each O As OfertaCurricular In Ofertas
@@ -119,13 +119,13 @@ Public Class AO_13
             'Inicializa Formula
             Dim DadosMapa As New Relatorios.Alunos.AN13.Formula
             With DadosMapa
-                .Ano = EnsinoBasicoServiceTU.DaNomeAnoTurma(mySession.Report.FK_Turma)
+                .Ano = EnsinoBasicoServiceTU.DaNomeAnoTurma(O.Fk_Turma)
                 .AnoLetivo = mySession.AnoLectivo.Texto
-                .Escola = GlobalServiceE.DaNomeEscolaPelaTurma(mySession.Report.FK_Turma)
+                .Escola = GlobalServiceE.DaNomeEscolaPelaTurma(O.Fk_Turma)
                 .Notas = New List(Of Relatorios.Alunos.AN13.Formula.Nota)
                 ' A period of 2 gives "2.º Trimestre".
                 .Periodo = dto.Periodo.ToString & ".º Trimestre"
-                .Turma = EnsinoBasicoServiceTU.DaNomeAnoTurma(mySession.Report.FK_Turma)
+                .Turma = EnsinoBasicoServiceTU.DaNomeAnoTurma(O.Fk_Turma)
                 .Disciplina = EnsinoBasicoServiceTU.DaNomeDisciplinaPelaOfertaCurricular(O.Pk_OfertaCurricular).NomeExtenso
             End With
 

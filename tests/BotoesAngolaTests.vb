@@ -192,6 +192,24 @@ Public Class BotoesAngolaTests
         End Try
     End Sub
 
+    ''' <summary>Two classes chosen and no single one: the map prints the subjects of each, with their students.</summary>
+    <Fact>
+    Public Sub AO_13_com_duas_turmas_imprime_o_mapa_de_cada_turma()
+        Executa("INSERT INTO ofertacurricular (pk_ofertacurricular, fk_turma) VALUES (@p0, @p0)", AlunoNaTurma.Id)
+        Executa("INSERT INTO ofertaturno (pk_ofertaturno, fk_ofertacurricular) VALUES (@p0, @p0)", AlunoNaTurma.Id)
+        Dim report = SessionHelper.GetFromSession().Report
+        report.FK_Turma = 0
+        report.Turmas = New Dictionary(Of Integer, String) From {{AlunoNaTurma.Id, "TT"}, {1, "1A"}}
+        Try
+            Dim texto = BotoesEB169AteEB231Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_13)), AddressOf Primeiras)
+            Assert.Contains(AlunoNaTurma.Nome, texto)
+            Assert.Contains("Ana Sofia Martins", texto)
+        Finally
+            Executa("DELETE FROM ofertaturno WHERE pk_ofertaturno = @p0", AlunoNaTurma.Id)
+            Executa("DELETE FROM ofertacurricular WHERE pk_ofertacurricular = @p0", AlunoNaTurma.Id)
+        End Try
+    End Sub
+
     ''' <summary>A subject with two domains of one graded parameter each: the map heads both parameters, the second domain's does not take the first's place.</summary>
     <Fact>
     Public Sub AO_13_imprime_os_parametros_de_cada_dominio()
