@@ -152,6 +152,18 @@ Public Class BotoesEB003AteEB050Tests
         AvisaENaoImprime(JanelaPrincipal.NovoBotao(tipo), aviso)
     End Sub
 
+    ''' <summary>EB017b: a pupil whose year belongs to the Oportunidade programme gets the renewal form.</summary>
+    <Fact>
+    Public Sub EB017b_imprime_o_aluno_de_um_ano_do_programa_de_oportunidade()
+        Executa("UPDATE turma SET fk_ano = 5 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Executa("INSERT INTO nivelensinoano (fk_ano, fk_nivelensino) VALUES (5, @p0)", CInt(InovarServices.EnsinoBasico.NivelEnsino.OportunidadeVocacional))
+        Try
+            ImprimeCom(GetType(EB017b), AlunoNaTurma.Nome)
+        Finally
+            Executa("DELETE FROM nivelensinoano WHERE fk_ano = 5")
+        End Try
+    End Sub
+
     ''' <summary>EB028: the note typed in the dialog for the student with an absence is printed in the student's letter.</summary>
     <Fact>
     Public Sub EB028_imprime_a_observacao_escrita_para_o_aluno()
