@@ -290,7 +290,9 @@ Public Class EB095
             .NomeEscola = Trim(appHelper.Escola.NomeImpressao),
             .NomeMae = Trim(al.Mae),
             .NomePai = Trim(al.Pai),
+            .NumDoc = _NumDoc_,
             .NumProcAluno = CStr(al.NumeroProcesso),
+            .TipoDoc = _TipoDoc_,
             .IncluirRegistosParticipacao = LstRegistoParticipacao.Any AndAlso ano9 > 0
         }
 

@@ -150,7 +150,7 @@ Public Class EB135cWH
         Dim level = DW.LevelEnum.GetLevelByID(d.MySession.Report.IDAnoEscolarRelatorioTurmas)
         ' This reads modelo, which Imprime sets on the async task. It therefore depends on
         ' Imprime having finished before Finish runs.
-        _lpdf.Add(FazReport(modelo, level, "d.NomeEscola", fm))
+        _lpdf.Add(FazReport(modelo, level, d.MyApp.Escola.NomeImpressao, fm))
 
         If _lpdf.Count = 0 Then
             MyMsg.W(MyMsg.MyWarnings.NaoExistemRegistosParaImprimir)

@@ -136,6 +136,15 @@ Public Class BotoesEB013aAteEB138Tests
         BotoesEB003AteEB050Tests.ImprimeCom(tipo, Disciplina)
     End Sub
 
+    ''' <summary>The 3rd-cycle certificate names the student's identity document.</summary>
+    <Fact>
+    Public Sub EB095_certifica_com_o_documento_de_identificacao()
+        AnoComDisciplina(Id, "9º Ano")
+        Executa("UPDATE identaluno SET outrodocident = '12345678 H1' WHERE pk_identaluno = @p0", AlunoNaTurma.Id)
+
+        BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB095), "12345678 H1")
+    End Sub
+
     ''' <summary>The same button printed again for another student: the consultation log (RGPD) of the second print names that student only.</summary>
     <Fact>
     Public Sub EB094_regista_so_o_aluno_de_cada_impressao()
@@ -380,6 +389,23 @@ Public Class BotoesEB013aAteEB138Tests
             r.IDAnoEscolarRelatorioTurmas = 0
             r.ListaTurmasRelatorioFinalDePeriodoTurma = Nothing
         End Try
+    End Sub
+
+    ''' <summary>EB135cWH: the report names the school, not a placeholder.</summary>
+    <Fact>
+    Public Sub EB135cWH_imprime_o_nome_da_escola()
+        Dim r = SessionHelper.GetFromSession().Report, texto As String = Nothing, avisos As String = Nothing
+        r.IDAnoEscolarRelatorioTurmas = 9
+        r.ListaTurmasRelatorioFinalDePeriodoTurma = New List(Of DTOTurmas) From {New DTOTurmas With {.PK_Turma = AlunoNaTurma.Id, .NomeTurma = "H1A"}}
+        Try
+            ComArmazem(Sub() texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB135cWH)), avisos))
+        Finally
+            r.IDAnoEscolarRelatorioTurmas = 0
+            r.ListaTurmasRelatorioFinalDePeriodoTurma = Nothing
+        End Try
+
+        Assert.Contains(Disciplina, texto)
+        Assert.DoesNotContain("d.NomeEscola", texto)
     End Sub
 
     ''' <summary>The end-of-term report of the 1st cycle for the class chosen, of the 4th year: its student graded B.</summary>

@@ -24,7 +24,9 @@ Namespace Relatorios.Alunos.EB095
         Public Property NomeEscola As String
         Public Property NomeMae As String
         Public Property NomePai As String
+        Public Property NumDoc As String
         Public Property NumProcAluno As String
+        Public Property TipoDoc As Object
     End Class
 
     Public Class RegistoParticipacao
