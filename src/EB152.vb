@@ -98,7 +98,7 @@ Public Class EB152
 
         ' CEF sheets are produced for every class in Turmas, so that list is required. Every
         ' other variant uses only FK_Turma.
-        If IsCEF AndAlso IsNothing(_mysession.Report.Turmas) Then
+        If IsCEF AndAlso _mysession.Report.Turmas.Count = 0 Then
             _pdf = Nothing
             MyMsg.W(MyMsg.MyWarnings.NaoSelecionouATurma)
             Exit Sub
@@ -113,14 +113,15 @@ Public Class EB152
     End Sub
 
     ''' <summary>
-    ''' Needs _mysession from Print() and at least one entry in Turmas. The first class decides
-    ''' whether the dialog asks for an assessment moment (semester classes) or a
-    ''' period/whole-year choice. It is overridable so EB152p can offer a shorter list.
+    ''' Needs _mysession from Print() and, for CEF, at least one entry in Turmas. The class printed
+    ''' (FK_Turma; for CEF, the first class in Turmas) decides whether the dialog asks for an
+    ''' assessment moment (semester classes) or a period/whole-year choice. It is overridable so
+    ''' EB152p can offer a shorter list.
     ''' </summary>
     Public Overridable Function GetPrePrintOptions() As Tuple(Of PrePrint.Opcao, Object())()
         Return {
             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.PDF_DOC_Excel, {}),
-            If(InovarServices.Semestres.MomentosAvaliacaoHelper.VerificaTurmaUsaSemestres(_mysession.Report.Turmas.First.Key),
+            If(InovarServices.Semestres.MomentosAvaliacaoHelper.VerificaTurmaUsaSemestres(If(IsCEF, _mysession.Report.Turmas.First.Key, _mysession.Report.FK_Turma)),
               Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.Momentos, {}),
               Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.PeriodoOuGlobal, {})),
             Tuple.Create(Of PrePrint.Opcao, Object())(PrePrint.Opcao.ComAverbamento, {}),

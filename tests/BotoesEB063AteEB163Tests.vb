@@ -343,6 +343,19 @@ Public Class BotoesEB063AteEB163Tests
         Assert.Contains(AlunoNaTurma.Nome, BotoesEB063AteEB163Tests.Texto(Novo(botao), AddressOf PrimeiroPeriodo))
     End Sub
 
+    ''' <summary>With the session's class list empty, the standard sheet prints the class chosen and the CEF sheet asks for a class.</summary>
+    <Fact>
+    Public Sub EB152_com_a_lista_de_turmas_vazia_imprime_a_turma_ou_avisa()
+        AnoDoSessao()
+        PeriodosDaTurma()
+        DisciplinaDaTurma("Matemática T3")
+        SessionHelper.GetFromSession().Report.Turmas = New Dictionary(Of Integer, String)
+
+        Assert.Contains(AlunoNaTurma.Nome, BotoesEB063AteEB163Tests.Texto(Novo(GetType(EB152)), AddressOf PrimeiroPeriodo))
+        SessionHelper.GetFromSession().Report.FK_Turma = 0
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(Novo(GetType(EB152b)), "Não selecionou a turma")
+    End Sub
+
     <Fact>
     Public Sub EB160_imprime_os_professores_da_turma()
         HorarioDoProfessor(1)
