@@ -88,17 +88,17 @@ Public Class EB017b
         End If
         Dim matriculaService As New MatriculasNovoLayoutService
         ' Reads the pupil's enrolment and class for the session's current school year. Its
-        ' year drives the level check below, rather than the year of FK_Matricula.
+        ' Fk_Nivel drives the level check below, rather than the year of FK_Matricula.
         Dim dadosAluno = matriculaService.DaMatriculaETurma(session.Report.FK_Aluno, SessionHelper.GetFromSession.AnoLectivo.Inteiro, False)
 
         _turma = dadosAluno.TurmaDesignacao
         _pkTurma = dadosAluno.Pk_Turma
         _ano = dadosAluno.AnoNomeExtensoTurma
-        Dim fkAno As Integer = New MatriculaService().Get_FKAno(dadosAluno.Pk_Matricula)
+        Dim fkNivel As Integer = dadosAluno.Fk_Nivel
 
         Dim turmaService As New TurmaServiceNovoLayout
 
-        Dim levels = turmaService.VerificaNivelPeloAno(fkAno)
+        Dim levels = turmaService.VerificaNivelPeloAno(fkNivel)
 
         'tem de ficar disponivel apenas para os programas Oportunidade e Cidadania
         If Not levels.Item(NivelEnsino.EFA) AndAlso Not levels.Item(NivelEnsino.ProfissionalSocioCultural) AndAlso Not levels.Item(NivelEnsino.OportunidadeVocacional) AndAlso Not levels.Item(NivelEnsino.ProgramaCidadania) Then

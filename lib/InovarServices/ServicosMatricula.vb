@@ -126,7 +126,7 @@ Namespace InovarServices.EnsinoBasico
         ''' </summary>
         Public Function DaMatriculaETurma(pkAluno As Integer, anoLectivo As Integer, apenasActiva As Boolean) As DTOMatriculaETurma
             Dim dt = Db.Q("SELECT m.pk_matricula, t.pk_turma, coalesce(t.designacao, '') AS designacao, coalesce(nullif(a.nomeextensoparaturma, ''), a.designacao, '') AS ano, " &
-                          "coalesce(m.fk_nivel, t.fk_nivelensino, a.fk_nivelensino, 0) AS nivel, coalesce(m.fk_situacaodamatricula, 0) AS situacao " &
+                          "coalesce(m.fk_nivel, a.pk_nomeanoescolar, 0) AS nivel, coalesce(m.fk_situacaodamatricula, 0) AS situacao " &
                           "FROM matricula m JOIN turma t ON t.pk_turma = m.fk_turma LEFT JOIN nomeanoescolar a ON a.pk_nomeanoescolar = coalesce(m.fk_anonaturma, t.fk_ano) " &
                           "WHERE m.fk_aluno = @a AND t.anolectivo = @y AND (NOT @s OR m.fk_situacaodamatricula = ANY(@act)) ORDER BY m.pk_matricula DESC LIMIT 1",
                           "a", pkAluno, "y", anoLectivo, "s", apenasActiva, "act", New Integer() {1, 4, 6, 8})
