@@ -164,10 +164,9 @@ Public Class S06
 	End Sub
 
 	Private Sub abreDoc()
-		' Always PDF, whatever format is chosen. _pdf is cleared right after publishing, so PDF
-		' returns Nothing afterwards.
+		' Always PDF, whatever format is chosen. Only the bus path returns the bytes, which PDF
+		' then hands back.
 		_pdf = PublishWithFileName(_send, DownloadContentType.PDF, ".pdf", Me.NomeReduzidoRelatorio, False)
-		_pdf = Nothing
 	End Sub
 
 

@@ -173,7 +173,10 @@ Public Class BotoesSecretariaTests
 
     ''' <summary>The text of the file that the button prints when its own dialog (of the type) is answered by the handler.</summary>
     Private Shared Function ComJanela(tipo As Type, janela As Type, trata As Action(Of Form)) As String
-        Dim b = JanelaPrincipal.NovoBotao(tipo)
+        Return ComJanela(JanelaPrincipal.NovoBotao(tipo), janela, trata)
+    End Function
+
+    Private Shared Function ComJanela(b As IAmReportButton, janela As Type, trata As Action(Of Form)) As String
         Dim impresso As New Impresso()
         Dim janelas As New List(Of String)
         InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
@@ -269,7 +272,7 @@ Public Class BotoesSecretariaTests
         Assert.Contains(AlunoNaTurma.Nome, texto)
     End Sub
 
-    ''' <summary>The attendance terms (the class's subject with its grade) of the class's students ticked in the dialog, dated at the year's end.</summary>
+    ''' <summary>The attendance terms (the class's subject with its grade) of the class's students ticked in the dialog, dated at the year's end; printed without sending, PDF keeps them.</summary>
     <Fact>
     Public Sub S06_imprime_o_termo_de_frequencia_do_aluno()
         CursoEDisciplina()
@@ -277,8 +280,9 @@ Public Class BotoesSecretariaTests
         Linha("avaliacaodisciplina", "pk_avaliacaodisciplina, fk_matricula, fk_disciplina, periodo, nota", 87000, AlunoNaTurma.Id, 87000, 3, "15")
         Dim sessao = SessionHelper.GetFromSession().Report
         Dim antes = sessao.Reporting_Lista_Alunos_S6
+        Dim b = JanelaPrincipal.NovoBotao(GetType(S06))
         Try
-            Dim texto = ComJanela(GetType(S06), GetType(JConfigTermos),
+            Dim texto = ComJanela(b, GetType(JConfigTermos),
                                   Sub(f)
                                       Controlo(Of CheckBox)(f, "ckbFrequencia").Checked = True
                                       Controlo(Of CheckBox)(f, "ckbImprimir").Checked = True
@@ -287,6 +291,7 @@ Public Class BotoesSecretariaTests
             Assert.Contains(AlunoNaTurma.Nome, texto)
             ' The date of the year's end (its 3rd term), found from the year's text.
             Assert.Contains("30-06-2027", texto)
+            Assert.NotNull(b.PDF)
         Finally
             sessao.Reporting_Lista_Alunos_S6 = antes
         End Try
