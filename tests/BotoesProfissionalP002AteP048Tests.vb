@@ -310,13 +310,15 @@ Public Class BotoesProfissionalP002AteP048Tests
         Assert.Contains("NomeCurso: Curso d'Artes T5", Imprime(Botao(GetType(P016)), GetType(JEscolherDadosP016)))
     End Sub
 
-    ''' <summary>Dialogs that print on the choice ticked (the selected subject, the selected student).</summary>
+    ''' <summary>Dialogs that print on the choice ticked (the selected subject, the selected student); printed without sending, PDF keeps the file.</summary>
     <Theory>
     <InlineData(GetType(P005), GetType(JEscolherDisciplina_Todas_SeleccionadaProfissional), "CkDisciplinaSeleccionada")>
     <InlineData(GetType(P035), GetType(JEscolherAluno_Todos_SeleccionadoProfissional), "CkbAlunoSeleccionado")>
     Public Sub Dialogo_imprime_a_escolha_marcada(tipo As Type, dialogo As Type, escolha As String)
         Curso()
-        Assert.Contains(Modulo, Imprime(Botao(tipo), dialogo, Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = escolha).Checked = True))
+        Dim b = Botao(tipo)
+        Assert.Contains(Modulo, Imprime(b, dialogo, Sub(f) Descendentes(f).OfType(Of CheckBox)().First(Function(c) c.Name = escolha).Checked = True))
+        Assert.NotNull(b.PDF)
     End Sub
 
     ''' <summary>P023 for a student with one placement contract (the shipped one): the contract's consultation is logged (RGPD).</summary>

@@ -162,19 +162,23 @@ Public Class BotoesProfissionalP003bAteP070Tests
         Assert.Contains(esperado, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), dialogo, Escolhe(escolha)))
     End Sub
 
-    ''' <summary>P037 printed without sending hands the map to the host on the bus, not as a download.</summary>
-    <Fact>
-    Public Sub P037_sem_enviar_entrega_o_mapa_ao_anfitriao()
+    ''' <summary>P037 and P040 printed without sending hand the map to the host on the bus, not as a download, and keep it in PDF.</summary>
+    <Theory>
+    <InlineData(GetType(P037), GetType(JEscolherTipoFaltasP037), "CkbInjustificadas", "EH")>
+    <InlineData(GetType(P040), GetType(JEscolherDadosP040), "CkTodasAsDisciplinas", Modulo)>
+    Public Sub Sem_enviar_entrega_o_mapa_ao_anfitriao(tipo As Type, dialogo As Type, escolha As String, esperado As String)
         Curso()
+        Dim b = BotoesProfissionalP002AteP048Tests.Botao(tipo)
         Dim impresso As New Impresso()
         InovarMais.Core.Bus.MessageBus.Instance.Register(impresso)
         Try
-            BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(GetType(P037)), GetType(JEscolherTipoFaltasP037), Escolhe("CkbInjustificadas"))
+            BotoesProfissionalP002AteP048Tests.Imprime(b, dialogo, Escolhe(escolha))
         Finally
             InovarMais.Core.Bus.MessageBus.Instance.Unregister(impresso)
         End Try
         Assert.NotNull(impresso.Ficheiro)
-        Assert.Contains("EH", BotoesProfissionalP002AteP048Tests.TextoDoFicheiro(impresso.Ficheiro))
+        Assert.Contains(esperado, BotoesProfissionalP002AteP048Tests.TextoDoFicheiro(impresso.Ficheiro))
+        Assert.NotNull(b.PDF)
     End Sub
 
     ''' <summary>P041 counts the student's absence in the module: one lesson time, in hours.</summary>

@@ -79,8 +79,12 @@ Public Class BotoesProfissionalP051AteP082Tests
 
     ''' <summary>The file's text that the button, made as the start does, prints with its dialog (of the named type) answered.</summary>
     Private Shared Function Imprime(tipo As Type, dialogo As String, Optional preenche As Action(Of Form) = Nothing) As String
+        Return Imprime(JanelaPrincipal.NovoBotao(tipo), dialogo, preenche)
+    End Function
+
+    Private Shared Function Imprime(botao As IAmReportButton, dialogo As String, Optional preenche As Action(Of Form) = Nothing) As String
         Dim janela = If(dialogo Is Nothing, Nothing, GetType(P051).Assembly.GetType("EnsinoBasico." & dialogo, True))
-        Return BotoesProfissionalP002AteP048Tests.Imprime(JanelaPrincipal.NovoBotao(tipo), janela, preenche)
+        Return BotoesProfissionalP002AteP048Tests.Imprime(botao, janela, preenche)
     End Function
 
     ''' <summary>Chooses the item of each named combo box of the dialog (by index), once the combo has items (they may come in the background).</summary>
@@ -247,18 +251,23 @@ Public Class BotoesProfissionalP051AteP082Tests
         Assert.Contains("M1 - " & Modulo & " 14", texto)
     End Sub
 
-    <Fact>
-    Public Sub P071b_imprime_as_faltas_dos_alunos_da_turma()
+    ''' <summary>
+    ''' The class's absences (P071, P071b), the teacher's week (the dialog's default: this week, the Monday lesson with
+    ''' its class) and the subject's blank attendance sheet (P065); printed without sending, PDF keeps the file.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(P065), "JEscolherDadosP066", "CkbSemRegistos", AlunoNaTurma.Nome)>
+    <InlineData(GetType(P071), "JEscolherDadosP071", "cmbPercentagem=0", AlunoNaTurma.Nome)>
+    <InlineData(GetType(P071b), "JEscolherDadosP071", "cmbPercentagem=0", AlunoNaTurma.Nome)>
+    <InlineData(GetType(P077c), "JEscolherDadosP077c", Nothing, "Horta Docente Teste (TP)")>
+    Public Sub Sem_enviar_guarda_o_ficheiro(tipo As Type, dialogo As String, escolha As String, esperado As String)
         Curso()
-        Assert.Contains(AlunoNaTurma.Nome, Imprime(GetType(P071b), "JEscolherDadosP071", Escolhe("cmbPercentagem=0")))
-    End Sub
-
-    ''' <summary>The teacher's week (the dialog's default: this week) shows the Monday lesson with its class.</summary>
-    <Fact>
-    Public Sub P077c_imprime_o_horario_semanal_do_docente()
         Horario()
         SessionHelper.GetFromSession().Report.FK_Professor = Id
-        Assert.Contains("Horta Docente Teste (TP)", Imprime(GetType(P077c), "JEscolherDadosP077c"))
+        Dim b = JanelaPrincipal.NovoBotao(tipo)
+        ' A combo's choice (cmb…) is chosen, any other is ticked.
+        Assert.Contains(esperado, Imprime(b, dialogo, If(escolha Is Nothing, Nothing, If(escolha.StartsWith("cmb"), Escolhe(escolha), Marca(escolha)))))
+        Assert.NotNull(b.PDF)
     End Sub
 
     ''' <summary>The timetable of the student ticked in the list holds the class's lesson.</summary>
