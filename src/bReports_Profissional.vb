@@ -230,6 +230,7 @@ Public Class P069
     Public Sub Print(send As Boolean) Implements IAmReportButton.Print
         _send = send
         Print()
+        _send = True
     End Sub
 
     Public ReadOnly Property NomeExtensoRelatorio() As String Implements IAmReportButton.NomeExtensoRelatorio
@@ -396,7 +397,8 @@ Public Class P069
             rptReportDocument.Subreports(1).DataDefinition.FormulaFields.Item("MostraLicenciamento").Text = aplicacao.Config_profissional.MostraLicencaNosRelatorios & ""
 
             ' This report is always exported as PDF, whatever the caller asked for.
-            SendFile(rptReportDocument.ExportToStream(CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.AdobePdf)), "Relacao_Faltas_FI_FJ.pdf", DownloadContentType.AdobePdf)
+            _pdf = rptReportDocument.ExportToStream(CrystalReportsExtensions.ToCrystalFormat(DownloadContentType.AdobePdf)).ToByteArray
+            If _send Then SendFile(_pdf, "Relacao_Faltas_FI_FJ.pdf", DownloadContentType.AdobePdf) Else Bus.Publish(New Msg.ImprimeRelatorio(SessionId, _pdf, "Relacao_Faltas_FI_FJ", ".pdf", DownloadContentType.AdobePdf))
 
         End Using
 

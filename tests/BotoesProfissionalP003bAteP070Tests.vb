@@ -162,10 +162,11 @@ Public Class BotoesProfissionalP003bAteP070Tests
         Assert.Contains(esperado, BotoesProfissionalP002AteP048Tests.Imprime(BotoesProfissionalP002AteP048Tests.Botao(tipo), dialogo, Escolhe(escolha)))
     End Sub
 
-    ''' <summary>P037 and P040 printed without sending hand the map to the host on the bus, not as a download, and keep it in PDF.</summary>
+    ''' <summary>P037, P040 and P069 printed without sending hand the map to the host on the bus, not as a download, and keep it in PDF.</summary>
     <Theory>
     <InlineData(GetType(P037), GetType(JEscolherTipoFaltasP037), "CkbInjustificadas", "EH")>
     <InlineData(GetType(P040), GetType(JEscolherDadosP040), "CkTodasAsDisciplinas", Modulo)>
+    <InlineData(GetType(P069), GetType(JEscolherDadosP069), "cmbNomeMes=hoje", Nome)>
     Public Sub Sem_enviar_entrega_o_mapa_ao_anfitriao(tipo As Type, dialogo As Type, escolha As String, esperado As String)
         Curso()
         Dim b = BotoesProfissionalP002AteP048Tests.Botao(tipo)
