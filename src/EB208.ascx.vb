@@ -80,7 +80,7 @@ Partial Public Class EB208
             valNovo.Modulo = ""
             valNovo.Organizacao = tipoOrg
             Dim critrs As New List(Of Relatorios.Alunos.EB208_CriteriosAvaliacao.Dados.Criterio)
-            Dim crit = InovarServices.Semestres.Criterios.Service.GetCriteriosDaTurmaDisciplina(idTurma, item.Pk_Disciplina, item.FK_TipoDisciplina, item.Fk_GrupoOpcaoDisciplinar, anoLetivo, org, 0, InovarMais.Core.Shared.AppItem.DevolucoesTrabalhos)
+            Dim crit = InovarServices.Semestres.Criterios.Service.GetCriteriosDaTurmaDisciplina(idTurma, item.Pk_Disciplina, item.FK_TipoDisciplina, item.Fk_GrupoOpcaoDisciplinar, anoLetivo, org, 0, InovarMais.Core.Shared.AppItem.EnsinoBasico)
             ' Subjects with no criteria produce no entry at all, so the report lists only subjects
             ' that have criteria.
             If crit.Any Then

@@ -150,6 +150,23 @@ Public Class BotoesEB193bAteEB233Tests
         Assert.True(texto IsNot Nothing AndAlso texto.Contains("Observações J3") AndAlso texto.Contains("Turma participativa J3"), texto & " / " & avisos)
     End Sub
 
+    ''' <summary>The class plan's criteria section, with the school's criteria of the subject in the year's annual organisation: the instrument.</summary>
+    <Fact>
+    Public Sub EB205_imprime_os_criterios_da_organizacao_anual()
+        PlanoComTexto("Turma participativa J3")
+        Linha("configuradorplanoturma", "pk_configuradorplanoturma, fk_plano, descricao, seccao, tipo, ordem, ativo",
+              K + 1, K, "Critérios J3", CInt(InovarDal.IdentOrmModel.ConfiguradorPlanoTurma.Seccoes.Criterios), CInt(InovarDal.IdentOrmModel.ConfiguradorPlanoTurma.Tipos.CaixaTexto), 2, True)
+        DisciplinaDaTurma("Geografia J3")
+        Linha("organizacao", "pk_organizacao, anoletivo, tipo, designacao", K, AlunoNaTurma.Ano, CInt(InovarDal.IdentOrmModel.Organizacao.TipoOrganizacao.Anual), "Anual J3")
+        Linha("dominio", "pk_dominio, designacao", K, "Conhecimentos J3")
+        Linha("subdominio", "pk_subdominio, designacao", K, "Teste escrito J3")
+        Linha("criteriosavalv2", "pk_criteriosavalv2, aplicacao, fk_curso, anoletivo, fk_organizacao, fk_disciplina, fk_dominio, fk_subdominio, peso",
+              K, CInt(AppItem.EnsinoBasico), K, AlunoNaTurma.Ano, K, K, K, K, 60)
+        Dim avisos As String = Nothing
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB205)), avisos, AddressOf EmPdf)
+        Assert.True(texto IsNot Nothing AndAlso texto.Contains("Teste escrito J3"), texto & " / " & avisos)
+    End Sub
+
     ''' <summary>The file that the button hands to the bus after its dialog (a window of the type) is answered by trata.</summary>
     Private Shared Function PelaJanela(tipo As Type, janela As Type, trata As Action(Of Form)) As String
         Dim impresso As New Impresso()
