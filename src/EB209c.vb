@@ -109,14 +109,16 @@ Public Class EB209c
            .IDRelatorio = ButtonText
         }
 
-        ' Classes picked in the pre-print dialog take precedence. Otherwise only the session's
-        ' current class is printed.
+        ' Classes picked in the pre-print dialog take precedence. Otherwise the session's
+        ' current class is printed, or without one the session's list of classes.
         If conf.TurmasEscolhidas.Any Then
             data.Turmas = conf.TurmasEscolhidas.Select(Function(x) New MyData.Turma With {
                 .Modalidade = x.ModalidadeEnsino_,
                 .Id = x.PK_Turma,
                 .Nome = x.NomeTurmaComNomeAnoEscolar
             }).ToList
+        ElseIf lSessionHelper.Report.FK_Turma = 0 Then
+            data.Turmas = lSessionHelper.Report.Turmas.Select(Function(x) New MyData.Turma With {.Modalidade = If(_isProfissional, InovarServices.ModalidadeDeEnsino.Profissional, InovarServices.ModalidadeDeEnsino.EnsinoBasico), .Id = x.Key, .Nome = x.Value}).ToList
         ElseIf _isProfissional Then
             Dim xnomeTurma As String = (New InovarProfissionalDAL.DAL.TurmaService()).DaNomeDaTurma(lSessionHelper.Report.FK_Turma, lApplicationHelper.Config_profissional.AnoCurricular123)
             data.Turmas = New List(Of MyData.Turma) From {New MyData.Turma With {.Modalidade = InovarServices.ModalidadeDeEnsino.Profissional, .Id = lSessionHelper.Report.FK_Turma, .Nome = xnomeTurma}}

@@ -100,10 +100,13 @@ Public Class EB209d
                     .NumPautaProcesso = a.Config.NumPautaTurmaProcesso
                 }
 
-        ' Classes chosen in the dialog take precedence. Otherwise only the session's single class
-        ' is printed, with its name looked up by that modality's service.
+        ' Classes chosen in the dialog take precedence. Otherwise the session's single class is
+        ' printed, with its name looked up by that modality's service, or without one the
+        ' session's list of classes.
         If conf.TurmasEscolhidas.Any Then
             m.Turmas = (From x In conf.TurmasEscolhidas Select New MyData.Turma With {.Modalidade = x.ModalidadeEnsino_, .Id = x.PK_Turma, .Nome = x.NomeTurmaComNomeAnoEscolar}).ToList
+        ElseIf s.Report.FK_Turma = 0 Then
+            m.Turmas = (From x In s.Report.Turmas Select New MyData.Turma With {.Modalidade = If(_isProfissional, ModalidadeDeEnsino.Profissional, ModalidadeDeEnsino.EnsinoBasico), .Id = x.Key, .Nome = x.Value}).ToList
         Else
             If _isProfissional Then
                 Dim n As String = (New InovarProfissionalDAL.DAL.TurmaService).DaNomeDaTurma(s.Report.FK_Turma, a.Config_profissional.AnoCurricular123)

@@ -183,6 +183,16 @@ Public Class BotoesEB208AteEB234Tests
         BotoesEB003AteEB050Tests.ImprimeCom(tipo, texto)
     End Sub
 
+    ''' <summary>With the session's list of classes (the student's) and no single class chosen: EB209c's accommodation, EB209d's measure.</summary>
+    <Theory>
+    <InlineData(GetType(EB209c), "Tempo extra H3")>
+    <InlineData(GetType(EB209d), "Tutoria H3")>
+    Public Sub Medidas_da_lista_de_turmas_da_sessao(tipo As Type, texto As String)
+        MedidaDoAluno()
+        SessionHelper.GetFromSession().Report.FK_Turma = 0
+        BotoesEB003AteEB050Tests.ImprimeCom(tipo, texto)
+    End Sub
+
     ''' <summary>The accommodations of the class's students in the subject chosen in the session: the accommodation.</summary>
     <Fact>
     Public Sub EB209b_imprime_as_acomodacoes_na_disciplina_escolhida()
