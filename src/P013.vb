@@ -122,6 +122,7 @@ Public Class P013
                 _PKAluno = _sh.Report.FK_Aluno
                 _IDTurma = _sh.Report.FK_Turma
             Else
+                _MenuRelatoriosVariosAlunos = False
                 If _sh.Report.Matriculas IsNot Nothing Then
                     ' Only more than one selected enrolment switches to multi-student mode.
                     ' With one, FK_Aluno is used as usual.

@@ -363,6 +363,35 @@ Public Class BotoesProfissionalP002AteP048Tests
         End Try
     End Sub
 
+    ''' <summary>P013 printed for two enrolments ticked, then again on the same button for one student: the second file is that student's alone.</summary>
+    <Fact>
+    Public Sub P013_de_novo_com_um_aluno_imprime_so_esse_aluno()
+        Curso()
+        ' Both students enrolled in the course's subject, with a grade in its module.
+        Executa("INSERT INTO identaluno (pk_identaluno, nome, numeroprocesso) VALUES (95002, 'Rui Segundo T5', 95002)")
+        Executa("INSERT INTO profissional.matricula (pk_matricula, fk_aluno, fk_turma, numeroordemturma) VALUES (95002, 95002, @p0, 2)", Id)
+        For Each m In {Id, 95002}
+            Executa("INSERT INTO profissional.linhamatricula (pk_linhamatricula, fk_matricula, fk_ofertaturno) VALUES (@p0, @p0, 95001)", m)
+            Executa("INSERT INTO profissional.linhamatriculamodulo (pk_linhamatriculamodulo, fk_linhamatricula, fk_distribuicaomodulo, nota, datanota, equivalencia) VALUES (@p0, @p0, 95001, '14', '2026-10-20', FALSE)", m)
+        Next
+        Dim report = SessionHelper.GetFromSession().Report
+        Dim soDisciplinas = Sub(f As Form) Controlo(Of CheckBox)(f, "CkbApenasDisciplinas").Checked = True
+        Try
+            Dim b = Botao(GetType(P013))
+            report.Matriculas = New Dictionary(Of Integer, Integer) From {{Id, Id}, {95002, 95002}}
+            Assert.Contains("Rui Segundo T5", Imprime(b, GetType(JEscolherDadosP013ComDisciplinas), soDisciplinas))
+            report.Matriculas = New Dictionary(Of Integer, Integer) From {{Id, Id}}
+            Dim texto = Imprime(b, GetType(JEscolherDadosP013ComDisciplinas), soDisciplinas)
+            Assert.Contains(Nome, texto)
+            Assert.DoesNotContain("Rui Segundo T5", texto)
+        Finally
+            Executa("DELETE FROM profissional.linhamatriculamodulo WHERE pk_linhamatriculamodulo IN (@p0, 95002)", Id)
+            Executa("DELETE FROM profissional.linhamatricula WHERE pk_linhamatricula IN (@p0, 95002)", Id)
+            Executa("DELETE FROM profissional.matricula WHERE pk_matricula = 95002")
+            Executa("DELETE FROM identaluno WHERE pk_identaluno = 95002")
+        End Try
+    End Sub
+
     ''' <summary>The dialog answered with its defaults refuses (or finds nothing) and says why; the dialog stays open for the user.</summary>
     <Theory>
     <InlineData(GetType(P013), GetType(JEscolherDadosP013ComDisciplinas), "Não indicou o tipo de impressão")>
