@@ -79,6 +79,7 @@ Public Class P078T
     Private _AnoCurricular123 As Boolean = False
 
     Private _IP As String = ""
+    Private _entUtilizador As MembershipRolesProfiles.RGPD.RGPD_LOG_Entidade
     Private _CodigoEscolaMISI As String = ""
 
     Private _TipoChefeServicosAdministrativos As String = ""
@@ -222,9 +223,10 @@ Public Class P078T
         Me._NomeEmpresaNosRelatorios = ApplicationHelper.GetFromApplication().Config_profissional.NomeEmpresaNosRelatorios
         Me._MostraLicencaNosRelatorios = ApplicationHelper.GetFromApplication().Config_profissional.MostraLicencaNosRelatorios
 
-        ' The IP is stored here because SaveRGPD runs inside the asynchronous task and writes
-        ' this value to the access log.
+        ' The IP and the user are stored here because SaveRGPD runs inside the asynchronous task
+        ' and writes these values to the access log.
         Me._IP = InovarMais.Core.Web.Extensions.UI.General.GetCallerIP(Me)
+        Me._entUtilizador = RGPD_Helper.GetEntidadeUtilizador()
 
         Me._TipoChefeServicosAdministrativos = ApplicationHelper.GetFromApplication().Escola.TipoChefeServicosAdministrativos
 
@@ -406,14 +408,13 @@ Public Class P078T
 
         Dim rgpdLogList As New List(Of MembershipRolesProfiles.RGPD.RGPD_Log)
 
-        Dim seshHelper = SessionHelper.GetFromSession()
         ' The log text joins the short and full report names with a hyphen, taken from the
         ' button text and tooltip.
         Dim Logs As String = Me.NomeReduzidoRelatorio & "-" & Me.NomeExtensoRelatorio
 
         ' A single log entry covers all the students in the batch, together with the current
         ' user and caller IP.
-        rgpdLogList.Add(RGPD_Helper.BuildLog(Ip, Logs, listaAlunos, listaCampos, RGPD_Helper.GetEntidadeUtilizador(seshHelper.User)))
+        rgpdLogList.Add(RGPD_Helper.BuildLog(Ip, Logs, listaAlunos, listaCampos, Me._entUtilizador))
 
         If rgpdLogList.Any Then
 
