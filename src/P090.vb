@@ -148,6 +148,7 @@ Public Class P090
         _NomeEmpresaNosRelatorios = app.Config_profissional.NomeEmpresaNosRelatorios
         _MostraLicencaNosRelatorios = app.Config_profissional.MostraLicencaNosRelatorios
         _E_Professor = mySession.User.E_Professor()
+        _IDProfessor = mySession.User.IDProfessor
 
         ' These are reset on every run. Otherwise an error from an earlier run would block
         ' this one, and earlier PDFs would be merged again.

@@ -62,6 +62,23 @@ Public Class BotoesProfissionalP083AteP135Tests
         End Try
     End Sub
 
+    ''' <summary>P090 for all classes, printed by a teacher who directs the class: his class's lesson of every weekday, with no summary.</summary>
+    <Fact>
+    Public Sub P090_do_diretor_de_turma_para_todas_as_turmas_imprime_a_sua_turma()
+        Dim utilizador = SessionHelper.GetFromSession().User
+        utilizador.PerfilSelecionado = "PROFESSOR"
+        utilizador.IDProfessor = 86001
+        Executa("UPDATE profissional.turma SET fk_professordirectorturma = 86001 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        Try
+            For dia = 1 To 7
+                Executa("INSERT INTO profissional.horario (pk_horario, fk_turma, fk_professor, dia, horainicio, horatermo, disciplina) VALUES (@p0, @p1, 86001, @p2, '08:30', '09:20', 'Horta Diária H6')", 86000 + dia, AlunoNaTurma.Id, dia)
+            Next
+            Assert.Contains("Horta Diária H6", Imprime(GetType(P090), "JEscolherDadosP090", Sub(f) Controlo(Of CheckBox)(f, "CkTodasTurmas").Checked = True))
+        Finally
+            Executa("DELETE FROM profissional.horario WHERE pk_horario BETWEEN 86001 AND 86007")
+        End Try
+    End Sub
+
     Private Shared ReadOnly TabelasDoCurso As String() = {"linhamatriculamodulo", "linhamatricula", "distribuicaomodulo", "modulocurricular", "ofertaturno", "ofertacurricular", "distribuicaocurricular", "matrizcurricular", "disciplina", "componenteformacao", "curso"}
 
     ''' <summary>The class's course with one subject and one module, the student enrolled in it and graded 17 today; the rows go at the end.</summary>
