@@ -206,13 +206,16 @@ Public Class P110
            _IncluirModulosUFCD = IncluirModulosUFCD
 
            ' Excel takes precedence when both Excel and Word are ticked. With neither ticked,
-           ' _tipoDoc and _extensao keep their current values.
+           ' the file is a PDF.
            If _ImpExcel Then
-               _tipoDoc = InovarMais.Core.Shared.DownloadContentType.Xlsx
-               _extensao = ".xlsx"
+               _tipoDoc = InovarMais.Core.Shared.DownloadContentType.Excel
+               _extensao = ".xls"
            ElseIf _ImpWord Then
-               _tipoDoc = InovarMais.Core.Shared.DownloadContentType.Docx
-               _extensao = ".docx"
+               _tipoDoc = InovarMais.Core.Shared.DownloadContentType.Word
+               _extensao = ".doc"
+           Else
+               _tipoDoc = InovarMais.Core.Shared.DownloadContentType.Pdf
+               _extensao = ".pdf"
            End If
            If _VeioDoMenuRelatorios Then
                For Each t In SessionHelper.GetFromSession.Report.Turmas.Keys.ToList

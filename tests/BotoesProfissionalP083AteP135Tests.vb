@@ -130,6 +130,16 @@ Public Class BotoesProfissionalP083AteP135Tests
                       End Sub)
     End Sub
 
+    ''' <summary>P110 printed in Excel, then again on the same button with no format ticked: the second file is the PDF map.</summary>
+    <Fact>
+    Public Sub P110_de_novo_sem_formato_imprime_em_pdf()
+        ComNotaDeHoje(Sub()
+                          Dim b = JanelaPrincipal.NovoBotao(GetType(P110))
+                          BotoesProfissionalP002AteP048Tests.Imprime(b, GetType(JEscolherDadosP110), Sub(f) Controlo(Of CheckBox)(f, "chkExcel").Checked = True)
+                          Assert.Matches("SITFINAL\s+17\s", BotoesProfissionalP002AteP048Tests.Imprime(b, GetType(JEscolherDadosP110)))
+                      End Sub)
+    End Sub
+
     ''' <summary>With the class's course and the student's module grade: the timetable of the course's subjects, and the student's record with the subject's final grade in words.</summary>
     <Theory>
     <InlineData(GetType(P105A), "JEscolherDadosP105", "Disciplina: Programação H6")>
