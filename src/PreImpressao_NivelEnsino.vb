@@ -7,9 +7,17 @@ Imports InovarServices.EnsinoBasico
 Public Class PreImpressao_NivelEnsino
     Implements ImPrePrintable
     ''' <summary>
-    ''' Shared, so the chosen set applies to every instance until it is set again.
+    ''' Kept in the user's session, so the chosen set applies to every instance that the same user
+    ''' loads until it is set again.
     ''' </summary>
-    Private Shared Levels() As NivelEnsino
+    Private Shared Property Levels As NivelEnsino()
+        Get
+            Return System.Web.HttpContext.Current.Session("PreImpressao_NivelEnsino_Levels")
+        End Get
+        Set(value As NivelEnsino())
+            System.Web.HttpContext.Current.Session("PreImpressao_NivelEnsino_Levels") = value
+        End Set
+    End Property
 
     Private Sub PreImpressao_NivelEnsino_Load(sender As Object, e As EventArgs) Handles Me.Load
         FillLevels()

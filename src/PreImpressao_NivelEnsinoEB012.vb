@@ -9,10 +9,17 @@ Public Class PreImpressao_NivelEnsinoEB012
     Implements ImPrePrintable
 
     ''' <summary>
-    ''' Shared by every instance of this panel, so a list set here applies to each panel that loads
-    ''' afterwards until it is replaced or cleared.
+    ''' Kept in the user's session, so a list set here applies to each panel that the same user
+    ''' loads afterwards until it is replaced or cleared.
     ''' </summary>
-    Private Shared Levels() As InovarServices.EnsinoBasico.NivelEnsino
+    Private Shared Property Levels As InovarServices.EnsinoBasico.NivelEnsino()
+        Get
+            Return System.Web.HttpContext.Current.Session("PreImpressao_NivelEnsinoEB012_Levels")
+        End Get
+        Set(value As InovarServices.EnsinoBasico.NivelEnsino())
+            System.Web.HttpContext.Current.Session("PreImpressao_NivelEnsinoEB012_Levels") = value
+        End Set
+    End Property
     ''' <summary>
     ''' Tag marking the compact row. It must never equal a NivelEnsino value, because Print compares
     ''' row tags as integers.

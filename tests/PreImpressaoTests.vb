@@ -61,4 +61,21 @@ Public Class PreImpressaoTests
         Assert.Equal(painel, nomes)
     End Sub
 
+    ''' <summary>The levels that one user's report offers in the levels panel stay in that user's session: another user's panel offers every level.</summary>
+    <Theory>
+    <InlineData(PrePrint.Opcao.NivelEnsinoEB012)>
+    <InlineData(PrePrint.Opcao.NivelEnsino)>
+    Public Sub Niveis_de_outra_sessao_nao_passam_ao_painel(opcao As PrePrint.Opcao)
+        Arranque.CriaContexto()
+        PreImpressao_NivelEnsinoEB012.SetAvailableLevels({InovarServices.EnsinoBasico.NivelEnsino.Profissional})
+        PreImpressao_NivelEnsino.SetAvailableLevels({InovarServices.EnsinoBasico.NivelEnsino.Profissional})
+        Arranque.CriaContexto()
+        Dim linhas = 0
+
+        NoDialogo(opcao, Sub(dialogo, paineis) linhas = Descendentes(dialogo).OfType(Of DataGridView)().Sum(Function(g) g.Rows.Count) +
+                                                        Descendentes(dialogo).OfType(Of CheckedListBox)().Sum(Function(c) c.Items.Count))
+
+        Assert.True(linhas > 2, linhas.ToString())
+    End Sub
+
 End Class
