@@ -179,28 +179,16 @@ Public Class BotoesAngolaTests
         End Try
     End Sub
 
-    ''' <summary>The term's interim map: one page per subject offered to the class, with its students.</summary>
+    ''' <summary>The term's interim map: one page per subject offered to the class, with its students; with two classes chosen and no single one, the subjects of each.</summary>
     <Fact>
     Public Sub AO_13_imprime_o_mapa_da_disciplina_com_o_aluno()
         Executa("INSERT INTO ofertacurricular (pk_ofertacurricular, fk_turma) VALUES (@p0, @p0)", AlunoNaTurma.Id)
         Executa("INSERT INTO ofertaturno (pk_ofertaturno, fk_ofertacurricular) VALUES (@p0, @p0)", AlunoNaTurma.Id)
         Try
             Assert.Contains(AlunoNaTurma.Nome, BotoesEB169AteEB231Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_13)), AddressOf Primeiras))
-        Finally
-            Executa("DELETE FROM ofertaturno WHERE pk_ofertaturno = @p0", AlunoNaTurma.Id)
-            Executa("DELETE FROM ofertacurricular WHERE pk_ofertacurricular = @p0", AlunoNaTurma.Id)
-        End Try
-    End Sub
-
-    ''' <summary>Two classes chosen and no single one: the map prints the subjects of each, with their students.</summary>
-    <Fact>
-    Public Sub AO_13_com_duas_turmas_imprime_o_mapa_de_cada_turma()
-        Executa("INSERT INTO ofertacurricular (pk_ofertacurricular, fk_turma) VALUES (@p0, @p0)", AlunoNaTurma.Id)
-        Executa("INSERT INTO ofertaturno (pk_ofertaturno, fk_ofertacurricular) VALUES (@p0, @p0)", AlunoNaTurma.Id)
-        Dim report = SessionHelper.GetFromSession().Report
-        report.FK_Turma = 0
-        report.Turmas = New Dictionary(Of Integer, String) From {{AlunoNaTurma.Id, "TT"}, {1, "1A"}}
-        Try
+            Dim report = SessionHelper.GetFromSession().Report
+            report.FK_Turma = 0
+            report.Turmas = New Dictionary(Of Integer, String) From {{AlunoNaTurma.Id, "TT"}, {1, "1A"}}
             Dim texto = BotoesEB169AteEB231Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(AO_13)), AddressOf Primeiras)
             Assert.Contains(AlunoNaTurma.Nome, texto)
             Assert.Contains("Ana Sofia Martins", texto)
