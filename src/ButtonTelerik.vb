@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports InovarMais.Core
 Imports InovarMais.Reporting
 Imports Telerik.Reporting
@@ -53,7 +53,7 @@ Public Class ButtonTelerik
     End Sub
 
     ''' <summary>
-    ''' Queued warnings stop the next Publish for as long as warnings are shown.
+    ''' Queued warnings stop the next Publish for as long as warnings are shown; that Publish drops them.
     ''' </summary>
     Public Sub AddWarning(text As String)
         pWarnings.Add(text)
@@ -109,11 +109,13 @@ Public Class ButtonTelerik
     End Function
 
     Public Function Publish(send As Boolean, format As DownloadContentType, extension As String, emptyWarning As String, fileName As String, Optional folhaEmBrancoParaSeparar As Boolean = False) As Byte()
-        ' Any queued warning aborts publishing and shows the distinct texts joined by line breaks,
-        ' and pages stay queued. With warnings hidden the queue is emptied and publishing
-        ' continues.
+        ' Any queued warning aborts publishing and shows the distinct texts joined by line breaks;
+        ' the warnings and the queued pages are then dropped, so the next print starts afresh.
+        ' With warnings hidden the queue is emptied and publishing continues.
         If pShowWarning AndAlso pWarnings.Count > 0 Then
             MyMsg.W(pWarnings.Distinct.ToList(), vbCrLf)
+            pWarnings = New List(Of String)()
+            ClearPages()
             Return Nothing
         Else
             pWarnings = New List(Of String)()

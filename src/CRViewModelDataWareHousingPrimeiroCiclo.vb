@@ -69,11 +69,10 @@ Public Class CRViewModelDataWareHousingPrimeiroCiclo
         Dim ListaDeDisciplinas As List(Of String) = Me.GetListaDeDisciplinas(turma)
 
         Dim numElementosTabela As Integer = ListaDeDisciplinas.Count - Me.GetNumeroMaximoDeDisciplinasNew()
-        ' Subjects are split into at most two pages: the first takes
-        ' GetNumeroMaximoDeDisciplinasNew() subjects and the second takes all the rest, with no
-        ' cap. With 16 as the maximum, 20 subjects give {16, 4}, 12 give {12}, and 40 give {16,
-        ' 24}.
-        Dim numeroElementosPorTabela As Integer() = If(numElementosTabela > 0, {GetNumeroMaximoDeDisciplinasNew(), numElementosTabela}, {ListaDeDisciplinas.Count})
+        ' Subjects are split into at most two pages of at most GetNumeroMaximoDeDisciplinasNew()
+        ' subjects each, the slots the layout has before its NotaDisc17 column. With 16 as the
+        ' maximum, 20 subjects give {16, 4}, 12 give {12}, and 40 give {16, 16}.
+        Dim numeroElementosPorTabela As Integer() = If(numElementosTabela > 0, {GetNumeroMaximoDeDisciplinasNew(), Math.Min(numElementosTabela, GetNumeroMaximoDeDisciplinasNew())}, {ListaDeDisciplinas.Count})
         Dim indexInicial As Integer = 0
         Dim contador As Integer = 0
         For Each numAdicionar As Integer In numeroElementosPorTabela

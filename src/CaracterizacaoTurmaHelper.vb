@@ -196,6 +196,8 @@ Public Class CaracterizacaoTurmaHelper
         Dim _AlunoService As New InovarServices.EnsinoBasico.AlunoService()
         Dim _matriculaService = New InovarServices.EnsinoBasico.MatriculasNovoLayoutService
         Dim situacoesMatriculado = New InovarServices.GLOBAL_.UtilService().GetSituacoesMatriculado()
+        ' AddAlunos passes _tipoEnsino to CaraterizacaoTurma; the regular pass reads PorDefinir.
+        _tipoEnsino = Caracterizacao.Helpers.TipoDeEnsino.PorDefinir
 
         ' Only basic and pre-school classes are read here, and only students whose enrolment
         ' status is in the enrolled set.

@@ -404,6 +404,7 @@ Public Class EB205
             .DataHorario = conf.DataHorario,
             .Dia = conf.DiaCalculoIdade,
             .IsPreOrPri = isPreOrPri,
+            .Pk_Ciclo = sCurriculo.DaIDNivelEnsinoPelaTurma(pkTurma),
             .PkTurma = pkTurma,
             .TodasAsDisciplinas = conf.TodasDisciplinasDaTurma,
             .NomeCurso = nomeDoCurso,

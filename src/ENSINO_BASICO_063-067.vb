@@ -152,7 +152,10 @@ Public Class EB063 : Inherits ButtonTelerik : Implements IAmReportButton, IHaveD
         End If
 
         'NIVEL ENSINO
-        Dim fkNvEnsino As Integer = New DALIDENT.NomeAnoEscolar(New MatriculaService().DaNivelDaMatricula(data.MySession.Report.FK_Matricula)).Fk_NivelEnsino
+        ' The student's own enrolment in the batch, else the session's current one.
+        Dim idMatricula As Integer = data.MySession.Report.Matriculas.FirstOrDefault(Function(m) m.Value = pkAluno).Key
+        If idMatricula = 0 Then idMatricula = data.MySession.Report.FK_Matricula
+        Dim fkNvEnsino As Integer = New DALIDENT.NomeAnoEscolar(New MatriculaService().DaNivelDaMatricula(idMatricula)).Fk_NivelEnsino
         Dim NomeNivelEnsino As New DALMISI.NivelEnsino(fkNvEnsino)
 
         Dim constr As New Relatorios.Alunos.EB063.Construtor With

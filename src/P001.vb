@@ -89,6 +89,7 @@ Public Class P001
         Dim dt As DataTable = ServicoImpressoes.ImprimirListagemGeralAlunosProfissional(session.AnoLectivoProfissional.AnoLectivoInteiro,
                                                                                         myApp.Escola.ID,
                                                                                         myApp.Config_profissional.AnoCurricular123)
+        If dt.Rows.Count > 0 Then SaveRGPD(dt.Distinct("PKAluno"))
         Using r As New P01_List_Alunos_Prof
             r.Database.Tables(0).SetDataSource(dt)
 

@@ -509,7 +509,7 @@ Public Class P004
         Next
 
         'Média das idades, mostrada em todos os alunos
-        Dim Idadeeeeee = Math.Round(ListaAlunosPrintDtRet.Select(Function(x) Utils.CInteger(x.Idade)).Average, 1)
+        Dim Idadeeeeee = Math.Round(ListaAlunosPrintDtRet.Select(Function(x) Utils.CInteger(x.Idade)).DefaultIfEmpty.Average, 1)
 
         ListaAlunosPrintDtRet.ForEach(Sub(x) x.MostraIdade = Idadeeeeee.ToString)
 

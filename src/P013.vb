@@ -262,6 +262,7 @@ Public Class P013
 
                     For Each aluno In ltAlunos
                         GetDisciplinasImprimir(aluno.FK_Aluno, _IDTurma, _IDDaEscola)
+                        SaveRGPD({aluno.FK_Aluno}.ToList)
                         GeraRelatorio(aluno.FK_Aluno, _IDTurma, aluno.IDMatricula)
                     Next
                 Else

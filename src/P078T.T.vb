@@ -126,8 +126,9 @@ Public Class P078T
 
         _CodigoEscolaMISI = ApplicationHelper.GetFromApplication().Escola_Profissional().CodigoMISI
 
-        ' The class comes from the session on both paths. The student is taken only on the
-        ' dialog path, because the menu path reads its students from Matriculas.
+        ' The class comes from the session on both paths. The student is taken here only on the
+        ' dialog path, because the menu path reads its students from Matriculas (or, with none,
+        ' the session's student) when it prints.
         Me._IDTurma = S.Report.FK_Turma
 
 
@@ -330,11 +331,14 @@ Public Class P078T
 
                 ' The values of Matriculas are taken as student IDs. Distinct makes sure each
                 ' student is printed and logged only once, even when several entries share one
-                ' student.
+                ' student. With no enrolments the selected student is printed.
                 Dim LFK_Alunos As Dictionary(Of Integer, Integer) = data.MySession.Report.Matriculas
                 Dim LFK_AlunosInt As New List(Of Integer)
                 If LFK_Alunos.Any Then
                     LFK_AlunosInt = LFK_Alunos.Values.Distinct.ToList
+                    SaveRGPD(LFK_AlunosInt)
+                ElseIf data.MySession.Report.FK_Aluno <> 0 Then
+                    LFK_AlunosInt.Add(data.MySession.Report.FK_Aluno)
                     SaveRGPD(LFK_AlunosInt)
                 End If
 

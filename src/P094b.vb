@@ -38,8 +38,8 @@ Public Class P094b
     End Property
 
     ''' <summary>
-    ''' Every ReportDataNeeded value maps to False, so no extra data is requested. A new dictionary
-    ''' is built on each read.
+    ''' Every ReportDataNeeded value maps to False except the class, which GeraMapa reads from the
+    ''' session. A new dictionary is built on each read.
     ''' </summary>
     Public ReadOnly Property NeededData As Dictionary(Of ReportDataNeeded, Boolean) Implements IAmReportButton.NeededData
         Get
@@ -48,6 +48,7 @@ Public Class P094b
             For Each item As ReportDataNeeded In [Enum].GetValues(GetType(ReportDataNeeded))
                 dictionary(item) = False
             Next
+            dictionary(ReportDataNeeded.Turma) = True
 
             Return dictionary
         End Get
