@@ -129,6 +129,15 @@ Public Class BotoesEB063AteEB163Tests
         Assert.Contains(AlunoNaTurma.Nome, BotoesEB063AteEB163Tests.Texto(Novo(botao)))
     End Sub
 
+    ''' <summary>After another class is chosen the student stays selected with no current enrolment (as the start leaves it); EB063 prints the level of the student's own enrolment.</summary>
+    <Fact>
+    Public Sub EB063_sem_matricula_atual_imprime_o_nivel_da_matricula_do_aluno()
+        Executa("UPDATE turma SET fk_ano = 5 WHERE pk_turma = @p0", AlunoNaTurma.Id)
+        SessionHelper.GetFromSession().Report.FK_Aluno = 0
+        SessionHelper.GetFromSession().Report.FK_Matricula = 0
+        Assert.Contains("1.º Ciclo", BotoesEB063AteEB163Tests.Texto(New EB063()))
+    End Sub
+
     <Fact>
     Public Sub EB106_imprime_o_aluno_da_turma_fora_da_escolaridade_obrigatoria()
         Executa("UPDATE identaluno SET nascimento = '2000-03-01' WHERE pk_identaluno = @p0", AlunoNaTurma.Id)
