@@ -167,6 +167,19 @@ Public Class BotoesEB193bAteEB233Tests
         Assert.True(texto IsNot Nothing AndAlso texto.Contains("Teste escrito J3"), texto & " / " & avisos)
     End Sub
 
+    ''' <summary>The class plan's class-list section of a pre-school class (level 1): its list is told the class is pre-school (valor1), as EB030's own print is.</summary>
+    <Fact>
+    Public Sub EB205_relacao_de_turma_do_pre_escolar_usa_o_modelo_do_pre_escolar()
+        PlanoComTexto("Turma participativa J3")
+        Executa("UPDATE turma SET fk_nivelensino = @p0 WHERE pk_turma = @p1", CInt(InovarServices.EnsinoBasico.NivelEnsino.Pre_Escolar), Id)
+        Linha("configuradorplanoturma", "pk_configuradorplanoturma, fk_plano, descricao, seccao, tipo, ordem, ativo",
+              K + 1, K, "Relação J3", CInt(InovarDal.IdentOrmModel.ConfiguradorPlanoTurma.Seccoes.RecolhaTextoCriterios), CInt(InovarDal.IdentOrmModel.ConfiguradorPlanoTurma.Tipos.CaixaTexto), 2, True)
+        Dim avisos As String = Nothing
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(JanelaPrincipal.NovoBotao(GetType(EB205)), avisos, AddressOf EmPdf)
+        Assert.True(texto IsNot Nothing AndAlso texto.Contains("Relação J3"), texto & " / " & avisos)
+        Assert.Contains("valor1: True", texto)
+    End Sub
+
     ''' <summary>The file that the button hands to the bus after its dialog (a window of the type) is answered by trata.</summary>
     Private Shared Function PelaJanela(tipo As Type, janela As Type, trata As Action(Of Form)) As String
         Dim impresso As New Impresso()
