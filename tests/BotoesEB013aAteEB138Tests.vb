@@ -408,15 +408,25 @@ Public Class BotoesEB013aAteEB138Tests
         Assert.DoesNotContain("d.NomeEscola", texto)
     End Sub
 
-    ''' <summary>The end-of-term report of the 1st cycle for the class chosen, of the 4th year: its student graded B.</summary>
-    <Fact>
-    Public Sub EB135priWH_imprime_o_relatorio_final_da_turma_do_1o_ciclo()
+    ''' <summary>
+    ''' The end-of-term report of the 1st cycle for the class chosen, of the 4th year: its student graded B, in one subject or in 33
+    ''' (more than two pages of 16 subjects hold).
+    ''' </summary>
+    <Theory>
+    <InlineData(1)>
+    <InlineData(33)>
+    Public Sub EB135priWH_imprime_o_relatorio_final_da_turma_do_1o_ciclo(disciplinas As Integer)
         Executa("UPDATE turma SET fk_ano = 8 WHERE pk_turma = @p0", AlunoNaTurma.Id)
         Dim r = SessionHelper.GetFromSession().Report
         r.IDAnoEscolarRelatorioTurmas = 8
         r.ListaTurmasRelatorioFinalDePeriodoTurma = New List(Of DTOTurmas) From {New DTOTurmas With {.PK_Turma = AlunoNaTurma.Id, .NomeTurma = "H1A"}}
         Try
-            ComArmazem(Sub() BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB135priWH), "Quitéria Teste"), 8, "B")
+            ComArmazem(Sub()
+                           For i = 2 To disciplinas
+                               Executa("INSERT INTO dw_nota (id_matricula, disciplina, sigla, periodo, valor) VALUES (@p0, @p1, @p2, 1, 'B')", Id, $"Disciplina H1 {i:00}", $"D{i:00}")
+                           Next
+                           BotoesEB003AteEB050Tests.ImprimeCom(GetType(EB135priWH), "Quitéria Teste")
+                       End Sub, 8, "B")
         Finally
             r.IDAnoEscolarRelatorioTurmas = 0
             r.ListaTurmasRelatorioFinalDePeriodoTurma = Nothing

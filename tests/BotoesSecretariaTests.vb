@@ -352,6 +352,22 @@ Public Class BotoesSecretariaTests
     End Sub
 
     ''' <summary>
+    ''' The same button, after warning for the fixture's class (no enrolled students), prints class 1A chosen next: the warning was
+    ''' dropped once shown.
+    ''' </summary>
+    <Fact>
+    Public Sub CT2_depois_do_aviso_sem_alunos_imprime_a_turma_seguinte()
+        Dim botao = JanelaPrincipal.NovoBotao(GetType(CT2)), avisos As String = Nothing
+        BotoesEB003AteEB050Tests.AvisaENaoImprime(botao, "Não existem dados a imprimir")
+        Dim report = SessionHelper.GetFromSession().Report
+        report.Turmas = New Dictionary(Of Integer, String) From {{1, "1A"}}
+        report.FK_Turma = 1
+        report.Nome_Turma = "1A"
+        Dim texto = BotoesEB003AteEB050Tests.Imprime(botao, avisos)
+        Assert.True(texto IsNot Nothing AndAlso texto.Contains("Ana Sofia Martins"), avisos)
+    End Sub
+
+    ''' <summary>
     ''' The student's CEF course of the 3rd cycle (a course of level CEF, its year 87000 of the 3rd cycle, one subject with the
     ''' grade 4), his enrolment concluded on 30/06/2027 and his CEF qualification.
     ''' </summary>
