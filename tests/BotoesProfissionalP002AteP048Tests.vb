@@ -340,6 +340,24 @@ Public Class BotoesProfissionalP002AteP048Tests
         End Try
     End Sub
 
+    ''' <summary>P001, the general listing of the year's students: its consultation is logged (RGPD) naming the listed student.</summary>
+    <Fact>
+    Public Sub P001_listagem_regista_a_consulta_do_aluno()
+        Dim logs = "SELECT pk_rgpd_log FROM rgpd_log WHERE vista LIKE 'P001-%'"
+        Dim apaga = {$"DELETE FROM rgpd_log_entidade WHERE fk_rgpd_log IN ({logs})", $"DELETE FROM rgpd_log WHERE pk_rgpd_log IN ({logs})"}
+        Dim q = Function(sql As String) InovarMais.Core.SQL.Q(InovarMais.Core.Shared.BdItem.Inovar, sql).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
+        For Each c In apaga : Executa(c) : Next
+        Try
+            Assert.Contains(Nome, Imprime(Botao(GetType(P001)), Nothing))
+            ' The log's students are written after the log itself, so the wait is for the student.
+            Dim alunos = $"SELECT identidade FROM rgpd_log_entidade WHERE NOT consultou AND fk_rgpd_log IN ({logs})"
+            Aguarda(10, Function() q(alunos).Contains(Id))
+            Assert.Contains(Id, q(alunos))
+        Finally
+            For Each c In apaga : Executa(c) : Next
+        End Try
+    End Sub
+
     ''' <summary>P013: the print refused with every subject unticked, the subject ticked again prints it.</summary>
     <Fact>
     Public Sub P013_imprime_a_disciplina_marcada_de_novo_depois_do_aviso()
