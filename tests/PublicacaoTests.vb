@@ -73,6 +73,9 @@ Public Class PublicacaoTests
         Assert.Equal("Falta a data." & vbCrLf & "Falta o docente.", AvisoDe(Sub() entregue = botao.Publish(False, DownloadContentType.pdf, ".pdf", "", "EBTESTE")))
         Assert.Null(entregue)
 
+        ' The warnings shown went with their pages; a hidden warning doesn't stop the next page.
+        botao.AddPage(Relatorio("um"))
+        botao.AddWarning("Falta a data.")
         botao.HideWarningMessage()
         Assert.Null(AvisoDe(Sub() entregue = botao.Publish(False, DownloadContentType.pdf, ".pdf", "", "EBTESTE")))
         Assert.NotEmpty(entregue)
