@@ -1,4 +1,4 @@
-﻿Imports System.IO
+Imports System.IO
 Imports InovarMais.Core
 Imports InovarMais.Reporting
 Imports Telerik.Reporting
