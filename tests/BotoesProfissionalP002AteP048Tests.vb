@@ -324,35 +324,40 @@ Public Class BotoesProfissionalP002AteP048Tests
     ''' <summary>P023 for a student with one placement contract (the shipped one): the contract's consultation is logged (RGPD).</summary>
     <Fact>
     Public Sub P023_contrato_do_aluno_regista_a_consulta()
-        Dim logs = "SELECT pk_rgpd_log FROM rgpd_log WHERE vista LIKE 'P023-%'"
-        Dim apaga = {$"DELETE FROM rgpd_log_entidade WHERE fk_rgpd_log IN ({logs})", $"DELETE FROM rgpd_log WHERE pk_rgpd_log IN ({logs})"}
         Dim q = Function(sql As String) InovarMais.Core.SQL.Q(InovarMais.Core.Shared.BdItem.Inovar, sql).Rows.Count
-        For Each c In apaga : Executa(c) : Next
         Dim sessao = SessionHelper.GetFromSession().ReportProfissional
         sessao.Reporting_FK_MatriculaAlunoFCT = 1
         Try
-            Imprime(Botao(GetType(P023)), GetType(JEscolherDadosP023))
-            Aguarda(10, Function() q(logs) > 0)
-            Assert.Equal(1, q(logs))
+            ComConsultas("P023", Sub(logs)
+                                     Imprime(Botao(GetType(P023)), GetType(JEscolherDadosP023))
+                                     Aguarda(10, Function() q(logs) > 0)
+                                     Assert.Equal(1, q(logs))
+                                 End Sub)
         Finally
             sessao.Reporting_FK_MatriculaAlunoFCT = 0
-            For Each c In apaga : Executa(c) : Next
         End Try
     End Sub
 
     ''' <summary>P001, the general listing of the year's students: its consultation is logged (RGPD) naming the listed student.</summary>
     <Fact>
     Public Sub P001_listagem_regista_a_consulta_do_aluno()
-        Dim logs = "SELECT pk_rgpd_log FROM rgpd_log WHERE vista LIKE 'P001-%'"
-        Dim apaga = {$"DELETE FROM rgpd_log_entidade WHERE fk_rgpd_log IN ({logs})", $"DELETE FROM rgpd_log WHERE pk_rgpd_log IN ({logs})"}
         Dim q = Function(sql As String) InovarMais.Core.SQL.Q(InovarMais.Core.Shared.BdItem.Inovar, sql).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r(0))).ToArray()
+        ComConsultas("P001", Sub(logs)
+                                 Assert.Contains(Nome, Imprime(Botao(GetType(P001)), Nothing))
+                                 ' The log's students are written after the log itself, so the wait is for the student.
+                                 Dim alunos = $"SELECT identidade FROM rgpd_log_entidade WHERE NOT consultou AND fk_rgpd_log IN ({logs})"
+                                 Aguarda(10, Function() q(alunos).Contains(Id))
+                                 Assert.Contains(Id, q(alunos))
+                             End Sub)
+    End Sub
+
+    ''' <summary>Runs the test with the report's consultation logs (RGPD) cleared before and after it (entities before their logs), giving it the query of the logs' keys.</summary>
+    Private Shared Sub ComConsultas(relatorio As String, teste As Action(Of String))
+        Dim logs = $"SELECT pk_rgpd_log FROM rgpd_log WHERE vista LIKE '{relatorio}-%'"
+        Dim apaga = {$"DELETE FROM rgpd_log_entidade WHERE fk_rgpd_log IN ({logs})", $"DELETE FROM rgpd_log WHERE pk_rgpd_log IN ({logs})"}
         For Each c In apaga : Executa(c) : Next
         Try
-            Assert.Contains(Nome, Imprime(Botao(GetType(P001)), Nothing))
-            ' The log's students are written after the log itself, so the wait is for the student.
-            Dim alunos = $"SELECT identidade FROM rgpd_log_entidade WHERE NOT consultou AND fk_rgpd_log IN ({logs})"
-            Aguarda(10, Function() q(alunos).Contains(Id))
-            Assert.Contains(Id, q(alunos))
+            teste(logs)
         Finally
             For Each c In apaga : Executa(c) : Next
         End Try
